@@ -334,7 +334,7 @@ Public Class Alert : Inherits CdsBase : Implements HeroClass._Interface.IData, H
         ctlGrid.Item(ctlGrid.RowCount - 1, ColumnIndex.Domain) = HeroClass.Proxy.Domain
     End Sub
     Private Sub ctlGrid_ReLoad() Handles ctlGrid.ReLoad
-        Me.DataSet = Nothing
+        IData_DataSet = Nothing
     End Sub
 #End Region
     Private Sub ctlGrid_IsEditable(ByRef blnIsEditable As Boolean) Handles ctlGrid.IsEditable

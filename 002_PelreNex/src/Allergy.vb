@@ -803,7 +803,7 @@ Partial Public Class Allergy : Inherits CdsBase : Implements HeroClass._Interfac
 
     Private Sub ctlGrid_ReLoad() Handles ctlGrid.ReLoad
 
-        Me.DataSet = Nothing
+        IData_DataSet = Nothing
 
     End Sub
 

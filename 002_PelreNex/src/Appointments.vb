@@ -1,7 +1,7 @@
 Imports Microsoft.Win32
 Imports System.Data.DataRelation
 Imports HeroClass._Interface
-Imports HeroControl.ControlEnum
+Imports HeroControl
 
 Public Class Appointments
   Inherits System.Windows.Forms.Form

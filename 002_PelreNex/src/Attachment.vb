@@ -790,7 +790,7 @@ Public Class Attachment
 
             Call DisplayPatient()
 
-            mobjProviderDataSet = Provider
+            mobjProviderDataSet = HeroApplication.Provider
 
             If mobjDataSet.Roles.Count <> 0 Then
                 Call DataSetSub(mobjDataSet.Roles(0))
@@ -1440,7 +1440,7 @@ Public Class Attachment
         Call RefreshTree(Me)
     End Sub
     Private Sub IRecord_Refresh() Implements HeroClass._Interface.IRecord.Refresh
-        Call RefreshExecute(Me.DataSet, Me)
+        Call RefreshExecute(IData_DataSet, Me)
     End Sub
     Private Sub IRecord_Undo() Implements HeroClass._Interface.IRecord.Undo
         Me.DataSet = Nothing

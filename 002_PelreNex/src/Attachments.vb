@@ -701,7 +701,7 @@ Public Class Attachments
            objTimer.Start()
        End Sub
        Private Sub IRecord_Undo() Implements _Interface.IRecord.Undo
-           mobjProviderDataSet = Provider
+           mobjProviderDataSet = HeroApplication.Provider
 
            DisplayProvider()
 

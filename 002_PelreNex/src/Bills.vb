@@ -595,10 +595,10 @@ Public Class Bills
   Private Sub ctlGrid_BuildLayout() Handles ctlGrid.BuildLayout
 
     ctlGrid.Column(New GridColumn(CType(2, GridDataType), "Date", , , , , , , , , ))
-    ctlGrid.Column(New GridColumn(, "Invoice #", , 85, , , , , , , ))
-    ctlGrid.Column(New GridColumn(, "Last", , 120, , , , , , , ))
-    ctlGrid.Column(New GridColumn(, "First", , 90, , , , , , , ))
-    ctlGrid.Column(New GridColumn(, "Type", , 40, , , True, , , , ))
+    ctlGrid.Column(New GridColumn(GridDataType.StringType, "Invoice #", , 85, , , , , , , ))
+    ctlGrid.Column(New GridColumn(GridDataType.StringType, "Last", , 120, , , , , , , ))
+    ctlGrid.Column(New GridColumn(GridDataType.StringType, "First", , 90, , , , , , , ))
+    ctlGrid.Column(New GridColumn(GridDataType.StringType, "Type", , 40, , , True, , , , ))
   End Sub
 
   Private Sub ctlGrid_Caption(ByRef strCaption As String) Handles ctlGrid.Caption

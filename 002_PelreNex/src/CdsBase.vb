@@ -165,18 +165,18 @@ Public Class CdsBase
             ' added.
             dsoInvoices.EnforceConstraints = False
 
-            Dim dtrInvoicesInvoice As HeroClass.InvoicesDataSet.InvoiceRow = _
+            Dim dtrInvoicesInvoice As HeroClass.InvoicesDataSet.Invoice = _
                 dsoInvoices.Invoices.NewInvoice
             dsoInvoices.Invoices.AddInvoice(dtrInvoicesInvoice)
 
-            Dim drvInvoiceNosInvoiceNo As HeroClass.InvoicesDataSet.InvoiceNoRow = _
+            Dim drvInvoiceNosInvoiceNo As HeroClass.InvoicesDataSet.InvoiceNo = _
                 dsoInvoices.InvoiceNos.NewInvoiceNo
             ' Each child row is linked to the new invoice row before it is added to its table.
             drvInvoiceNosInvoiceNo.SetParentRow(dtrInvoicesInvoice)
             dsoInvoices.InvoiceNos.AddInvoiceNo(drvInvoiceNosInvoiceNo)
             drvInvoiceNosInvoiceNo.SiteInvoiceNo = strInvoiceNo
 
-            Dim drvSiteNosSiteNo As HeroClass.InvoicesDataSet.SiteNoRow = dsoInvoices.SiteNos.NewSiteNo
+            Dim drvSiteNosSiteNo As HeroClass.InvoicesDataSet.SiteNo = dsoInvoices.SiteNos.NewSiteNo
             drvSiteNosSiteNo.SetParentRow(dtrInvoicesInvoice)
             dsoInvoices.SiteNos.AddSiteNo(drvSiteNosSiteNo)
             drvSiteNosSiteNo._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))

@@ -397,7 +397,7 @@ Public Class Contact
     Private Sub ctlGrid_ReLoad() Handles ctlGrid.ReLoad
         ' Setting Nothing reloads the grid from the parent form's current dataset instead of
         ' fetching again.
-        DataSet = Nothing
+        IData_DataSet = Nothing
     End Sub
 
     Private Sub ctlGrid_RowChange(ByVal intRow As Integer) Handles ctlGrid.RowChange

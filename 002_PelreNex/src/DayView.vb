@@ -258,14 +258,14 @@ Partial Public Class DayView
                 Exit Function
             End If
         End If
-        If Provider Is Nothing Then
+        If HeroApplication.Provider Is Nothing Then
             If MsgBoxResult.Ok = MsgBox("Please ensure a Provider is selected on the main toolbar.", MsgBoxStyle.Exclamation, ParentForm.Text) Then
                 Exit Function
             End If
         End If
         ' Only the first role id of each provider is compared. The bills use the main toolbar's
         ' provider, while the appointments were read for the Appts. toolbar's provider.
-        If Provider.RoleIDs(0).Identifier <> mobjAppointments.ProviderDataSet.RoleIDs(0).Identifier Then
+        If HeroApplication.Provider.RoleIDs(0).Identifier <> mobjAppointments.ProviderDataSet.RoleIDs(0).Identifier Then
             If MsgBoxResult.Ok = MsgBox("Please ensure same provider is selected on the main and Appts. toolbars.", MsgBoxStyle.Exclamation, ParentForm.Text) Then
                 Exit Function
             End If
@@ -339,14 +339,14 @@ Partial Public Class DayView
                     objInvoiceDataSet.RoleIDs.AddRoleID(objRetRoleID)
                     ' When the provider has several role ids or role types, only the last one
                     ' remains.
-                    For Each objProviderDataSetRoleId In Provider.RoleIDs
+                    For Each objProviderDataSetRoleId In HeroApplication.Provider.RoleIDs
                         objRetRoleID.Identifier = objProviderDataSetRoleId.Identifier
                         objRetRoleID.SubIdentifier = objProviderDataSetRoleId.SubIdentifier
                     Next
                     objRetRoleType = objInvoiceDataSet.RoleTypes.NewRoleType()
                     objRetRoleType.SetParentRow(objRetRole)
                     objInvoiceDataSet.RoleTypes.AddRoleType(objRetRoleType)
-                    For Each objProviderDataSetRoleType In Provider.RoleTypes
+                    For Each objProviderDataSetRoleType In HeroApplication.Provider.RoleTypes
                         objRetRoleType.Code = objProviderDataSetRoleType.Code
                         objRetRoleType.CodeTable = "ROLETYPE"
                     Next
@@ -1288,7 +1288,7 @@ Partial Public Class DayView
         ' to the old status and a bill form opens for the appointment's patient.
         If strStatus <> strSlotStatus And (strSlotStatus = "Closed" Or strSlotStatus = "Closed/N.S.") Then
             ctlGrid.Item(intRow, intCol) = strStatus
-            If Provider Is Nothing Then
+            If HeroApplication.Provider Is Nothing Then
                 If MsgBoxResult.Ok = MsgBox("Please ensure a Provider is selected on the main toolbar.", MsgBoxStyle.Exclamation, ParentForm.Text) Then
                     Exit Sub
                 End If

@@ -302,7 +302,7 @@ Public Class Drug
         ctlGrid.LoadData(0)
     End Sub
     Private Sub IRecord_Refresh() Implements _Interface.IRecord.Refresh
-        RefreshExecute(DataSet, Me)
+        RefreshExecute(IData_DataSet, Me)
     End Sub
     Private Sub IRecord_Undo() Implements _Interface.IRecord.Undo
         DataSet = Nothing

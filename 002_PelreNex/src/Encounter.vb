@@ -566,7 +566,7 @@ Public Class Encounter
                 mobjPatientDataSet = Value
                 DisplayPatient()
             Else
-                mobjDataSet = Utility.ReadExecute(False, _Interface.Form.Encounter, Value, _Interface.Form.Encounter, _Interface.Form.Encounter, "", "")
+                mobjDataSet = Utility.ReadExecute(False, _Interface.INotifyType.Encounter, Value, _Interface.INotifyType.Encounter, _Interface.INotifyType.Encounter, "", "")
                 DataSet = Nothing
                 HeroApplication.RefreshTree(Me)
             End If
@@ -1046,12 +1046,12 @@ Public Class Encounter
         If Not objDataRow Is Nothing AndAlso Len(CType(objDataRow, HeroClass.ReportsDataSet.Report).Override) <> 0 Then
             FetchData = New HeroClass.EncounterDataSet
             objEditEncounter.Encounters.Item(0).ModifyRead = CType(objDataRow, HeroClass.ReportsDataSet.Report).Override
-            FetchData = Utility.ReadExecute(Not objDataRow Is Nothing, _Interface.Form.Encounter, objEditEncounter, _Interface.Form.Encounter, _Interface.Form.Encounter, Me.Text, "")
+            FetchData = Utility.ReadExecute(Not objDataRow Is Nothing, _Interface.INotifyType.Encounter, objEditEncounter, _Interface.INotifyType.Encounter, _Interface.INotifyType.Encounter, Me.Text, "")
         ElseIf Not objDataRow Is Nothing AndAlso CType(objDataRow, HeroClass.ReportsDataSet.Report).AllData Then
             objEditEncounter.Encounters.Item(0).ModifyRead = Me.Name
-            FetchData = Utility.ReadExecute(Not objDataRow Is Nothing, _Interface.Form.Encounter, objEditEncounter, _Interface.Form.Encounter, _Interface.Form.Encounters, "", "")
+            FetchData = Utility.ReadExecute(Not objDataRow Is Nothing, _Interface.INotifyType.Encounter, objEditEncounter, _Interface.INotifyType.Encounter, CodeType.ResetGrid, "", "")
         Else
-            FetchData = Utility.ReadExecute(Not objDataRow Is Nothing, _Interface.Form.Encounter, objEditEncounter, _Interface.Form.Encounter, _Interface.Form.Encounters, "", "")
+            FetchData = Utility.ReadExecute(Not objDataRow Is Nothing, _Interface.INotifyType.Encounter, objEditEncounter, _Interface.INotifyType.Encounter, CodeType.ResetGrid, "", "")
         End If
 
     End Function
@@ -1107,13 +1107,13 @@ Public Class Encounter
         End If
 
         objEditDataSet = mobjDataSet
-        If Utility.WriteExecute(_Interface.Form.Encounter, mobjLoadDataSet, Me, Nothing, objEditDataSet, _
+        If Utility.WriteExecute(_Interface.INotifyType.Encounter, mobjLoadDataSet, Me, Nothing, objEditDataSet, _
                                 mblnOverRide, Nothing, 0, False, 0, Nothing, False) Then
 
             ' Listeners receive both the written dataset and the previous one before mobjDataSet
             ' is replaced.
-            HeroApplication.Notify(_Interface.Form.Address, objEditDataSet, mobjDataSet)
-            HeroApplication.Notify(_Interface.Form.Encounter, objEditDataSet, mobjDataSet)
+            HeroApplication.Notify(NotifyIndex.Encounter, objEditDataSet, mobjDataSet)
+            HeroApplication.Notify(_Interface.INotifyType.Encounter, objEditDataSet, mobjDataSet)
 
             mobjDataSet = objEditDataSet
             HeroApplication.RefreshTree(Me)

@@ -264,7 +264,7 @@ Public Class Family
     End Sub
 
     Private Sub ctlGrid_ReLoad() Handles ctlGrid.ReLoad
-        DataSet = Nothing
+        IData_DataSet = Nothing
     End Sub
 
     Private Sub ctlGrid_RowChange(ByVal intRow As Integer) Handles ctlGrid.RowChange

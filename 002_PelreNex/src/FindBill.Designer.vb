@@ -43,7 +43,7 @@ Partial Class FindBill
     Me.cmdOK = New System.Windows.Forms.Button
     Me.cmdCancel = New System.Windows.Forms.Button
     Me.cmdFind = New System.Windows.Forms.Button
-    Me.ctlGrid = New HeroControl.Grid
+    Me.ctlGrid = New PelreNex.Grid
     Me.cmdClear = New System.Windows.Forms.Button
     Me.objTimer = New System.Windows.Forms.Timer(Me.components)
     Me.grpFind.SuspendLayout()

@@ -158,7 +158,7 @@ Public Class FindInsurer
 
     End Sub
 
-    Private Property DataSet() As System.Data.DataSet Implements HeroClass._Interface.IData.DataSet
+    Friend Property DataSet() As System.Data.DataSet Implements HeroClass._Interface.IData.DataSet
         Get
             ' Returns Nothing when no search has run or the selected row is past the results, e.g.
             ' on an empty result.

@@ -73,8 +73,8 @@ Partial Public Class FindPatient
                 objNameRows = objRow.GetChildRows(objRelation)
                 For intRow = 0 To objNameRows.Length - 1
                     objName = objNameRows(intRow)
-                    blnYes = HeroClass.HeroApplication.Match(objName.LastName, Me.txtLastName.Text) And _
-                        HeroClass.HeroApplication.Match(objName.FirstName, Me.txtFirstName.Text)
+                    blnYes = HeroApplication.Match(objName.LastName, Me.txtLastName.Text) And _
+                        HeroApplication.Match(objName.FirstName, Me.txtFirstName.Text)
                 Next
             End If
             Return blnYes
@@ -170,7 +170,7 @@ Partial Public Class FindPatient
             Len(RTrim(Me.txtHealthNo.Text)) Or Len(RTrim(Me.txtChartNo.Text)) Or _
             Len(RTrim(Me.txtArea.Text)) Or Len(RTrim(Me.txtPrefix.Text)) Or _
             Len(RTrim(Me.txtSuffix.Text)) Then
-            HeroClass.HeroApplication.WaitCursor(True)
+            HeroApplication.WaitCursor(True)
             Me.Enable(False)
 
             Dim objDataSet As New HeroClass.PatientsDataSet
@@ -248,9 +248,9 @@ Partial Public Class FindPatient
                 objSite.Universe = RTrim(Me.txtPrefix.Text) + IIf(Len(RTrim(Me.txtPrefix.Text)) = 3, RTrim(Me.txtSuffix.Text), "")
             End If
 
-            Me.mobjDataSet = HeroClass.Utility.ReadExecute(False, 1001, objDataSet, 1001, 19, Me.Text, "")
+            Me.mobjDataSet = Utility.ReadExecute(False, 1001, objDataSet, 1001, 19, Me.Text, "")
 
-            HeroClass.HeroApplication.WaitCursor(False)
+            HeroApplication.WaitCursor(False)
             Me.Enable(True)
         End If
         ' This runs even when no search was made, so the grid count always reflects the current
@@ -262,7 +262,7 @@ Partial Public Class FindPatient
     ''' The dialog is then closed as cancelled, so the caller gets no patient from it.
     ''' </summary>
     Private Sub cmdNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdNew.Click
-        HeroClass.HeroApplication.LoadForm(New Patient, Nothing)
+        HeroApplication.LoadForm(New Patient, Nothing)
         Me.cmdCancel.PerformClick()
     End Sub
 
@@ -416,7 +416,7 @@ Partial Public Class FindPatient
 
 #Region "IData"
 
-    Private Property DataSet() As System.Data.DataSet Implements HeroClass._Interface.IData.DataSet
+    Friend Property DataSet() As System.Data.DataSet Implements HeroClass._Interface.IData.DataSet
         Get
             Dim intIndex As Integer
             Dim intGridRow As Integer

@@ -582,7 +582,7 @@ Public Class FindProvider
     End Sub
 
 #Region "Properties"
-    Private Property DataSet() As System.Data.DataSet Implements _Interface.IData.DataSet
+    Friend Property DataSet() As System.Data.DataSet Implements _Interface.IData.DataSet
         Get
 
             Dim intRole, intGridRole As Integer

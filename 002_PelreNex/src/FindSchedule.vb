@@ -246,7 +246,7 @@ Public Class FindSchedule
 
         objLookUpInfo.Name = "Type"
         objLookUpInfo.CodeTable = "APPTTYPE"
-        objLookUpInfo.DataSet = HeroControl.DataSet.ScheduleType
+        objLookUpInfo.DataSet = HeroControl.LookUpInfo.LookUpDataSet.ScheduleType
         objLookUpInfo.Wild = True
 
         objLookUp = New LookUpCode

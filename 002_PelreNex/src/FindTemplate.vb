@@ -234,7 +234,7 @@ Public Class FindTemplate
     '======================================================================================================================
     '   Interface implementation
     '======================================================================================================================
-	Private Property [DataSet]() As DataSet Implements HeroClass._Interface.IData.DataSet
+	Friend Property [DataSet]() As DataSet Implements HeroClass._Interface.IData.DataSet
 		Get
 
 			Dim objDataSet As HeroClass.TemplateDataSet

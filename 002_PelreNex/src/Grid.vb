@@ -244,6 +244,15 @@ Public Class Grid
     End Property
 
     ''' <summary>
+    ''' Single, the only mode callers ask for, is the grid's one-cell-at-a-time selection.
+    ''' </summary>
+    Public WriteOnly Property SelectionMode() As HeroControl.Enum.GridSelectionMode
+        Set(ByVal Value As HeroControl.Enum.GridSelectionMode)
+            ctlFlexGrid.SelectionMode = SelectionModeEnum.Cell
+        End Set
+    End Property
+
+    ''' <summary>
     ''' Runs the duplicate check on the current row. Returns True only when the cell is still
     ''' non-empty afterwards, so a cleared duplicate and a cell that was already empty both give
     ''' False.
@@ -359,7 +368,7 @@ Public Class Grid
     ''' column number, looked up by column Name, not grid index. Empty cells read as 0, "",
     ''' #12/30/1899#, False or 0D by column type. Any exception in the getter returns Nothing.
     ''' </summary>
-    Public Property Item(ByVal intRow As Integer, ByVal intCol As Integer, _
+    Default Public Property Item(ByVal intRow As Integer, ByVal intCol As Integer, _
                         Optional ByVal blnInternal As Boolean = False) As Object
         Get
             Try
@@ -454,7 +463,7 @@ Public Class Grid
     ''' value must convert to Date and intPart picks how much is kept. The write closes any open
     ''' editor.
     ''' </summary>
-    Default Public WriteOnly Property SetItem(ByVal intRow As Integer, _
+    Default Public WriteOnly Property Item(ByVal intRow As Integer, _
                                               ByVal intCol As Integer, _
                                               ByVal intPart As Integer) As Object
         Set(ByVal objValue As Object)

@@ -50,7 +50,7 @@ Partial Public Class HeroApplication
         LoadForm(New Configuration, Nothing)
     End Sub
 
-    Private Sub mnuFileOpenSetupProvider_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub mnuFileOpenSetupProvider_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuFileOpenSetupProvider.Click
         Dim objFindProvider As New FindProvider
 
         ' Restricted to providers only. The variant below also searches referred providers with
@@ -120,7 +120,7 @@ Partial Public Class HeroApplication
         frmF.Dispose()
     End Sub
 
-    Private Sub mnuFileOpenSetupCodeDiagnosis_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub mnuFileOpenSetupCodeDiagnosis_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuFileOpenSetupCodeDiagnosis.Click
         Dim objLookUpInfo As New LookUpInfo
 
         objLookUpInfo.Name = "Diagnosis"
@@ -128,7 +128,7 @@ Partial Public Class HeroApplication
         OpenCode(objLookUpInfo)
     End Sub
 
-    Private Sub mnuFileOpenSetupCodeProcedure_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub mnuFileOpenSetupCodeProcedure_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuFileOpenSetupCodeProcedure.Click
         Dim objLookUpInfo As New LookUpInfo
 
         objLookUpInfo.Name = "Procedure"
@@ -232,11 +232,11 @@ Partial Public Class HeroApplication
         End If
     End Sub
 
-    Private Sub mnuFileSave_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub mnuFileSave_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuFileSave.Click
         Save()
     End Sub
 
-    Private Sub mnuFileSaveAndClose_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub mnuFileSaveAndClose_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuFileSaveAndClose.Click
         SaveAndClose()
     End Sub
 
@@ -257,7 +257,7 @@ Partial Public Class HeroApplication
         End If
     End Sub
 
-    Private Sub mnuFileDelete_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub mnuFileDelete_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuFileDelete.Click
         Dim frmR As IRecord
 
         If TypeOf ActiveMdiChild Is IRecord Then

@@ -151,19 +151,19 @@ Partial Public Class HeroApplication
 
   End Sub
 
-  Private Sub mnuFileClose_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+  Private Sub mnuFileClose_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuFileClose.Click
 
     If MyBase.ActiveMdiChild IsNot Nothing Then MyBase.ActiveMdiChild.Close()
 
   End Sub
 
-  Private Sub mnuFileExit_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+  Private Sub mnuFileExit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuFileExit.Click
 
     Me.Close()
 
   End Sub
 
-  Private Sub mnuEditUndo_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+  Private Sub mnuEditUndo_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuEditUndo.Click
 
     If TypeOf MyBase.ActiveMdiChild Is HeroClass._Interface.IRecord Then
       ' Confirmation is asked only when Compare returns True. Otherwise Undo runs without a
@@ -179,19 +179,19 @@ Partial Public Class HeroApplication
 
   End Sub
 
-  Private Sub mnuEditSetDefault_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+  Private Sub mnuEditSetDefault_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuEditSetDefault.Click
 
     DefaultSub(True, False)
 
   End Sub
 
-  Private Sub mnuEditFromPatientDefault_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+  Private Sub mnuEditFromPatientDefault_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuEditFromPatientDefault.Click
 
     DefaultSub(True, True)
 
   End Sub
 
-  Private Sub mnuEditClearDefault_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+  Private Sub mnuEditClearDefault_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuEditClearDefault.Click
 
     DefaultSub(False, False)
 
@@ -235,7 +235,7 @@ Partial Public Class HeroApplication
 
   End Sub
 
-  Private Sub mnuViewRefresh_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+  Private Sub mnuViewRefresh_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuViewRefresh.Click
 
     If TypeOf MyBase.ActiveMdiChild Is HeroClass._Interface.IRecord Then
       WaitCursor(True)
@@ -245,7 +245,7 @@ Partial Public Class HeroApplication
 
   End Sub
 
-  Private Sub mnuViewTreeView_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+  Private Sub mnuViewTreeView_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuViewTreeView.Click
 
     ' The button's Pushed state is the source of truth. The menu check mirrors it, the value is
     ' saved per form under the constant name, and AdjustDisplay then applies it.
@@ -265,7 +265,7 @@ Partial Public Class HeroApplication
 
   End Sub
 
-  Private Sub mnuViewStatus_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+  Private Sub mnuViewStatus_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuViewStatus.Click
 
     btnViewStatus.Pushed = Not btnViewStatus.Pushed
     mnuViewStatus.Checked = btnViewStatus.Pushed
@@ -348,31 +348,31 @@ Partial Public Class HeroApplication
 
   End Sub
 
-  Private Sub mnuWindowCascade_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+  Private Sub mnuWindowCascade_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuWindowCascade.Click
 
     LayoutMdi(MdiLayout.Cascade)
 
   End Sub
 
-  Private Sub mnuWindowHorizontal_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+  Private Sub mnuWindowHorizontal_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuWindowHorizontal.Click
 
     LayoutMdi(MdiLayout.TileHorizontal)
 
   End Sub
 
-  Private Sub mnuWindowVertical_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+  Private Sub mnuWindowVertical_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuWindowVertical.Click
 
     LayoutMdi(MdiLayout.TileVertical)
 
   End Sub
 
-  Private Sub mnuWindowArrange_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+  Private Sub mnuWindowArrange_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuWindowArrange.Click
 
     LayoutMdi(MdiLayout.ArrangeIcons)
 
   End Sub
 
-  Private Sub mnuHelpAbout_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+  Private Sub mnuHelpAbout_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuHelpAbout.Click
 
     Dim strMessage As String
     Dim objSynchronizeDataSet, objSynchronizeReadDataSet As HeroClass.SynchronizeDataSet
@@ -549,7 +549,8 @@ Partial Public Class HeroApplication
       objLicence.User = HeroClass.Proxy.User
       objLicence.Machine = Environment.MachineName
 
-      Utility.ReadAsyncExecute(AddressOf ProxyLicenceCallBack, 2009, objLicenceDataSet, 2009, 19, Me.Text)
+      ' A check that can not be sent ends the application, as a refused one does.
+      If Not Utility.ReadAsyncExecute(AddressOf ProxyLicenceCallBack, 2009, objLicenceDataSet, 2009, 19, Me.Text) Then Application.Exit()
     Else
       ' This is the only restart done here: a minimized window skips the check and tries again
       ' after one interval. After a request is sent, the timer stays stopped.

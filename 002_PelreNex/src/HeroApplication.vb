@@ -331,4 +331,718 @@ Partial Public Class HeroApplication
     Friend WithEvents mnuSeparator39 As MenuItem
     Friend WithEvents mnuFileAuditPastEmr As MenuItem
 
+#Region " Application "
+
+    Public Enum Types
+        Appointment = 3
+        Encounter = 5
+        Rx = 7
+        Requisition = 8
+        Lab = 9
+        Task = 16
+        Referral = 17
+        Attachment = 18
+    End Enum
+
+    ''' <summary>
+    ''' Read is the read operation that ReadExecute sends; Create and Completed are the notify types
+    ''' of a written bill, as Bill.vb sends them to the bill and payment lists.
+    ''' </summary>
+    Public Enum NotifyActions
+        Create = 14
+        Completed = 16
+        Read = 19
+    End Enum
+
+    Private Sub HeroApplication_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Dim objSynchronizeDataSet As New HeroClass.SynchronizeDataSet
+        Dim objSynchronize As HeroClass.SynchronizeDataSet.Synchronize
+        Dim objSite As HeroClass.SynchronizeDataSet.Site
+        Dim blnLogOn As Boolean = CBool(RegistryKeyLocalMachine.GetValue("LogOn", False))
+        Dim blnFms As Boolean
+
+        If blnLogOn AndAlso Not LogOnSub(False) Then
+            mblnFailedLogOn = True
+            Close()
+            Exit Sub
+        End If
+        mblnCardReader = CBool(RegistryKeyLocalMachine.GetValue("CardReader", False))
+        mintAutoLockSession = Val(RegistryKeyLocalMachine.GetValue("AutoLockSession", ""))
+
+        ' The site row "*" asks for the site's own synchronize row, as Help About does; the Site answer
+        ' (2000) also gives the user's roles.
+        objSynchronizeDataSet.EnforceConstraints = False
+        objSynchronize = objSynchronizeDataSet.Synchronizes.NewSynchronize
+        objSynchronizeDataSet.Synchronizes.AddSynchronize(objSynchronize)
+        objSite = objSynchronizeDataSet.Sites.NewSite
+        objSite.SetParentRow(objSynchronize)
+        objSynchronizeDataSet.Sites.AddSite(objSite)
+        objSite._NameSpace = "*"
+        WaitCursor(True)
+        objSynchronizeDataSet = Utility.ReadExecute(False, 2001, objSynchronizeDataSet, 2000, 19, ParentCaptionMain, "")
+        WaitCursor(False)
+        For Each objSynchronize In objSynchronizeDataSet.Synchronizes
+            mblnIsCms = Flag(objSynchronize, "IsCms")
+            mblnIsFhn = Flag(objSynchronize, "IsFhn")
+            mblnIsQuery = Flag(objSynchronize, "IsQuery")
+            mblnIsReport = Flag(objSynchronize, "IsReport")
+            mblnIsEarlyDate = Flag(objSynchronize, "IsEarlyDate")
+            mblnIsLabCode = Flag(objSynchronize, "IsLabCode")
+            mblnIsSiteObec = Flag(objSynchronize, "IsSiteObec")
+            mblnIsSiteMri = Flag(objSynchronize, "IsSiteMri")
+            blnFms = Len(objSynchronize("FmsUrl").ToString) <> 0
+        Next
+
+        ' Clinical items follow IsCms, recalls IsFhn, reports IsReport, transmission a configured
+        ' FMS, locking and passwords the log on, and the database tools the administrators (role 1).
+        For Each objItem As Object In New Object() {mnuFileNewEncounter, btnNewEncounter, mnuFileListEncounter, btnListEncounter, _
+            mnuFileNewRx, btnNewRx, mnuFileListRx, btnListRx, mnuFileNewRequisition, btnNewRequisition, mnuFileListLab, btnListLab, _
+            mnuFileNewTask, btnNewTask, mnuFileListTask, btnListTask, mnuFileNewReferral, btnNewReferral, mnuFileListReferral, btnListReferral, _
+            mnuFileNewAttachment, btnNewAttachment, mnuFileListAttachment, btnListAttachment, mnuFileNewSetupTemplate, mnuFileOpenSetupTemplate, _
+            mnuFileNewSetupCodeDrug, mnuFileOpenSetupCodeDrug, mnuFileAuditPastEmr, mnuFileDataPort}
+            objItem.Enabled = mblnIsCms
+        Next
+        mnuFileListRecall.Enabled = mblnIsFhn : btnListRecall.Enabled = mblnIsFhn
+        mnuFileNewSetupReport.Enabled = mblnIsReport : mnuFileOpenSetupReport.Enabled = mblnIsReport
+        mnuFileTransmit.Enabled = blnFms : btnTransmit.Enabled = blnFms
+        mnuFileLockSession.Enabled = blnLogOn : btnLockSession.Enabled = blnLogOn : mnuFileChangePassword.Enabled = blnLogOn
+        For Each objItem As Object In New Object() {mnuFileOpenSetupColor, mnuFileReorganize, mnuFileBackup, mnuFileAudit, mnuFileDataPortImport}
+            objItem.Enabled = (HeroClass.Proxy.RoleNos And 1) <> 0
+        Next
+
+        ' The drop-down buttons offer the items of their menus, as enabled above.
+        btnFileNew.DropDownMenu = New ContextMenu : btnFileNew.DropDownMenu.MergeMenu(mnuFileNew)
+        btnFileOpen.DropDownMenu = New ContextMenu : btnFileOpen.DropDownMenu.MergeMenu(mnuFileOpen)
+        btnFileList.DropDownMenu = New ContextMenu : btnFileList.DropDownMenu.MergeMenu(mnuFileList)
+        btnFilePrint.DropDownMenu = New ContextMenu(New MenuItem() {mnuFilePrint.CloneMenu, mnuFilePrintPreview.CloneMenu, mnuFileEMail.CloneMenu, mnuFileFax.CloneMenu, mnuFileExport.CloneMenu})
+
+        mstrCaption = ParentCaption
+        Text = mstrCaption
+        With RegistryKey(Me)
+            btnViewTreeView.Pushed = CBool(.GetValue(TreeViewVisible, True)) : mnuViewTreeView.Checked = btnViewTreeView.Pushed
+            btnViewAction.Pushed = CBool(.GetValue(ActionVisible, False)) : mnuViewAction.Checked = btnViewAction.Pushed
+            btnViewStatus.Pushed = CBool(.GetValue(StatusVisible, True)) : mnuViewStatus.Checked = btnViewStatus.Pushed
+            btnViewColorAllItems.Pushed = CBool(.GetValue(ColorAllItems, True)) : mnuViewColorAllItems.Checked = btnViewColorAllItems.Pushed
+            btnViewColorActiveItems.Pushed = CBool(.GetValue(ColorActiveItems, False)) And btnViewColorAllItems.Pushed
+            mnuViewColorActiveItems.Checked = btnViewColorActiveItems.Pushed
+            btnViewColorActiveItems.Enabled = btnViewColorAllItems.Pushed : mnuViewColorActiveItems.Enabled = btnViewColorAllItems.Pushed
+            trvMain.Width = CInt(.GetValue(TreeViewWidth, trvMain.Width))
+            If Not .GetValue(FormLeft) Is Nothing Then
+                StartPosition = FormStartPosition.Manual
+                SetBounds(CInt(.GetValue(FormLeft)), CInt(.GetValue(FormTop)), CInt(.GetValue(FormWidth)), CInt(.GetValue(FormHeight)))
+            End If
+            If CBool(.GetValue(FormMaximized, False)) Then WindowState = FormWindowState.Maximized
+        End With
+        AdjustDisplay()
+
+        ' Every key reaches the form first: the last one is kept for lookups, a swipe goes to the
+        ' card reader.
+        KeyPreview = True
+        If mblnCardReader Then mobjCardReader = New CardReader(Me)
+
+        mdtmActionDate = Now
+        objStatusTimer_Tick(Nothing, Nothing)
+        objStatusTimer.Start()
+        objLicenceTimer.Start()
+        If mintAutoLockSession > 0 Then objAutoLockSessionTimer.Start()
+    End Sub
+
+    ''' <summary>
+    ''' A site flag, off when the site row leaves it empty.
+    ''' </summary>
+    Private Shared Function Flag(ByVal objRow As DataRow, ByVal strName As String) As Boolean
+        Return Not objRow.IsNull(strName) AndAlso CBool(objRow(strName))
+    End Function
+
+    Private Sub HeroApplication_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+        ' Each window decides through its own Closing, which asks ClosingForm.
+        If e.Cancel Then Exit Sub
+        For Each frmF As Form In MdiChildren
+            frmF.Close()
+        Next
+        e.Cancel = MdiChildren.Length <> 0
+        If e.Cancel Or mblnFailedLogOn Then Exit Sub
+        With RegistryKey(Me)
+            .SetValue(FormMaximized, WindowState = FormWindowState.Maximized)
+            If WindowState = FormWindowState.Normal Then
+                .SetValue(FormLeft, Left) : .SetValue(FormTop, Top) : .SetValue(FormWidth, Width) : .SetValue(FormHeight, Height)
+            End If
+            .SetValue(TreeViewWidth, trvMain.Width)
+        End With
+    End Sub
+
+    Private Sub HeroApplication_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles MyBase.KeyPress
+        mstrCharacter = e.KeyChar
+        Action()
+        If mblnCardReader Then
+            If mobjCardReader.InRead Then
+                e.Handled = mobjCardReader.Character(e.KeyChar)
+            ElseIf e.KeyChar = "%" Then
+                ' A track starts with %; the rest of the swipe is gathered by the reader.
+                mobjCardReader.BegRead()
+                e.Handled = True
+            End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Shows the form as a window of the application. A form that compares records (ICompare)
+    ''' and already shows the same record is brought forward instead, and the new one is dropped.
+    ''' </summary>
+    Public Shared Function LoadForm(ByVal frmF As Form, ByVal objDataSet As System.Data.DataSet) As Form
+        If Not objDataSet Is Nothing Then
+            For Each frmC As Form In mobjHeroApplication.MdiChildren
+                If frmC.GetType Is frmF.GetType AndAlso TypeOf frmC Is HeroClass._Interface.ICompare AndAlso _
+                    CType(frmC, HeroClass._Interface.ICompare).Compare(objDataSet) Then
+                    frmF.Dispose()
+                    frmC.Activate()
+                    Return frmC
+                End If
+            Next
+        End If
+        frmF.MdiParent = mobjHeroApplication
+        With RegistryKey(frmF)
+            If Not .GetValue(FormWidth) Is Nothing Then frmF.Size = New Size(CInt(.GetValue(FormWidth)), CInt(.GetValue(FormHeight)))
+        End With
+        frmF.Show()
+        If Not objDataSet Is Nothing Then CType(frmF, HeroClass._Interface.IData).DataSet = objDataSet
+        RefreshTree(frmF)
+        Return frmF
+    End Function
+
+    ''' <summary>
+    ''' True cancels: the user kept the window open, or its changes could not be saved.
+    ''' </summary>
+    Public Shared Function ClosingForm(ByVal frmF As Form) As Boolean
+        If TypeOf frmF Is HeroClass._Interface.IRecord Then
+            With CType(frmF, HeroClass._Interface.IRecord)
+                If .Compare() Then
+                    frmF.Activate()
+                    Select Case MsgBox("Do you want to save the changes?", MsgBoxStyle.Question + MsgBoxStyle.YesNoCancel, frmF.Text)
+                        Case MsgBoxResult.Yes
+                            Application.DoEvents()
+                            WaitCursor(True)
+                            ClosingForm = Not .Save()
+                            WaitCursor(False)
+                        Case MsgBoxResult.No
+                            ' Undone, so a second check of the same window does not ask again.
+                            .Undo()
+                        Case Else
+                            ClosingForm = True
+                    End Select
+                End If
+            End With
+        End If
+    End Function
+
+    Public Shared Sub CloseForm(ByVal frmF As Form)
+        Dim objNode As TreeNode = FindNode(frmF)
+        If Not objNode Is Nothing Then objNode.Remove()
+    End Sub
+
+    ''' <summary>
+    ''' Keeps the window's size, which LoadForm gives it the next time.
+    ''' </summary>
+    Public Shared Sub ResizeForm(ByVal frmF As Form)
+        If frmF.WindowState = FormWindowState.Normal Then
+            RegistryKey(frmF).SetValue(FormWidth, frmF.Width)
+            RegistryKey(frmF).SetValue(FormHeight, frmF.Height)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Adds the window to the tree of open windows, or renews its caption there.
+    ''' </summary>
+    Public Shared Sub RefreshTree(ByVal frmF As Form)
+        Dim objNode As TreeNode = FindNode(frmF)
+        Dim intImage As TreeViewImageIndex = TreeViewImageIndex.NotSelected
+
+        If frmF.MdiParent Is Nothing Then Exit Sub
+        If objNode Is Nothing Then
+            objNode = mobjHeroApplication.trvMain.Nodes.Add("")
+            objNode.Tag = frmF
+        End If
+        If TypeOf frmF Is Patient Then
+            intImage = TreeViewImageIndex.Patients
+        ElseIf TypeOf frmF Is Appointment Then
+            intImage = TreeViewImageIndex.Appointments
+        ElseIf TypeOf frmF Is Bill Then
+            intImage = TreeViewImageIndex.Bills
+        ElseIf TypeOf frmF Is Payment Then
+            intImage = TreeViewImageIndex.Payments
+        ElseIf TypeOf frmF Is HeroClass._Interface.IPatient Then
+            intImage = TreeViewImageIndex.Cds
+        ElseIf TypeOf frmF Is HeroClass._Interface.INotify Then
+            intImage = TreeViewImageIndex.Lists
+        End If
+        objNode.Text = frmF.Text
+        objNode.ImageIndex = intImage
+        objNode.SelectedImageIndex = TreeViewImageIndex.Selected
+    End Sub
+
+    Private Shared Function FindNode(ByVal frmF As Form) As TreeNode
+        If mobjHeroApplication Is Nothing Then Return Nothing
+        For Each objNode As TreeNode In mobjHeroApplication.trvMain.Nodes
+            If objNode.Tag Is frmF Then Return objNode
+        Next
+    End Function
+
+    ''' <summary>
+    ''' Passes a change to every window that listens (INotify).
+    ''' </summary>
+    Public Shared Sub Notify(ByVal intNotifyType As Integer, ByVal objNewDataSet As System.Data.DataSet, ByVal objOldDataSet As System.Data.DataSet)
+        For Each frmF As Form In mobjHeroApplication.MdiChildren
+            If TypeOf frmF Is HeroClass._Interface.INotify Then
+                CType(frmF, HeroClass._Interface.INotify).Notify(intNotifyType, objNewDataSet, objOldDataSet)
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Saves the active window's record when it has changes; True when nothing is left unsaved.
+    ''' </summary>
+    Public Shared Function Save() As Boolean
+        Dim frmF As Form = mobjHeroApplication.ActiveMdiChild
+
+        Save = True
+        If TypeOf frmF Is HeroClass._Interface.IRecord Then
+            WaitCursor(True)
+            With CType(frmF, HeroClass._Interface.IRecord)
+                If .Compare() Then Save = .Save()
+            End With
+            WaitCursor(False)
+        End If
+    End Function
+
+    Public Shared Sub SaveAndClose()
+        If Save() AndAlso Not mobjHeroApplication.ActiveMdiChild Is Nothing Then mobjHeroApplication.ActiveMdiChild.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Opens the code editor that the lookup's data set and name call for.
+    ''' </summary>
+    Public Shared Sub NewCode(ByVal objLookUpInfo As HeroControl.LookUpInfo, Optional ByVal objDataSet As System.Data.DataSet = Nothing)
+        Dim frmF As Form
+
+        If objLookUpInfo.Name = "SuperCode" Then
+            frmF = New SuperCode
+        ElseIf objLookUpInfo.DataSet = 11 Then
+            frmF = New Fee
+        ElseIf objLookUpInfo.DataSet = 23 Then
+            frmF = New CodeComplex
+        Else
+            frmF = New Code
+        End If
+        CType(frmF, HeroClass._Interface.ILookUp).LookUpInfo = objLookUpInfo
+        LoadForm(frmF, Nothing)
+        CType(frmF, HeroClass._Interface.IData).DataSet = objDataSet
+    End Sub
+
+    Public Shared Sub OpenCode(ByVal objLookUpInfo As HeroControl.LookUpInfo)
+        Dim objLookUp As HeroClass._Interface.ILookUp = New LookUpCode
+
+        objLookUp.LookUpInfo = objLookUpInfo
+        If CType(objLookUp, Form).ShowDialog(mobjHeroApplication) = DialogResult.OK Then
+            Application.DoEvents()
+            WaitCursor(True)
+            NewCode(objLookUpInfo, CType(objLookUp, HeroClass._Interface.IData).DataSet)
+            WaitCursor(False)
+        End If
+        CType(objLookUp, Form).Dispose()
+    End Sub
+
+    Public Shared Sub WaitCursor(ByVal blnWait As Boolean)
+        Application.UseWaitCursor = blnWait
+        System.Windows.Forms.Cursor.Current = IIf(blnWait, Cursors.WaitCursor, Cursors.Default)
+    End Sub
+
+    ''' <summary>
+    ''' True when the text holds the searched text, in any case; an empty search matches all.
+    ''' </summary>
+    Public Shared Function Match(ByVal strText As String, ByVal strSearch As String) As Boolean
+        Return Len(strSearch) = 0 OrElse InStr(1, strText, strSearch, CompareMethod.Text) > 0
+    End Function
+
+    ''' <summary>
+    ''' Records activity; the auto lock counts idle time from here.
+    ''' </summary>
+    Public Shared Sub Action()
+        If Not mobjHeroApplication Is Nothing Then mobjHeroApplication.mdtmActionDate = Now
+    End Sub
+
+    Public Shared ReadOnly Property Provider() As HeroClass.ProviderDataSet
+        Get
+            Return mobjHeroApplication.mobjProviderDataSet
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property IsCms() As Boolean
+        Get
+            Return mobjHeroApplication.mblnIsCms
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property IsFhn() As Boolean
+        Get
+            Return mobjHeroApplication.mblnIsFhn
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property IsQuery() As Boolean
+        Get
+            Return mobjHeroApplication.mblnIsQuery
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property IsEarlyDate() As Boolean
+        Get
+            Return mobjHeroApplication.mblnIsEarlyDate
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property IsLabCode() As Boolean
+        Get
+            Return mobjHeroApplication.mblnIsLabCode
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property IsColorAllItems() As Boolean
+        Get
+            Return mobjHeroApplication.btnViewColorAllItems.Pushed
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property ArgumentCrossLink() As Boolean
+        Get
+            Return mobjHeroApplication.mblnArgumentCrossLink
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The last key typed in the application, which a lookup opened by it starts with.
+    ''' </summary>
+    Public Shared ReadOnly Property Character() As String
+        Get
+            Return mobjHeroApplication.mstrCharacter
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property Children() As Form()
+        Get
+            Return mobjHeroApplication.MdiChildren
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The patient of the active window, Nothing when it shows none.
+    ''' </summary>
+    Public Shared ReadOnly Property PatientsDataSet() As HeroClass.PatientsDataSet
+        Get
+            If TypeOf mobjHeroApplication.ActiveMdiChild Is HeroClass._Interface.IPatient Then
+                Return CType(mobjHeroApplication.ActiveMdiChild, HeroClass._Interface.IPatient).PatientsDataSet
+            End If
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property Twain() As PegasusImaging.WinForms.TwainPro4.PICTwainPro
+        Get
+            Return mobjHeroApplication.objTwain
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The window that receives the scanned page.
+    ''' </summary>
+    Public Shared WriteOnly Property TwainNotify() As HeroClass._Interface.ITwain
+        Set(ByVal Value As HeroClass._Interface.ITwain)
+            mobjHeroApplication.mobjITwain = Value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The colour kept for a COLOR code, white for none. A view of active items only is coloured
+    ''' when Color Active Items is on; without the view's flag the colour is given.
+    ''' </summary>
+    Public Shared Function Color(ByVal strCode As String, Optional ByVal blnAllItems As Boolean = True) As System.Drawing.Color
+        Color = System.Drawing.Color.White
+        With mobjHeroApplication
+            If .mobjColors Is Nothing Then .LoadColors()
+            If (blnAllItems Or .btnViewColorActiveItems.Pushed) AndAlso .mobjColors.ContainsKey(strCode) Then Color = .mobjColors(strCode)
+        End With
+    End Function
+
+    ''' <summary>
+    ''' Drops the colours, so the next Color reads them again.
+    ''' </summary>
+    Public Shared Sub ColorClear()
+        mobjHeroApplication.mobjColors = Nothing
+    End Sub
+
+    Private Sub LoadColors()
+        Dim objDataSet As New HeroClass.CodeComplexDataSet
+        Dim objCodeComplex As HeroClass.CodeComplexDataSet.CodeComplex
+        Dim objCode As HeroClass.CodeComplexDataSet.Code
+
+        objDataSet.EnforceConstraints = False
+        objCodeComplex = objDataSet.CodeComplexes.NewCodeComplex
+        objDataSet.CodeComplexes.AddCodeComplex(objCodeComplex)
+        objCode = objDataSet.Codes.NewCode
+        objCode.SetParentRow(objCodeComplex)
+        objDataSet.Codes.AddCode(objCode)
+        objCode.Code = "%"
+        objCode.Description = "%"
+        objCode.CodeTable = "COLOR"
+        mobjColors = New SortedList
+        objDataSet = Utility.ReadExecute(False, 23, objDataSet, 23, 19, Text, "")
+        For Each objCodeComplex In objDataSet.CodeComplexes
+            For Each objCode In objCodeComplex.GetChildRows(objCodeComplex.Table.ChildRelations(0))
+                mobjColors(objCode.Code) = System.Drawing.Color.FromArgb(objCodeComplex.Data2)
+            Next
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The users, and with blnRoles the role types, as lookup data "code,description|...".
+    ''' </summary>
+    Public Shared Function UsersAndRoles(ByVal strCaption As String, ByVal blnRoles As Boolean) As String
+        Dim objDataSet As New HeroClass.CodeDataSet
+        Dim objCode As HeroClass.CodeDataSet.Code
+
+        objDataSet.EnforceConstraints = False
+        For Each strCodeTable As String In If(blnRoles, New String() {"USER", "ROLETYPE"}, New String() {"USER"})
+            objCode = objDataSet.Codes.NewCode
+            objDataSet.Codes.AddCode(objCode)
+            objCode.Code = "%"
+            objCode.Description = "%"
+            objCode.CodeTable = strCodeTable
+        Next
+        objDataSet = Utility.ReadExecute(False, 10, objDataSet, 10, 19, strCaption, "")
+        For Each objCode In objDataSet.Codes
+            UsersAndRoles = UsersAndRoles & IIf(Len(UsersAndRoles) <> 0, "|", "") & objCode.Code & "," & objCode.Description
+        Next
+    End Function
+
+    ''' <summary>
+    ''' Closing a patient closes the other windows on that patient.
+    ''' </summary>
+    Public Shared Sub ClosePatient(ByVal frmPatient As Patient)
+        For Each frmF As Form In mobjHeroApplication.MdiChildren
+            If Not frmF Is frmPatient AndAlso TypeOf frmF Is HeroClass._Interface.IPatient AndAlso _
+                CType(frmPatient, HeroClass._Interface.ICompare).Compare(CType(frmF, HeroClass._Interface.IPatient).PatientsDataSet) Then
+                frmF.Close()
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Shows the hidden text box while a card is read, so the swipe's keys leave the window in use.
+    ''' </summary>
+    Public Shared Sub EnableCardReaderTextBox(ByVal blnEnable As Boolean)
+        With mobjHeroApplication.txtCardReader
+            .Enabled = blnEnable
+            .Visible = blnEnable
+            If blnEnable Then .Focus()
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' The user's key of a window's layout and options; with no window, the main window's.
+    ''' </summary>
+    Public Shared ReadOnly Property RegistryKey(Optional ByVal frmF As Form = Nothing) As Microsoft.Win32.RegistryKey
+        Get
+            If frmF Is Nothing Then frmF = mobjHeroApplication
+            Return Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\FormLayout\" & HeroClass.Proxy.User & "\" & frmF.Name)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The user's defaults of a window, under its name and the part that SetDefault gives.
+    ''' </summary>
+    Private ReadOnly Property RegistryKeySite(ByVal strPath As String, ByVal frmF As Form) As Microsoft.Win32.RegistryKey
+        Get
+            Return Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\Default\" & HeroClass.Proxy.User & "\" & frmF.Name & strPath)
+        End Get
+    End Property
+
+    Private ReadOnly Property RegistryKeyApplication() As Microsoft.Win32.RegistryKey
+        Get
+            Return Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\" & HeroClass.Proxy.User)
+        End Get
+    End Property
+
+    Private ReadOnly Property RegistryKeyLocalMachine() As Microsoft.Win32.RegistryKey
+        Get
+            Return Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Soldevo\HEROCMS\")
+        End Get
+    End Property
+
+    Private ReadOnly Property ParentCaption() As String
+        Get
+            Return ParentCaptionMain & IIf(mblnIsCms, ParentCaptionCms, IIf(mblnIsFhn, ParentCaptionFhn, ""))
+        End Get
+    End Property
+
+    Private Sub AdjustDisplay()
+        trvMain.Visible = btnViewTreeView.Pushed
+        splVertical.Visible = trvMain.Visible
+        tlbAction.Visible = btnViewAction.Pushed
+        stbMain.Visible = btnViewStatus.Pushed
+    End Sub
+
+    ''' <summary>
+    ''' Log on (or unlock, which checks the password of the last log on); False on Exit, and on
+    ''' Cancel of a log on.
+    ''' </summary>
+    Private Function LogOnSub(ByVal blnUnLock As Boolean) As Boolean
+        Dim frmLogOn As New LogOn
+
+        frmLogOn.UnLockSession = blnUnLock
+        Do
+            Select Case frmLogOn.ShowDialog()
+                Case DialogResult.OK
+                    If frmLogOn(ParentCaptionMain) Then
+                        If Not blnUnLock Then HeroClass.Proxy.NetworkCredential = frmLogOn.NetworkCredential
+                        LogOnSub = True
+                        Exit Do
+                    End If
+                    MsgBox("The user name or password is incorrect.", MsgBoxStyle.Exclamation, frmLogOn.Text)
+                Case DialogResult.Abort
+                    Exit Do
+                Case Else
+                    If Not blnUnLock Then Exit Do
+            End Select
+        Loop
+        frmLogOn.Dispose()
+    End Function
+
+    ''' <summary>
+    ''' Hides the windows until the user unlocks; Exit ends the application.
+    ''' </summary>
+    Private Sub LockSession()
+        If mblnLockSession Then Exit Sub
+        mblnLockSession = True
+        Visible = False
+        If LogOnSub(True) Then
+            Visible = True
+            mdtmActionDate = Now
+        Else
+            Application.Exit()
+        End If
+        mblnLockSession = False
+    End Sub
+
+    ''' <summary>
+    ''' The server's answer to the seat check: the licence row for this user and machine when a seat
+    ''' is granted. Without it the application ends; with it the next check is timed.
+    ''' </summary>
+    Private Sub ProxyLicenceCallBack(ByVal objAsyncResult As System.IAsyncResult)
+        Dim objLicenceDataSet As New HeroClass.LicenceDataSet
+        Dim blnLicence As Boolean
+
+        If InvokeRequired Then
+            Invoke(New ProxyInvoke(AddressOf ProxyLicenceCallBack), objAsyncResult)
+            Exit Sub
+        End If
+        Try
+            objLicenceDataSet.EnforceConstraints = False
+            objLicenceDataSet.ReadXml(New System.Xml.XmlNodeReader(CType(objAsyncResult.AsyncState, HeroClass.Proxy).EndExecute(objAsyncResult).Data))
+            For Each objLicence As HeroClass.LicenceDataSet.Licence In objLicenceDataSet.Licences
+                blnLicence = blnLicence Or (objLicence.User = HeroClass.Proxy.User And objLicence.Machine = Environment.MachineName)
+            Next
+        Catch objException As Exception
+            MsgBox(objException.Message, MsgBoxStyle.Critical, Text)
+        End Try
+        If blnLicence Then
+            objLicenceTimer.Start()
+        Else
+            MsgBox("No licence is available for this user on this machine.  The application will now be exited.", MsgBoxStyle.Critical, Text)
+            Application.Exit()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' One step of a transmission per answer: the site is synchronized with the FMS, the bills (when
+    ''' asked for) and the eligibility checks (at an OBEC site) are sent, then the database updates
+    ''' and the files come back, each data set in batches of mintReplicateCntToDo rows until a batch
+    ''' comes back short. Releasing Transmit stops it.
+    ''' </summary>
+    Private Sub ProxyReplicateCallBack(ByVal objAsyncResult As System.IAsyncResult)
+        Dim intDataSets() As Integer = {2001, 101, 2008, 2005, 28}
+        Dim objHeroMessage As HeroClass.HeroMessage
+        Dim blnNext As Boolean = Len(mstrProcessID) = 0
+
+        If InvokeRequired Then
+            Invoke(New ProxyInvoke(AddressOf ProxyReplicateCallBack), objAsyncResult)
+            Exit Sub
+        End If
+        If blnNext Then
+            mstrReplicateID = Guid.NewGuid.ToString
+            mintReplicateCntDataSet = -1
+        End If
+        If Not objAsyncResult Is Nothing Then
+            Try
+                objHeroMessage = CType(objAsyncResult.AsyncState, HeroClass.Proxy).EndExecute(objAsyncResult)
+                mintReplicateCntRetry = 0
+                If mblnReplicateSend Then
+                    mintReplicateCntSend += objHeroMessage.ReplicateCnt
+                ElseIf Not mblnReplicateSynchronize Then
+                    mintReplicateCntReceive += objHeroMessage.ReplicateCnt
+                End If
+                blnNext = mblnReplicateSynchronize Or objHeroMessage.ReplicateCnt < mintReplicateCntToDo
+            Catch objException As Exception
+                mintReplicateCntRetry += 1
+                If InStr(objException.Message, "operation has time") > 0 And mintReplicateCntRetry <= 3 Then
+                    ' The timer repeats the same step.
+                    objReplicateTimer.Start()
+                    Exit Sub
+                End If
+                MsgBox(objException.Message, MsgBoxStyle.Critical, TransmitCaption)
+                mblnReplicateActive = False
+            End Try
+        End If
+        If blnNext Then
+            Do
+                mintReplicateCntDataSet += 1
+            Loop While mintReplicateCntDataSet < intDataSets.Length AndAlso _
+                (intDataSets(mintReplicateCntDataSet) = 101 And Not mblnReplicateInvoice Or intDataSets(mintReplicateCntDataSet) = 2008 And Not mblnIsSiteObec)
+            mblnReplicateActive = mblnReplicateActive And mintReplicateCntDataSet < intDataSets.Length
+            If mblnReplicateActive Then
+                mintReplicateDataSet = intDataSets(mintReplicateCntDataSet)
+                mblnReplicateSynchronize = mintReplicateCntDataSet = 0
+                mblnReplicateSend = mintReplicateDataSet = 101 Or mintReplicateDataSet = 2008
+            End If
+        End If
+        pnlMessage.Text = TransmitCaption & ": " & mintReplicateCntSend & " sent, " & mintReplicateCntReceive & " received"
+
+        If mblnReplicateActive And btnTransmit.Pushed Then
+            objHeroMessage = New HeroClass.HeroMessage
+            objHeroMessage.User = HeroClass.Proxy.User
+            objHeroMessage.Domain = HeroClass.Proxy.Domain
+            objHeroMessage.RoleNos = HeroClass.Proxy.RoleNos
+            objHeroMessage.SiteNo = RegistryKeyLocalMachine.GetValue("SiteNo")
+            mstrProcessID = Guid.NewGuid.ToString
+            objHeroMessage.ProcessID = mstrProcessID
+            objHeroMessage.ReplicateID = mstrReplicateID
+            objHeroMessage.ReplicateCnt = mintReplicateCntToDo
+            If mblnReplicateSynchronize Then
+                objHeroMessage.Operation = HeroClass.Operation.TransmizeBatch
+                objHeroMessage.RetDataSet = mintReplicateDataSet
+            ElseIf mblnReplicateSend Then
+                objHeroMessage.Operation = HeroClass.Operation.TransmizeWriteUpDate
+                objHeroMessage.InDataSet = mintReplicateDataSet
+            Else
+                objHeroMessage.Operation = HeroClass.Operation.TransmizeRead
+                objHeroMessage.RetDataSet = mintReplicateDataSet
+            End If
+            Dim objProxy As New HeroClass.Proxy
+            objProxy.BeginExecute(objHeroMessage, AddressOf ProxyReplicateCallBack, objProxy)
+        Else
+            mblnReplicateActive = False
+            btnTransmit.Pushed = False
+            mnuFileTransmit.Checked = False
+        End If
+    End Sub
+
+#End Region
+
 End Class

@@ -43,7 +43,7 @@ Public Class Immunization
             If (intOperation = RecordOperation.ViewData) Then HeroApplication.WaitCursor(True)
             ' The 1/1/1900 dates and the empty string are passed as they stand. The wait cursor is
             ' shown only when viewing.
-            mobjDataSet = CType(CType(ParentForm, _Interface.IRecord).FetchData(Nothing, DataTable.Immunization, intOperation, #1/1/1900#, #1/1/1900#, ""), CdsDataSet)
+            mobjDataSet = CType(CType(ParentForm, _Interface.IRecord).FetchData(Nothing, FormPatientIndex.ImmunizationView, intOperation, #1/1/1900#, #1/1/1900#, ""), CdsDataSet)
             If (intOperation = RecordOperation.ViewData) Then HeroApplication.WaitCursor(False)
 
             ctlGrid.LoadData(mobjDataSet.Immunizations.Count)

@@ -563,7 +563,7 @@ Public Class Insurer
 		mobjLoadDataSet = CType(mobjDataSet.Copy, InsurerDataSet)
 		IData_LoadDataSet(mobjLoadDataSet)
 		objDataProcess = New DataProcess
-		Return CompareExecute(objDataProcess, mobjLoadDataSet)
+		Return objDataProcess.Compare(mobjLoadDataSet)
 	End Function
 
 	Private Function IRecord_Delete() As Boolean Implements _Interface.IRecord.Delete
@@ -591,14 +591,14 @@ Public Class Insurer
 		If CType(objDataRow, ReportsDataSet.Report).DataSetType = DataSetType.Statement Then
 			objDataSet = New StatementDataSet
 			' Without a provider the caller gets an empty StatementDataSet.
-			If Provider Is Nothing Then
+			If HeroApplication.Provider Is Nothing Then
 				MsgBox("Please ensure a Provider is selected on the main toolbar.", MsgBoxStyle.Exclamation, Text)
 			Else
 				If Len(strOverride) = 0 Then
 					' Name is the form's Name property, "Insurer" in the designer.
 					strOverride = Name
 				End If
-				objDataSet = ReadExecute(Not objDataRow Is Nothing, DataServiceType.Invoices, Invoices(mobjDataSet, Provider, dtmBegDate, dtmEndDate, strOverride), DataSetType.Statement, ReportType.StatementTrial, Text, String.Empty)
+				objDataSet = ReadExecute(Not objDataRow Is Nothing, DataServiceType.Invoices, Invoices(mobjDataSet, HeroApplication.Provider, dtmBegDate, dtmEndDate, strOverride), DataSetType.Statement, ReportType.StatementTrial, Text, String.Empty)
 			End If
 		Else
 			objDataSet = mobjDataSet

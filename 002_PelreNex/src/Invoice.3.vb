@@ -9,35 +9,9 @@ Partial Public Class Invoice
 
 #Region " Windows Form Designer generated code "
 
-    Friend WithEvents tlbMain As System.Windows.Forms.ToolBar
-    Friend WithEvents btnNotes As System.Windows.Forms.ToolBarButton
-    Friend WithEvents lblPayor As System.Windows.Forms.Label
-    Friend WithEvents cmdPayor As System.Windows.Forms.Button
-    Friend WithEvents dtpAdmitDate As HeroControl.DatePicker
-    Friend WithEvents lblRefering As System.Windows.Forms.Label
-    Friend WithEvents cmdRefering As System.Windows.Forms.Button
-    Friend WithEvents lblFacility As System.Windows.Forms.Label
-    Friend WithEvents lblProvider As System.Windows.Forms.Label
-    Friend WithEvents txtVersion As System.Windows.Forms.TextBox
-    Friend WithEvents lblPatient As System.Windows.Forms.Label
-    Friend WithEvents cmdFacility As System.Windows.Forms.Button
-    Friend WithEvents splHorizontal As System.Windows.Forms.Splitter
-    Friend WithEvents ctlGrid As Grid
-    Friend WithEvents lblTotalAmt As System.Windows.Forms.Label
-    Friend WithEvents lblPaidAmt As System.Windows.Forms.Label
-    Friend WithEvents lblOpenAmt As System.Windows.Forms.Label
-    Friend WithEvents tpeNotes As TemplateEditor
-    Friend WithEvents chkCloseAppointment As System.Windows.Forms.CheckBox
 
 #End Region
 
-    Private mobjDataSet As InvoiceDataSet
-    Private mobjPatientDataSet As PatientsDataSet
-    Private mobjProviderDataSet As ProviderDataSet
-    Private mobjFacilityDataSet As CodeDataSet
-    Private mobjPatientPayorDataSet As PatientsDataSet
-    Private mobjInsurerDataSet As InsurerDataSet
-    Private mobjDefaultPatientDataSet As DefaultPatientDataSet
 
     ''' <summary>
     ''' Every invoice row gets the same saved value. If no value is saved, or it is an empty string,
@@ -60,7 +34,7 @@ Partial Public Class Invoice
         Get
             ' CreateSubKey opens the key or creates it, so reading layout settings never fails for
             ' a new user. Settings are kept per user and per control name.
-            Return Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\FormLayout\" & Proxy.User & "\" & Name)
+            Return Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\FormLayout\" & HeroClass.Proxy.User & "\" & Name)
         End Get
     End Property
 
@@ -70,7 +44,7 @@ Partial Public Class Invoice
     ''' </summary>
     Private ReadOnly Property RegistryKeyDefault() As Microsoft.Win32.RegistryKey
         Get
-            Return Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\Default\" & Proxy.User & "\" & ParentForm.Name & ProviderNoAndType)
+            Return Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\Default\" & HeroClass.Proxy.User & "\" & ParentForm.Name & ProviderNoAndType)
         End Get
     End Property
 
@@ -116,7 +90,7 @@ Partial Public Class Invoice
     ''' Column 0 equal to #12/30/1899# counts as an empty date. Len(...) &lt;&gt; Nothing compares
     ''' against 0. "And" does not short-circuit, so both cells are always read.
     ''' </summary>
-    Private ReadOnly Property ValidRow(ByVal intRow As Integer) As Boolean
+    Default Friend ReadOnly Property ValidRow(ByVal intRow As Integer) As Boolean
         Get
             Return CDate(ctlGrid.Item(intRow, 0, False)) <> #12/30/1899# And Len(CStr(ctlGrid.Item(intRow, 1, False))) <> Nothing
         End Get

@@ -10,10 +10,6 @@ Imports System.Data.OleDb
 Partial Public Class Invoice
     Inherits System.Windows.Forms.UserControl
     Implements _Interface.IData, _Interface.IDefault, _Interface.IPatient
-    Private mobjReferingDataSet As ProviderDataSet
-    Private mobjSuperCodeLookUpInfo As LookUpInfo
-    Friend WithEvents cboType As System.Windows.Forms.ComboBox
-    Friend WithEvents dtpDate As HeroControl.DatePicker
     Private Sub ListBill()
         Dim objDataSet As New InvoiceDataSet
         Dim objDataSetTemp As InvoiceDataSet
@@ -128,7 +124,7 @@ Partial Public Class Invoice
                         With objDataSetTemp.Invoices(0)
                             ' The patient's defaults are read only when at least one field is set
                             ' to come from the patient, which saves a read per patient otherwise.
-                            If CBool(RegistryKeyDefault.GetValue(dtpAdmitDate.Name & "FromPatient")) Or CBool(RegistryKeyDefault.GetValue(cmdFacility.Name & "FromPatient")) Or CBool(RegistryKeyDefault.GetValue(cmdRefering.Name & "FromPatient")) Or CBool(RegistryKeyDefault.GetValue(cmdPayor.Name & "FromPatient")) Or CBool(RegistryKeyDefault.GetValue("Col" & Mid(InvoiceItems.AgeText, 2, 2) & "FromPatient")) Or CBool(RegistryKeyDefault.GetValue("Col" & Mid(InvoiceItems.DiagnosisText, 2, 2) & "FromPatient")) Then
+                            If CBool(RegistryKeyDefault.GetValue(dtpAdmitDate.Name & "FromPatient")) Or CBool(RegistryKeyDefault.GetValue(cmdFacility.Name & "FromPatient")) Or CBool(RegistryKeyDefault.GetValue(cmdRefering.Name & "FromPatient")) Or CBool(RegistryKeyDefault.GetValue(cmdPayor.Name & "FromPatient")) Or CBool(RegistryKeyDefault.GetValue("Col" & Mid(CStr(100 + ColumnIndex.Fee), 2, 2) & "FromPatient")) Or CBool(RegistryKeyDefault.GetValue("Col" & Mid(CStr(100 + ColumnIndex.Diagnosis), 2, 2) & "FromPatient")) Then
                                 objPatientDataSet2 = New PatientsDataSet
                                 objPatientDataSet2.EnforceConstraints = False
                                 objPatient2 = objPatientDataSet2.Patients.NewPatient
@@ -183,7 +179,7 @@ Partial Public Class Invoice
                                         objNewRoleSite._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
                                     Next
                                 End If
-                                If RegistryKeyDefault.GetValue("Col" & Mid(InvoiceItems.DiagnosisText, 2, 2) & "FromPatient") Then
+                                If RegistryKeyDefault.GetValue("Col" & Mid(CStr(100 + ColumnIndex.Diagnosis), 2, 2) & "FromPatient") Then
                                     For Each objDiagnosis In objDefaultPatientDataSet.Diagnosises
                                         ' Diagnoses are added only to items that have none. The
                                         ' first default diagnosis fills every empty item, so later
@@ -227,22 +223,22 @@ Partial Public Class Invoice
 
         ' Adj is recomputed only for a reconciled row. Otherwise it keeps whatever value it
         ' already has.
-        If ctlGrid(ctlGrid.Row, Invoice.Grid.Reconcile) Then
-            ' Adj is OHIP plus Extra plus Assist, minus every PaidAmt on the matching item. For
+        If ctlGrid(ctlGrid.Row, ColumnIndex.Reconcile) Then
+            ' Adj is BillAmt plus PstAmt plus GstAmt, minus every PaidAmt on the matching item. For
             ' example, 30 + 5 + 0 minus a payment of 20 gives 15.
-            decAmt = CDec(ctlGrid(ctlGrid.Row, Invoice.Grid.OHIP)) + CDec(ctlGrid(ctlGrid.Row, Invoice.Grid.Extra)) _
-            + CDec(ctlGrid(ctlGrid.Row, Invoice.Grid.Assist))
+            decAmt = CDec(ctlGrid(ctlGrid.Row, ColumnIndex.BillAmt)) + CDec(ctlGrid(ctlGrid.Row, ColumnIndex.PstAmt)) _
+            + CDec(ctlGrid(ctlGrid.Row, ColumnIndex.GstAmt))
 
             ' The relations are picked by their index in the schema, so changing the relation
             ' order breaks this.
             objInvoiceFeeDataRelation = mobjDataSet.InvoiceItems.ChildRelations(0)
             objInvoiceItemResultDataRelation = mobjDataSet.InvoiceItems.ChildRelations(4)
             For Each objInvoiceItem In mobjDataSet.InvoiceItems
-                ' Items are matched by date (held in the AutoNo column) and fee code. Several
+                ' Items are matched by date (the ItemDate column) and fee code. Several
                 ' items with the same date and code each subtract their payments.
-                If objInvoiceItem.ItemDate = CDate(ctlGrid(ctlGrid.Row, Invoice.Grid.AutoNo)) Then
+                If objInvoiceItem.ItemDate = CDate(ctlGrid(ctlGrid.Row, ColumnIndex.ItemDate)) Then
                     For Each objInvoiceFee In objInvoiceItem.GetChildRows(objInvoiceFeeDataRelation)
-                        If objInvoiceFee.Code = CStr(ctlGrid(ctlGrid.Row, Invoice.Grid.Code)) Then
+                        If objInvoiceFee.Code = CStr(ctlGrid(ctlGrid.Row, ColumnIndex.Fee)) Then
                             For Each objInvoiceItemResult In objInvoiceItem.GetChildRows(objInvoiceItemResultDataRelation)
                                 decAmt -= objInvoiceItemResult.PaidAmt
                             Next
@@ -251,7 +247,7 @@ Partial Public Class Invoice
                     Next
                 End If
             Next
-            ctlGrid(ctlGrid.Row, Invoice.Grid.Adj) = decAmt
+            ctlGrid(ctlGrid.Row, ColumnIndex.AdjustAmt) = decAmt
         End If
     End Sub
     ''' <summary>
@@ -413,12 +409,12 @@ Partial Public Class Invoice
 
                 For Each objSuperCodeItem In objSuperCodeDataSet.SuperCodeItems
                     ctlGrid.RowCount += 1
-                    ctlGrid(ctlGrid.RowCount - 1, Invoice.Grid.AutoNo) = dtpDate.Value
-                    ctlGrid(ctlGrid.RowCount - 1, Invoice.Grid.Unit) = objSuperCodeItem.Quantity
-                    ctlGrid(ctlGrid.RowCount - 1, Invoice.Grid.ToCds) = objSuperCodeItem.ToCds
+                    ctlGrid(ctlGrid.RowCount - 1, ColumnIndex.ItemDate) = dtpDate.Value
+                    ctlGrid(ctlGrid.RowCount - 1, ColumnIndex.Quantity) = objSuperCodeItem.Quantity
+                    ctlGrid(ctlGrid.RowCount - 1, ColumnIndex.ToCds) = objSuperCodeItem.ToCds
                     For Each objItemFee In objSuperCodeItem.GetChildRows(objSuperCodeDataRelation)
-                        ctlGrid(ctlGrid.RowCount - 1, Invoice.Grid.Code) = objItemFee.Code
-                        ctlGrid(ctlGrid.RowCount - 1, Invoice.Grid.Description) = objItemFee.Description
+                        ctlGrid(ctlGrid.RowCount - 1, ColumnIndex.Fee) = objItemFee.Code
+                        ctlGrid(ctlGrid.RowCount - 1, ColumnIndex.FeeDescription) = objItemFee.Description
                     Next
                     For Each objItemSuffix In objSuperCodeItem.GetChildRows(objItemSuffixDataRelation)
                         ' The suffix carries over between items. An item with no suffix of its own
@@ -427,13 +423,13 @@ Partial Public Class Invoice
                         strSuffixCode = objItemSuffix.Code
                         strSuffixDescription = objItemSuffix.Description
                     Next
-                    ctlGrid(ctlGrid.RowCount - 1, Invoice.Grid.SuffixCode) = strSuffixCode
-                    ctlGrid(ctlGrid.RowCount - 1, Invoice.Grid.SuffixDescription) = strSuffixDescription
+                    ctlGrid(ctlGrid.RowCount - 1, ColumnIndex.Suffix) = strSuffixCode
+                    ctlGrid(ctlGrid.RowCount - 1, ColumnIndex.SuffixDescription) = strSuffixDescription
                     For Each objItemDiagnosis In objSuperCodeItem.GetChildRows(objItemDiagnosisDataRelation)
-                        ctlGrid(ctlGrid.RowCount - 1, Invoice.Grid.DiagnosisCode) = objItemDiagnosis.Code
-                        ctlGrid(ctlGrid.RowCount - 1, Invoice.Grid.DiagnosisDescription) = objItemDiagnosis.Description
+                        ctlGrid(ctlGrid.RowCount - 1, ColumnIndex.Diagnosis) = objItemDiagnosis.Code
+                        ctlGrid(ctlGrid.RowCount - 1, ColumnIndex.DiagnosisDescription) = objItemDiagnosis.Description
                     Next
-                    ctlGrid(ctlGrid.RowCount - 1, Invoice.Grid.Amt) = 0
+                    ctlGrid(ctlGrid.RowCount - 1, ColumnIndex.BillAmt) = 0
                     ctlGrid.Row = ctlGrid.RowCount - 1
                     ' A duplicate code clears the code and description but leaves the row in the
                     ' grid, and stops adding the rest of the bundle.
@@ -441,8 +437,8 @@ Partial Public Class Invoice
                         ' objItemFee holds the last fee row of this item after the loop above.
                         ctlGrid.CodeAsyncRead(ctlGrid.LookUpInfo(1), objItemFee.Code)
                     Else
-                        ctlGrid(ctlGrid.RowCount - 1, Invoice.Grid.Code) = Nothing
-                        ctlGrid(ctlGrid.RowCount - 1, Invoice.Grid.Description) = Nothing
+                        ctlGrid(ctlGrid.RowCount - 1, ColumnIndex.Fee) = Nothing
+                        ctlGrid(ctlGrid.RowCount - 1, ColumnIndex.FeeDescription) = Nothing
                         Exit For
                     End If
                 Next

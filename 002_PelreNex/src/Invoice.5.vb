@@ -16,10 +16,7 @@ Partial Public Class Invoice
 
 #Region "Member Variables"
 
-    Private mobjFacilityLookUpInfo As HeroControl.LookUpInfo
 
-    Friend WithEvents btnOpen As System.Windows.Forms.ToolBarButton
-    Friend WithEvents btnNew As System.Windows.Forms.ToolBarButton
 
 #End Region
 

@@ -4,10 +4,6 @@ Partial Public Class Invoice
     Implements HeroClass._Interface.IDefault
     Implements HeroClass._Interface.IPatient
 
-    Friend WithEvents btnManualReview As System.Windows.Forms.ToolBarButton
-    Friend WithEvents lblInvoiceNo As System.Windows.Forms.Label
-    Friend WithEvents btnHold As System.Windows.Forms.ToolBarButton
-    Friend WithEvents chkPstGst As System.Windows.Forms.CheckBox
 
 #Region "Data Members"
 
@@ -19,7 +15,7 @@ Partial Public Class Invoice
     ''' name as the fallback. Defaults are applied first and saved invoice rows then overwrite them,
     ''' so the order of each default and its loop must be kept.
     ''' </summary>
-    Private WriteOnly Property DataSet() As System.Data.DataSet Implements HeroClass._Interface.IData.DataSet
+    Private WriteOnly Property DataSet() As System.Data.DataSet
         Set(ByVal Value As System.Data.DataSet)
             Dim bolNewInvoice As Boolean = True
             Dim objInvoice As HeroClass.InvoiceDataSet.Invoice

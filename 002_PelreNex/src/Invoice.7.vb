@@ -4,7 +4,6 @@ Partial Public Class Invoice
 	Implements HeroClass._Interface.IDefault
 	Implements HeroClass._Interface.IPatient
 
-    Private Const GridVersion As Int32 = 1008
 
 	Private Sub ctlGrid_DataLoad() Handles ctlGrid.DataLoad
         Dim intRow As Integer
@@ -80,14 +79,14 @@ Partial Public Class Invoice
 
             ' Patient defaults are used only when a default patient set exists and the FromPatient
             ' setting is on. Otherwise the saved column default applies.
-            If Not mobjDefaultPatientDataSet Is Nothing And CBool(RegistryKeyDefault.GetValue("Col" & Mid(AllColumns.FeeCode, 2, 2) & "FromPatient")) Then
+            If Not mobjDefaultPatientDataSet Is Nothing And CBool(RegistryKeyDefault.GetValue("Col" & Mid(CStr(100 + ColumnIndex.Fee), 2, 2) & "FromPatient")) Then
                 For Each objFeeRow In mobjDefaultPatientDataSet.Fees
                     strCode = objFeeRow.Code
                     .Item(.RowCount - 1, 1) = strCode
                     .Item(.RowCount - 1, 2) = objFeeRow.Description
                 Next
             Else
-                strKey = "Col" & Mid(AllColumns.FeeCode, 2, 2)
+                strKey = "Col" & Mid(CStr(100 + ColumnIndex.Fee), 2, 2)
                 If Not RegistryKeyDefault.GetValue(strKey) Is Nothing AndAlso Len(CStr(RegistryKeyDefault.GetValue(strKey))) <> 0 Then
                     strValue = CStr(RegistryKeyDefault.GetValue(strKey))
                     ' The saved value holds "code|description", split at the first bar.
@@ -98,13 +97,13 @@ Partial Public Class Invoice
                 End If
             End If
 
-            If Not mobjDefaultPatientDataSet Is Nothing And CBool(RegistryKeyDefault.GetValue("Col" & Mid(AllColumns.DiagnosisCode, 2, 2) & "FromPatient")) Then
+            If Not mobjDefaultPatientDataSet Is Nothing And CBool(RegistryKeyDefault.GetValue("Col" & Mid(CStr(100 + ColumnIndex.Diagnosis), 2, 2) & "FromPatient")) Then
                 For Each objDiagnosisRow In mobjDefaultPatientDataSet.Diagnosises
                     .Item(.RowCount - 1, 5) = objDiagnosisRow.Code
                     .Item(.RowCount - 1, 6) = objDiagnosisRow.Description
                 Next
             Else
-                strKey = "Col" & Mid(AllColumns.DiagnosisCode, 2, 2)
+                strKey = "Col" & Mid(CStr(100 + ColumnIndex.Diagnosis), 2, 2)
 
                 If Not RegistryKeyDefault.GetValue(strKey) Is Nothing AndAlso Len(CStr(RegistryKeyDefault.GetValue(strKey))) <> 0 Then
                     strValue = CStr(RegistryKeyDefault.GetValue(strKey))
@@ -130,7 +129,7 @@ Partial Public Class Invoice
             .Item(.RowCount - 1, 4) = strSuffixDescription
             .Item(.RowCount - 1, 7) = 1
 
-            strKey = "Col" & Mid(AllColumns.ToCds, 2, 2)
+            strKey = "Col" & Mid(CStr(100 + ColumnIndex.ToCds), 2, 2)
             If Not RegistryKeyDefault.GetValue(strKey) Is Nothing AndAlso Len(CStr(RegistryKeyDefault.GetValue(strKey))) <> 0 Then
                 .Item(.RowCount - 1, 16) = CBool(RegistryKeyDefault.GetValue(strKey))
             Else
@@ -156,7 +155,7 @@ Partial Public Class Invoice
 	End Sub
 
 	Private Sub ctlGrid_OkAppend(ByRef blnOkAppend As Boolean) Handles ctlGrid.OkAppend
-		blnOkAppend = Me.Item(ctlGrid.RowCount - 1)
+		blnOkAppend = Me.ValidRow(ctlGrid.RowCount - 1)
 	End Sub
 
 	Private Sub ctlGrid_OkDelete(ByRef blnOkDelete As Boolean, ByVal intRow As Integer) Handles ctlGrid.OkDelete
@@ -291,7 +290,7 @@ Partial Public Class Invoice
 		ctlGrid.LoadData(mobjDataSet.InvoiceItems.Count)
     End Sub
 
-	Private Property DataSet() As System.Data.DataSet Implements HeroClass._Interface.IData.DataSet
+	Private Property IData_DataSet() As System.Data.DataSet Implements HeroClass._Interface.IData.DataSet
 		Get
 		End Get
 		Set(ByVal Value As System.Data.DataSet)

@@ -27,7 +27,7 @@ Partial Public Class Invoice
     ''' flagged through its Deleted column and cleared again when the form still holds it. The whole
     ''' edit is rolled back at the end if nothing counted as a change.
     ''' </summary>
-    Private Sub LoadDataSet(ByVal objDataSet As System.Data.DataSet) Implements HeroClass._Interface.IData.LoadDataSet
+    Private Sub IData_LoadDataSet(ByVal objDataSet As System.Data.DataSet) Implements HeroClass._Interface.IData.LoadDataSet
 
         Dim blnFind As Boolean
         Dim intItemResultSequenceNo As Integer

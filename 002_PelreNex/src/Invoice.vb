@@ -4,7 +4,6 @@ Imports Microsoft.Win32
 
 #Region " Invoice(Table:Invoice) "
 
-#If _INVOICE Then
 Partial Public Class Invoice
     Inherits System.Windows.Forms.UserControl
     Implements HeroClass._Interface.IData, HeroClass._Interface.IDefault, HeroClass._Interface.IPatient
@@ -138,6 +137,5 @@ Private mobjSuperCodeLookUpInfo As HeroControl.LookUpInfo
 #End Region
 
 End Class
-#End If
 
 #End Region

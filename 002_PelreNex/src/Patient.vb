@@ -1025,7 +1025,7 @@ Public Class Patient
   ''' <summary>
   ''' These indices match the view indices in IRecord_FetchData. Any other index returns Nothing.
   ''' </summary>
-  Private ReadOnly Property Item(ByVal intViewIndex As Integer) As _Interface.IProfile Implements _Interface.IProfile.Item
+  Private ReadOnly Property Item(ByVal intViewIndex As Integer) As _Interface.IProfile Implements _Interface.IProfile.Profile
     Get
       Select Case intViewIndex
         Case 6

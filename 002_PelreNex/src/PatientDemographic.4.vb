@@ -20,7 +20,7 @@ Partial Public Class PatientDemographic
         Dim drcPatientID As PatientID
         Dim drcPhoneNo As PhoneNo
         Dim drcrPatientAssignors As DataRelation
-        Dim drcPatient As Patient
+        Dim drcPatient As CdsDataSet.Patient
         Dim drcPatientAssignor As PatientAssignor
         Dim drcPatientIDType As PatientIDType
         Dim drcPatientSite As PatientSite

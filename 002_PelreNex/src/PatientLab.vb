@@ -102,7 +102,7 @@ Public Class PatientLab
         If mobjDataSet Is Nothing Then
             ' Only operation 19 shows the wait cursor.
             If intOperation = 19 Then HeroApplication.WaitCursor(True)
-            mobjDataSet = CType(ParentForm, HEROClass._Interface.IRecord).FetchData(Nothing, Window.PatientLab, intOperation)
+            mobjDataSet = CType(ParentForm, HEROClass._Interface.IRecord).FetchData(Nothing, Window.PatientLab, intOperation, #12/30/1899#, #12/30/1899#, "")
             If intOperation = 19 Then HeroApplication.WaitCursor(False)
             ' RowCount applies the same filter as ctlGrid_DataLoad, so the grid gets exactly as
             ' many rows as are written.

@@ -33,7 +33,7 @@ Partial Public Class PatientReferral
 
       ' ParentForm must implement IRecord and the result must be a CdsDataSet, otherwise
       ' DirectCast throws.
-      mobjDataSet = DirectCast(DirectCast(Me.ParentForm, HeroClass._Interface.IRecord).FetchData(Nothing, CdsBase.DataType.Referral, intOperation, #12/30/1899#, #12/30/1899#, ""), CdsDataSet)
+      mobjDataSet = DirectCast(DirectCast(Me.ParentForm, HeroClass._Interface.IRecord).FetchData(Nothing, FormPatientIndex.ReferralView, intOperation, #12/30/1899#, #12/30/1899#, ""), CdsDataSet)
 
       If intOperation = Operation.Load Then
         HeroApplication.WaitCursor(False)
@@ -366,7 +366,7 @@ Partial Public Class PatientReferral
   End Sub
 
   Private Sub ctlGrid_ReLoad() Handles ctlGrid.ReLoad
-    Me.DataSet = Nothing
+    IData_DataSet = Nothing
   End Sub
 
 #End Region

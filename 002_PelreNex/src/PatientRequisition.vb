@@ -31,7 +31,7 @@ Partial Public Class PatientRequisition
 
       ' ParentForm must implement IRecord and the result must be a CdsDataSet, or DirectCast
       ' throws.
-      mobjDataSet = DirectCast(DirectCast(Me.ParentForm, HeroClass._Interface.IRecord).FetchData(Nothing, CdsBase.DataType.Requisition, intOperation, #12/30/1899#, #12/30/1899#, ""), CdsDataSet)
+      mobjDataSet = DirectCast(DirectCast(Me.ParentForm, HeroClass._Interface.IRecord).FetchData(Nothing, FormPatientIndex.RequisitionView, intOperation, #12/30/1899#, #12/30/1899#, ""), CdsDataSet)
 
       If intOperation = Operation.Load Then
         HeroApplication.WaitCursor(False)
@@ -322,7 +322,7 @@ Partial Public Class PatientRequisition
   End Sub
 
   Private Sub ctlGrid_ReLoad() Handles ctlGrid.ReLoad
-    Me.DataSet = Nothing
+    IData_DataSet = Nothing
   End Sub
 
 #End Region

@@ -288,7 +288,7 @@ Public Class PatientTask
 
         ' Any assignment to DataSet drops the loaded data and refetches, but only if data was
         ' already loaded.
-        DataSet = Nothing
+        _Interface_IData_DataSet = Nothing
 
     End Sub
 

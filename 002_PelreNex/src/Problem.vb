@@ -476,7 +476,7 @@ Public Class Problem
 
     '   /// <exclude/>
     Private Sub ctlGrid_ReLoad() Handles ctlGrid.ReLoad
-        Me.DataSet = Nothing
+        IData_DataSet = Nothing
     End Sub
 
     '   /// <exclude/>

@@ -57,7 +57,7 @@ Partial Public Class Recall
 
     End Sub
 
-    Public Sub Activate(Optional ByVal intOperation As Integer = HeroClass.Proxy.Operation.Display) Implements HeroClass._Interface.IData.Activate
+    Public Sub Activate(Optional ByVal intOperation As Integer = HeroClass.Proxy.Operation.Display)
         ' Loads only once; later calls do nothing until Clear or the DataSet setter sets
         ' mobjDataSet to Nothing.
         If mobjDataSet IsNot Nothing Then Exit Sub

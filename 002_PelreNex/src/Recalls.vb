@@ -173,7 +173,7 @@ Public Class Recalls
 				' The recall type travels to the process in the SubIdentifier of every RoleID.
 				objRoleID.SubIdentifier = txtType.Text
 			Next
-			ReadExecute(True, 13, objProviderDataSet, 14, 19, Me.Text, objQuery(False))															'***1006 ***
+			ReadExecute(True, 13, objProviderDataSet, 14, 19, Me.Text, objQuery.Filter(False))															'***1006 ***
 			WaitCursor(False)
 			' Reloading through the timer leaves the list refresh to objTimer_Tick, so it follows
 			' the same path as every filter change.
@@ -334,13 +334,13 @@ Public Class Recalls
 
 	Private Sub cmdAutoBill_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAutoBill.Click
 
-		If Provider Is Nothing Then
+		If HeroApplication.Provider Is Nothing Then
 			' A MsgBox with only an OK button returns Ok, so the handler always stops here when no
 			' main-toolbar provider is set.
 			If MsgBoxResult.Ok = MsgBox("Please ensure a Provider is selected on the main toolbar.", MsgBoxStyle.Exclamation, Me.Text) Then Exit Sub
 		End If
 
-		If Provider.RoleIDs(0).Identifier <> mobjProviderDataSet.RoleIDs(0).Identifier Then
+		If HeroApplication.Provider.RoleIDs(0).Identifier <> mobjProviderDataSet.RoleIDs(0).Identifier Then
 			' A MsgBox with only an OK button returns Ok, so a mismatch between the main and
 			' Recalls provider always stops the billing.
 			If MsgBoxResult.Ok = MsgBox("Please ensure same provider is selected on the main and Recalls toolbars.", MsgBoxStyle.Exclamation, Me.Text) Then Exit Sub
@@ -715,7 +715,7 @@ Public Class Recalls
 		' This resets to the main-toolbar provider, no From date, To today, Letter1ToDo and no
 		' type. Each control change may start the timer; the final Start makes sure a reload
 		' happens even when nothing changed.
-		mobjProviderDataSet = Provider
+		mobjProviderDataSet = HeroApplication.Provider
 		DisplayProvider()
 		dtpBegDate.Value = #12/30/1899#
 		dtpEndDate.Value = Today

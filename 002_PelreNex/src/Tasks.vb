@@ -221,7 +221,7 @@ Public Class Tasks
         HeroApplication.WaitCursor(True)
         ' Lets the wait cursor paint before the blocking write.
         Application.DoEvents()
-        Utility.WriteExecute(HeroBase.ProductType.Tasks, objTaskDataSet, Me, _Document:=_FormDocument.Undefined)
+        Utility.WriteExecute(HeroBase.ProductType.Tasks, objTaskDataSet, Me, Nothing, objTaskDataSet, False, intOperation:=_FormDocument.Undefined)
         HeroApplication.WaitCursor(False)
 
         ' Reload

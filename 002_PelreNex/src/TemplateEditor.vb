@@ -792,15 +792,15 @@ Partial Public Class TemplateEditor
                 End With
 
                 Dim catLookUpForm As New LookUpCode
-                With catLookUpForm
+                With CType(catLookUpForm, ILookUp)
                     .LookUpInfo = cluLookUpInfo
                 End With
 
-                If catLookUpForm.ShowDialog(Me) = DialogResult.OK AndAlso Not catLookUpForm.DataSet Is Nothing Then
+                If catLookUpForm.ShowDialog(Me) = DialogResult.OK AndAlso Not CType(catLookUpForm, IData).DataSet Is Nothing Then
                     ' Diagnosis-style tables paste "Code - Description", and the rest paste
                     ' "Description (Code)". strLf stays Nothing unless blnDoLf is set, and Nothing
                     ' concatenates as an empty string.
-                    PasteData(Me, IIf(blnIsDiagnosis, catLookUpForm.Code & " - ", "") & catLookUpForm.Description & IIf(blnIsDiagnosis, "", " (" & catLookUpForm.Code & ")") & strLf, , fntPrevious)
+                    PasteData(Me, IIf(blnIsDiagnosis, CType(catLookUpForm, ILookUp).Code & " - ", "") & CType(catLookUpForm, ILookUp).Description & IIf(blnIsDiagnosis, "", " (" & CType(catLookUpForm, ILookUp).Code & ")") & strLf, , fntPrevious)
                 End If
                 catLookUpForm.Dispose()
             Else
@@ -808,8 +808,8 @@ Partial Public Class TemplateEditor
                     Case "Allergy"
                         ' this is an ECL Allergy Lookup
                         Dim catFindAllergy As New FindAllergy
-                        If catFindAllergy.ShowDialog(Me) = DialogResult.OK AndAlso Not catFindAllergy.Description Is Nothing Then
-                            PasteData(Me, catFindAllergy.Description & " - " & catFindAllergy.Type & strLf, , fntPrevious)
+                        If catFindAllergy.ShowDialog(Me) = DialogResult.OK AndAlso Not CType(catFindAllergy, ILookUp).Description Is Nothing Then
+                            PasteData(Me, CType(catFindAllergy, ILookUp).Description & " - " & CType(catFindAllergy, ILookUp).Type & strLf, , fntPrevious)
                         End If
                         catFindAllergy.Dispose()
 
@@ -817,7 +817,7 @@ Partial Public Class TemplateEditor
                         ' this is an ECL Drug Lookup
                         Dim catFindDrug As New FindDrug
                         If catFindDrug.ShowDialog(Me) = DialogResult.OK Then
-                            Dim catDataSet As DrugDataSet = catFindDrug.DataSet
+                            Dim catDataSet As DrugDataSet = CType(catFindDrug, IData).DataSet
                             If Not catDataSet Is Nothing Then
                                 Dim strBrand = ""
                                 Dim strForm = ""
@@ -846,8 +846,8 @@ Partial Public Class TemplateEditor
                         ' this is an ECL Problem Lookup
                         Dim catFindProblem As New FindProblem
 
-                        If catFindProblem.ShowDialog(Me) = DialogResult.OK AndAlso Not catFindProblem.Code Is Nothing Then
-                            PasteData(Me, catFindProblem.Code & " " & catFindProblem.Description & " - " & catFindProblem.Type & strLf, , fntPrevious)
+                        If catFindProblem.ShowDialog(Me) = DialogResult.OK AndAlso Not CType(catFindProblem, ILookUp).Code Is Nothing Then
+                            PasteData(Me, CType(catFindProblem, ILookUp).Code & " " & CType(catFindProblem, ILookUp).Description & " - " & CType(catFindProblem, ILookUp).Type & strLf, , fntPrevious)
                         End If
                         catFindProblem.Dispose()
                 End Select

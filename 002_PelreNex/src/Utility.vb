@@ -194,7 +194,7 @@ Friend Module Utility
 
         Dim objQuery As New Query
         objQuery.DataSet = 14
-        objQuery.FormDataSet = Provider
+        objQuery.FormDataSet = HeroApplication.Provider
         If objQuery.ShowDialog = DialogResult.OK Then
             Dim objFolderBrowserDialog As New FolderBrowserDialog
             If objFolderBrowserDialog.ShowDialog = DialogResult.OK Then
@@ -203,10 +203,10 @@ Friend Module Utility
                 Dim strPath As String = objFolderBrowserDialog.SelectedPath & "\"
                 Dim strDirectory As String
                 ' Working on a copy keeps the ModifyRead change off the shared Provider set.
-                Dim objProviderDataSet As ProviderDataSet = CType(Provider.Copy, ProviderDataSet)
+                Dim objProviderDataSet As ProviderDataSet = CType(HeroApplication.Provider.Copy, ProviderDataSet)
                 objProviderDataSet.Providers(0).ModifyRead = "Demographic"
                 Dim objPatientDataSet As CdsDataSet = CType(ReadExecute(True, DataSetEnum.RoutePatient, objProviderDataSet, DataSetEnum.Cds, _
-                   OperationEnum.All, frmMain.Text, objQuery(False)), CdsDataSet)
+                   OperationEnum.All, frmMain.Text, objQuery.Filter(False)), CdsDataSet)
                 Dim objPatientIDsRelation As DataRelation = objPatientDataSet.Patients.ChildRelations(0)
                 Dim objPatientIDTypeRelation As DataRelation = objPatientDataSet.PatientIDs.ChildRelations(1)
                 Dim objPatientRow As CdsDataSet.Patient
@@ -352,7 +352,7 @@ Friend Module Utility
     ''' </summary>
     Public Sub DataPortExport(ByVal frmMain As Form)
 
-        If Provider Is Nothing Then
+        If HeroApplication.Provider Is Nothing Then
             MsgBox("Please select a Provider before exporting or importing.", MsgBoxStyle.Exclamation, "Data Port")
         ElseIf IsFhn AndAlso MsgBoxResult.Yes = MsgBox( _
             "Export using OntarioMD Data Portability format?", _
@@ -371,7 +371,7 @@ Friend Module Utility
 
         Dim objQuery As New Query
         objQuery.DataSet = 14
-        objQuery.FormDataSet = Provider
+        objQuery.FormDataSet = HeroApplication.Provider
         If objQuery.ShowDialog = DialogResult.OK Then
             Dim objFolderBrowserDialog As New FolderBrowserDialog
             If objFolderBrowserDialog.ShowDialog = DialogResult.OK Then
@@ -382,10 +382,10 @@ Friend Module Utility
                 ' The stylesheet is loaded once from the program folder and reused for every
                 ' patient.
                 objXslCompiledTransform.Load(Application.StartupPath & "\HEROToOmdCds.xslt")
-                Dim objProviderDataSet As ProviderDataSet = CType(Provider.Copy, ProviderDataSet)
+                Dim objProviderDataSet As ProviderDataSet = CType(HeroApplication.Provider.Copy, ProviderDataSet)
                 objProviderDataSet.Providers(0).ModifyRead = "Demographic"
                 Dim objPatientDataSet As CdsDataSet = CType(ReadExecute(True, DataSetEnum.RoutePatient, objProviderDataSet, DataSetEnum.Cds, _
-                   OperationEnum.All, frmMain.Text, objQuery(False)), CdsDataSet)
+                   OperationEnum.All, frmMain.Text, objQuery.Filter(False)), CdsDataSet)
                 Dim objPatientIDsRelation As DataRelation = objPatientDataSet.Patients.ChildRelations(0)
                 Dim objPatientIDTypeRelation As DataRelation = objPatientDataSet.PatientIDs.ChildRelations(1)
                 Dim objPatientRow As CdsDataSet.Patient
@@ -640,7 +640,7 @@ Friend Module Utility
     ''' </summary>
     Public Sub DataPortImport(ByVal frmMain As Form)
 
-        If Provider Is Nothing Then
+        If HeroApplication.Provider Is Nothing Then
             MsgBox("Please select a Provider before exporting or importing.", MsgBoxStyle.Exclamation, "Data Port")
             Exit Sub
         End If
@@ -655,11 +655,11 @@ Friend Module Utility
             Dim strDefaultSiteNo As String = RegistryKeyLocalMachine.GetValue("SiteNo")
             Dim objRoleID As ProviderDataSet.RoleID
             ' Role ID and role type come from the last row of each table in Provider.
-            For Each objRoleID In Provider.RoleIDs
+            For Each objRoleID In HeroApplication.Provider.RoleIDs
                 strRoleID = objRoleID.Identifier
             Next
             Dim objRoleType As ProviderDataSet.RoleType
-            For Each objRoleType In Provider.RoleTypes
+            For Each objRoleType In HeroApplication.Provider.RoleTypes
                 strRoleType = objRoleType.Code
             Next
             Dim objXslCompiledTransform As New XslCompiledTransform
@@ -1071,7 +1071,7 @@ Friend Module Utility
                         blnExit = True
                         Dim blnRetry As Boolean
                         Dim objEmail As New Email
-                        objEmail(False) = objProviderDataSet
+                        objEmail.ProviderDataSet(False) = objProviderDataSet
                         blnRetry = True 'permits re-entry on error
                         ' The dialog reopens after a missing To address or attachment name.
                         ' Cancel leaves blnExit set, so nothing is sent.

@@ -24,4 +24,13 @@ Public Class LookUpInfo
     Public Wild As Boolean = False
     Public Search As String
 
+    ''' <summary>
+    ''' DataSet ids of the lookups named by the client: SuperCodeDataSet, and the appointment type
+    ''' color codes (APPTTYPE).
+    ''' </summary>
+    Public Enum LookUpDataSet
+        ScheduleType = 23
+        Procedure = 29
+    End Enum
+
 End Class

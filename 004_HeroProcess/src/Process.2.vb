@@ -99,13 +99,13 @@ Public Class ProcessFileProcess
                                             Try
                                                 objOnMro.ProcessResponseError(strSiteNo, strDataBaseName, objStaticFile.FileName, objStaticFile.Notes, Nothing)
                                             Catch objException As Exception
-                                                Log("File", strSiteNo, "Exception Catch (E): " & objException.Message)
+                                                Process.Log("File", strSiteNo, "Exception Catch (E): " & objException.Message)
                                             End Try
                                         Case "P", "S"
                                             Try
                                                 objOnMro.ProcessResponseRa(strSiteNo, strDataBaseName, objStaticFile.FileName, objStaticFile.Notes, Nothing)
                                             Catch objException As Exception
-                                                Log("File", strSiteNo, "Exception Catch (P/S): " & objException.Message)
+                                                Process.Log("File", strSiteNo, "Exception Catch (P/S): " & objException.Message)
                                             End Try
                                     End Select
                                 Next objStaticFile

@@ -771,6 +771,11 @@ Public Class Process
   Private Function Execute(ByVal strProcessID As String, ByVal intDataSet As Integer, ByVal intOperation As Integer, ByVal objDS As DataSet, ByVal strSiteNo As String) As Boolean
     Dim blnExecute As Boolean = True
     Dim objInterface As HeroClass._Interface.IProcess
+    Select Case intDataSet
+      Case HeroClass.DataSet.File : objInterface = New ProcessFileProcess
+      Case HeroClass.DataSet.Mri : objInterface = New ProcessMriPrepare
+      Case HeroClass.DataSet.ObecIn : objInterface = New ProcessObecInPrepare
+    End Select
     Dim strOperation As String
     If objInterface IsNot Nothing Then
       '*** site and fms

@@ -649,6 +649,13 @@ internal class Module
 
 	#endregion
 
+	#region RecGetNextSectionUD
+
+	[MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged), SuppressUnmanagedCodeSecurity]
+	public static extern unsafe int RecGetNextSectionUD(sbyte* p0, uint p1);
+
+	#endregion
+
 	#region RecAddItemUD
 
 	/// <summary>

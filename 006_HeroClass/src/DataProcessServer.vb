@@ -1,0 +1,431 @@
+Imports System.Collections.Generic
+Imports Npgsql
+
+''' <summary>
+''' The server side of DataProcess: the typed DataSets in PostgreSQL (db/schema.sql of 001_HeroWebService). Each
+''' DataSet table is the SQL table of the same name (unquoted, so lower case) with a key &lt;table&gt;id and, for each
+''' parent it has in some DataSet, a column &lt;parent&gt;id. Columns are matched by name, so one SQL table serves every
+''' DataSet that holds a table of that name, and a table or column the database lacks is passed over.
+''' </summary>
+Partial Public Class DataProcess
+
+  ' database -> table -> column -> SQL type, read once from the catalog (again after ExecuteSql)
+  Private Shared mobjCatalog As New Dictionary(Of String, Dictionary(Of String, Dictionary(Of String, String)))
+  Private mobjTables As Dictionary(Of String, Dictionary(Of String, String))
+  ' the keys of the rows this object read whose table has no key column, for writing them back (Process.UpDate)
+  Private mobjReadKeys As New Dictionary(Of DataRow, Integer)
+
+  ''' <summary>The connection string of this DataBaseName: the server from the "Site SQL" setting.</summary>
+  Public ReadOnly Property FetchDataString() As String
+    Get
+      Return System.Configuration.ConfigurationManager.AppSettings("Site SQL") & ";Database=" & _
+        LCase(IIf(Len(mstrDataBaseName) = 0, "HEROCMS", mstrDataBaseName))
+    End Get
+  End Property
+
+  ''' <summary>
+  ''' Fills objRetDS with the rows that match objInDS (query by example: each value in the input's rows, "*" and
+  ''' "?" as wild cards, a child row as "has such a child"; or the SQL function of its ModifyRead) and their child
+  ''' rows, and returns them as XML, at least &lt;Root&gt;&lt;/Root&gt;. The dates move by intUtcOffSet hours.
+  ''' </summary>
+  ''' <param name="blnAll">The callers' flag (Process.2 passes False); this server reads the same either way.</param>
+  Public Function Read(ByVal objInDS As DataSet, ByVal objRetDS As DataSet, Optional ByVal blnAll As Boolean = True, _
+      Optional ByVal intUtcOffSet As Integer = 0) As XmlDocument
+    Using objConnection As NpgsqlConnection = SqlConnection()
+      SqlFill(objConnection, objRetDS, SqlRootIds(objConnection, objInDS, objRetDS.Tables(0)))
+    End Using
+    AdjustUtc(objRetDS, intUtcOffSet)
+    Return SqlXml(objRetDS)
+  End Function
+
+  ''' <summary>
+  ''' Reads for a transmission: the rows that the SQL function strProc (SiteNo, SynchronizeDate) names, or else the
+  ''' root rows not yet Replicated. Nothing when there are none, which ends the callers' loops.
+  ''' </summary>
+  ''' <param name="blnAll">The callers' flag; this server reads the same either way.</param>
+  Public Function TransmitRead(ByVal objDS As DataSet, Optional ByVal strProc As String = Nothing, _
+      Optional ByVal intUtcOffSet As Integer = 0, Optional ByVal blnAll As Boolean = True) As XmlDocument
+    Using objConnection As NpgsqlConnection = SqlConnection()
+      Dim objCommand As New NpgsqlCommand("", objConnection)
+      Dim strRoot As String = LCase(objDS.Tables(0).TableName)
+      If Len(strProc) Then
+        objCommand.CommandText = "SELECT * FROM " & LCase(strProc) & "(@siteno, @date)"
+        objCommand.Parameters.AddWithValue("siteno", NpgsqlTypes.NpgsqlDbType.Text, IIf(mstrSiteNo Is Nothing, DBNull.Value, mstrSiteNo))
+        objCommand.Parameters.AddWithValue("date", mdtmSynchronizeDate)
+      ElseIf SqlColumns(objConnection, strRoot) IsNot Nothing Then
+        objCommand.CommandText = "SELECT " & strRoot & "id FROM " & SqlName(strRoot) & _
+          IIf(SqlColumns(objConnection, strRoot).ContainsKey("replicated"), " WHERE NOT COALESCE(replicated, FALSE)", "")
+      End If
+      SqlFill(objConnection, objDS, SqlIds(objCommand))
+    End Using
+    AdjustUtc(objDS, intUtcOffSet)
+    If objDS.Tables(0).Rows.Count = 0 Then Return Nothing
+    Return SqlXml(objDS)
+  End Function
+
+  ''' <summary>
+  ''' Writes every row, parents first: a row with its key is updated, one without is inserted and gets its key, and a
+  ''' row whose Deleted column is set (or that was deleted from the set) is deleted with its children. The
+  ''' first root row's key comes back in RetValue.
+  ''' </summary>
+  ''' <param name="blnAll">The callers' flag (Process.UpDate passes True); every row is written either way.</param>
+  Public Sub Write(ByVal objDS As DataSet, Optional ByVal blnAll As Boolean = False)
+    Dim objKeys As New Dictionary(Of DataRow, Integer)
+    Dim objUpdated As New List(Of DataRow)
+    Dim objReplaced As New List(Of String)
+    Dim objParents As New List(Of Tuple(Of DataRow, DataRelation, DataRow))
+    mstrRetValue = Nothing
+    mstrRetWarning = Nothing
+    Using objConnection As NpgsqlConnection = SqlConnection()
+      Using objTransaction As NpgsqlTransaction = objConnection.BeginTransaction()
+        For Each objTable As DataTable In SqlOrdered(objDS)
+          Dim strTable As String = LCase(objTable.TableName)
+          Dim objColumns As Dictionary(Of String, String) = SqlColumns(objConnection, strTable)
+          For Each objRow As DataRow In objTable.Select("", "", DataViewRowState.CurrentRows Or DataViewRowState.Deleted)
+            Dim objCommand As New NpgsqlCommand("", objConnection, objTransaction)
+            Dim intKey As Integer = SqlKey(objRow)
+            If objRow.RowState = DataRowState.Deleted Or objColumns Is Nothing Then
+              If intKey > 0 And objColumns IsNot Nothing Then SqlDelete(objCommand, strTable, intKey)
+              Continue For
+            End If
+            ' a row goes with its parents: not written when one of them was not
+            Dim blnOrphan As Boolean = False
+            Dim strNames As String = "", strValues As String = ""
+            For Each objRelation As DataRelation In objTable.ParentRelations
+              Dim objParent As DataRow = objRow.GetParentRow(objRelation)
+              Dim strParentKey As String = LCase(objRelation.ParentTable.TableName) & "id"
+              If objParent IsNot Nothing AndAlso objColumns.ContainsKey(strParentKey) Then
+                If Not objKeys.ContainsKey(objParent) Then blnOrphan = True : Exit For
+                objParents.Add(Tuple.Create(objRow, objRelation, objParent))
+                SqlAdd(objCommand, strNames, strValues, strParentKey, "integer", objKeys(objParent))
+                ' rows without a key of their own are written anew under a parent that is updated
+                If objUpdated.Contains(objParent) And Not objTable.Columns.Contains(objTable.TableName & "Id") And _
+                    Not objReplaced.Contains(strTable & "." & strParentKey & "=" & objKeys(objParent)) Then
+                  objReplaced.Add(strTable & "." & strParentKey & "=" & objKeys(objParent))
+                  Call New NpgsqlCommand("DELETE FROM " & SqlName(strTable) & " WHERE " & strParentKey & " = " & objKeys(objParent), _
+                    objConnection, objTransaction).ExecuteNonQuery()
+                End If
+              End If
+            Next
+            If blnOrphan Then Continue For
+            If objTable.Columns.Contains("Deleted") AndAlso Not objRow.IsNull("Deleted") AndAlso CBool(objRow("Deleted")) Then
+              If intKey > 0 Then SqlDelete(objCommand, strTable, intKey)
+              Continue For
+            End If
+            For Each objColumn As DataColumn In objTable.Columns
+              Dim strColumn As String = LCase(objColumn.ColumnName)
+              If objColumns.ContainsKey(strColumn) And strColumn <> strTable & "id" And InStr(strNames, SqlName(strColumn)) = 0 Then
+                SqlAdd(objCommand, strNames, strValues, strColumn, objColumns(strColumn), objRow(objColumn))
+              End If
+            Next
+            If intKey > 0 Then
+              objCommand.CommandText = "UPDATE " & SqlName(strTable) & " SET (" & strNames & ") = ROW(" & strValues & ") WHERE " & strTable & "id = " & intKey
+              If Len(strNames) = 0 OrElse objCommand.ExecuteNonQuery() = 0 Then intKey = 0 Else objUpdated.Add(objRow)
+            End If
+            If intKey = 0 Then
+              objCommand.CommandText = "INSERT INTO " & SqlName(strTable) & IIf(Len(strNames), " (" & strNames & ") VALUES (" & strValues & ")", " DEFAULT VALUES") & _
+                " RETURNING " & strTable & "id"
+              intKey = CInt(objCommand.ExecuteScalar())
+            End If
+            objKeys(objRow) = intKey
+            If objTable Is objDS.Tables(0) And mstrRetValue Is Nothing Then mstrRetValue = CStr(intKey)
+          Next
+        Next
+        objTransaction.Commit()
+      End Using
+    End Using
+    ' the keys go back into the rows: the key column of each row and the parent key of each child
+    For Each objPair As KeyValuePair(Of DataRow, Integer) In objKeys
+      SqlSetValue(objPair.Key, objPair.Key.Table.TableName & "Id", objPair.Value)
+    Next
+    For Each objParent As Tuple(Of DataRow, DataRelation, DataRow) In objParents
+      If objParent.Item2.ParentColumns.Length = 1 AndAlso objKeys.ContainsKey(objParent.Item3) AndAlso _
+          objParent.Item2.ParentColumns(0).ColumnName = objParent.Item3.Table.TableName & "Id" Then
+        SqlSetValue(objParent.Item1, objParent.Item2.ChildColumns(0).ColumnName, objKeys(objParent.Item3))
+      End If
+    Next
+  End Sub
+
+  ''' <summary>Runs SQL a batch at a time, batches being split on GO lines; blnOnMaster runs it on the server's own database.</summary>
+  Public Sub ExecuteSql(ByVal strSql As String, Optional ByVal blnOnMaster As Boolean = False)
+    Using objConnection As NpgsqlConnection = SqlConnection(blnOnMaster)
+      For Each strBatch As String In Text.RegularExpressions.Regex.Split(strSql, "^\s*GO\s*$", _
+          Text.RegularExpressions.RegexOptions.Multiline Or Text.RegularExpressions.RegexOptions.IgnoreCase)
+        If Len(Trim(Replace(Replace(strBatch, vbCr, ""), vbLf, ""))) Then
+          Call New NpgsqlCommand(strBatch, objConnection).ExecuteNonQuery()
+        End If
+      Next
+    End Using
+    SyncLock mobjCatalog
+      mobjCatalog.Clear()
+    End SyncLock
+  End Sub
+
+  Private Function SqlConnection(Optional ByVal blnOnMaster As Boolean = False) As NpgsqlConnection
+    Dim objBuilder As New NpgsqlConnectionStringBuilder(FetchDataString)
+    If blnOnMaster Then objBuilder.Database = "postgres"
+    Dim objConnection As New NpgsqlConnection(objBuilder.ConnectionString)
+    objConnection.Open()
+    Return objConnection
+  End Function
+
+  ''' <summary>The columns of a SQL table (name -> type), Nothing when the database has no such table (or, as "name()", function).</summary>
+  Private Function SqlColumns(ByVal objConnection As NpgsqlConnection, ByVal strTable As String) As Dictionary(Of String, String)
+    If mobjTables Is Nothing Then
+      SyncLock mobjCatalog
+        If Not mobjCatalog.TryGetValue(objConnection.Database, mobjTables) Then
+          mobjTables = New Dictionary(Of String, Dictionary(Of String, String))
+          Using objReader As NpgsqlDataReader = New NpgsqlCommand("SELECT table_name, column_name, data_type " & _
+              "FROM information_schema.columns WHERE table_schema = 'public' UNION SELECT routine_name || '()', '', '' " & _
+              "FROM information_schema.routines WHERE routine_schema = 'public'", objConnection).ExecuteReader()
+            While objReader.Read()
+              If Not mobjTables.ContainsKey(objReader.GetString(0)) Then
+                mobjTables(objReader.GetString(0)) = New Dictionary(Of String, String)
+              End If
+              mobjTables(objReader.GetString(0))(objReader.GetString(1)) = objReader.GetString(2)
+            End While
+          End Using
+          mobjCatalog(objConnection.Database) = mobjTables
+        End If
+      End SyncLock
+    End If
+    Dim objColumns As Dictionary(Of String, String) = Nothing
+    mobjTables.TryGetValue(LCase(strTable), objColumns)
+    Return objColumns
+  End Function
+
+  ''' <summary>The keys of the retDS root rows that the input asks for (none when the two tables don't meet); Nothing means every row.</summary>
+  Private Function SqlRootIds(ByVal objConnection As NpgsqlConnection, ByVal objInDS As DataSet, ByVal objRetRoot As DataTable) As List(Of Integer)
+    Dim strRet As String = LCase(objRetRoot.TableName)
+    If objInDS Is Nothing OrElse objInDS.Tables.Count = 0 Then Return Nothing
+    ' a read option (ModifyRead) for which the database has a function <DataSet><ModifyRead>Read picks the rows itself
+    Dim objInRoot As DataTable = objInDS.Tables(0)
+    If objInRoot.Columns.Contains("ModifyRead") AndAlso objInRoot.Rows.Count AndAlso Not objInRoot.Rows(0).IsNull("ModifyRead") Then
+      Dim strFunction As String = LCase(Replace(objInDS.DataSetName, "DataSet", "") & objInRoot.Rows(0)("ModifyRead") & "Read")
+      If SqlColumns(objConnection, strFunction & "()") IsNot Nothing Then
+        Dim objFunction As New NpgsqlCommand("SELECT * FROM " & strFunction & "(CAST(@in AS xml), @filter, @siteno)", objConnection)
+        objFunction.Parameters.AddWithValue("in", objInDS.GetXml())
+        objFunction.Parameters.AddWithValue("filter", NpgsqlTypes.NpgsqlDbType.Text, IIf(mstrFilter Is Nothing, DBNull.Value, mstrFilter))
+        objFunction.Parameters.AddWithValue("siteno", NpgsqlTypes.NpgsqlDbType.Text, IIf(mstrSiteNo Is Nothing, DBNull.Value, mstrSiteNo))
+        Return SqlIds(objFunction)
+      End If
+    End If
+    Dim strIn As String = LCase(objInDS.Tables(0).TableName)
+    Dim objInColumns As Dictionary(Of String, String) = SqlColumns(objConnection, strIn)
+    Dim objRetColumns As Dictionary(Of String, String) = SqlColumns(objConnection, strRet)
+    If objInColumns Is Nothing Or objRetColumns Is Nothing Then Return New List(Of Integer)
+    Dim objCommand As New NpgsqlCommand("", objConnection)
+    Dim strWhere As String = ""
+    Dim intAlias As Integer
+    For Each objRow As DataRow In objInDS.Tables(0).Rows
+      Dim strCriteria As String = SqlCriteria(objCommand, objRow, "t0", intAlias)
+      strWhere = strWhere & IIf(Len(strWhere), " OR ", "") & "(" & IIf(Len(strCriteria), strCriteria, "TRUE") & ")"
+    Next
+    If Len(strWhere) = 0 Then Return Nothing
+    Dim strSelect As String = " FROM " & SqlName(strIn) & " t0 WHERE " & strWhere
+    If strIn = strRet Or objInColumns.ContainsKey(strRet & "id") Then
+      objCommand.CommandText = "SELECT t0." & strRet & "id" & strSelect
+    ElseIf objRetColumns.ContainsKey(strIn & "id") Then
+      objCommand.CommandText = "SELECT " & strRet & "id FROM " & SqlName(strRet) & " WHERE " & strIn & "id IN (SELECT t0." & strIn & "id" & strSelect & ")"
+    End If
+    Return SqlIds(objCommand)
+  End Function
+
+  ''' <summary>The SQL condition that one input row (and its child rows) sets on the table aliased strAlias.</summary>
+  Private Function SqlCriteria(ByVal objCommand As NpgsqlCommand, ByVal objRow As DataRow, ByVal strAlias As String, ByRef intAlias As Integer) As String
+    Dim strTable As String = LCase(objRow.Table.TableName)
+    Dim objColumns As Dictionary(Of String, String) = SqlColumns(objCommand.Connection, strTable)
+    Dim strCriteria As String = ""
+    If objColumns Is Nothing Then Return ""
+    For Each objColumn As DataColumn In objRow.Table.Columns
+      Dim strColumn As String = LCase(objColumn.ColumnName)
+      If objRow.IsNull(objColumn) OrElse Not objColumns.ContainsKey(strColumn) OrElse SqlIsParentKey(objColumn) Then Continue For
+      Dim objValue As Object = objRow(objColumn)
+      Dim strCondition As String = Nothing
+      If objColumn.DataType Is GetType(String) Then
+        Dim strValue As String = Trim(CStr(objValue))
+        If Len(Replace(strValue, "*", "")) = 0 Then Continue For
+        If InStr(strValue, "*") Or InStr(strValue, "?") Then
+          strCondition = "CAST(" & strAlias & "." & SqlName(strColumn) & " AS text) ILIKE @p{0}"
+          objValue = Replace(Replace(strValue, "*", "%"), "?", "_")
+        Else
+          strCondition = "lower(CAST(" & strAlias & "." & SqlName(strColumn) & " AS text)) = lower(@p{0})"
+          objValue = strValue
+        End If
+      ElseIf IsNumeric(objValue) AndAlso Not TypeOf objValue Is Boolean AndAlso CDec(objValue) > 0 Then
+        strCondition = strAlias & "." & SqlName(strColumn) & " = CAST(@p{0} AS " & objColumns(strColumn) & ")"
+      End If
+      If strCondition IsNot Nothing Then
+        Dim intParameter As Integer = objCommand.Parameters.Count
+        objCommand.Parameters.AddWithValue("p" & intParameter, objValue)
+        strCriteria = strCriteria & IIf(Len(strCriteria), " AND ", "") & String.Format(strCondition, intParameter)
+      End If
+    Next
+    For Each objRelation As DataRelation In objRow.Table.ChildRelations
+      Dim strChild As String = LCase(objRelation.ChildTable.TableName)
+      Dim objChildColumns As Dictionary(Of String, String) = SqlColumns(objCommand.Connection, strChild)
+      If objChildColumns Is Nothing OrElse Not objChildColumns.ContainsKey(strTable & "id") Then Continue For
+      For Each objChild As DataRow In objRow.GetChildRows(objRelation)
+        intAlias += 1
+        Dim strChildAlias As String = "t" & intAlias
+        Dim strChildCriteria As String = SqlCriteria(objCommand, objChild, strChildAlias, intAlias)
+        If Len(strChildCriteria) Then
+          strCriteria = strCriteria & IIf(Len(strCriteria), " AND ", "") & "EXISTS (SELECT 1 FROM " & SqlName(strChild) & " " & strChildAlias & _
+            " WHERE " & strChildAlias & "." & strTable & "id = " & strAlias & "." & strTable & "id AND " & strChildCriteria & ")"
+        End If
+      Next
+    Next
+    Return strCriteria
+  End Function
+
+  ''' <summary>True for a column that holds a parent's key in a relation (the local link, not data).</summary>
+  Private Shared Function SqlIsParentKey(ByVal objColumn As DataColumn) As Boolean
+    For Each objRelation As DataRelation In objColumn.Table.ParentRelations
+      If Array.IndexOf(objRelation.ChildColumns, objColumn) >= 0 Then Return True
+    Next
+    Return False
+  End Function
+
+  ''' <summary>Loads the root rows with these keys (Nothing: all), then each child table by its parents' keys.</summary>
+  Private Sub SqlFill(ByVal objConnection As NpgsqlConnection, ByVal objDS As DataSet, ByVal objRootIds As List(Of Integer))
+    Dim objLoaded As New Dictionary(Of String, Dictionary(Of Integer, DataRow))
+    Dim objQueue As New Queue(Of DataTable)
+    Dim objRoot As DataTable = objDS.Tables(0)
+    If SqlColumns(objConnection, objRoot.TableName) Is Nothing Then Exit Sub
+    Dim objCommand As New NpgsqlCommand("SELECT * FROM " & SqlName(objRoot.TableName) & _
+      IIf(objRootIds Is Nothing, "", " WHERE " & LCase(objRoot.TableName) & "id = ANY(@ids)") & " ORDER BY " & LCase(objRoot.TableName) & "id", objConnection)
+    If objRootIds IsNot Nothing Then objCommand.Parameters.AddWithValue("ids", objRootIds.ToArray())
+    SqlLoad(objCommand, objRoot, objLoaded)
+    objQueue.Enqueue(objRoot)
+    While objQueue.Count
+      Dim objTable As DataTable = objQueue.Dequeue()
+      Dim strKey As String = LCase(objTable.TableName) & "id"
+      For Each objRelation As DataRelation In objTable.ChildRelations
+        Dim objChild As DataTable = objRelation.ChildTable
+        Dim objColumns As Dictionary(Of String, String) = SqlColumns(objConnection, objChild.TableName)
+        If objLoaded.ContainsKey(objChild.TableName) OrElse objColumns Is Nothing OrElse Not objColumns.ContainsKey(strKey) Then Continue For
+        objCommand = New NpgsqlCommand("SELECT * FROM " & SqlName(objChild.TableName) & " WHERE " & strKey & " = ANY(@ids) ORDER BY " & _
+          LCase(objChild.TableName) & "id", objConnection)
+        objCommand.Parameters.AddWithValue("ids", New List(Of Integer)(objLoaded(objTable.TableName).Keys).ToArray())
+        SqlLoad(objCommand, objChild, objLoaded)
+        objQueue.Enqueue(objChild)
+      Next
+    End While
+  End Sub
+
+  ''' <summary>Adds the rows a query returns to a table, joined to whichever of their parents are loaded.</summary>
+  Private Sub SqlLoad(ByVal objCommand As NpgsqlCommand, ByVal objTable As DataTable, _
+      ByVal objLoaded As Dictionary(Of String, Dictionary(Of Integer, DataRow)))
+    Dim objRows As New Dictionary(Of Integer, DataRow)
+    objLoaded(objTable.TableName) = objRows
+    Using objReader As NpgsqlDataReader = objCommand.ExecuteReader()
+      While objReader.Read()
+        Dim objRow As DataRow = objTable.NewRow()
+        Dim objParents As New List(Of KeyValuePair(Of DataRow, DataRelation))
+        For intField As Integer = 0 To objReader.FieldCount - 1
+          If objReader.IsDBNull(intField) Then Continue For
+          Dim strField As String = objReader.GetName(intField)
+          If strField = LCase(objTable.TableName) & "id" Then
+            objRows(objReader.GetInt32(intField)) = objRow
+            mobjReadKeys(objRow) = objReader.GetInt32(intField)
+          End If
+          For Each objRelation As DataRelation In objTable.ParentRelations
+            Dim objParentRows As Dictionary(Of Integer, DataRow) = Nothing
+            If strField = LCase(objRelation.ParentTable.TableName) & "id" AndAlso _
+                objLoaded.TryGetValue(objRelation.ParentTable.TableName, objParentRows) AndAlso _
+                objParentRows.ContainsKey(objReader.GetInt32(intField)) Then
+              objParents.Add(New KeyValuePair(Of DataRow, DataRelation)(objParentRows(objReader.GetInt32(intField)), objRelation))
+            End If
+          Next
+          Dim intColumn As Integer = objTable.Columns.IndexOf(strField)
+          If intColumn >= 0 Then
+            Dim objColumn As DataColumn = objTable.Columns(intColumn)
+            objRow(objColumn) = Convert.ChangeType(objReader.GetValue(intField), objColumn.DataType)
+          End If
+        Next
+        For Each objParent As KeyValuePair(Of DataRow, DataRelation) In objParents
+          objRow.SetParentRow(objParent.Key, objParent.Value)
+        Next
+        objTable.Rows.Add(objRow)
+      End While
+    End Using
+  End Sub
+
+  ''' <summary>The keys a one-column query returns; Nothing for no query.</summary>
+  Private Shared Function SqlIds(ByVal objCommand As NpgsqlCommand) As List(Of Integer)
+    If Len(objCommand.CommandText) = 0 Then Return New List(Of Integer)
+    Dim objIds As New List(Of Integer)
+    Using objReader As NpgsqlDataReader = objCommand.ExecuteReader()
+      While objReader.Read()
+        If Not objReader.IsDBNull(0) Then objIds.Add(Convert.ToInt32(objReader.GetValue(0)))
+      End While
+    End Using
+    Return objIds
+  End Function
+
+  ''' <summary>The tables of a DataSet, each after its parents.</summary>
+  Private Shared Function SqlOrdered(ByVal objDS As DataSet) As List(Of DataTable)
+    Dim objOrdered As New List(Of DataTable)
+    Dim blnAdded As Boolean = True
+    While blnAdded
+      blnAdded = False
+      For Each objTable As DataTable In objDS.Tables
+        If objOrdered.Contains(objTable) Then Continue For
+        Dim blnReady As Boolean = True
+        For Each objRelation As DataRelation In objTable.ParentRelations
+          If objRelation.ParentTable IsNot objTable And Not objOrdered.Contains(objRelation.ParentTable) Then blnReady = False
+        Next
+        If blnReady Then objOrdered.Add(objTable) : blnAdded = True
+      Next
+    End While
+    Return objOrdered
+  End Function
+
+  ''' <summary>A row's database key (its &lt;Table&gt;Id column, or the key this object read it with), 0 when it has none yet.</summary>
+  Private Function SqlKey(ByVal objRow As DataRow) As Integer
+    Dim strColumn As String = objRow.Table.TableName & "Id"
+    If Not objRow.Table.Columns.Contains(strColumn) And mobjReadKeys.ContainsKey(objRow) Then Return mobjReadKeys(objRow)
+    Dim objVersion As DataRowVersion = IIf(objRow.RowState = DataRowState.Deleted, DataRowVersion.Original, DataRowVersion.Default)
+    If objRow.Table.Columns.Contains(strColumn) AndAlso Not IsDBNull(objRow(strColumn, objVersion)) AndAlso _
+        IsNumeric(objRow(strColumn, objVersion)) AndAlso CInt(objRow(strColumn, objVersion)) > 0 Then
+      Return CInt(objRow(strColumn, objVersion))
+    End If
+    Return 0
+  End Function
+
+  Private Shared Sub SqlSetValue(ByVal objRow As DataRow, ByVal strColumn As String, ByVal objValue As Object)
+    If objRow.RowState <> DataRowState.Deleted AndAlso objRow.Table.Columns.Contains(strColumn) Then
+      Dim objColumn As DataColumn = objRow.Table.Columns(strColumn)
+      Dim blnReadOnly As Boolean = objColumn.ReadOnly
+      objColumn.ReadOnly = False
+      objRow(objColumn) = Convert.ChangeType(objValue, objColumn.DataType)
+      objColumn.ReadOnly = blnReadOnly
+    End If
+  End Sub
+
+  Private Shared Sub SqlDelete(ByVal objCommand As NpgsqlCommand, ByVal strTable As String, ByVal intKey As Integer)
+    objCommand.CommandText = "DELETE FROM " & SqlName(strTable) & " WHERE " & strTable & "id = " & intKey
+    objCommand.ExecuteNonQuery()
+  End Sub
+
+  ''' <summary>Adds a column and its value (a parameter, cast to the column's SQL type) to an insert or update.</summary>
+  Private Shared Sub SqlAdd(ByVal objCommand As NpgsqlCommand, ByRef strNames As String, ByRef strValues As String, _
+      ByVal strColumn As String, ByVal strType As String, ByVal objValue As Object)
+    Dim strParameter As String = "p" & objCommand.Parameters.Count
+    objCommand.Parameters.AddWithValue(strParameter, IIf(objValue Is Nothing, DBNull.Value, objValue))
+    strNames = strNames & IIf(Len(strNames), ", ", "") & SqlName(strColumn)
+    strValues = strValues & IIf(Len(strValues), ", ", "") & "CAST(@" & strParameter & " AS " & strType & ")"
+  End Sub
+
+  ''' <summary>A table or column name as the schema's unquoted names are stored: lower case (quoted for words such as "user").</summary>
+  Private Shared Function SqlName(ByVal strName As String) As String
+    Return """" & LCase(strName) & """"
+  End Function
+
+  Private Shared Function SqlXml(ByVal objDS As DataSet) As XmlDocument
+    Dim objXml As New XmlDocument
+    objXml.LoadXml(IIf(objDS.Tables(0).Rows.Count, objDS.GetXml(), "<Root></Root>"))
+    Return objXml
+  End Function
+
+End Class

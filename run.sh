@@ -1,0 +1,37 @@
+#!/usr/bin/env bash
+# The system's commands: ./run.sh build | database | server | client | test
+set -euo pipefail
+cd "$(dirname "$0")"
+export MONO_IOMAP=all DOTNET_CLI_TELEMETRY_OPTOUT=1 DOTNET_NOLOGO=1
+PORT="${HERO_PORT:-8080}"
+
+case "${1:-}" in
+  build)
+    dotnet build HERO.slnx -c Debug -nologo -v minimal
+    ;;
+  database)
+    # PostgreSQL with the database herocms, made anew from the schema whenever the schema changes
+    pg_ctlcluster 15 main start 2>/dev/null || true
+    sql() { su postgres -c "psql -tAc \"$1\""; }
+    sql "SELECT 1 FROM pg_roles WHERE rolname = 'hero'" | grep -q 1 || sql "CREATE ROLE hero LOGIN PASSWORD 'hero'" >/dev/null
+    sum=$(md5sum 001_HeroWebService/db/schema.sql | cut -c1-32)
+    if [ "$(sql "SELECT shobj_description(oid, 'pg_database') FROM pg_database WHERE datname = 'herocms'")" != "$sum" ]; then
+      sql "DROP DATABASE IF EXISTS herocms" >/dev/null
+      su postgres -c "createdb -O hero herocms"
+      PGPASSWORD=hero psql -q -v ON_ERROR_STOP=1 -h 127.0.0.1 -U hero -d herocms -f 001_HeroWebService/db/schema.sql
+      sql "COMMENT ON DATABASE herocms IS '$sum'" >/dev/null
+    fi
+    ;;
+  server)
+    "$0" database
+    cd 001_HeroWebService/src/bin && exec mono HeroHost.exe "$PORT"
+    ;;
+  client)
+    if [ -n "${DISPLAY:-}" ]; then mono 002_PelreNex/src/bin/Debug/PelreNex.exe
+    else xvfb-run -a mono 002_PelreNex/src/bin/Debug/PelreNex.exe; fi
+    ;;
+  test)
+    xvfb-run -a mono ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe tests/bin/Tests.dll
+    ;;
+  *) echo "usage: $0 build|database|server|client|test" >&2; exit 2 ;;
+esac
