@@ -14,11 +14,12 @@ case "${1:-}" in
     pg_ctlcluster 15 main start 2>/dev/null || true
     sql() { su postgres -c "psql -tAc \"$1\""; }
     sql "SELECT 1 FROM pg_roles WHERE rolname = 'hero'" | grep -q 1 || sql "CREATE ROLE hero LOGIN PASSWORD 'hero'" >/dev/null
-    sum=$(md5sum 001_HeroWebService/db/schema.sql | cut -c1-32)
+    files="001_HeroWebService/db/schema.sql $(ls 001_HeroWebService/db/*.sql | grep -v /schema.sql || true)"
+    sum=$(cat $files | md5sum | cut -c1-32)
     if [ "$(sql "SELECT shobj_description(oid, 'pg_database') FROM pg_database WHERE datname = 'herocms'")" != "$sum" ]; then
       sql "DROP DATABASE IF EXISTS herocms" >/dev/null
       su postgres -c "createdb -O hero herocms"
-      PGPASSWORD=hero psql -q -v ON_ERROR_STOP=1 -h 127.0.0.1 -U hero -d herocms -f 001_HeroWebService/db/schema.sql
+      for f in $files; do PGPASSWORD=hero psql -q -v ON_ERROR_STOP=1 -h 127.0.0.1 -U hero -d herocms -f "$f"; done
       sql "COMMENT ON DATABASE herocms IS '$sum'" >/dev/null
     fi
     ;;
