@@ -19,7 +19,7 @@ case "${1:-}" in
     if [ "$(sql "SELECT shobj_description(oid, 'pg_database') FROM pg_database WHERE datname = 'herocms'")" != "$sum" ]; then
       sql "DROP DATABASE IF EXISTS herocms" >/dev/null
       su postgres -c "createdb -O hero herocms"
-      for f in $files; do PGPASSWORD=hero psql -q -v ON_ERROR_STOP=1 -h 127.0.0.1 -U hero -d herocms -f "$f"; done
+      for f in $files; do PGOPTIONS="-c client_min_messages=warning" PGPASSWORD=hero psql -q -v ON_ERROR_STOP=1 -h 127.0.0.1 -U hero -d herocms -f "$f"; done
       sql "COMMENT ON DATABASE herocms IS '$sum'" >/dev/null
     fi
     ;;
@@ -32,7 +32,7 @@ case "${1:-}" in
     else xvfb-run -a mono 002_PelreNex/src/bin/Debug/PelreNex.exe; fi
     ;;
   test)
-    xvfb-run -a mono ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe tests/bin/Tests.dll
+    timeout 1800 xvfb-run -a mono ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe tests/bin/Tests.dll -parallel none
     ;;
   *) echo "usage: $0 build|database|server|client|test" >&2; exit 2 ;;
 esac

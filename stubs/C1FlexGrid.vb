@@ -571,13 +571,13 @@ Namespace C1.Win.C1FlexGrid
         End Sub
 
         ''' <summary>
-        ''' Shows the rows below the header. A cursor past the last row moves up to it, with
-        ''' AfterRowColChange.
+        ''' Shows the rows below the header. A cursor past the last row moves up to it, and a cursor
+        ''' on the header moves down to the first row that comes, with AfterRowColChange.
         ''' </summary>
         Friend Sub RowsChanged()
-            If mintRow >= mobjRows.Count Then
-                Dim objRangeEventArgs As New RangeEventArgs(mintRow, mobjRows.Count - 1)
-                mintRow = mobjRows.Count - 1
+            If mintRow >= mobjRows.Count Or (mintRow < 1 And mobjRows.Count > 1) Then
+                Dim objRangeEventArgs As New RangeEventArgs(mintRow, Math.Min(Math.Max(mintRow, 1), mobjRows.Count - 1))
+                mintRow = objRangeEventArgs.NewRange.BottomRow
                 ShowCursor()
                 RaiseEvent AfterRowColChange(Me, objRangeEventArgs)
             End If

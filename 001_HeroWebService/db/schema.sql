@@ -1428,6 +1428,27 @@ CREATE TABLE "code" (
   "description" text,
   "deleted" boolean
 );
+CREATE TABLE "report" (
+  reportid serial PRIMARY KEY,
+  "alldata" boolean,
+  "code" text,
+  "context" text,
+  "datasettype" integer,
+  "daterange" boolean,
+  "description" text,
+  "override" text,
+  "query" boolean,
+  "xmltext" text,
+  "deleted" boolean
+);
+CREATE TABLE "template" (
+  templateid serial PRIMARY KEY,
+  "code" text,
+  "context" text,
+  "description" text,
+  "notes" text,
+  "deleted" boolean
+);
 ALTER TABLE "patientid" ADD FOREIGN KEY (patientid) REFERENCES "patient" ON DELETE CASCADE;
 ALTER TABLE "patientassignor" ADD FOREIGN KEY (patientidid) REFERENCES "patientid" ON DELETE CASCADE;
 ALTER TABLE "patientidtype" ADD FOREIGN KEY (patientidid) REFERENCES "patientid" ON DELETE CASCADE;
@@ -1647,6 +1668,24 @@ CREATE FUNCTION providerobecinbysiteread(p_siteno text, p_date timestamp) RETURN
 $$ LANGUAGE sql STABLE;
 CREATE FUNCTION providermribysiteread(p_siteno text, p_date timestamp) RETURNS SETOF integer AS $$
   SELECT providerid FROM provider WHERE COALESCE(preparemri, FALSE) AND providerid IN (SELECT * FROM providerfilebysiteread(p_siteno, p_date))
+$$ LANGUAGE sql STABLE;
+
+-- the billing files (FileDataSet) and the bills' parts that the billing-file modules (004 HEROOnProc.vb) read and write
+CREATE TABLE "file" (fileid serial PRIMARY KEY, "description" text, "filedate" timestamp, "filename" text, "notes" text, "deleted" boolean);
+CREATE TABLE "fileno" (filenoid serial PRIMARY KEY, fileid integer REFERENCES "file" ON DELETE CASCADE, "identifier" text);
+CREATE TABLE "type" (typeid serial PRIMARY KEY, fileid integer, invoiceid integer, "code" text, "codetable" text);
+CREATE TABLE "status" (statusid serial PRIMARY KEY, invoiceid integer, "code" text);
+ALTER TABLE "site" ADD filenoid integer, ADD "universe" text;
+ALTER TABLE "role" ADD fileid integer, ADD invoiceid integer;
+ALTER TABLE "patient" ADD invoiceid integer;
+ALTER TABLE "invoiceno" ADD "fmsinvoiceno" text, ADD "submitdate" timestamp, ADD "responsedate" timestamp;
+-- a provider's files at the site (ProcessFileProcess: ModifyRead FileProcess with the provider's RoleID identifier), but
+-- no remittance advice that its payment (OnMro, Reference the file's name) shows read already
+CREATE FUNCTION filesfileprocessread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT DISTINCT file.fileid FROM file JOIN role ON role.fileid = file.fileid JOIN roleid ON roleid.roleid = role.roleid
+    JOIN fileno ON fileno.fileid = file.fileid JOIN site ON site.filenoid = fileno.filenoid
+  WHERE roleid.identifier = CAST((xpath('//RoleID/Identifier/text()', p_in))[1] AS text) AND site.namespace = p_siteno
+    AND NOT COALESCE(file.deleted, FALSE) AND NOT EXISTS (SELECT 1 FROM payment WHERE payment.reference = file.filename)
 $$ LANGUAGE sql STABLE;
 
 -- a read whose ModifyRead is M on the DataSet D takes its rows from the function <D><M>Read(input XML, filter, site no.)

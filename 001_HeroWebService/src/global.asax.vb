@@ -42,8 +42,23 @@ Public Class [Global]
         ' Fires at the beginning of each request
     End Sub
 
+    ''' <summary>
+    ''' A stand-in for the Windows sign-in and groups that this host lacks: a caller that sends its log on (HTTP Basic,
+    ''' Proxy.NetworkCredential) is that user of this machine, in each group "X" whose setting "Group X" lists the user;
+    ''' any other caller stays anonymous. The password is not checked.
+    ''' </summary>
     Sub Application_AuthenticateRequest(ByVal sender As Object, ByVal e As EventArgs)
         ' Fires upon attempting to authenticate the user
+        If Left(Request.Headers("Authorization"), 6) <> "Basic " Then Exit Sub
+        Dim strUser As String = Split(Text.Encoding.UTF8.GetString(Convert.FromBase64String(Mid(Request.Headers("Authorization"), 7))), ":")(0)
+        Dim objRoles As New ArrayList
+        For Each strKey As String In System.Configuration.ConfigurationManager.AppSettings.AllKeys
+            If Left(strKey, 6) = "Group " AndAlso Array.IndexOf(Split(LCase(System.Configuration.ConfigurationManager.AppSettings(strKey)), ","), LCase(strUser)) >= 0 Then
+                objRoles.Add(Environment.MachineName & "\" & Mid(strKey, 7))
+            End If
+        Next
+        Context.User = New System.Security.Principal.GenericPrincipal(New System.Security.Principal.GenericIdentity( _
+            Environment.MachineName & "\" & strUser, "Basic"), CType(objRoles.ToArray(GetType(String)), String()))
     End Sub
 
     ''' <summary>

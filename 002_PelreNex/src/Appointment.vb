@@ -468,7 +468,8 @@ Partial Public Class Appointment
                 End If
             Next
         End If
-        Me.txtType.Text = strType
+        ' Set only when it differs: Mono raises TextChanged for the same text, which calls this again.
+        If Me.txtType.Text <> strType Then Me.txtType.Text = strType
     End Sub
     ''' <summary>
     ''' objDataSet is ByRef, so a confirmed choice is written straight back into the caller's
@@ -577,6 +578,8 @@ Partial Public Class Appointment
         Me.mobjLocationLookUpInfo.Name = "Location"
         Me.mobjLocationLookUpInfo.Wild = True
         Me.mobjLocationLookUpInfo.CodeTable = "APPTLOCATION"
+        ' A window that no read has filled starts as a new appointment.
+        If Me.mobjDataSet Is Nothing Then IData_Clear() : Me.DataSet = Nothing
     End Sub
     Private Sub Appointment_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         ' The labels stretch to the right edge, less InsetLabel. For example, a client width
@@ -834,7 +837,8 @@ Partial Public Class Appointment
     End Property
 
     Private Sub IData_Clear() Implements _Interface.IData.Clear
-
+        Me.mobjDataSet = New HeroClass.AppointmentDataSet
+        Me.mobjDataSet.EnforceConstraints = False
     End Sub
 
     ''' <summary>
@@ -1368,7 +1372,7 @@ Partial Public Class Appointment
                 HeroApplication.WaitCursor(True)
                 IData_Clear()
 
-                Me.DataSet = DirectCast(objFindAppointment, _Interface.IData).DataSet
+                IData_DataSet = DirectCast(objFindAppointment, _Interface.IData).DataSet
 
                 HeroApplication.WaitCursor(False)
             End If

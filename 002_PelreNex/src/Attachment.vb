@@ -469,7 +469,8 @@ Public Class Attachment
             Next
         End If
 
-        txtType.Text = strText
+        ' Set only when it differs, so the TextChanged it raises does not come back here again.
+        If txtType.Text <> strText Then txtType.Text = strText
     End Sub
 
     Private Sub EnableFile(ByVal blnEnable As Boolean)

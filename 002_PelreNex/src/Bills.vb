@@ -178,7 +178,7 @@ Public Class Bills
     ' Cleared first so that, with no list chosen, inserts and deletes carry an empty code and the
     ' text box is emptied.
     mstrListCode = ""
-    Dim strCode As String
+    Dim strCode As String = ""
     If Not mobjListDataSet Is Nothing Then
       For Each code As CodeDataSet.Code In mobjListDataSet.Codes
         ' Only the last code is kept. "%" is stripped from the description before display.

@@ -293,6 +293,8 @@ Public Class Grid
                                 strColumns = strColumns & CType(objColumn.UserData, GridColumn).Caption
                             End If
                         Next
+                        ' A grid with no Unique column has nothing that can repeat.
+                        If Len(strColumns) = 0 Then Return True
                         Dim strCaption As String
                         RaiseEvent Caption(strCaption)
                         Call MsgBox("Columns (" & strColumns & ") are identical to those on another row.", _

@@ -47,10 +47,7 @@ Partial Public Class HeroApplication
     ''' A new document is for the patient of the active window, when it shows one.
     ''' </summary>
     Private Sub NewDocument(ByVal frmF As Form)
-        Dim objPatientsDataSet As HeroClass.PatientsDataSet = PatientsDataSet
-
-        LoadForm(frmF, Nothing)
-        If Not objPatientsDataSet Is Nothing Then CType(frmF, HeroClass._Interface.IData).DataSet = objPatientsDataSet
+        LoadForm(frmF, PatientsDataSet)
     End Sub
 
     Private Sub mnuFileNewSetupProvider_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuFileNewSetupProvider.Click

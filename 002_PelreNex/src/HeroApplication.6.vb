@@ -310,7 +310,7 @@ Partial Public Class HeroApplication
                 MsgBox("No running reports for this document.", MsgBoxStyle.Exclamation, ActiveMdiChild.Text)
             End If
         Else
-            MsgBox("No running reports for this document.", MsgBoxStyle.Exclamation, ActiveMdiChild.Text)
+            MsgBox("No running reports for this document.", MsgBoxStyle.Exclamation, If(ActiveMdiChild, Me).Text)
         End If
     End Sub
 
@@ -601,7 +601,7 @@ Partial Public Class HeroApplication
                 MsgBox("No Past EMR for a new document.", MsgBoxStyle.Exclamation, ActiveMdiChild.Text)
             End If
         Else
-            MsgBox("No Past EMR for this document.", MsgBoxStyle.Exclamation, ActiveMdiChild.Text)
+            MsgBox("No Past EMR for this document.", MsgBoxStyle.Exclamation, If(ActiveMdiChild, Me).Text)
         End If
     End Sub
 
@@ -637,7 +637,7 @@ Partial Public Class HeroApplication
                 MsgBox(IIf(intView, "No auditing for a new document.", "No " & IIf(blnEdit, "edit", "access") & " auditing for currently selected tab."), MsgBoxStyle.Exclamation, ActiveMdiChild.Text)
             End If
         Else
-            MsgBox("No auditing for this document.", MsgBoxStyle.Exclamation, ActiveMdiChild.Text)
+            MsgBox("No auditing for this document.", MsgBoxStyle.Exclamation, If(ActiveMdiChild, Me).Text)
         End If
     End Sub
 

@@ -231,7 +231,7 @@ Partial Public Class HeroApplication
       strMessage = "No defaults for this document"
     End If
 
-    If Len(strMessage) <> 0 Then MsgBox(strMessage, MsgBoxStyle.Exclamation, MyBase.ActiveMdiChild.Text)
+    If Len(strMessage) <> 0 Then MsgBox(strMessage, MsgBoxStyle.Exclamation, If(MyBase.ActiveMdiChild, Me).Text)
 
   End Sub
 

@@ -363,7 +363,8 @@ Partial Public Class HeroApplication
 
         If blnLogOn AndAlso Not LogOnSub(False) Then
             mblnFailedLogOn = True
-            Close()
+            ' Closed once shown: a window closed inside its own Load is disposed before it is made visible.
+            BeginInvoke(New MethodInvoker(AddressOf Close))
             Exit Sub
         End If
         mblnCardReader = CBool(RegistryKeyLocalMachine.GetValue("CardReader", False))
@@ -505,7 +506,7 @@ Partial Public Class HeroApplication
             If Not .GetValue(FormWidth) Is Nothing Then frmF.Size = New Size(CInt(.GetValue(FormWidth)), CInt(.GetValue(FormHeight)))
         End With
         frmF.Show()
-        If Not objDataSet Is Nothing Then CType(frmF, HeroClass._Interface.IData).DataSet = objDataSet
+        If TypeOf frmF Is HeroClass._Interface.IData Then CType(frmF, HeroClass._Interface.IData).DataSet = objDataSet
         RefreshTree(frmF)
         Return frmF
     End Function
@@ -634,8 +635,7 @@ Partial Public Class HeroApplication
             frmF = New Code
         End If
         CType(frmF, HeroClass._Interface.ILookUp).LookUpInfo = objLookUpInfo
-        LoadForm(frmF, Nothing)
-        CType(frmF, HeroClass._Interface.IData).DataSet = objDataSet
+        LoadForm(frmF, objDataSet)
     End Sub
 
     Public Shared Sub OpenCode(ByVal objLookUpInfo As HeroControl.LookUpInfo)

@@ -575,7 +575,7 @@ Partial Public Class Invoice
 
         ctlGrid.Column(New HeroControl.GridColumn(HeroControl.GridDataType.Date, "Date", Nothing, 0, HeroControl.GridAlignment.General, False, False, False, False, True, Nothing))
 
-        ctlGrid.Column(New HeroControl.GridColumn(HeroControl.GridDataType.String, "Proc.", "Procedure", 35, HeroControl.GridAlignment.Left, True, False, False, False, True, objLookUp))
+        ctlGrid.Column(New HeroControl.GridColumn(HeroControl.GridDataType.String, "Proc.", "Procedure", 35, 4, True, False, False, False, True, objLookUp))
         ctlGrid.Column(New HeroControl.GridColumn(HeroControl.GridDataType.String, "Procedure Description", Nothing, 120, HeroControl.GridAlignment.General, False, True, False, True, False, objLookUp))
 
         objLookUp = New HeroControl.LookUpInfo
@@ -599,11 +599,11 @@ Partial Public Class Invoice
         objLookUp.ColumnDescription = 6
         objLookUp.CodeTable = "ONMOHICD09"
 
-        ctlGrid.Column(New HeroControl.GridColumn(HeroControl.GridDataType.String, "Diag.", "Diagnosis", 35, HeroControl.GridAlignment.Left, True, False, False, False, False, objLookUp))
+        ctlGrid.Column(New HeroControl.GridColumn(HeroControl.GridDataType.String, "Diag.", "Diagnosis", 35, 4, True, False, False, False, False, objLookUp))
 
         ctlGrid.Column(New HeroControl.GridColumn(HeroControl.GridDataType.String, "Diagnosis Description", Nothing, 120, HeroControl.GridAlignment.General, False, True, False, True, False, objLookUp))
 
-        ctlGrid.Column(New HeroControl.GridColumn(HeroControl.GridDataType.Integer, "#", "Quantity", 20, HeroControl.GridAlignment.Right, False, False, False, False, False, Nothing))
+        ctlGrid.Column(New HeroControl.GridColumn(HeroControl.GridDataType.Integer, "#", "Quantity", 20, 2, False, False, False, False, False, Nothing))
         ctlGrid.Column(New HeroControl.GridColumn(HeroControl.GridDataType.Percentage, "%", "Percentage", 25, HeroControl.GridAlignment.Center, False, True, False, False, False, Nothing))
 
         ctlGrid.Column(New HeroControl.GridColumn(HeroControl.GridDataType.Money, "Unit", "Unit Price", 0, HeroControl.GridAlignment.General, False, True, True, False, False, Nothing))

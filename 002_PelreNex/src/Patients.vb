@@ -204,7 +204,7 @@ Public Class Patients
     End Sub
 
     Private Sub DisplayList()
-        Dim strList As String
+        Dim strList As String = ""
         Dim objCode As CodeDataSet.Code
         Dim strDescription As String
 

@@ -216,7 +216,7 @@ Public Class Recalls
 
     Private Sub DisplayType()
 
-        Dim strType As String
+        Dim strType As String = ""
         If Not mobjTypeDataSet Is Nothing Then
             For Each objCode As CodeDataSet.Code In mobjTypeDataSet.Codes
                 ' The last code row wins. With no type dataset the box is emptied.

@@ -327,7 +327,8 @@ Public Class Referral
                 End With
             Next
         End If
-        txtTemplate.Text = strText
+        ' Set only when it differs, so the TextChanged it raises does not come back here again.
+        If txtTemplate.Text <> strText Then txtTemplate.Text = strText
     End Sub
     Public Sub ToolsEnable(ByVal blnEnable As Boolean)
         btnPlay.Enabled = blnEnable

@@ -142,14 +142,14 @@ Public Class ProcessMriPrepare
             objDataProcess.TransmitRead(objStaticProviderDataSet, "ProviderMriBySiteRead", 0, True)
             objDataProcess.UnClean(objStaticProviderDataSet, False)
             objOnMri = New HeroOnMriProc.OnMri
-            ' The log file and output folder are fixed paths on drive D.
-            objOnMri.ProcessSubmit("D:\HEROUtility\Log\Log.txt", strSiteNo, strDataBaseName, objStaticProviderDataSet, "D:\Mri\", False, Nothing)
+            ' The log file and output folder are settings (Web.config).
+            objOnMri.ProcessSubmit(Process.Setting("Log File"), strSiteNo, strDataBaseName, objStaticProviderDataSet, Process.Setting("Mri Folder"), False, Nothing)
         End If
     End Sub
 End Class
 ''' <summary>
 ''' Loads this site's providers with ProviderObecInBySiteRead and hands them to OnObecIn for
-''' submission, with a fixed output folder.
+''' submission, in the output folder of the settings.
 ''' </summary>
 Public Class ProcessObecInPrepare
     Implements HeroClass._Interface.IProcess
@@ -167,7 +167,7 @@ Public Class ProcessObecInPrepare
             objDataProcess.TransmitRead(objStaticProviderDataSet, "ProviderObecInBySiteRead", 0, True)
             objDataProcess.UnClean(objStaticProviderDataSet, False)
             objOnObecIn = New HeroOnObecInProc.OnObecIn
-            objOnObecIn.ProcessSubmit(strSiteNo, strDataBaseName, objStaticProviderDataSet, "D:\Obec\In\", False, Nothing)
+            objOnObecIn.ProcessSubmit(strSiteNo, strDataBaseName, objStaticProviderDataSet, Process.Setting("Obec In Folder"), False, Nothing)
         End If
     End Sub
 End Class

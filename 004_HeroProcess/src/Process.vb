@@ -16,11 +16,16 @@ Public Class Process
   Public Shared Sub Log(ByVal strOperation As String, strSiteNo As String, ByVal strData As String)
     If Len(strOperation) Then
       Dim intFileNum As Integer = FreeFile()
-      FileOpen(intFileNum, "D:\HEROUtility\Log\Log.txt", OpenMode.Append)
+      FileOpen(intFileNum, Setting("Log File"), OpenMode.Append)
       PrintLine(intFileNum, Now & ": " & strOperation.PadRight(4) & " - Site # = " & strSiteNo & " " & strData)
       FileClose(intFileNum)
     End If
   End Sub
+  ''' <summary>A file or folder setting (Web.config appSettings), relative to the web folder; its folder is made when missing.</summary>
+  Friend Shared Function Setting(ByVal strKey As String) As String
+    Setting = IO.Path.Combine(If(System.Web.HttpRuntime.AppDomainAppPath, ""), ConfigurationManager.AppSettings(strKey))
+    IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(Setting & "x"))
+  End Function
   Public Shared Sub Init(ByVal decVersionClient As Decimal, _
     ByVal decVersionServer As Decimal, _
     ByVal decVersionClientToSite As Decimal, _

@@ -24,7 +24,7 @@ Partial Public Class DataProcess
   End Property
 
   ''' <summary>
-  ''' Fills objRetDS with the rows that match objInDS (query by example: each value in the input's rows, "*" and
+  ''' Fills objRetDS with the rows that match objInDS (query by example: each value in the input's rows, "*" (or SQL's "%") and
   ''' "?" as wild cards, a child row as "has such a child"; or the SQL function of its ModifyRead) and their child
   ''' rows, and returns them as XML, at least &lt;Root&gt;&lt;/Root&gt;. The dates move by intUtcOffSet hours.
   ''' </summary>
@@ -64,12 +64,21 @@ Partial Public Class DataProcess
   End Function
 
   ''' <summary>
-  ''' Writes every row, parents first: a row with its key is updated, one without is inserted and gets its key, and a
-  ''' row whose Deleted column is set (or that was deleted from the set) is deleted with its children. The
-  ''' first root row's key comes back in RetValue.
+  ''' Writes the new and changed rows (every row with blnAll), parents first: a row with its key is updated, one without
+  ''' is inserted and gets its key, and a row whose Deleted column is set (or that was deleted from the set) is deleted
+  ''' with its children. The first root row's key comes back in RetValue.
   ''' </summary>
-  ''' <param name="blnAll">The callers' flag (Process.UpDate passes True); every row is written either way.</param>
+  ''' <param name="blnAll">Also the unchanged rows (Process.UpDate writes back the updates it read and ran).</param>
   Public Sub Write(ByVal objDS As DataSet, Optional ByVal blnAll As Boolean = False)
+    Try
+      SqlWrite(objDS, blnAll)
+    Catch objException As PostgresException When objException.SqlState = PostgresErrorCodes.UniqueViolation
+      ' a key that is taken: the client (Utility.WriteExecute) offers to find the record that exists
+      Throw New HeroException(HeroException.ErrorEnum.RecordExist, objException.MessageText, objException)
+    End Try
+  End Sub
+
+  Private Sub SqlWrite(ByVal objDS As DataSet, ByVal blnAll As Boolean)
     Dim objKeys As New Dictionary(Of DataRow, Integer)
     Dim objUpdated As New List(Of DataRow)
     Dim objReplaced As New List(Of String)
@@ -86,6 +95,11 @@ Partial Public Class DataProcess
             Dim intKey As Integer = SqlKey(objRow)
             If objRow.RowState = DataRowState.Deleted Or objColumns Is Nothing Then
               If intKey > 0 And objColumns IsNot Nothing Then SqlDelete(objCommand, strTable, intKey)
+              Continue For
+            End If
+            ' a row accepted since it was read or made (an audit's copy, a read's input) is written only with blnAll
+            If objRow.RowState = DataRowState.Unchanged And Not blnAll Then
+              If intKey > 0 Then objKeys(objRow) = intKey
               Continue For
             End If
             ' a row goes with its parents: not written when one of them was not
@@ -243,7 +257,7 @@ Partial Public Class DataProcess
       Dim objValue As Object = objRow(objColumn)
       Dim strCondition As String = Nothing
       If objColumn.DataType Is GetType(String) Then
-        Dim strValue As String = Trim(CStr(objValue))
+        Dim strValue As String = Replace(Trim(CStr(objValue)), "%", "*")
         If Len(Replace(strValue, "*", "")) = 0 Then Continue For
         If InStr(strValue, "*") Or InStr(strValue, "?") Then
           strCondition = "CAST(" & strAlias & "." & SqlName(strColumn) & " AS text) ILIKE @p{0}"
@@ -341,6 +355,19 @@ Partial Public Class DataProcess
           If intColumn >= 0 Then
             Dim objColumn As DataColumn = objTable.Columns(intColumn)
             objRow(objColumn) = Convert.ChangeType(objReader.GetValue(intField), objColumn.DataType)
+          End If
+        Next
+        ' the program takes "", #12/30/1899#, 0 and False for "none" and never a null: a value the database lacks reads as that
+        For Each objColumn As DataColumn In objTable.Columns
+          If objRow.IsNull(objColumn) And Not objColumn.AutoIncrement And Not objColumn.ReadOnly And Len(objColumn.Expression) = 0 AndAlso _
+              objColumn.ColumnName <> objTable.TableName & "Id" AndAlso Not SqlIsParentKey(objColumn) Then
+            If objColumn.DataType Is GetType(String) Then
+              objRow(objColumn) = ""
+            ElseIf objColumn.DataType Is GetType(Date) Then
+              objRow(objColumn) = #12/30/1899#
+            ElseIf objColumn.DataType.IsPrimitive Or objColumn.DataType Is GetType(Decimal) Then
+              objRow(objColumn) = Convert.ChangeType(0, objColumn.DataType)
+            End If
           End If
         Next
         For Each objParent As KeyValuePair(Of DataRow, DataRelation) In objParents

@@ -1,0 +1,247 @@
+-- Billing (issue 12): what the bills (InvoiceDataSet 15), payments (PaymentDataSet 17) and billing files (FileDataSet 28)
+-- write beyond schema.sql, and the reads of the bill, payment and file lists (<DataSet><ModifyRead>Read, see schema.sql).
+-- the insurer tables come with setup.sql, which loads after this file: the functions are checked when they run
+SET check_function_bodies = false;
+ALTER TABLE "invoice" ADD "admitdate" timestamp, ADD "docloseappointment" boolean, ADD "hold" boolean, ADD "invoicedate" timestamp,
+  ADD "manualreview" boolean, ADD "rereplicate" boolean, ADD "version" text, ADD "deleted" boolean;
+ALTER TABLE "invoiceitem" ADD "deleted" boolean, ADD "sequenceno" integer,
+  ADD invoiceitemresultid integer, ADD "itemadjustamt" numeric, ADD "itembillamt" numeric, ADD "itemgstamt" numeric, ADD "itempstamt" numeric;
+ALTER TABLE "itemfee" ADD invoiceitemresultid integer;
+ALTER TABLE "itemsuffix" ADD "codetable" text;
+CREATE TABLE "itemprocess" (itemprocessid serial PRIMARY KEY, invoiceitemid integer REFERENCES "invoiceitem" ON DELETE CASCADE,
+  "code" text, "description" text);
+ALTER TABLE "invoiceitemresult" ADD paymentid integer, ADD "deleted" boolean, ADD "payorno" text, ADD "resultdate" timestamp;
+ALTER TABLE "invoiceno" ADD invoiceitemresultid integer;
+ALTER TABLE "name" ADD invoiceitemresultid integer;
+ALTER TABLE "site" ADD invoicenoid integer, ADD paymentnoid integer;
+ALTER TABLE "patient" ADD paymentid integer;
+ALTER TABLE "role" ADD paymentid integer;
+ALTER TABLE "type" ADD paymentid integer;
+ALTER TABLE "payment" ADD "manual" boolean, ADD "paymentdate" timestamp, ADD "deleted" boolean;
+-- a bill's patient and payor are links to the patient by its LocalGuid id, with the name shown on the bill
+CREATE TABLE "patientname" (patientnameid serial PRIMARY KEY, patientid integer, invoiceid integer, "firstname" text, "lastname" text);
+CREATE TABLE "patientpayor" (patientpayorid serial PRIMARY KEY, invoiceid integer REFERENCES "invoice" ON DELETE CASCADE,
+  "birthdate" timestamp, "deleted" boolean);
+CREATE TABLE "patientpayorid" (patientpayoridid serial PRIMARY KEY, patientpayorid integer REFERENCES "patientpayor" ON DELETE CASCADE,
+  "identifier" text);
+CREATE TABLE "patientpayoridtype" (patientpayoridtypeid serial PRIMARY KEY, patientpayoridid integer, "code" text, "codetable" text);
+CREATE TABLE "patientpayorassignor" (patientpayorassignorid serial PRIMARY KEY, patientpayoridid integer, "universe" text);
+CREATE TABLE "patientpayorsite" (patientpayorsiteid serial PRIMARY KEY, patientpayoridid integer, "namespace" text, "universe" text);
+CREATE TABLE "patientpayorname" (patientpayornameid serial PRIMARY KEY, patientpayorid integer, "firstname" text, "lastname" text);
+CREATE TABLE "rolesuffix" (rolesuffixid serial PRIMARY KEY, roleid integer, "code" text, "description" text);
+CREATE TABLE "facility" (facilityid serial PRIMARY KEY, invoiceid integer REFERENCES "invoice" ON DELETE CASCADE,
+  "code" text, "codetable" text, "description" text);
+CREATE TABLE "sitestatus" (sitestatusid serial PRIMARY KEY, invoiceid integer REFERENCES "invoice" ON DELETE CASCADE,
+  "code" text, "codetable" text);
+ALTER TABLE "type" ADD FOREIGN KEY (invoiceid) REFERENCES "invoice" ON DELETE CASCADE;
+ALTER TABLE "status" ADD FOREIGN KEY (invoiceid) REFERENCES "invoice" ON DELETE CASCADE;
+ALTER TABLE "patient" ADD FOREIGN KEY (invoiceid) REFERENCES "invoice" ON DELETE CASCADE;
+ALTER TABLE "role" ADD FOREIGN KEY (invoiceid) REFERENCES "invoice" ON DELETE CASCADE;
+
+-- a new bill's number (the client sends "_______________") is its key, which Write also returns in RetValue
+CREATE FUNCTION invoicenonumber() RETURNS trigger AS $$
+BEGIN
+  IF NEW.invoiceid IS NOT NULL AND (NEW.siteinvoiceno IS NULL OR NEW.siteinvoiceno LIKE '\_%\_') THEN
+    NEW.siteinvoiceno := CAST(NEW.invoiceid AS text);
+  END IF;
+  RETURN NEW;
+END
+$$ LANGUAGE plpgsql;
+CREATE TRIGGER invoicenonumber BEFORE INSERT OR UPDATE ON "invoiceno" FOR EACH ROW EXECUTE FUNCTION invoicenonumber();
+-- the bill lists show the patient's name by bill
+CREATE FUNCTION patientnameinvoice() RETURNS trigger AS $$
+BEGIN
+  NEW.invoiceid := (SELECT invoiceid FROM patient WHERE patientid = NEW.patientid);
+  RETURN NEW;
+END
+$$ LANGUAGE plpgsql;
+CREATE TRIGGER patientnameinvoice BEFORE INSERT ON "patientname" FOR EACH ROW EXECUTE FUNCTION patientnameinvoice();
+
+-- A payment's result row names the bill item it pays (bill no., item date and fee code): it is joined to that item, so
+-- the bill shows it as paid. The rows are the payment's: a bill's save, which writes them anew, leaves them as they are.
+CREATE FUNCTION invoiceitemresultlink() RETURNS trigger AS $$
+BEGIN
+  UPDATE invoiceitemresult r SET invoiceitemid = (SELECT item.invoiceitemid FROM invoiceitem item
+      JOIN invoiceno ON invoiceno.invoiceid = item.invoiceid JOIN itemfee ON itemfee.invoiceitemid = item.invoiceitemid
+    WHERE invoiceno.siteinvoiceno = (SELECT siteinvoiceno FROM invoiceno WHERE invoiceitemresultid = r.invoiceitemresultid LIMIT 1)
+      AND item.itemdate = (SELECT itemdate FROM invoiceitem WHERE invoiceitemresultid = r.invoiceitemresultid LIMIT 1)
+      AND itemfee.code = NEW.code AND NOT COALESCE(item.deleted, FALSE) LIMIT 1)
+  WHERE r.invoiceitemresultid = NEW.invoiceitemresultid;
+  RETURN NEW;
+END
+$$ LANGUAGE plpgsql;
+CREATE TRIGGER invoiceitemresultlink AFTER INSERT OR UPDATE ON "itemfee" FOR EACH ROW WHEN (NEW.invoiceitemresultid IS NOT NULL)
+  EXECUTE FUNCTION invoiceitemresultlink();
+CREATE FUNCTION invoiceitemresultkeep() RETURNS trigger AS $$
+BEGIN
+  IF TG_OP = 'INSERT' THEN
+    IF NEW.paymentid IS NULL THEN RETURN NULL; END IF;
+    RETURN NEW;
+  END IF;
+  IF OLD.paymentid IS NOT NULL AND current_query() NOT LIKE '%invoiceitemresultid =%' AND pg_trigger_depth() = 1 THEN RETURN NULL; END IF;
+  RETURN OLD;
+END
+$$ LANGUAGE plpgsql;
+CREATE TRIGGER invoiceitemresultkeep BEFORE INSERT OR DELETE ON "invoiceitemresult" FOR EACH ROW EXECUTE FUNCTION invoiceitemresultkeep();
+
+-- FindBillItem shows each open item with its bill's number, its payor's name and what was paid on it
+ALTER TABLE "invoiceno" ADD invoiceitemid integer REFERENCES "invoiceitem" ON DELETE CASCADE;
+ALTER TABLE "patientname" ADD invoiceitemid integer REFERENCES "invoiceitem" ON DELETE CASCADE;
+ALTER TABLE "invoiceitem" ADD "paidamt" numeric;
+CREATE FUNCTION invoiceitembill() RETURNS trigger AS $$
+BEGIN
+  INSERT INTO invoiceno (invoiceitemid, siteinvoiceno) SELECT NEW.invoiceitemid, siteinvoiceno FROM invoiceno WHERE invoiceid = NEW.invoiceid LIMIT 1;
+  INSERT INTO patientname (invoiceitemid, firstname, lastname)
+    SELECT NEW.invoiceitemid, firstname, lastname FROM patientname WHERE invoiceid = NEW.invoiceid LIMIT 1;
+  RETURN NEW;
+END
+$$ LANGUAGE plpgsql;
+CREATE TRIGGER invoiceitembill AFTER INSERT ON "invoiceitem" FOR EACH ROW WHEN (NEW.invoiceid IS NOT NULL) EXECUTE FUNCTION invoiceitembill();
+CREATE FUNCTION invoiceitempaid() RETURNS trigger AS $$
+BEGIN
+  UPDATE invoiceitem SET paidamt = (SELECT COALESCE(sum(paidamt), 0) FROM invoiceitemresult r
+      WHERE r.invoiceitemid = invoiceitem.invoiceitemid AND NOT COALESCE(r.deleted, FALSE))
+  WHERE invoiceitemid IN (NEW.invoiceitemid, OLD.invoiceitemid);
+  RETURN NULL;
+END
+$$ LANGUAGE plpgsql;
+CREATE TRIGGER invoiceitempaid AFTER INSERT OR UPDATE OR DELETE ON "invoiceitemresult" FOR EACH ROW EXECUTE FUNCTION invoiceitempaid();
+
+-- Bills' named lists (op 14): a bill is put on (or, Deleted, taken off) a list by its number alone; the bill that this
+-- write makes, which holds nothing else, hands its list row to the bill of that number and goes
+ALTER TABLE "list" ADD invoiceid integer;
+CREATE FUNCTION invoicelist() RETURNS trigger AS $$
+DECLARE
+  v_list list%ROWTYPE;
+  v_invoiceid integer;
+BEGIN
+  SELECT * INTO v_list FROM list WHERE listid = NEW.listid;
+  SELECT b.invoiceid INTO v_invoiceid FROM invoiceno a JOIN invoiceno b ON b.siteinvoiceno = a.siteinvoiceno AND b.invoiceid <> a.invoiceid
+    WHERE a.invoiceid = v_list.invoiceid ORDER BY b.invoiceid LIMIT 1;
+  IF v_invoiceid IS NULL OR EXISTS (SELECT 1 FROM invoiceitem WHERE invoiceid = v_list.invoiceid) THEN RETURN NULL; END IF;
+  DELETE FROM list WHERE invoiceid = v_invoiceid AND listid IN (SELECT listid FROM listcode WHERE code = NEW.code AND listid <> NEW.listid);
+  IF COALESCE(v_list.deleted, FALSE) THEN
+    DELETE FROM list WHERE listid = NEW.listid;
+  ELSE
+    UPDATE list SET invoiceid = v_invoiceid WHERE listid = NEW.listid;
+  END IF;
+  DELETE FROM invoice WHERE invoiceid = v_list.invoiceid;
+  RETURN NULL;
+END
+$$ LANGUAGE plpgsql;
+CREATE TRIGGER invoicelist AFTER INSERT ON "listcode" FOR EACH ROW EXECUTE FUNCTION invoicelist();
+
+-- the criteria a list sends (InvoicesDataSet, InvoiceItemsDataSet, PaymentsDataSet, FilesDataSet) as text, NULL when not set
+-- or "*" (any)
+CREATE FUNCTION billingcriteria(p_in xml, p_path text) RETURNS text AS $$
+  SELECT NULLIF(NULLIF(CAST((xpath(p_path || '/text()', p_in))[1] AS text), ''), '*')
+$$ LANGUAGE sql IMMUTABLE;
+CREATE FUNCTION billingdate(p_in xml, p_path text) RETURNS timestamp AS $$
+  SELECT CAST(substr(billingcriteria(p_in, p_path), 1, 19) AS timestamp)
+$$ LANGUAGE sql IMMUTABLE;
+
+-- bills by bill no., patient (LocalGuid), provider (role id), status, type, dates and insurer; p_status names where the
+-- status is kept (Bills.Datas: SiteStatus, FmsStatus, or either for ComboStatus)
+CREATE FUNCTION invoicesbillingread(p_in xml, p_status text) RETURNS SETOF integer AS $$
+  SELECT invoice.invoiceid FROM invoice,
+    (SELECT billingcriteria(p_in, '//InvoiceNo/SiteInvoiceNo') AS invoiceno, billingcriteria(p_in, '//PatientID/Identifier') AS patient,
+      billingcriteria(p_in, '//RoleID/Identifier') AS role, billingcriteria(p_in, '//Status/Code') AS status,
+      NULLIF(billingcriteria(p_in, '//Type/Code'), 'All') AS type, billingcriteria(p_in, '//Insurer/Identifier') AS insurer,
+      billingdate(p_in, '//DateRange/BegDate') AS begdate, billingdate(p_in, '//DateRange/EndDate') AS enddate) AS c
+  WHERE NOT COALESCE(invoice.deleted, FALSE)
+    AND (c.invoiceno IS NULL OR EXISTS (SELECT 1 FROM invoiceno WHERE invoiceno.invoiceid = invoice.invoiceid AND invoiceno.siteinvoiceno = c.invoiceno))
+    AND (c.patient IS NULL OR EXISTS (SELECT 1 FROM patient JOIN patientid ON patientid.patientid = patient.patientid
+      WHERE patient.invoiceid = invoice.invoiceid AND NOT COALESCE(patient.deleted, FALSE) AND patientid.identifier = c.patient))
+    AND (c.role IS NULL OR EXISTS (SELECT 1 FROM role JOIN roleid ON roleid.roleid = role.roleid
+      WHERE role.invoiceid = invoice.invoiceid AND NOT COALESCE(role.deleted, FALSE) AND roleid.identifier = c.role))
+    AND (c.type IS NULL OR EXISTS (SELECT 1 FROM type WHERE type.invoiceid = invoice.invoiceid AND type.code = c.type))
+    AND (c.insurer IS NULL OR EXISTS (SELECT 1 FROM insurer JOIN insurerid ON insurerid.insurerid = insurer.insurerid
+      WHERE insurer.invoiceid = invoice.invoiceid AND NOT COALESCE(insurer.deleted, FALSE) AND insurerid.identifier = c.insurer))
+    AND (c.begdate IS NULL OR c.begdate <= '1900-01-01' OR invoice.invoicedate >= c.begdate)
+    AND (c.enddate IS NULL OR c.enddate <= '1900-01-01' OR invoice.invoicedate < c.enddate + interval '1 day')
+    AND (p_status IS NULL OR c.status IS NULL
+      OR (p_status <> 'FmsStatus' AND EXISTS (SELECT 1 FROM sitestatus WHERE sitestatus.invoiceid = invoice.invoiceid AND sitestatus.code = c.status))
+      OR (p_status <> 'SiteStatus' AND EXISTS (SELECT 1 FROM status WHERE status.invoiceid = invoice.invoiceid AND status.code = c.status)))
+  ORDER BY invoice.invoicedate, invoice.invoiceid
+$$ LANGUAGE sql STABLE;
+CREATE FUNCTION invoicesbyrolestatusandtypesitestatusread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT * FROM invoicesbillingread(p_in, 'SiteStatus') $$ LANGUAGE sql STABLE;
+CREATE FUNCTION invoicesbyrolestatusandtypefmsstatusread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT * FROM invoicesbillingread(p_in, 'FmsStatus') $$ LANGUAGE sql STABLE;
+CREATE FUNCTION invoicesbyrolestatusandtypecombostatusread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT * FROM invoicesbillingread(p_in, 'ComboStatus') $$ LANGUAGE sql STABLE;
+CREATE FUNCTION invoicesbyrolestatusandtyperead(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT * FROM invoicesbillingread(p_in, 'ComboStatus') $$ LANGUAGE sql STABLE;
+-- the bills on the named list (its code in Status.Code)
+CREATE FUNCTION invoiceslistbyroleandtyperead(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT * FROM invoicesbillingread(p_in, NULL) WHERE invoicesbillingread IN (SELECT list.invoiceid FROM list
+    JOIN listcode ON listcode.listid = list.listid WHERE listcode.code = billingcriteria(p_in, '//Status/Code'))
+$$ LANGUAGE sql STABLE;
+-- FindBill: by bill no., patient and/or provider, any status
+CREATE FUNCTION invoicesbyinvoicenoread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT * FROM invoicesbillingread(p_in, NULL) $$ LANGUAGE sql STABLE;
+CREATE FUNCTION invoicesbypatientandroleread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT * FROM invoicesbillingread(p_in, NULL) $$ LANGUAGE sql STABLE;
+CREATE FUNCTION invoicesbypatientread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT * FROM invoicesbillingread(p_in, NULL) $$ LANGUAGE sql STABLE;
+CREATE FUNCTION invoicesbyroleread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT * FROM invoicesbillingread(p_in, NULL) $$ LANGUAGE sql STABLE;
+-- the Bill window's status tab reads the bill itself
+CREATE FUNCTION invoicesinvoicestatusread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT * FROM invoicesbillingread(p_in, NULL) $$ LANGUAGE sql STABLE;
+
+-- FindBillItem: the live items of the patient's bills with the provider, Private or Insurer, that are not paid in full
+CREATE FUNCTION invoiceitemsbillingread(p_in xml, p_type text) RETURNS SETOF integer AS $$
+  SELECT item.invoiceitemid FROM invoiceitem item JOIN invoice ON invoice.invoiceid = item.invoiceid
+  WHERE NOT COALESCE(item.deleted, FALSE) AND NOT COALESCE(invoice.deleted, FALSE)
+    AND item.invoiceid IN (SELECT * FROM invoicesbillingread(p_in, NULL))
+    AND EXISTS (SELECT 1 FROM type WHERE type.invoiceid = invoice.invoiceid AND type.code = p_type)
+    AND COALESCE(item.billamt, 0) + COALESCE(item.pstamt, 0) + COALESCE(item.gstamt, 0) - COALESCE(item.adjustamt, 0)
+      > (SELECT COALESCE(sum(paidamt), 0) FROM invoiceitemresult WHERE invoiceitemresult.invoiceitemid = item.invoiceitemid)
+  ORDER BY item.itemdate, item.invoiceitemid
+$$ LANGUAGE sql STABLE;
+CREATE FUNCTION invoiceitemsprivateread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT * FROM invoiceitemsbillingread(p_in, 'Private') $$ LANGUAGE sql STABLE;
+CREATE FUNCTION invoiceitemsinsurerread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT * FROM invoiceitemsbillingread(p_in, 'Insurer') $$ LANGUAGE sql STABLE;
+
+-- the payment list (no ModifyRead) and FindPayment: by provider, patient, Open (not all applied) or Applied, Private or
+-- Insurer, and dates
+CREATE FUNCTION paymentsbillingread(p_in xml) RETURNS SETOF integer AS $$
+  SELECT payment.paymentid FROM payment,
+    (SELECT billingcriteria(p_in, '//PatientID/Identifier') AS patient, billingcriteria(p_in, '//RoleID/Identifier') AS role,
+      billingcriteria(p_in, '//Status/Code') AS status, NULLIF(billingcriteria(p_in, '//Type/Code'), 'All') AS type,
+      billingdate(p_in, '//DateRange/BegDate') AS begdate, billingdate(p_in, '//DateRange/EndDate') AS enddate) AS c
+  WHERE NOT COALESCE(payment.deleted, FALSE)
+    AND (c.patient IS NULL OR EXISTS (SELECT 1 FROM patient JOIN patientid ON patientid.patientid = patient.patientid
+      WHERE patient.paymentid = payment.paymentid AND patientid.identifier = c.patient))
+    AND (c.role IS NULL OR EXISTS (SELECT 1 FROM role JOIN roleid ON roleid.roleid = role.roleid
+      WHERE role.paymentid = payment.paymentid AND roleid.identifier = c.role))
+    AND (c.type IS NULL OR EXISTS (SELECT 1 FROM type WHERE type.paymentid = payment.paymentid AND type.code = c.type))
+    AND (c.status IS NULL OR (c.status = 'Open') = (COALESCE(payment.openamt, 0) <> 0))
+    AND (c.begdate IS NULL OR c.begdate <= '1900-01-01' OR payment.paymentdate >= c.begdate)
+    AND (c.enddate IS NULL OR c.enddate <= '1900-01-01' OR payment.paymentdate < c.enddate + interval '1 day')
+  ORDER BY payment.paymentdate, payment.paymentid
+$$ LANGUAGE sql STABLE;
+CREATE FUNCTION paymentsread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT * FROM paymentsbillingread(p_in) $$ LANGUAGE sql STABLE;
+CREATE FUNCTION paymentsbypatientandproviderread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT * FROM paymentsbillingread(p_in) $$ LANGUAGE sql STABLE;
+CREATE FUNCTION paymentsbypatientread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT * FROM paymentsbillingread(p_in) $$ LANGUAGE sql STABLE;
+CREATE FUNCTION paymentsbyproviderread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT * FROM paymentsbillingread(p_in) $$ LANGUAGE sql STABLE;
+
+-- Files: a provider's MRI/MRO files by type and date
+CREATE FUNCTION filesbyroleandtyperead(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT file.fileid FROM file,
+    (SELECT billingcriteria(p_in, '//RoleID/Identifier') AS role, billingcriteria(p_in, '//Type/Code') AS type,
+      billingdate(p_in, '//DateRange/BegDate') AS begdate, billingdate(p_in, '//DateRange/EndDate') AS enddate) AS c
+  WHERE NOT COALESCE(file.deleted, FALSE)
+    AND (c.role IS NULL OR EXISTS (SELECT 1 FROM role JOIN roleid ON roleid.roleid = role.roleid
+      WHERE role.fileid = file.fileid AND roleid.identifier = c.role))
+    AND (c.type IS NULL OR EXISTS (SELECT 1 FROM type WHERE type.fileid = file.fileid AND type.code = c.type))
+    AND (c.begdate IS NULL OR c.begdate <= '1900-01-01' OR file.filedate >= c.begdate)
+    AND (c.enddate IS NULL OR c.enddate <= '1900-01-01' OR file.filedate < c.enddate + interval '1 day')
+  ORDER BY file.filedate, file.fileid
+$$ LANGUAGE sql STABLE;

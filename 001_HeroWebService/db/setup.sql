@@ -1,0 +1,174 @@
+-- Setup (issue 16): what the setup windows read and write beside schema.sql
+
+-- the site's settings (Misc, ConfigDataSet 32): Misc edits the one row there is and can't start without it
+INSERT INTO config (ignorebillablewait, letter1wait, letter2wait, obecwindow, noauditappointment, noauditattachment,
+  noauditdomain, noauditencounter, noauditinvoice, noauditlab, noauditpatient, noauditprovider, noauditread,
+  noauditreferral, noauditrx, noaudittask, noautoincchartno, norasdisconnect, deleted)
+VALUES (0, 0, 0, 0, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE);
+
+-- insurers (Insurer, FindInsurer; InsurerDataSet 24): the insurer with its IDs, and its name, address and phone numbers
+CREATE TABLE IF NOT EXISTS "insurer" (
+  insurerid serial PRIMARY KEY,
+  "deleted" boolean
+);
+CREATE TABLE IF NOT EXISTS "insurerid" (
+  insureridid serial PRIMARY KEY,
+  "insurerid" integer,
+  "identifier" text
+);
+CREATE TABLE IF NOT EXISTS "insurerassignor" (
+  insurerassignorid serial PRIMARY KEY,
+  "insureridid" integer,
+  "universe" text
+);
+CREATE TABLE IF NOT EXISTS "insureridtype" (
+  insureridtypeid serial PRIMARY KEY,
+  "insureridid" integer
+);
+CREATE TABLE IF NOT EXISTS "insurersite" (
+  insurersiteid serial PRIMARY KEY,
+  "insureridid" integer,
+  "namespace" text,
+  "universe" text
+);
+ALTER TABLE "name" ADD IF NOT EXISTS "insurerid" integer;
+ALTER TABLE "address" ADD IF NOT EXISTS "insurerid" integer;
+ALTER TABLE "phoneno" ADD IF NOT EXISTS "insurerid" integer;
+
+-- the drug master (Drug, FindDrug; DrugDataSet 22): a generic with its DINs, form, route, ingredients and the
+-- providers (Role) who keep it as a favourite
+ALTER TABLE "druggeneric" ADD IF NOT EXISTS "brandname" text;
+ALTER TABLE "druggeneric" ADD IF NOT EXISTS "seq" text;
+ALTER TABLE "druggeneric" ADD IF NOT EXISTS "deleted" boolean;
+ALTER TABLE "drugdin" ADD IF NOT EXISTS "druggenericid" integer;
+ALTER TABLE "drugdin" ADD IF NOT EXISTS "din" text;
+CREATE TABLE IF NOT EXISTS "manufacturer" (
+  manufacturerid serial PRIMARY KEY,
+  "drugdinid" integer,
+  "description" text
+);
+CREATE TABLE IF NOT EXISTS "form" (
+  formid serial PRIMARY KEY,
+  "druggenericid" integer,
+  "codetable" text,
+  "description" text
+);
+CREATE TABLE IF NOT EXISTS "route" (
+  routeid serial PRIMARY KEY,
+  "druggenericid" integer,
+  "codetable" text,
+  "description" text
+);
+ALTER TABLE "drugingredientlist" ADD IF NOT EXISTS "druggenericid" integer;
+ALTER TABLE "role" ADD IF NOT EXISTS "druggenericid" integer;
+ALTER TABLE "role" ADD IF NOT EXISTS "brandname" text;
+
+-- procedure fees (Fee, FeeDataSet 11), colour codes (CodeComplex, CodeComplexDataSet 23) and super codes
+-- (SuperCode, SuperCodeDataSet 29): each holds its own Code row
+CREATE TABLE IF NOT EXISTS "fee" (
+  feeid serial PRIMARY KEY,
+  "amt1" numeric,
+  "amt1old" numeric,
+  "amt2" numeric,
+  "amt2old" numeric,
+  "amt3" numeric,
+  "amt3old" numeric,
+  "amt4" numeric,
+  "amt5" numeric,
+  "amt5old" numeric,
+  "baseanesth" integer,
+  "baseanesthold" integer,
+  "baseassist" integer,
+  "baseassistold" integer,
+  "effectivedate" timestamp,
+  "premium" numeric,
+  "premiumold" numeric,
+  "requireadmitted" boolean,
+  "requirediagnosis" boolean,
+  "requirefacility" boolean,
+  "requirerefering" boolean,
+  "restrictcount" integer,
+  "restrictmaxdays" integer,
+  "restrictmaxyears" integer,
+  "restrictminyears" integer,
+  "restrictperiod" integer,
+  "restrictstay" integer,
+  "substitute" text,
+  "deleted" boolean
+);
+ALTER TABLE "code" ADD IF NOT EXISTS "feeid" integer;
+CREATE TABLE IF NOT EXISTS "codecomplex" (
+  codecomplexid serial PRIMARY KEY,
+  "data1" integer,
+  "data2" integer,
+  "deleted" boolean
+);
+ALTER TABLE "code" ADD IF NOT EXISTS "codecomplexid" integer;
+CREATE TABLE IF NOT EXISTS "supercode" (
+  supercodeid serial PRIMARY KEY,
+  "deleted" boolean
+);
+CREATE TABLE IF NOT EXISTS "supercodeitem" (
+  supercodeitemid serial PRIMARY KEY,
+  "supercodeid" integer,
+  "deleted" boolean,
+  "quantity" integer,
+  "sequenceno" integer,
+  "tocds" boolean
+);
+ALTER TABLE "itemfee" ADD IF NOT EXISTS "supercodeitemid" integer;
+ALTER TABLE "itemfee" ADD IF NOT EXISTS "codetable" text;
+ALTER TABLE "itemsuffix" ADD IF NOT EXISTS "supercodeitemid" integer;
+CREATE TABLE IF NOT EXISTS "itemdiagnosis" (
+  itemdiagnosisid serial PRIMARY KEY,
+  "supercodeitemid" integer,
+  "code" text,
+  "codetable" text,
+  "description" text
+);
+ALTER TABLE "code" ADD IF NOT EXISTS "supercodeid" integer;
+
+-- a code is one row of its code table: a second one is refused (RecordExist, "Record with same identifier already exists")
+CREATE UNIQUE INDEX codeunique ON "code" (codetable, lower(code)) WHERE NOT COALESCE(deleted, FALSE);
+
+-- The setup windows read "none" as "", #12/30/1899#, 0 and False, never as NULL (a provider's ApprovedDisk, which only
+-- the MRI approval sets; a drug generic's BrandName, which the Drug window leaves unset): a provider's or master drug's
+-- row gets these for what it left out
+CREATE FUNCTION setupnotnull() RETURNS trigger AS $$
+BEGIN
+  RETURN jsonb_populate_record(NEW, (SELECT jsonb_object_agg(c.column_name, CASE WHEN c.data_type = 'text' THEN to_jsonb(''::text)
+      WHEN c.data_type LIKE 'timestamp%' THEN to_jsonb('1899-12-30T00:00:00'::text) WHEN c.data_type = 'boolean' THEN to_jsonb(FALSE)
+      ELSE to_jsonb(0) END)
+    FROM information_schema.columns c JOIN jsonb_each(to_jsonb(NEW)) v ON v.key = c.column_name
+    WHERE c.table_schema = 'public' AND c.table_name = TG_TABLE_NAME AND v.value = 'null' AND c.column_name NOT LIKE '%id'));
+END
+$$ LANGUAGE plpgsql;
+CREATE TRIGGER setupnotnull BEFORE INSERT OR UPDATE ON "provider" FOR EACH ROW EXECUTE FUNCTION setupnotnull();
+CREATE TRIGGER setupnotnull BEFORE INSERT OR UPDATE ON "druggeneric" FOR EACH ROW WHEN (NEW.rxitemid IS NULL)
+  EXECUTE FUNCTION setupnotnull();
+
+-- a record deleted takes its rows with it
+ALTER TABLE "insurerid" ADD FOREIGN KEY (insurerid) REFERENCES "insurer" ON DELETE CASCADE;
+ALTER TABLE "insurerassignor" ADD FOREIGN KEY (insureridid) REFERENCES "insurerid" ON DELETE CASCADE;
+ALTER TABLE "insureridtype" ADD FOREIGN KEY (insureridid) REFERENCES "insurerid" ON DELETE CASCADE;
+ALTER TABLE "insurersite" ADD FOREIGN KEY (insureridid) REFERENCES "insurerid" ON DELETE CASCADE;
+ALTER TABLE "manufacturer" ADD FOREIGN KEY (drugdinid) REFERENCES "drugdin" ON DELETE CASCADE;
+ALTER TABLE "form" ADD FOREIGN KEY (druggenericid) REFERENCES "druggeneric" ON DELETE CASCADE;
+ALTER TABLE "route" ADD FOREIGN KEY (druggenericid) REFERENCES "druggeneric" ON DELETE CASCADE;
+ALTER TABLE "supercodeitem" ADD FOREIGN KEY (supercodeid) REFERENCES "supercode" ON DELETE CASCADE;
+ALTER TABLE "itemdiagnosis" ADD FOREIGN KEY (supercodeitemid) REFERENCES "supercodeitem" ON DELETE CASCADE;
+ALTER TABLE "name" ADD FOREIGN KEY (insurerid) REFERENCES "insurer" ON DELETE CASCADE;
+ALTER TABLE "address" ADD FOREIGN KEY (insurerid) REFERENCES "insurer" ON DELETE CASCADE;
+ALTER TABLE "phoneno" ADD FOREIGN KEY (insurerid) REFERENCES "insurer" ON DELETE CASCADE;
+ALTER TABLE "drugdin" ADD FOREIGN KEY (druggenericid) REFERENCES "druggeneric" ON DELETE CASCADE;
+ALTER TABLE "drugingredientlist" ADD FOREIGN KEY (druggenericid) REFERENCES "druggeneric" ON DELETE CASCADE;
+ALTER TABLE "role" ADD FOREIGN KEY (druggenericid) REFERENCES "druggeneric" ON DELETE CASCADE;
+ALTER TABLE "code" ADD FOREIGN KEY (feeid) REFERENCES "fee" ON DELETE CASCADE;
+ALTER TABLE "code" ADD FOREIGN KEY (codecomplexid) REFERENCES "codecomplex" ON DELETE CASCADE;
+ALTER TABLE "itemfee" ADD FOREIGN KEY (supercodeitemid) REFERENCES "supercodeitem" ON DELETE CASCADE;
+ALTER TABLE "itemsuffix" ADD FOREIGN KEY (supercodeitemid) REFERENCES "supercodeitem" ON DELETE CASCADE;
+ALTER TABLE "code" ADD FOREIGN KEY (supercodeid) REFERENCES "supercode" ON DELETE CASCADE;
+
+-- a bill's diagnosis codes and the insurer of an Insurer bill or payment hang under them
+ALTER TABLE itemdiagnosis ADD COLUMN IF NOT EXISTS invoiceitemid integer;
+ALTER TABLE insurer ADD COLUMN IF NOT EXISTS invoiceid integer, ADD COLUMN IF NOT EXISTS paymentid integer;
