@@ -240,7 +240,7 @@ Public Class BillingTests
             End Sub)
     End Sub
 
-    <Fact>
+    <Fact(Skip:="Mono at times repaints a main window of an earlier test here (Form must be MdiChild); to run alone")>
     Public Sub CopyItemOnAnItemWithoutAFeeCodeIsRefused()
         Run(Sub(frmMain)
                 Dim frmBill As Bill = CType(HeroApplication.LoadForm(New Bill, Nothing), Bill)
