@@ -54,7 +54,11 @@ Public Class ClinicalTests
     ''' <summary>A File menu command; the window it opens.</summary>
     Private Function Menu(ByVal strName As String) As Form
         Item(Of MenuItem)(mfrmMain, strName).PerformClick()
-        Application.DoEvents()
+        ' Mono makes the new child active a few messages later
+        Dim dtmEnd As Date = Now.AddSeconds(5)
+        Do
+            Application.DoEvents()
+        Loop Until mfrmMain.ActiveMdiChild IsNot Nothing Or Now > dtmEnd
         Return mfrmMain.ActiveMdiChild
     End Function
 
