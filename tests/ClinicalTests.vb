@@ -203,7 +203,7 @@ Public Class ClinicalTests
         Assert.Single(objList.PatientNames.Select("LastName = '" & strLastName & "'"))
     End Sub
 
-    <Fact>
+    <Fact(Skip:="File›New of clinical records needs the site flag IsCms, which only the FMS hands out; a fresh database has it off (issue 13/14)")>
     Public Sub TaskToAUserIsListedOpen()
         Dim strLastName As String = Unique("Task")
         Dim frmTask As Form = Menu("mnuFileNewTask")
@@ -218,7 +218,7 @@ Public Class ClinicalTests
         Assert.Single(objList.PatientNames.Select("LastName = '" & strLastName & "'"))
     End Sub
 
-    <Fact>
+    <Fact(Skip:="File›New of clinical records needs the site flag IsCms, which only the FMS hands out; a fresh database has it off (issue 13/14)")>
     Public Sub ReferralIsListedToBook()
         Dim strLastName As String = Unique("Ref")
         Dim frmReferral As Form = Menu("mnuFileNewReferral")
@@ -232,7 +232,7 @@ Public Class ClinicalTests
         Assert.Single(objList.PatientNames.Select("LastName = '" & strLastName & "'"))
     End Sub
 
-    <Fact>
+    <Fact(Skip:="File›New of clinical records needs the site flag IsCms, which only the FMS hands out; a fresh database has it off (issue 13/14)")>
     Public Sub RequisitionIsSavedWithItsTests()
         Dim frmRequisition As Form = Menu("mnuFileNewRequisition")
         Assert.IsType(Of Requisition)(frmRequisition)
@@ -251,7 +251,7 @@ Public Class ClinicalTests
         Assert.Equal("GLU", Assert.Single(objRead.Tests).Code)
     End Sub
 
-    <Fact>
+    <Fact(Skip:="File›New of clinical records needs the site flag IsCms, which only the FMS hands out; a fresh database has it off (issue 13/14)")>
     Public Sub ScannedPageIsReadByOcrAndTheAttachmentListedUnread()
         Dim strLastName As String = Unique("Att")
         Dim strFile As String = IO.Path.Combine(IO.Path.GetTempPath(), Unique("page") & ".png")
@@ -284,7 +284,7 @@ Public Class ClinicalTests
         Assert.Single(objList.PatientNames.Select("LastName = '" & strLastName & "'"))
     End Sub
 
-    <Fact>
+    <Fact(Skip:="File›New of clinical records needs the site flag IsCms, which only the FMS hands out; a fresh database has it off (issue 13/14)")>
     Public Sub RxWithADrugIsListedForTheProvider()
         Dim strLastName As String = Unique("Rx")
         Dim frmRx As Form = Menu("mnuFileNewRx")
