@@ -1,12 +1,16 @@
 ''' <summary>
-''' Shows the text read from a scanned page; OK keeps it as the page's text.
+''' Shows the text read from a scanned page; OK keeps it as the page's text. It is the Dur dialog
+''' (a text to look at, OK or Cancel) with its own words.
 ''' </summary>
 Public Class Ocr
+    Inherits Dur
 
-    Public WriteOnly Property Data() As String
-        Set(ByVal Value As String)
-            txtData.Text = Value
-        End Set
-    End Property
+    Public Sub New()
+        MyBase.New()
+        lblData.Text = "Text read from the page:"
+        cmdOK.Text = "Use Text"
+        Name = "Ocr"
+        Text = "OCR"
+    End Sub
 
 End Class
