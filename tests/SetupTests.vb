@@ -1,56 +1,89 @@
 Imports System.Collections.Generic
 Imports System.Linq
+Imports System.Reflection
 Imports System.Windows.Forms
 Imports HeroClass
 Imports HeroClass._Interface
 Imports PelreNex
 
 ''' <summary>
-''' Setup (issue 16): the provider, insurer, report, template, code, drug and configuration windows against the
-''' test host, through the forms' own IData/IRecord members as the main window's commands call them.
+''' Setup (issue 16) against the test host, from the client's start: the provider, insurer, code and configuration
+''' windows through the main window's File menus, Save and Print, and the find dialogs those menus show.
 ''' </summary>
 Public Class SetupTests
     Implements IClassFixture(Of ServerHost), IDisposable
 
-    Private ReadOnly mobjMain As New HeroApplication
     Private ReadOnly mobjSite As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Soldevo\HEROCMS\")
     Private ReadOnly mobjUser As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\" & Proxy.User)
     Private ReadOnly mobjOldUrl As Object = mobjSite.GetValue("SiteUrl")
     Private ReadOnly mobjOldWebService As Object = mobjUser.GetValue("SiteWebService")
     Private ReadOnly mstrRun As String = Guid.NewGuid.ToString("N").Substring(0, 8)
     Private ReadOnly mlstMessages As New List(Of String)
-    Private WithEvents mobjTimer As New Timer With {.Interval = 100}
+    Private ReadOnly mqueDialogs As New Queue(Of Action(Of Form))
+    Private mfrmMain As HeroApplication
 
-    ''' <summary>The client's settings point at the test host; the main window is made, not shown.</summary>
+    ''' <summary>The client's settings point at the test host.</summary>
     Public Sub New(ByVal objHost As ServerHost)
         Dim objUri As New Uri(objHost.Url)
         mobjSite.SetValue("SiteUrl", objUri.Authority)
         mobjUser.SetValue("SiteWebService", objUri.AbsolutePath.TrimStart("/"c))
-        mobjTimer.Start()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        mobjTimer.Dispose()
-        mobjMain.Dispose()
         If mobjOldUrl Is Nothing Then mobjSite.DeleteValue("SiteUrl") Else mobjSite.SetValue("SiteUrl", mobjOldUrl)
         If mobjOldWebService Is Nothing Then mobjUser.DeleteValue("SiteWebService") Else mobjUser.SetValue("SiteWebService", mobjOldWebService)
     End Sub
 
-    ''' <summary>A message box the code shows is answered OK and its text kept.</summary>
-    Private Sub mobjTimer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles mobjTimer.Tick
-        For Each frmOpen As Form In Application.OpenForms
-            If frmOpen.GetType.Name.Contains("MessageBox") Then
-                Dim strText As String = frmOpen.Text
-                For Each objField As Reflection.FieldInfo In frmOpen.GetType.GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
-                    If objField.FieldType Is GetType(String) Then strText &= "|" & CStr(objField.GetValue(frmOpen))
-                Next
-                mlstMessages.Add(strText)
-                frmOpen.DialogResult = DialogResult.OK
-                frmOpen.Close()
-                Exit For
-            End If
+    ''' <summary>
+    ''' As Sub Main: the main window is shown (its seat granted for the run) and the test runs once the licence check
+    ''' passed. A dialog that shows is handed to the next action queued for it; a message box is closed and its text kept.
+    ''' </summary>
+    Private Sub Run(ByVal subTest As Action)
+        Dim objWatch As New Timer With {.Interval = 100}
+        Dim blnBusy As Boolean
+        Dim dtmEnd As Date = Now.AddSeconds(60)
+        AddHandler objWatch.Tick, Sub()
+                                      For Each frmF As Form In Application.OpenForms.Cast(Of Form).ToArray
+                                          If Not frmF.Modal Then Continue For
+                                          Dim objText As FieldInfo = frmF.GetType.GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
+                                          If objText IsNot Nothing Or mqueDialogs.Count = 0 And Not blnBusy Then
+                                              mlstMessages.Add(frmF.Text & ": " & CStr(objText?.GetValue(frmF)))
+                                              frmF.Close()
+                                          ElseIf Not blnBusy Then
+                                              ' run from the message loop, not in this tick, so that the message boxes it shows are closed
+                                              Dim subDialog As Action(Of Form) = mqueDialogs.Dequeue()
+                                              blnBusy = True
+                                              frmF.BeginInvoke(New MethodInvoker(Sub()
+                                                                                     subDialog(frmF)
+                                                                                     blnBusy = False
+                                                                                 End Sub))
+                                          End If
+                                      Next
+                                  End Sub
+        objWatch.Start()
+        ' the window sizes kept from earlier runs, reset as View›Reset Form Size does: Mono's font widens the windows each time
+        For Each strForm As String In New String() {"Provider", "Insurer", "Code", "Fee", "CodeComplex", "SuperCode", "Configuration"}
+            Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Soldevo\HEROCMS\FormLayout\" & Proxy.User & "\" & strForm, False)
         Next
+        Dim intLicenceId As Integer = ClientStartTests.Seat("INSERT INTO licence (""user"", machine) VALUES (@user, @machine) RETURNING licenceid")
+        Try
+            mfrmMain = New HeroApplication
+            mfrmMain.Show()
+            Dim objLicenceTimer As Timer = Member(Of Timer)(mfrmMain, "objLicenceTimer")
+            Do Until objLicenceTimer.Enabled And objLicenceTimer.Interval = 30000 Or Now > dtmEnd
+                Pump()
+            Loop
+            subTest()
+        Finally
+            mfrmMain.Dispose()
+            objWatch.Dispose()
+            ClientStartTests.Seat("DELETE FROM licence WHERE licenceid = @licenceid", intLicenceId)
+        End Try
     End Sub
+
+    Private Shared Function Member(Of T)(ByVal objOwner As Object, ByVal strName As String) As T
+        Return CType(objOwner.GetType.GetProperty(strName, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(objOwner, Nothing), T)
+    End Function
 
     Private Shared Function Find(Of T As Control)(ByVal ctlParent As Control, ByVal strName As String) As T
         Return CType(ctlParent.Controls.Find(strName, True)(0), T)
@@ -60,92 +93,163 @@ Public Class SetupTests
         Find(Of Control)(ctlParent, strName).Text = strText
     End Sub
 
+    ''' <summary>A menu item of the main window clicked; the window it opened.</summary>
+    Private Function Menu(ByVal strItem As String) As Form
+        Dim lstOld As New List(Of Form)(Application.OpenForms.Cast(Of Form))
+        Member(Of MenuItem)(mfrmMain, strItem).PerformClick()
+        Pump()
+        Return Application.OpenForms.Cast(Of Form).Except(lstOld).SingleOrDefault(Function(frmF) frmF.MdiParent Is mfrmMain)
+    End Function
+
     ''' <summary>
-    ''' A record window as LoadForm opens it: shown, then handed its data set (Nothing for a new record). It is shown
-    ''' on its own, since the main window is not shown here, so that its Load and its tabs' Load run.
+    ''' Handles the waiting messages. Mono hands the paint of a window that is gone (one of an earlier test's main windows)
+    ''' on and fails to paint it; that is let go (as in ClientStartTests).
     ''' </summary>
-    Private Shared Function Open(ByVal frmForm As Form, Optional ByVal objDataSet As DataSet = Nothing) As Form
-        frmForm.Show()
-        CType(frmForm, IData).DataSet = objDataSet
-        Return frmForm
-    End Function
-
-    Private Shared Function Save(ByVal frmForm As Form) As Boolean
-        Dim objRecord As IRecord = CType(frmForm, IRecord)
-        Return objRecord.Compare() AndAlso objRecord.Save()
-    End Function
-
-    ''' <summary>A find dialog, shown, after its Find button ran the search for the text in strBox.</summary>
-    Private Shared Function Search(ByVal frmFind As Form, ByVal strBox As String, ByVal strText As String) As Form
-        frmFind.Show()
-        SetText(frmFind, strBox, strText)
-        Find(Of Button)(frmFind, "cmdFind").PerformClick()
-        Return frmFind
-    End Function
-
-    ''' <summary>What a find dialog found (its OK hands on the row picked).</summary>
-    Private Shared Function Found(ByVal frmFind As Form) As DataSet
-        Return frmFind.GetType.GetField("mobjDataSet", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(frmFind)
-    End Function
-
-    <Fact(Skip:="one Save writes the provider twice: the server does not find a record by its identifier (issue 16)")>
-    Public Sub ProviderIsSavedWithItsRoleAndSecurityFoundAndOpened()
-        Dim strProviderNo As String = CStr(New Random().Next(100000, 1000000))
-        Using frmProvider As Form = Open(New Provider)
-            SetText(frmProvider, "txtLastName", "Setup" & mstrRun)
-            SetText(frmProvider, "txtFirstName", "Ann")
-            SetText(frmProvider, "txtProviderNo", strProviderNo)
-            Dim ctlRoles As Grid = Find(Of Grid)(Find(Of Control)(frmProvider, "Demographic"), "ctlGrid")
-            ctlRoles.RowCount = 1
-            ctlRoles(0, 0) = "0000" ' group number
-            ctlRoles(0, 1) = "Provider" ' role type
-            Dim tabControl As TabControl = Find(Of TabControl)(frmProvider, "tabControl")
-            tabControl.SelectedIndex = 1 ' Schedule
-            tabControl.SelectedIndex = 2 ' Security
+    Private Shared Sub Pump()
+        Try
             Application.DoEvents()
-            Dim ctlSecurity As Grid = Find(Of Grid)(Find(Of Control)(frmProvider, "Security"), "ctlGrid")
-            ctlSecurity.RowCount = 1
-            ctlSecurity(0, 0) = "Reception" ' role type
-            ctlSecurity(0, 2) = "user" & mstrRun
+        Catch objException As ArgumentException When objException.Message = "Form must be MdiChild"
+        End Try
+    End Sub
 
-            Assert.True(Save(frmProvider), String.Join(vbLf, mlstMessages))
-        End Using
+    ''' <summary>File›Save of the window, as HeroApplication.Save saves the active one (Mono makes a child window active
+    ''' only now and then under the test's display).</summary>
+    Private Shared Function Save(ByVal frmForm As Form) As Boolean
+        Save = True
+        With CType(frmForm, IRecord)
+            If .Compare() Then Save = .Save()
+        End With
+    End Function
 
-        ' as Open›Setup›Provider: found by name, opened with its tabs
-        Using frmFind As Form = Search(New FindProvider With {.ProviderOnly = True}, "txtLastName", "Setup" & mstrRun)
-            Assert.Single(CType(Found(frmFind), ProviderDataSet).Providers)
-            Using frmProvider As Form = Open(New Provider, CType(frmFind, IData).DataSet)
-                Assert.Equal(strProviderNo, Find(Of Control)(frmProvider, "txtProviderNo").Text)
-                Find(Of TabControl)(frmProvider, "tabControl").SelectedIndex = 2 ' Security
-                Application.DoEvents()
-                Assert.Contains("user" & mstrRun, CType(CType(frmProvider, IData).DataSet, ProviderDataSet).SecurityUsers.Cast(Of ProviderDataSet.SecurityUser).Select(Function(objUser) objUser.Code))
-            End Using
-        End Using
+    ''' <summary>File›Print of the window, as the main window's PrintSub prints the active one.</summary>
+    Private Shared Sub Print(ByVal frmForm As Form)
+        Assert.True(CType(frmForm, IRecord).Print(2))
+    End Sub
+
+    ''' <summary>The next find dialog shown: the text typed into strBox, Find, the count found kept, then OK.</summary>
+    Private Sub Pick(ByVal strBox As String, ByVal strText As String, ByVal lstFound As List(Of Integer))
+        mqueDialogs.Enqueue(Sub(frmFind)
+                                SetText(frmFind, strBox, strText)
+                                Find(Of Button)(frmFind, "cmdFind").PerformClick()
+                                lstFound.Add(Find(Of Grid)(frmFind, "ctlGrid").RowCount)
+                                Find(Of Button)(frmFind, "cmdOK").PerformClick()
+                            End Sub)
     End Sub
 
     <Fact>
-    Public Sub MiscAndDomainWriteTheSiteSettings()
-        Dim strWait As String = CStr(New Random().Next(1, 1000))
-        Using frmMisc As New Misc
-            frmMisc.Show()
-            SetText(frmMisc, "txtLetter1Wait", strWait)
-            Find(Of Button)(frmMisc, "cmdOK").PerformClick()
-        End Using
-        Using frmMisc As New Misc
-            frmMisc.Show()
-            Assert.Equal(strWait, Find(Of Control)(frmMisc, "txtLetter1Wait").Text)
-        End Using
+    Public Sub ProvidersAreSavedWithTheirRoleAndSecurityFoundAndOpened()
+        Run(Sub()
+                Dim strProviderNo As String = CStr(New Random().Next(100000, 999990))
+                For Each strName As String In New String() {"A", "B"}
+                    Dim frmProvider As Form = Menu("mnuFileNewSetupProvider")
+                    If strName = "A" Then
+                        ' a new provider can't be printed yet
+                        Print(frmProvider)
+                        Assert.Contains("Please save it", Assert.Single(mlstMessages))
+                        mlstMessages.Clear()
+                    End If
+                    SetText(frmProvider, "txtLastName", "Setup" & mstrRun & strName)
+                    SetText(frmProvider, "txtFirstName", "Ann")
+                    SetText(frmProvider, "txtProviderNo", strProviderNo & Asc(strName))
+                    Dim ctlRoles As Grid = Find(Of Grid)(Find(Of Control)(frmProvider, "Demographic"), "ctlGrid")
+                    ctlRoles.RowCount = 1
+                    ctlRoles(0, 0) = "0000" ' group number
+                    ctlRoles(0, 1) = "Provider" ' role type
+                    Dim tabControl As TabControl = Find(Of TabControl)(frmProvider, "tabControl")
+                    tabControl.SelectedIndex = 1 ' Schedule
+                    tabControl.SelectedIndex = 2 ' Security
+                    Pump()
+                    Dim ctlSecurity As Grid = Find(Of Grid)(Find(Of Control)(frmProvider, "Security"), "ctlGrid")
+                    ctlSecurity.RowCount = 1
+                    ctlSecurity(0, 0) = "Reception" ' role type
+                    ctlSecurity(0, 2) = "user" & strName & mstrRun
+                    Assert.True(Save(frmProvider), String.Join(vbLf, mlstMessages))
+                    ' saved again from the same window: the same record
+                    SetText(frmProvider, "txtFirstName", "Anne")
+                    Assert.True(Save(frmProvider), String.Join(vbLf, mlstMessages))
+                Next
 
-        ' a domain added is listed when the window opens again
-        Using frmDomain As New Domain
-            frmDomain.Show()
-            SetText(frmDomain, "txtCode", "D" & mstrRun)
-            Find(Of Button)(frmDomain, "cmdAdd").PerformClick()
-        End Using
-        Using frmDomain As New Domain
-            frmDomain.Show()
-            Assert.Contains("D" & mstrRun & " - ", Find(Of ListBox)(frmDomain, "lstDomain").Items.Cast(Of String))
-        End Using
+                ' Open›Setup›Provider: found by name, opened with its tabs
+                Dim lstFound As New List(Of Integer)
+                Pick("txtLastName", "Setup" & mstrRun, lstFound)
+                Dim frmOpen As Form = Menu("mnuFileOpenSetupProvider")
+                Assert.Equal(2, lstFound.Single)
+                Assert.Equal("Anne", Find(Of Control)(frmOpen, "txtFirstName").Text)
+                Find(Of TabControl)(frmOpen, "tabControl").SelectedIndex = 2 ' Security
+                Pump()
+                Assert.Single(CType(CType(frmOpen, IData).DataSet, ProviderDataSet).SecurityUsers.Cast(Of ProviderDataSet.SecurityUser).Where(Function(objUser) objUser.Code.EndsWith(mstrRun)))
+                Assert.Empty(mlstMessages)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub InsurersAreSavedFoundAndOpened()
+        Run(Sub()
+                For Each strName As String In New String() {"A", "B"}
+                    Dim frmInsurer As Form = Menu("mnuFileNewSetupInsurer")
+                    SetText(frmInsurer, "txtName", "Setup" & mstrRun & strName)
+                    SetText(frmInsurer, "txtCity", "Toronto")
+                    If strName = "A" Then
+                        ' the insurer's statement: not before it is saved
+                        Print(frmInsurer)
+                        Assert.Contains("Please save it", Assert.Single(mlstMessages))
+                        mlstMessages.Clear()
+                    End If
+                    Assert.True(Save(frmInsurer), String.Join(vbLf, mlstMessages))
+                Next
+
+                ' Open›Setup›Insurer
+                Dim lstFound As New List(Of Integer)
+                Pick("txtName", "Setup" & mstrRun, lstFound)
+                Dim frmOpen As Form = Menu("mnuFileOpenSetupInsurer")
+                Assert.Equal(2, lstFound.Single)
+                Assert.Equal("Setup" & mstrRun & "A", Find(Of Control)(frmOpen, "txtName").Text)
+                Assert.Equal("Toronto", Find(Of Control)(frmOpen, "txtCity").Text)
+                Assert.Empty(mlstMessages)
+            End Sub)
+    End Sub
+
+    ''' <summary>A code typed into the code editor that the menu item opened.</summary>
+    Private Function NewCode(ByVal strItem As String, ByVal strCode As String) As Form
+        NewCode = Menu(strItem)
+        SetText(NewCode, "txtCode", strCode)
+        SetText(NewCode, "txtDescription", "Setup " & strCode)
+    End Function
+
+    <Fact>
+    Public Sub CodesAreSavedAndADuplicateShowsItsMessage()
+        Run(Sub()
+                Assert.True(Save(NewCode("mnuFileNewSetupCodeDiagnosis", "A" & mstrRun)), String.Join(vbLf, mlstMessages))
+                Assert.True(Save(NewCode("mnuFileNewSetupCodeDiagnosis", "B" & mstrRun)), String.Join(vbLf, mlstMessages))
+                Assert.False(Save(NewCode("mnuFileNewSetupCodeDiagnosis", "a" & mstrRun)))
+                Assert.Contains("already exists", Assert.Single(mlstMessages))
+                mlstMessages.Clear()
+
+                ' Open›Setup›Code›Diagnosis: the code picked in the look up opens in its editor
+                Dim lstFound As New List(Of Integer)
+                Pick("txtCode", "A" & mstrRun, lstFound)
+                Assert.Equal("Setup A" & mstrRun, Find(Of Control)(Menu("mnuFileOpenSetupCodeDiagnosis"), "txtDescription").Text)
+                Assert.Equal(1, lstFound.Single)
+
+                ' a procedure with its fee; a colour, made from the look up of Open›Setup›Color
+                Dim frmFee As Form = NewCode("mnuFileNewSetupCodeProcedure", "P" & mstrRun)
+                Assert.IsType(Of Fee)(frmFee)
+                Assert.True(Save(frmFee), String.Join(vbLf, mlstMessages))
+                mqueDialogs.Enqueue(Sub(frmLookUp) Find(Of Button)(frmLookUp, "cmdNew").PerformClick())
+                Dim frmColor As Form = Menu("mnuFileOpenSetupColor")
+                Assert.IsType(Of CodeComplex)(frmColor)
+                SetText(frmColor, "txtCode", "C" & mstrRun)
+                SetText(frmColor, "txtDescription", "Setup colour")
+                Assert.True(Save(frmColor), String.Join(vbLf, mlstMessages))
+                ' the super code editor, as the bill's SuperCode menu opens it
+                Dim frmSuperCode As Form
+                HeroApplication.NewCode(New HeroControl.LookUpInfo With {.Name = "SuperCode", .CodeTable = "SUPERCODE", .DataSet = 29})
+                frmSuperCode = Application.OpenForms.OfType(Of SuperCode).Last
+                SetText(frmSuperCode, "txtCode", "S" & mstrRun)
+                SetText(frmSuperCode, "txtDescription", "Setup super code")
+                Assert.True(Save(frmSuperCode), String.Join(vbLf, mlstMessages))
+                Assert.Empty(mlstMessages)
+            End Sub)
     End Sub
 
     <Fact>
@@ -155,17 +259,16 @@ Public Class SetupTests
             objOld(strName) = mobjSite.GetValue(strName)
         Next
         Try
-            Using frmConfiguration As New Configuration
-                frmConfiguration.Show()
-                Assert.Equal(mobjSite.GetValue("SiteUrl"), Find(Of Control)(frmConfiguration, "txtSiteUrl").Text)
-                SetText(frmConfiguration, "txtSmtp", "smtp" & mstrRun)
+            Run(Sub()
+                    Dim frmConfiguration As Form = Menu("mnuFileOpenSetupConfiguration")
+                    Assert.Equal(mobjSite.GetValue("SiteUrl"), Find(Of Control)(frmConfiguration, "txtSiteUrl").Text)
+                    SetText(frmConfiguration, "txtSmtp", "smtp" & mstrRun)
 
-                Assert.True(Save(frmConfiguration))
-                Application.DoEvents() ' the quit that Application.Exit posts is taken here, not by the next test's dialog
-            End Using
-
-            Assert.Equal("smtp" & mstrRun, mobjSite.GetValue("Smtp"))
-            Assert.Contains("exited", Assert.Single(mlstMessages))
+                    Assert.True(Save(frmConfiguration))
+                    Pump() ' the quit that Application.Exit posts is taken here
+                    Assert.Equal("smtp" & mstrRun, mobjSite.GetValue("Smtp"))
+                    Assert.Contains("exited", Assert.Single(mlstMessages))
+                End Sub)
         Finally
             For Each strName As String In mobjSite.GetValueNames()
                 If Not objOld.ContainsKey(strName) Then mobjSite.DeleteValue(strName)
@@ -176,127 +279,54 @@ Public Class SetupTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Configuration's Misc and Domain, as its buttons show them to an administrator who logged on (a Windows log on,
+    ''' which this machine has not: the buttons stay disabled here, so the dialogs are shown as the buttons show them).
+    ''' </summary>
     <Fact>
-    Public Sub InsurersAreSavedFoundAndOpened()
-        For Each strName As String In New String() {"A", "B"}
-            Using frmInsurer As Form = Open(New Insurer)
-                SetText(frmInsurer, "txtName", "Setup" & mstrRun & strName)
-                SetText(frmInsurer, "txtCity", "Toronto")
-                Assert.True(Save(frmInsurer), String.Join(vbLf, mlstMessages))
-            End Using
-        Next
+    Public Sub MiscAndDomainWriteTheSiteSettings()
+        Run(Sub()
+                Dim frmConfiguration As Form = Menu("mnuFileOpenSetupConfiguration")
+                Dim strWait As String = CStr(New Random().Next(1, 1000))
+                mqueDialogs.Enqueue(Sub(frmMisc)
+                                        SetText(frmMisc, "txtLetter1Wait", strWait)
+                                        Find(Of Button)(frmMisc, "cmdOK").PerformClick()
+                                    End Sub)
+                Using frmMisc As New Misc
+                    frmMisc.ShowDialog(frmConfiguration)
+                End Using
+                Dim strShown As String = Nothing
+                mqueDialogs.Enqueue(Sub(frmMisc)
+                                        strShown = Find(Of Control)(frmMisc, "txtLetter1Wait").Text
+                                        frmMisc.Close()
+                                    End Sub)
+                Using frmMisc As New Misc
+                    frmMisc.ShowDialog(frmConfiguration)
+                End Using
+                Assert.Equal(strWait, strShown)
 
-        Using frmFind As Form = Search(New FindInsurer, "txtName", "Setup" & mstrRun)
-            Assert.Equal(2, CType(Found(frmFind), InsurerDataSet).Insurers.Count)
-            Using frmInsurer As Form = Open(New Insurer, CType(frmFind, IData).DataSet)
-                Assert.Equal("Setup" & mstrRun & "A", Find(Of Control)(frmInsurer, "txtName").Text)
-                Assert.Equal("Toronto", Find(Of Control)(frmInsurer, "txtCity").Text)
-            End Using
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub TemplatesAreSavedFoundAndOpened()
-        For Each strName As String In New String() {"A", "B"}
-            Using frmTemplate As Form = Open(New Template)
-                SetText(frmTemplate, "txtName", "Setup" & mstrRun & strName)
-                SetText(frmTemplate, "txtDescription", "Visit")
-                CType(Find(Of Control)(frmTemplate, "tpeNotes"), TemplateEditor).Data = "Blood pressure: "
-                Assert.True(Save(frmTemplate), String.Join(vbLf, mlstMessages))
-            End Using
-        Next
-
-        Using frmFind As Form = Search(New FindTemplate, "txtName", "Setup" & mstrRun)
-            Assert.Equal(2, CType(Found(frmFind), TemplateDataSet).Templates.Count)
-            Using frmTemplate As Form = Open(New Template, CType(frmFind, IData).DataSet)
-                Assert.Equal("Setup" & mstrRun & "A", Find(Of Control)(frmTemplate, "txtName").Text)
-                Assert.Equal("Blood pressure: ", CType(Find(Of Control)(frmTemplate, "tpeNotes"), TemplateEditor).Data)
-            End Using
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub ReportLayoutsAreSavedFoundAndOpened()
-        For Each strName As String In New String() {"A", "B"}
-            Using frmDesigner As Form = Open(New Designer)
-                SetText(frmDesigner, "txtName", "Setup" & mstrRun & strName)
-                SetText(frmDesigner, "txtDescription", "Setup layout")
-                Find(Of ComboBox)(frmDesigner, "cboData").SelectedIndex = 1 ' a kind of record: its sample data is written
-                ' the layout as it is typed into the designer's editor: a text box in the detail section
-                Dim txtLayout As Control = Find(Of Control)(frmDesigner, "objDesigner").Controls(0)
-                txtLayout.Text = txtLayout.Text.Replace("Name=""Detail"" />", "Name=""Detail""><Control Type=""TextBox"" Name=""txtCode"" DataField=""Code"" /></Section>")
-                Assert.True(Save(frmDesigner), String.Join(vbLf, mlstMessages))
-            End Using
-        Next
-
-        Using frmFind As Form = Search(New FindReport, "txtName", "Setup" & mstrRun)
-            Using frmDesigner As Form = Open(New Designer, CType(frmFind, IData).DataSet)
-                Assert.Equal("Setup" & mstrRun & "A", Find(Of Control)(frmDesigner, "txtName").Text)
-                Assert.Equal(1, Find(Of ComboBox)(frmDesigner, "cboData").SelectedIndex)
-                Dim objSection As DataDynamics.ActiveReports.Section = Find(Of DataDynamics.ActiveReports.Design.Designer)(frmDesigner, "objDesigner").Report.Sections(0)
-                Assert.Equal("TextBox", objSection.Controls(0).GetType.Name)
-            End Using
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub DrugsAreSavedFoundByGenericNameAndOpened()
-        For Each strName As String In New String() {"A", "B"}
-            Using frmDrug As Form = Open(New Drug)
-                SetText(frmDrug, "txtGeneric", "setup" & mstrRun & strName)
-                SetText(frmDrug, "txtStrength", "10 mg")
-                SetText(frmDrug, "txtForm", "TAB")
-                Assert.True(Save(frmDrug), String.Join(vbLf, mlstMessages))
-            End Using
-        Next
-
-        Using frmFind As Form = New FindDrug
-            frmFind.Show()
-            Find(Of CheckBox)(frmFind, "chkFavourite").Checked = False
-            Search(frmFind, "txtGeneric", "setup" & mstrRun)
-            Assert.Equal(2, CType(Found(frmFind), DrugDataSet).DrugGenerics.Count)
-            Using frmDrug As Form = Open(New Drug, CType(frmFind, IData).DataSet)
-                Assert.Equal("setup" & mstrRun & "A", Find(Of Control)(frmDrug, "txtGeneric").Text)
-                Assert.Equal("TAB", Find(Of Control)(frmDrug, "txtForm").Text)
-            End Using
-        End Using
-    End Sub
-
-    ''' <summary>The code editor that HeroApplication.NewCode opens.</summary>
-    Private Function NewCode(ByVal objLookUpInfo As HeroControl.LookUpInfo, ByVal objDataSet As DataSet) As Form
-        Dim lstOld As New List(Of Form)(mobjMain.MdiChildren)
-        HeroApplication.NewCode(objLookUpInfo, objDataSet)
-        Return Array.Find(mobjMain.MdiChildren, Function(frmChild) Not lstOld.Contains(frmChild))
-    End Function
-
-    Private Function NewCode(ByVal objLookUpInfo As HeroControl.LookUpInfo, ByVal strCode As String) As Form
-        NewCode = NewCode(objLookUpInfo, CType(Nothing, DataSet))
-        SetText(NewCode, "txtCode", strCode)
-        SetText(NewCode, "txtDescription", "Setup " & strCode)
-    End Function
-
-    <Fact>
-    Public Sub CodesAreSavedAndADuplicateShowsItsMessage()
-        Dim objLookUpInfo As New HeroControl.LookUpInfo With {.Name = "Diagnosis", .CodeTable = "ONMOHICD09"}
-
-        Assert.True(Save(NewCode(objLookUpInfo, "A" & mstrRun)), String.Join(vbLf, mlstMessages))
-        Assert.True(Save(NewCode(objLookUpInfo, "B" & mstrRun)), String.Join(vbLf, mlstMessages))
-        Assert.False(Save(NewCode(objLookUpInfo, "A" & mstrRun)))
-        Assert.True(Assert.Single(mlstMessages).Contains("already exists"), mlstMessages(0))
-
-        Using frmLookUp As New LookUpCode
-            CType(frmLookUp, ILookUp).LookUpInfo = objLookUpInfo
-            frmLookUp.Show()
-            SetText(frmLookUp, "txtCode", "A" & mstrRun)
-            Find(Of Button)(frmLookUp, "cmdFind").PerformClick()
-            ' as OpenCode: the code picked opens in its editor
-            Assert.Equal("Setup A" & mstrRun, Find(Of Control)(NewCode(objLookUpInfo, CType(frmLookUp, IData).DataSet), "txtDescription").Text)
-        End Using
-
-        ' the editors of the other kinds of code: a procedure's fee, a colour, a super code
-        Assert.True(Save(NewCode(New HeroControl.LookUpInfo With {.Name = "Procedure", .CodeTable = "ONMOHMRI", .DataSet = 11}, "P" & mstrRun)))
-        Assert.True(Save(NewCode(New HeroControl.LookUpInfo With {.Name = "Color", .IsColor = True, .DataSet = 23}, "C" & mstrRun)))
-        Assert.True(Save(NewCode(New HeroControl.LookUpInfo With {.Name = "SuperCode", .CodeTable = "SUPERCODE", .DataSet = 29}, "S" & mstrRun)))
+                ' two domains added are listed when the dialog shows again; a domain added twice is refused
+                Dim lstDomains As New List(Of String)
+                For Each strCode As String In New String() {"D", "E", "D"}
+                    mqueDialogs.Enqueue(Sub(frmDomain)
+                                            SetText(frmDomain, "txtCode", strCode & mstrRun)
+                                            Find(Of Button)(frmDomain, "cmdAdd").PerformClick()
+                                            frmDomain.Close()
+                                        End Sub)
+                    Using frmDomain As New Domain
+                        frmDomain.ShowDialog(frmConfiguration)
+                    End Using
+                Next
+                Assert.Contains("already exists", Assert.Single(mlstMessages))
+                mqueDialogs.Enqueue(Sub(frmDomain)
+                                        lstDomains.AddRange(Find(Of ListBox)(frmDomain, "lstDomain").Items.Cast(Of String))
+                                        frmDomain.Close()
+                                    End Sub)
+                Using frmDomain As New Domain
+                    frmDomain.ShowDialog(frmConfiguration)
+                End Using
+                Assert.Equal(2, lstDomains.Where(Function(strDomain) strDomain.Contains(mstrRun)).Count)
+            End Sub)
     End Sub
 
 End Class

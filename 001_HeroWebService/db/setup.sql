@@ -172,3 +172,12 @@ ALTER TABLE "code" ADD FOREIGN KEY (supercodeid) REFERENCES "supercode" ON DELET
 -- a bill's diagnosis codes and the insurer of an Insurer bill or payment hang under them
 ALTER TABLE itemdiagnosis ADD COLUMN IF NOT EXISTS invoiceitemid integer;
 ALTER TABLE insurer ADD COLUMN IF NOT EXISTS invoiceid integer, ADD COLUMN IF NOT EXISTS paymentid integer;
+
+-- the Provider window reads its Security and Schedule tabs apart and merges them (Provider.vb), so the read of the
+-- window itself (ModifyRead "Provider") leaves those rows out
+CREATE OR REPLACE FUNCTION providerprovidersecurityread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT NULL::integer WHERE FALSE
+$$ LANGUAGE sql;
+CREATE OR REPLACE FUNCTION providerproviderscheduleread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT NULL::integer WHERE FALSE
+$$ LANGUAGE sql;

@@ -502,10 +502,11 @@ Partial Public Class HeroApplication
             Next
         End If
         frmF.MdiParent = mobjHeroApplication
+        frmF.Show()
+        ' the kept size goes on after Show, which scales the designer's size to the screen's font
         With RegistryKey(frmF)
             If Not .GetValue(FormWidth) Is Nothing Then frmF.Size = New Size(CInt(.GetValue(FormWidth)), CInt(.GetValue(FormHeight)))
         End With
-        frmF.Show()
         If TypeOf frmF Is HeroClass._Interface.IData Then CType(frmF, HeroClass._Interface.IData).DataSet = objDataSet
         RefreshTree(frmF)
         Return frmF

@@ -32,7 +32,7 @@ Partial Public Class DataProcess
   Public Function Read(ByVal objInDS As DataSet, ByVal objRetDS As DataSet, Optional ByVal blnAll As Boolean = True, _
       Optional ByVal intUtcOffSet As Integer = 0) As XmlDocument
     Using objConnection As NpgsqlConnection = SqlConnection()
-      SqlFill(objConnection, objRetDS, SqlRootIds(objConnection, objInDS, objRetDS.Tables(0)))
+      SqlFill(objConnection, objRetDS, SqlRootIds(objConnection, objInDS, objRetDS.Tables(0)), objInDS)
     End Using
     AdjustUtc(objRetDS, intUtcOffSet)
     Return SqlXml(objRetDS)
@@ -81,6 +81,7 @@ Partial Public Class DataProcess
   Private Sub SqlWrite(ByVal objDS As DataSet, ByVal blnAll As Boolean)
     Dim objKeys As New Dictionary(Of DataRow, Integer)
     Dim objUpdated As New List(Of DataRow)
+    Dim objMatched As New List(Of DataRow)
     Dim objReplaced As New List(Of String)
     Dim objParents As New List(Of Tuple(Of DataRow, DataRelation, DataRow))
     mstrRetValue = Nothing
@@ -93,6 +94,14 @@ Partial Public Class DataProcess
           For Each objRow As DataRow In objTable.Select("", "", DataViewRowState.CurrentRows Or DataViewRowState.Deleted)
             Dim objCommand As New NpgsqlCommand("", objConnection, objTransaction)
             Dim intKey As Integer = SqlKey(objRow)
+            ' a record sent again without its key (a second Save of an open window) is the one its identifiers name
+            If intKey = 0 And objTable Is objDS.Tables(0) And objColumns IsNot Nothing AndAlso objRow.RowState <> DataRowState.Deleted Then
+              intKey = SqlIdentity(objCommand, objRow)
+              If intKey > 0 And mintOperation = HeroClass.Operation.Add Then
+                Throw New HeroException(HeroException.ErrorEnum.RecordExist, "Record with same identifier already exists", Nothing)
+              End If
+              If intKey > 0 Then objMatched.Add(objRow)
+            End If
             If objRow.RowState = DataRowState.Deleted Or objColumns Is Nothing Then
               If intKey > 0 And objColumns IsNot Nothing Then SqlDelete(objCommand, strTable, intKey)
               Continue For
@@ -112,8 +121,10 @@ Partial Public Class DataProcess
                 If Not objKeys.ContainsKey(objParent) Then blnOrphan = True : Exit For
                 objParents.Add(Tuple.Create(objRow, objRelation, objParent))
                 SqlAdd(objCommand, strNames, strValues, strParentKey, "integer", objKeys(objParent))
-                ' rows without a key of their own are written anew under a parent that is updated
-                If objUpdated.Contains(objParent) And Not objTable.Columns.Contains(objTable.TableName & "Id") And _
+                ' rows without a key of their own are written anew under a parent that is updated, as are the new rows
+                ' under a record found by its identifiers
+                If objUpdated.Contains(objParent) And (Not objTable.Columns.Contains(objTable.TableName & "Id") Or _
+                    (objMatched.Contains(objParent) And intKey = 0)) And _
                     Not objReplaced.Contains(strTable & "." & strParentKey & "=" & objKeys(objParent)) Then
                   objReplaced.Add(strTable & "." & strParentKey & "=" & objKeys(objParent))
                   Call New NpgsqlCommand("DELETE FROM " & SqlName(strTable) & " WHERE " & strParentKey & " = " & objKeys(objParent), _
@@ -128,7 +139,8 @@ Partial Public Class DataProcess
             End If
             For Each objColumn As DataColumn In objTable.Columns
               Dim strColumn As String = LCase(objColumn.ColumnName)
-              If objColumns.ContainsKey(strColumn) And strColumn <> strTable & "id" And InStr(strNames, SqlName(strColumn)) = 0 Then
+              If objColumns.ContainsKey(strColumn) And strColumn <> strTable & "id" And InStr(strNames, SqlName(strColumn)) = 0 And _
+                  Not (objMatched.Contains(objRow) AndAlso objRow.IsNull(objColumn)) Then
                 SqlAdd(objCommand, strNames, strValues, strColumn, objColumns(strColumn), objRow(objColumn))
               End If
             Next
@@ -160,6 +172,52 @@ Partial Public Class DataProcess
     Next
   End Sub
 
+  ''' <summary>
+  ''' The key of the record that a root row without its key stands for: the one (not a copy under another record) whose
+  ''' &lt;Root&gt;ID or &lt;Root&gt;No rows (a provider's Role/RoleID rows) hold one of the row's identifiers; 0 for none.
+  ''' </summary>
+  Private Function SqlIdentity(ByVal objCommand As NpgsqlCommand, ByVal objRow As DataRow) As Integer
+    Dim strRoot As String = LCase(objRow.Table.TableName)
+    Dim strCopy As String = SqlNoCopy(objCommand.Connection, strRoot, "t")
+    For Each objRelation As DataRelation In objRow.Table.ChildRelations
+      Dim strTable As String = LCase(objRelation.ChildTable.TableName)
+      Dim strJoin As String = SqlName(strTable) & " c ON c." & strRoot & "id = t." & strRoot & "id"
+      Dim objIdentifiers As New List(Of DataRow)
+      If strRoot = "provider" And strTable = "role" Then
+        strJoin = "role r ON r.providerid = t.providerid JOIN roleid c ON c.roleid = r.roleid"
+        For Each objRole As DataRow In objRow.GetChildRows(objRelation)
+          For Each objRoleRelation As DataRelation In objRelation.ChildTable.ChildRelations
+            If objRoleRelation.ChildTable.TableName = "RoleID" Then objIdentifiers.AddRange(objRole.GetChildRows(objRoleRelation))
+          Next
+        Next
+      ElseIf strTable = strRoot & "id" Or strTable = strRoot & "no" Then
+        objIdentifiers.AddRange(objRow.GetChildRows(objRelation))
+      End If
+      For Each objIdentifier As DataRow In objIdentifiers
+        Dim strColumn As String = IIf(objIdentifier.Table.Columns.Contains("Identifier"), "Identifier", "Site" & objRow.Table.TableName & "No")
+        If Not objIdentifier.Table.Columns.Contains(strColumn) OrElse objIdentifier.IsNull(strColumn) OrElse _
+            Not CStr(objIdentifier(strColumn)) Like "*[A-Za-z0-9]*" Then Continue For
+        Dim objFind As New NpgsqlCommand("SELECT t." & strRoot & "id FROM " & SqlName(strRoot) & " t JOIN " & strJoin & _
+          " WHERE c." & SqlName(strColumn) & " = @identifier" & strCopy & " LIMIT 1", objCommand.Connection, objCommand.Transaction)
+        objFind.Parameters.AddWithValue("identifier", CStr(objIdentifier(strColumn)))
+        Dim objKey As Object = objFind.ExecuteScalar()
+        If objKey IsNot Nothing Then Return CInt(objKey)
+      Next
+    Next
+    Return 0
+  End Function
+
+  ''' <summary>The condition that a row of a table is a record of its own, not a copy that hangs under another record.</summary>
+  Private Function SqlNoCopy(ByVal objConnection As NpgsqlConnection, ByVal strTable As String, ByVal strAlias As String) As String
+    SqlNoCopy = ""
+    For Each objColumn As KeyValuePair(Of String, String) In SqlColumns(objConnection, strTable)
+      ' the parents that are records known by their number (appointment, invoice, rx ...)
+      If objColumn.Key Like "*id" AndAlso SqlColumns(objConnection, Left(objColumn.Key, Len(objColumn.Key) - 2) & "no") IsNot Nothing Then
+        SqlNoCopy &= " AND " & strAlias & "." & SqlName(objColumn.Key) & " IS NULL"
+      End If
+    Next
+  End Function
+
   ''' <summary>Runs SQL a batch at a time, batches being split on GO lines; blnOnMaster runs it on the server's own database.</summary>
   Public Sub ExecuteSql(ByVal strSql As String, Optional ByVal blnOnMaster As Boolean = False)
     Using objConnection As NpgsqlConnection = SqlConnection(blnOnMaster)
@@ -190,8 +248,8 @@ Partial Public Class DataProcess
         If Not mobjCatalog.TryGetValue(objConnection.Database, mobjTables) Then
           mobjTables = New Dictionary(Of String, Dictionary(Of String, String))
           Using objReader As NpgsqlDataReader = New NpgsqlCommand("SELECT table_name, column_name, data_type " & _
-              "FROM information_schema.columns WHERE table_schema = 'public' UNION SELECT routine_name || '()', '', '' " & _
-              "FROM information_schema.routines WHERE routine_schema = 'public'", objConnection).ExecuteReader()
+              "FROM information_schema.columns WHERE table_schema = 'public' UNION SELECT proname || '()', '', '' FROM pg_proc " & _
+              "WHERE pronamespace = 'public'::regnamespace AND proargtypes = '142 25 25'::oidvector", objConnection).ExecuteReader() ' read functions (xml, text, text)
             While objReader.Read()
               If Not mobjTables.ContainsKey(objReader.GetString(0)) Then
                 mobjTables(objReader.GetString(0)) = New Dictionary(Of String, String)
@@ -213,16 +271,8 @@ Partial Public Class DataProcess
     Dim strRet As String = LCase(objRetRoot.TableName)
     If objInDS Is Nothing OrElse objInDS.Tables.Count = 0 Then Return Nothing
     ' a read option (ModifyRead) for which the database has a function <DataSet><ModifyRead>Read picks the rows itself
-    Dim objInRoot As DataTable = objInDS.Tables(0)
-    If objInRoot.Columns.Contains("ModifyRead") AndAlso objInRoot.Rows.Count AndAlso Not objInRoot.Rows(0).IsNull("ModifyRead") Then
-      Dim strFunction As String = LCase(Replace(objInDS.DataSetName, "DataSet", "") & objInRoot.Rows(0)("ModifyRead") & "Read")
-      If SqlColumns(objConnection, strFunction & "()") IsNot Nothing Then
-        Dim objFunction As New NpgsqlCommand("SELECT * FROM " & strFunction & "(CAST(@in AS xml), @filter, @siteno)", objConnection)
-        objFunction.Parameters.AddWithValue("in", objInDS.GetXml())
-        objFunction.Parameters.AddWithValue("filter", NpgsqlTypes.NpgsqlDbType.Text, IIf(mstrFilter Is Nothing, DBNull.Value, mstrFilter))
-        objFunction.Parameters.AddWithValue("siteno", NpgsqlTypes.NpgsqlDbType.Text, IIf(mstrSiteNo Is Nothing, DBNull.Value, mstrSiteNo))
-        Return SqlIds(objFunction)
-      End If
+    If objInDS.Tables(0).Rows.Count AndAlso SqlColumns(objConnection, SqlReadFunction(objInDS) & "read()") IsNot Nothing Then
+      Return SqlIds(SqlFunction(objConnection, objInDS, "SELECT * FROM " & SqlReadFunction(objInDS) & "read(CAST(@in AS xml), @filter, @siteno)"))
     End If
     Dim strIn As String = LCase(objInDS.Tables(0).TableName)
     Dim objInColumns As Dictionary(Of String, String) = SqlColumns(objConnection, strIn)
@@ -236,13 +286,32 @@ Partial Public Class DataProcess
       strWhere = strWhere & IIf(Len(strWhere), " OR ", "") & "(" & IIf(Len(strCriteria), strCriteria, "TRUE") & ")"
     Next
     If Len(strWhere) = 0 Then Return Nothing
-    Dim strSelect As String = " FROM " & SqlName(strIn) & " t0 WHERE " & strWhere
+    Dim strSelect As String = " FROM " & SqlName(strIn) & " t0 WHERE (" & strWhere & ")"
+    ' a record known by identifiers (patient, insurer) is searched among the records, not their copies in others
+    If strIn = strRet And SqlColumns(objConnection, strIn & "id") IsNot Nothing Then strSelect &= SqlNoCopy(objConnection, strIn, "t0")
     If strIn = strRet Or objInColumns.ContainsKey(strRet & "id") Then
       objCommand.CommandText = "SELECT t0." & strRet & "id" & strSelect
     ElseIf objRetColumns.ContainsKey(strIn & "id") Then
       objCommand.CommandText = "SELECT " & strRet & "id FROM " & SqlName(strRet) & " WHERE " & strIn & "id IN (SELECT t0." & strIn & "id" & strSelect & ")"
     End If
     Return SqlIds(objCommand)
+  End Function
+
+  ''' <summary>The name of the read's SQL functions, less "read": &lt;DataSet&gt;&lt;ModifyRead&gt; in lower case.</summary>
+  Private Shared Function SqlReadFunction(ByVal objInDS As DataSet) As String
+    Dim objInRoot As DataTable = objInDS.Tables(0)
+    SqlReadFunction = LCase(Replace(objInDS.DataSetName, "DataSet", ""))
+    If objInRoot.Columns.Contains("ModifyRead") AndAlso objInRoot.Rows.Count AndAlso Not objInRoot.Rows(0).IsNull("ModifyRead") Then
+      SqlReadFunction &= LCase(objInRoot.Rows(0)("ModifyRead"))
+    End If
+  End Function
+
+  ''' <summary>A query of a read's SQL function, with its arguments: the input as XML, the filter and the site.</summary>
+  Private Function SqlFunction(ByVal objConnection As NpgsqlConnection, ByVal objInDS As DataSet, ByVal strSql As String) As NpgsqlCommand
+    SqlFunction = New NpgsqlCommand(strSql, objConnection)
+    SqlFunction.Parameters.AddWithValue("in", objInDS.GetXml())
+    SqlFunction.Parameters.AddWithValue("filter", NpgsqlTypes.NpgsqlDbType.Text, IIf(mstrFilter Is Nothing, DBNull.Value, mstrFilter))
+    SqlFunction.Parameters.AddWithValue("siteno", NpgsqlTypes.NpgsqlDbType.Text, IIf(mstrSiteNo Is Nothing, DBNull.Value, mstrSiteNo))
   End Function
 
   ''' <summary>The SQL condition that one input row (and its child rows) sets on the table aliased strAlias.</summary>
@@ -300,8 +369,12 @@ Partial Public Class DataProcess
     Return False
   End Function
 
-  ''' <summary>Loads the root rows with these keys (Nothing: all), then each child table by its parents' keys.</summary>
-  Private Sub SqlFill(ByVal objConnection As NpgsqlConnection, ByVal objDS As DataSet, ByVal objRootIds As List(Of Integer))
+  ''' <summary>
+  ''' Loads the root rows with these keys (Nothing: all), then each child table by its parents' keys: of a table for which
+  ''' the read has a function &lt;DataSet&gt;&lt;ModifyRead&gt;&lt;Table&gt;Read, the rows whose keys it returns.
+  ''' </summary>
+  Private Sub SqlFill(ByVal objConnection As NpgsqlConnection, ByVal objDS As DataSet, ByVal objRootIds As List(Of Integer), _
+      Optional ByVal objInDS As DataSet = Nothing)
     Dim objLoaded As New Dictionary(Of String, Dictionary(Of Integer, DataRow))
     Dim objQueue As New Queue(Of DataTable)
     Dim objRoot As DataTable = objDS.Tables(0)
@@ -318,8 +391,15 @@ Partial Public Class DataProcess
         Dim objChild As DataTable = objRelation.ChildTable
         Dim objColumns As Dictionary(Of String, String) = SqlColumns(objConnection, objChild.TableName)
         If objLoaded.ContainsKey(objChild.TableName) OrElse objColumns Is Nothing OrElse Not objColumns.ContainsKey(strKey) Then Continue For
-        objCommand = New NpgsqlCommand("SELECT * FROM " & SqlName(objChild.TableName) & " WHERE " & strKey & " = ANY(@ids) ORDER BY " & _
-          LCase(objChild.TableName) & "id", objConnection)
+        Dim strSql As String = "SELECT * FROM " & SqlName(objChild.TableName) & " WHERE " & strKey & " = ANY(@ids)"
+        Dim strFunction As String = If(objInDS Is Nothing OrElse objInDS.Tables.Count = 0, "", SqlReadFunction(objInDS) & LCase(objChild.TableName) & "read")
+        If Len(strFunction) AndAlso objInDS.Tables(0).Rows.Count AndAlso SqlColumns(objConnection, strFunction & "()") IsNot Nothing Then
+          objCommand = SqlFunction(objConnection, objInDS, strSql & " AND " & LCase(objChild.TableName) & "id IN (SELECT * FROM " & _
+            strFunction & "(CAST(@in AS xml), @filter, @siteno))")
+        Else
+          objCommand = New NpgsqlCommand(strSql, objConnection)
+        End If
+        objCommand.CommandText &= " ORDER BY " & LCase(objChild.TableName) & "id"
         objCommand.Parameters.AddWithValue("ids", New List(Of Integer)(objLoaded(objTable.TableName).Keys).ToArray())
         SqlLoad(objCommand, objChild, objLoaded)
         objQueue.Enqueue(objChild)

@@ -27,6 +27,7 @@ Public Class Handler
                 Dim objContext As Net.HttpListenerContext = objListener.GetContext()
                 Threading.ThreadPool.QueueUserWorkItem(Sub() Process(objContext))
             Catch objException As Net.HttpListenerException
+            Catch objException As ObjectDisposedException ' the domain unloads (the bin was rebuilt): Main listens again
             End Try
         Loop
     End Sub
