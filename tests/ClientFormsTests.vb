@@ -1,3 +1,4 @@
+Imports System.Linq
 Imports System.Collections.Generic
 Imports System.Reflection
 Imports System.Windows.Forms
@@ -28,6 +29,28 @@ Public Class ClientFormsTests
 
         Assert.Empty(lstFailed)
         Assert.NotEqual(0, intCreated)
+    End Sub
+
+    ''' <summary>
+    ''' Grid.vb holds the rows its host puts in at DataLoad and, a browse grid, sorts them by its first column.
+    ''' </summary>
+    <Fact>
+    Public Sub GridHoldsTheLoadedRowsSortedByItsFirstColumn()
+        Dim astrNames() As String = {"Brown", "Adams", "Clark"}
+        Using frmHost As New Form, ctlGrid As New PelreNex.Grid
+            AddHandler ctlGrid.BuildLayout, Sub() ctlGrid.Column(New HeroControl.GridColumn With {.Caption = "Name", .DataType = HeroControl.GridDataType.String, .Width = 80})
+            AddHandler ctlGrid.DataLoad, Sub()
+                                             For intRow As Integer = 0 To astrNames.Length - 1
+                                                 ctlGrid(intRow, 0) = astrNames(intRow)
+                                             Next
+                                         End Sub
+            frmHost.Controls.Add(ctlGrid)
+            frmHost.Show()
+            ctlGrid.LoadData(astrNames.Length)
+            ctlGrid.SortForce()
+
+            Assert.Equal(New String() {"Adams", "Brown", "Clark"}, Enumerable.Range(0, ctlGrid.RowCount).Select(Function(intRow) CStr(ctlGrid(intRow, 0))).ToArray)
+        End Using
     End Sub
 
 End Class

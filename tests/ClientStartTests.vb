@@ -194,6 +194,23 @@ Public Class ClientStartTests
             End Sub)
     End Sub
 
+    ''' <summary>
+    ''' A fresh site has no features licensed by the FMS: the clinical commands (IsCms), the recalls (IsFhn) and the
+    ''' report designer (IsReport) stay off, the menu items and their buttons alike.
+    ''' </summary>
+    <Fact>
+    Public Sub FeaturesTheFmsHasNotLicensedStayOff()
+        Run(Sub(frmMain)
+            For Each strName As String In New String() {"mnuFileNewEncounter", "mnuFileListRx", "mnuFileListLab", "mnuFileNewTask", _
+                "mnuFileNewAttachment", "mnuFileNewSetupTemplate", "mnuFileDataPort", "mnuFileListRecall", "mnuFileNewSetupReport"}
+                Assert.False(Item(Of MenuItem)(frmMain, strName).Enabled, strName)
+            Next
+            Assert.False(Item(Of ToolBarButton)(frmMain, "btnNewEncounter").Enabled)
+            Assert.False(Item(Of ToolBarButton)(frmMain, "btnListRecall").Enabled)
+            Assert.True(Item(Of MenuItem)(frmMain, "mnuFileNewPatient").Enabled)
+            End Sub)
+    End Sub
+
     <Fact>
     Public Sub SelectingANodeActivatesItsWindow()
         Run(Sub(frmMain)
