@@ -17,6 +17,8 @@ Public Class BillingTests
     Private ReadOnly mobjOldWebService As Object = mobjUser.GetValue("SiteWebService")
     Private ReadOnly mstrRun As String = Guid.NewGuid.ToString("N").Substring(0, 10)
     Private ReadOnly mcolMessages As New List(Of String)
+    Private mstrFile As String
+    Private mblnYes As Boolean
 
     Public Sub New(ByVal objHost As ServerHost)
         Dim objUri As New Uri(objHost.Url)
@@ -33,10 +35,25 @@ Public Class BillingTests
         Return CType(objOwner.GetType.GetProperty(strName, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(objOwner, Nothing), T)
     End Function
 
+    ''' <summary>A list window's read, started by its timer, done; its grid.</summary>
+    Private Shared Function Listed(ByVal frmList As Form) As Grid
+        Dim dtmEnd As Date = Now.AddSeconds(10)
+        Do
+            Application.DoEvents()
+        Loop While Member(Of Timer)(frmList, "objTimer").Enabled And Now < dtmEnd
+        Return Member(Of Grid)(frmList, "ctlGrid")
+    End Function
+
+    ''' <summary>The values of a grid's column, top row first.</summary>
+    Private Shared Function Column(ByVal ctlGrid As Grid, ByVal intCol As Integer) As String()
+        Return Enumerable.Range(0, ctlGrid.RowCount).Select(Function(intRow) CStr(ctlGrid(intRow, intCol))).ToArray
+    End Function
+
 
     ''' <summary>
     ''' The main window started as Sub Main starts it (its seat granted for the run), the provider
-    ''' chosen; a message box that shows is closed and its text kept in mcolMessages.
+    ''' chosen; a message box that shows is closed (answered Yes with mblnYes) and its text kept in mcolMessages, a file dialog
+    ''' is given mstrFile and its OK pressed.
     ''' </summary>
     Private Sub Run(ByVal subTest As Action(Of HeroApplication))
         Dim objWatch As New Timer With {.Interval = 250}
@@ -44,13 +61,21 @@ Public Class BillingTests
         Dim dtmEnd As Date = Now.AddSeconds(60)
         AddHandler objWatch.Tick, Sub()
                                       For Each frmF As Form In Application.OpenForms.Cast(Of Form).ToArray
-                                          If frmF.Modal Then
+                                          Dim objDialog As Object = frmF.GetType.GetField("owner", BindingFlags.Instance Or BindingFlags.NonPublic)?.GetValue(frmF)
+                                          If TypeOf objDialog Is FileDialog Then
+                                              CType(GetType(FileDialog).GetField("fileNameComboBox", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(objDialog), ComboBox).Text = mstrFile
+                                              CType(GetType(FileDialog).GetField("openSaveButton", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(objDialog), Button).PerformClick()
+                                          ElseIf frmF.Modal Then
                                               mcolMessages.Add(CStr(frmF.GetType.GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)?.GetValue(frmF)))
-                                              frmF.Close()
+                                              If mblnYes Then frmF.DialogResult = DialogResult.Yes Else frmF.Close()
                                           End If
                                       Next
                                   End Sub
         objWatch.Start()
+        ' the window sizes kept from earlier runs, reset as View›Reset Form Size does: Mono's font widens the windows each time
+        For Each strForm As String In New String() {"Bill", "Bills", "Payment", "Payments", "Files"}
+            Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Soldevo\HEROCMS\FormLayout\" & Proxy.User & "\" & strForm, False)
+        Next
         Dim intLicenceId As Integer = ClientStartTests.Seat("INSERT INTO licence (""user"", machine) VALUES (@user, @machine) RETURNING licenceid")
         Try
             frmMain = New HeroApplication
@@ -146,10 +171,16 @@ Public Class BillingTests
     <Fact>
     Public Sub ASavedBillGetsItsNumberAndOpensWithItsItemsAndTotal()
         Run(Sub(frmMain)
-                Dim frmBill As Bill = NewBill(Patient("Billone"), 2, New Object() {1, "A001", 3, "A", 5, "250", 7, 1, 10, 30D}, _
-                                              New Object() {1, "A007", 3, "A", 7, 2, 10, 45.5D})
+                Dim objPatient As PatientsDataSet = Patient("Billone")
+                Dim frmBill As Bill = NewBill(objPatient, 2, New Object() {1, "A001", 3, "A", 5, "250", 7, 1, 10, 30D}, _
+                                              New Object() {1, "A007", 3, "A", 7, 2, 10, 40D})
                 Dim strInvoiceNo As String = Text(Member(Of Invoice)(frmBill, "Invoice"), "lblInvoiceNo")
                 Assert.True(Val(strInvoiceNo) > 0, "no bill number: " & strInvoiceNo)
+                ' the open bill changed and saved again is the same bill
+                Member(Of Grid)(Member(Of Invoice)(frmBill, "Invoice"), "ctlGrid")(1, 10) = 45.5D
+                frmBill.Activate()
+                Assert.True(HeroApplication.Save(), "the bill was not saved again: " & String.Join(" | ", mcolMessages))
+                Assert.Equal(2, BillItems(objPatient.PatientIDs(0).Identifier).InvoiceItems.Count)
 
                 Dim ctlInvoice As Invoice = OpenBill(strInvoiceNo)
                 Assert.Equal(strInvoiceNo, Text(ctlInvoice, "lblInvoiceNo"))
@@ -164,13 +195,45 @@ Public Class BillingTests
     <Fact>
     Public Sub TheBillListShowsTheProvidersBillsByStatus()
         Run(Sub(frmMain)
-                Dim strInvoiceNo As String = Text(Member(Of Invoice)(NewBill(Patient("Billtwo"), 0, New Object() {1, "A001", 3, "A", 7, 1, 10, 30D}), "Invoice"), "lblInvoiceNo")
-                Dim objOpen As InvoicesDataSet = Read(False, 1002, Bills.Datas(1002, HeroApplication.Provider, Nothing, "Open", "HCP", _
-                    Today.AddDays(-1), Today, ""), 1002, 19, "", "")
-                Assert.Equal(strInvoiceNo, Assert.Single(objOpen.InvoiceNos).SiteInvoiceNo)
-                Assert.Equal("Billtwo", Assert.Single(objOpen.PatientNames).LastName)
-                Assert.Empty(CType(Read(False, 1002, Bills.Datas(1002, HeroApplication.Provider, Nothing, "Archive", "HCP", _
-                    Today.AddDays(-1), Today, ""), 1002, 19, "", ""), InvoicesDataSet).Invoices)
+                Dim strFirst As String = Text(Member(Of Invoice)(NewBill(Patient("Billtwo"), 0, New Object() {1, "A001", 3, "A", 7, 1, 10, 30D}), "Invoice"), "lblInvoiceNo")
+                Dim strSecond As String = Text(Member(Of Invoice)(NewBill(Patient("Billfour"), 0, New Object() {1, "A007", 3, "A", 7, 1, 10, 25D}), "Invoice"), "lblInvoiceNo")
+                ' File>List>Bill: the provider's Open HCP bills, the first bill in the last row
+                Dim frmBills As Form = HeroApplication.LoadForm(New Bills, Nothing)
+                Member(Of ComboBox)(frmBills, "cboStatus").Text = "Open"
+                Dim ctlGrid As Grid = Listed(frmBills)
+                Assert.Equal(New String() {strSecond, strFirst}, Column(ctlGrid, 1))
+                Assert.Equal(New String() {"Billfour", "Billtwo"}, Column(ctlGrid, 2))
+                Member(Of ComboBox)(frmBills, "cboStatus").Text = "Archive"
+                Assert.Equal(0, Listed(frmBills).RowCount)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ABillPutOnANamedListIsBilledAgainFromIt()
+        Run(Sub(frmMain)
+                Dim strInvoiceNo As String = Text(Member(Of Invoice)(NewBill(Patient("Billsix"), 0, New Object() {1, "A001", 3, "A", 7, 1, 10, 30D}), "Invoice"), "lblInvoiceNo")
+                Dim frmBills As Form = HeroApplication.LoadForm(New Bills, Nothing)
+                ' the bill list as its look-up hands it on
+                Dim objList As New CodeDataSet With {.EnforceConstraints = False}
+                Dim objCode As CodeDataSet.Code = objList.Codes.NewCode
+                objList.Codes.AddCode(objCode)
+                objCode.Code = "L" & mstrRun : objCode.Description = "Monthly"
+                GetType(Bills).GetField("mobjListDataSet", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(frmBills, objList)
+                Member(Of TextBox)(frmBills, "txtList").Text = "?"
+                Member(Of ComboBox)(frmBills, "cboStatus").Text = "Open"
+                Listed(frmBills).Row = 0
+                Member(Of Button)(frmBills, "cmdInsert").PerformClick()
+                Member(Of ComboBox)(frmBills, "cboStatus").Text = "List"
+                Assert.Equal(New String() {strInvoiceNo}, Column(Listed(frmBills), 1))
+
+                ' Auto-bill: each bill of the list made anew
+                mblnYes = True
+                Member(Of Button)(frmBills, "cmdBill").PerformClick()
+                Member(Of ComboBox)(frmBills, "cboStatus").Text = "Open"
+                Dim strBills() As String = Column(Listed(frmBills), 1)
+                Assert.True(strBills.Distinct.Count = 2, String.Join(" | ", mcolMessages))
+                Assert.Contains(strInvoiceNo, strBills)
+                Assert.Equal(New String() {"Billsix", "Billsix"}, Column(Listed(frmBills), 2))
             End Sub)
     End Sub
 
@@ -199,48 +262,88 @@ Public Class BillingTests
         Return Read(False, 1015, objDataSet, 1015, 19, "", "")
     End Function
 
-    <Fact(Skip:="Payment rebuilds from the set it sent, whose typed columns are empty (issue 12)")>
-    Public Sub APaymentAppliedToBillItemsShowsOnTheBill()
+    ''' <summary>
+    ''' File›New›Payment: the amount from the patient, applied by hand to the items as FindBillItem
+    ''' hands them on (what is paid on each in decPaid), then Save.
+    ''' </summary>
+    Private Sub Pay(ByVal objPatient As PatientsDataSet, ByVal decAmt As Decimal, ByVal ParamArray decPaid() As Decimal)
+        Dim objItems As InvoiceItemsDataSet = BillItems(objPatient.PatientIDs(0).Identifier)
+        Dim frmPayment As Form = HeroApplication.LoadForm(New Payment, Nothing)
+        CType(frmPayment, HeroClass._Interface.IData).DataSet = objPatient
+        Member(Of CheckBox)(frmPayment, "chkManual").Checked = True
+        Member(Of HeroControl.AmtEditor)(frmPayment, "amtPaid").Value = decAmt
+        Dim ctlGrid As Grid = Member(Of Grid)(frmPayment, "ctlGrid")
+        For Each objItem As InvoiceItemsDataSet.InvoiceItem In objItems.InvoiceItems
+            ctlGrid.RowCount += 1
+            ctlGrid(ctlGrid.RowCount - 1, 0, False) = objItem.GetInvoiceNos()(0).SiteInvoiceNo
+            ctlGrid(ctlGrid.RowCount - 1, 1, False) = objItem.ItemDate
+            ctlGrid(ctlGrid.RowCount - 1, 2, False) = objItem.GetItemFees()(0).Code
+            ctlGrid(ctlGrid.RowCount - 1, 8, False) = objItem.BillAmt
+            ctlGrid(ctlGrid.RowCount - 1, 9, False) = decPaid(ctlGrid.RowCount - 1)
+        Next
+        frmPayment.Activate()
+        Assert.True(HeroApplication.Save(), "the payment was not saved: " & String.Join(" | ", mcolMessages))
+    End Sub
+
+    <Fact>
+    Public Sub PaymentsAppliedToBillItemsShowOnTheBillAndInThePaymentList()
         Run(Sub(frmMain)
                 Dim objPatient As PatientsDataSet = Patient("Billthree")
                 Dim strInvoiceNo As String = Text(Member(Of Invoice)(NewBill(objPatient, 2, New Object() {1, "A001", 3, "A", 7, 1, 10, 30D}, _
                     New Object() {1, "A007", 3, "A", 7, 2, 10, 45.5D}), "Invoice"), "lblInvoiceNo")
-                Dim objItems As InvoiceItemsDataSet = BillItems(objPatient.PatientIDs(0).Identifier)
-                Assert.Equal(2, objItems.InvoiceItems.Count)
+                Assert.Equal(2, BillItems(objPatient.PatientIDs(0).Identifier).InvoiceItems.Count)
 
-                ' File>New>Payment: 50.00 from the patient, applied by hand to the items as FindBillItem hands them on
-                Dim frmPayment As Form = HeroApplication.LoadForm(New Payment, Nothing)
-                CType(frmPayment, HeroClass._Interface.IData).DataSet = objPatient
-                Member(Of CheckBox)(frmPayment, "chkManual").Checked = True
-                Member(Of HeroControl.AmtEditor)(frmPayment, "amtPaid").Value = 50D
-                Dim ctlGrid As Grid = Member(Of Grid)(frmPayment, "ctlGrid")
-                For Each objItem As InvoiceItemsDataSet.InvoiceItem In objItems.InvoiceItems
-                    ctlGrid.RowCount += 1
-                    ctlGrid(ctlGrid.RowCount - 1, 0, False) = objItem.GetInvoiceNos()(0).SiteInvoiceNo
-                    ctlGrid(ctlGrid.RowCount - 1, 1, False) = objItem.ItemDate
-                    ctlGrid(ctlGrid.RowCount - 1, 2, False) = objItem.GetItemFees()(0).Code
-                    ctlGrid(ctlGrid.RowCount - 1, 8, False) = objItem.BillAmt
-                    ctlGrid(ctlGrid.RowCount - 1, 9, False) = IIf(ctlGrid.RowCount = 1, 30D, 20D)
-                Next
-                frmPayment.Activate()
-                Assert.True(HeroApplication.Save(), "the payment was not saved: " & String.Join(" | ", mcolMessages))
-
+                ' 50.00 paying the first item in full and 20.00 of the second
+                Pay(objPatient, 50D, 30D, 20D)
                 Dim ctlInvoice As Invoice = OpenBill(strInvoiceNo)
                 Assert.Equal("75.50", Text(ctlInvoice, "lblTotalAmt"))
                 Assert.Equal("50.00", Text(ctlInvoice, "lblPaidAmt"))
                 Assert.Equal("25.50", Text(ctlInvoice, "lblOpenAmt"))
-                ' the first item is paid in full: only the second is left to pay
+                ' only the second item is left to pay, and then nothing
                 Assert.Equal("A007", Assert.Single(BillItems(objPatient.PatientIDs(0).Identifier).ItemFees).Code)
+                Pay(objPatient, 25.5D, 25.5D)
+                Assert.Empty(BillItems(objPatient.PatientIDs(0).Identifier).InvoiceItems)
+                Assert.Equal("0.00", Text(OpenBill(strInvoiceNo), "lblOpenAmt"))
+
                 ' File>List>Payment: the provider's Private payments, all applied
-                Dim objPayments As PaymentsDataSet = Read(False, 1004, Payments.Datas(HeroApplication.Provider, Nothing, "Applied", "Private", _
-                    Today.AddDays(-1), Today, ""), 1004, 19, "", "")
-                Assert.Equal(50D, Assert.Single(objPayments.Payments).PaidAmt)
-                Assert.Empty(CType(Read(False, 1004, Payments.Datas(HeroApplication.Provider, Nothing, "Open", "Private", _
-                    Today.AddDays(-1), Today, ""), 1004, 19, "", ""), PaymentsDataSet).Payments)
+                Dim frmPayments As Form = HeroApplication.LoadForm(New Payments, Nothing)
+                Member(Of ComboBox)(frmPayments, "cboStatus").Text = "Applied"
+                Dim ctlGrid As Grid = Listed(frmPayments)
+                Assert.Equal(New Decimal() {25.5D, 50D}, Column(ctlGrid, 1).Select(Function(strAmt) CDec(strAmt)).ToArray)
+                Assert.Equal(New String() {"Billthree", "Billthree"}, Column(ctlGrid, 3))
+                Member(Of ComboBox)(frmPayments, "cboStatus").Text = "Open"
+                Assert.Equal(0, Listed(frmPayments).RowCount)
             End Sub)
     End Sub
 
-    <Fact(Skip:="Mono at times repaints a main window of an earlier test here (Form must be MdiChild); to run alone")>
+    <Fact>
+    Public Sub APaymentNotAppliedByHandPaysTheOldestOpenItemsFirst()
+        Run(Sub(frmMain)
+                Dim objPatient As PatientsDataSet = Patient("Billfive")
+                Dim strInvoiceNo As String = Text(Member(Of Invoice)(NewBill(objPatient, 2, New Object() {1, "A001", 3, "A", 7, 1, 10, 30D}, _
+                    New Object() {1, "A007", 3, "A", 7, 2, 10, 45.5D}), "Invoice"), "lblInvoiceNo")
+                Dim frmPayment As Form = HeroApplication.LoadForm(New Payment, Nothing)
+                CType(frmPayment, HeroClass._Interface.IData).DataSet = objPatient
+                Member(Of HeroControl.AmtEditor)(frmPayment, "amtPaid").Value = 40D
+                frmPayment.Activate()
+                Assert.True(HeroApplication.Save(), "the payment was not saved: " & String.Join(" | ", mcolMessages))
+
+                ' 30.00 pays the first item, 10.00 goes to the second
+                Assert.Equal("40.00", Text(OpenBill(strInvoiceNo), "lblPaidAmt"))
+                Dim objItems As InvoiceItemsDataSet = BillItems(objPatient.PatientIDs(0).Identifier)
+                Assert.Equal("10.00", Format(Assert.Single(objItems.InvoiceItems).PaidAmt, "0.00"))
+                ' saved again with more, it is applied anew, with 14.50 left open
+                Member(Of HeroControl.AmtEditor)(frmPayment, "amtPaid").Value = 90D
+                frmPayment.Activate()
+                Assert.True(HeroApplication.Save(), "the payment was not saved again: " & String.Join(" | ", mcolMessages))
+                Assert.Equal("75.50", Text(OpenBill(strInvoiceNo), "lblPaidAmt"))
+                Dim frmPayments As Form = HeroApplication.LoadForm(New Payments, Nothing)
+                Member(Of ComboBox)(frmPayments, "cboStatus").Text = "Open"
+                Assert.Equal(New Decimal() {90D}, Column(Listed(frmPayments), 1).Select(Function(strAmt) CDec(strAmt)).ToArray)
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub CopyItemOnAnItemWithoutAFeeCodeIsRefused()
         Run(Sub(frmMain)
                 Dim frmBill As Bill = CType(HeroApplication.LoadForm(New Bill, Nothing), Bill)
@@ -259,36 +362,35 @@ Public Class BillingTests
     <Fact>
     Public Sub AnAddedBillingFileIsListedForItsProviderAndCopiedOut()
         Run(Sub(frmMain)
-                ' Files' Add: an MRO file of the provider's, sent with operation 7
-                Dim objDataSet As New FileDataSet With {.EnforceConstraints = False}
-                Dim objFile As FileDataSet.File = objDataSet.Files.NewFile
-                objDataSet.Files.AddFile(objFile)
-                objFile.FileDate = Now : objFile.FileName = "P" & mstrRun : objFile.Notes = "HR1 remittance" & vbCrLf
-                Dim objFileNo As FileDataSet.FileNo = objDataSet.FileNos.NewFileNo
-                objFileNo.SetParentRow(objFile) : objDataSet.FileNos.AddFileNo(objFileNo)
-                objFileNo.Identifier = Guid.NewGuid.ToString
-                Dim objRole As FileDataSet.Role = objDataSet.Roles.NewRole
-                objRole.SetParentRow(objFile) : objDataSet.Roles.AddRole(objRole)
-                Dim objRoleID As FileDataSet.RoleID = objDataSet.RoleIDs.NewRoleID
-                objRoleID.SetParentRow(objRole) : objDataSet.RoleIDs.AddRoleID(objRoleID)
-                objRoleID.Identifier = HeroApplication.Provider.RoleIDs(0).Identifier
-                Dim objType As FileDataSet.Type = objDataSet.Types.NewType
-                objType.SetParentRow(objFile) : objDataSet.Types.AddType(objType)
-                objType.Code = "MRO" : objType.CodeTable = "FILETYPE"
-                Dim objMessage As New HeroMessage With {.User = Proxy.User, .InDataSet = 28, .Operation = 7}
-                objMessage.Data = New Xml.XmlDataDocument(New DataProcess().Compact(objDataSet))
-                Assert.True(Val(New Proxy().Execute(objMessage).RetValue) > 0)
+                Dim strFolder As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath, "Billing" & mstrRun)).FullName
+                Try
+                    ' File>List>File, MRO: a ministry's error report added through the file dialog
+                    Dim strFile As String = IO.Path.Combine(strFolder, "E" & mstrRun & ".001")
+                    IO.File.WriteAllLines(strFile, New String() {"HX1 error report " & mstrRun, "HXH claim 00001234"})
+                    Dim frmFiles As Form = HeroApplication.LoadForm(New Files, Nothing)
+                    Member(Of ComboBox)(frmFiles, "cboType").SelectedIndex = 1
+                    Listed(frmFiles)
+                    mstrFile = strFile
+                    Member(Of Button)(frmFiles, "cmdAdd").PerformClick()
+                    Assert.Equal(New String() {"E" & mstrRun & ".001"}, Column(Listed(frmFiles), 1))
 
-                ' the list (FilesDataSet 1014), then the file itself read for Copy (FileDataSet 28)
-                Dim objFiles As FilesDataSet = Read(False, 1014, Files.Datas(HeroApplication.Provider, Today.AddDays(-1), Today, "MRO"), 1014, 19, "", "")
-                Dim objListed As FilesDataSet.File = Assert.Single(objFiles.Files)
-                Assert.Equal("P" & mstrRun, objListed.FileName)
-                Assert.Empty(CType(Read(False, 1014, Files.Datas(HeroApplication.Provider, Today.AddDays(-1), Today, "MRI"), 1014, 19, "", ""), FilesDataSet).Files)
-                Dim objRead As New FileDataSet With {.EnforceConstraints = False}
-                Dim objReadFile As FileDataSet.File = objRead.Files.NewFile
-                objRead.Files.AddFile(objReadFile)
-                objReadFile.FileId = objListed.FileId
-                Assert.StartsWith("HR1 remittance", CType(Read(False, 28, objRead, 28, 19, "", ""), FileDataSet).Files(0).Notes)
+                    ' a file with a line longer than a record is refused
+                    mstrFile = IO.Path.Combine(strFolder, "F" & mstrRun & ".001")
+                    IO.File.WriteAllText(mstrFile, New String("9"c, 133))
+                    Member(Of Button)(frmFiles, "cmdAdd").PerformClick()
+                    Assert.Equal("File appears not to be a proper EDT file.", Assert.Single(mcolMessages))
+                    Assert.Equal(1, Listed(frmFiles).RowCount)
+
+                    ' Copy writes the listed file out again
+                    mstrFile = IO.Path.Combine(strFolder, "copy")
+                    Member(Of Button)(frmFiles, "cmdCopy").PerformClick()
+                    Assert.Equal(IO.File.ReadAllLines(strFile), IO.File.ReadAllLines(mstrFile))
+                    ' none of the provider's MRI files
+                    Member(Of ComboBox)(frmFiles, "cboType").SelectedIndex = 0
+                    Assert.Equal(0, Listed(frmFiles).RowCount)
+                Finally
+                    IO.Directory.Delete(strFolder, True)
+                End Try
             End Sub)
     End Sub
 End Class

@@ -47,7 +47,7 @@ Public Class DialogAnswers
         Return True
     End Function
 
-    Private Shared Function Descendants(ByVal objParent As Control) As List(Of Control)
+    Public Shared Function Descendants(ByVal objParent As Control) As List(Of Control)
         Dim lstControls As New List(Of Control)
         For Each objControl As Control In objParent.Controls
             lstControls.Add(objControl)
@@ -62,168 +62,232 @@ Public Class DialogAnswers
 End Class
 
 ''' <summary>
-''' File›Export, Fax and E-mail for the active list as the menu calls them (IRecord.Print, Utility.PrintExecute):
-''' FindReport picks a layout from the Reports table, HeroControl.Report runs it over the list's rows.
+''' File›Print, Print Preview, E-mail, Fax, Export and Printer Setup from the main window for a patient record and a
+''' bill list, each made through its window: the menu's PrintSub runs the window's IRecord.Print, Utility.PrintExecute,
+''' FindReport (the layout of the window's kind, db/reports.sql) and HeroControl.Report over the window's data.
 ''' </summary>
 Public Class OutputTests
     Implements IClassFixture(Of ServerHost), IDisposable
 
-    Private ReadOnly mobjHost As ServerHost
     Private ReadOnly mobjSite As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\Soldevo\HEROCMS\")
     Private ReadOnly mobjUser As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\" & Proxy.User)
-    Private ReadOnly mstrCode As String = "Out" & Guid.NewGuid.ToString("N").Substring(0, 12)
-    Private ReadOnly mstrLastName As String = "Out" & Guid.NewGuid.ToString("N").Substring(0, 12)
+    Private ReadOnly mobjOld() As Object = {mobjSite.GetValue("SiteUrl"), mobjUser.GetValue("SiteWebService")}
+    Private ReadOnly mstrRun As String = Guid.NewGuid.ToString("N").Substring(0, 10)
+    Private ReadOnly mstrLastName As String = "Out" & mstrRun
+    Private ReadOnly mfrmMain As PelreNex.HeroApplication
+    Private ReadOnly mintSeat As Integer
+    Private ReadOnly mobjAnswers As DialogAnswers
+    Private mobjAnswer As Func(Of Form, Boolean)
 
     Public Sub New(ByVal objHost As ServerHost)
-        mobjHost = objHost
         Dim objUri As New Uri(objHost.Url)
         mobjSite.SetValue("SiteUrl", objUri.Authority)
         mobjUser.SetValue("SiteWebService", objUri.AbsolutePath.TrimStart("/"c))
         mobjSite.SetValue("Smtp", "127.0.0.1")
         mobjSite.SetValue("Return", "office@example.com")
-        mobjSite.Flush()
-        mobjUser.Flush()
-        ' a layout for the patient list, made as the Designer saves it
-        Dim objReports As New ReportDataSet
-        objReports.EnforceConstraints = False
-        Dim objReport As ReportDataSet.Report = objReports.Reports.NewReport
-        objReports.Reports.AddReport(objReport)
-        objReport.Code = mstrCode
-        objReport.Context = "Patients"
-        objReport.DataSetType = 1001
-        objReport.Query = False
-        objReport.DateRange = False
-        objReport.AllData = False
-        objReport.Override = ""
-        objReport.Description = "Patient list"
-        objReport.XmlText = "<Report><DataSource RecordsetPattern=""/Root/PatientsDataSet/Patient"" /><Sections>" & _
-            "<Section Type=""Detail"" Name=""Detail""><Control Type=""TextBox"" Name=""txtLastName"" DataField=""Name/LastName"" />" & _
-            "<Control Type=""TextBox"" Name=""txtFirstName"" DataField=""Name/FirstName"" /></Section></Sections></Report>"
-        Execute(12, objReports)
-        ' two patients on the Error list, the list's first status
-        For Each strFirstName As String In New String() {"Ann", "Bob"}
-            Dim objCds As New CdsDataSet
-            objCds.EnforceConstraints = False
-            Dim objPatient As CdsDataSet.Patient = objCds.Patients.NewPatient
-            objCds.Patients.AddPatient(objPatient)
-            objPatient.Sex = "F"
-            objPatient.BirthDate = #3/4/1970#
-            Dim objName As CdsDataSet.Name = objCds.Names.NewName
-            objName.SetParentRow(objPatient)
-            objCds.Names.AddName(objName)
-            objName.LastName = mstrLastName
-            objName.FirstName = strFirstName
-            Dim objID As CdsDataSet.PatientID = objCds.PatientIDs.NewPatientID
-            objID.SetParentRow(objPatient)
-            objCds.PatientIDs.AddPatientID(objID)
-            objID.Identifier = "9" & strFirstName
-            Dim objStatus As CdsDataSet.PatientStatus = objCds.PatientStatuses.NewPatientStatus
-            objStatus.SetParentRow(objID)
-            objCds.PatientStatuses.AddPatientStatus(objStatus)
-            objStatus.Code = "Error"
-            Try
-                Execute(14, objCds)
-            Catch objException As Exception
-                Throw New Exception("patient " & strFirstName, objException)
-            End Try
-        Next
-    End Sub
-
-    Private Sub Execute(ByVal intInDataSet As Integer, ByVal objDataSet As DataSet)
-        Dim objMessage As New HeroMessage
-        objMessage.InDataSet = intInDataSet
-        objMessage.Operation = Operation.Add
-        objMessage.Data = New Xml.XmlDataDocument(New DataProcess().Compact(objDataSet))
-        Dim objProxy As New Proxy
-        objProxy.Url = mobjHost.Url
-        objProxy.Execute(objMessage)
+        mintSeat = ClientStartTests.Seat("INSERT INTO licence (""user"", machine) VALUES (@user, @machine) RETURNING licenceid")
+        mobjAnswers = New DialogAnswers(AddressOf Answer)
+        mfrmMain = New PelreNex.HeroApplication
+        mfrmMain.Show()
+        Dim dtmEnd As Date = Now.AddSeconds(60)
+        Do Until Item(Of Timer)(mfrmMain, "objLicenceTimer").Interval = 30000 Or Now > dtmEnd
+            Application.DoEvents()
+        Loop
+        ' the working provider, as File›Provider chooses it
+        GetType(PelreNex.HeroApplication).GetField("mobjProviderDataSet", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(mfrmMain, Provider())
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        mfrmMain.Dispose()
+        mobjAnswers.Dispose()
+        ClientStartTests.Seat("DELETE FROM licence WHERE licenceid = @licenceid", mintSeat)
         mobjSite.DeleteValue("Smtp", False)
         mobjSite.DeleteValue("Return", False)
+        If mobjOld(0) Is Nothing Then mobjSite.DeleteValue("SiteUrl") Else mobjSite.SetValue("SiteUrl", mobjOld(0))
+        If mobjOld(1) Is Nothing Then mobjUser.DeleteValue("SiteWebService") Else mobjUser.SetValue("SiteWebService", mobjOld(1))
     End Sub
 
-    ''' <summary>The patient list, loaded, its Print run for a print type, the dialogs answered by objAnswer.</summary>
-    Private Function Print(ByVal intPrintType As Integer, ByVal objAnswer As Func(Of Form, Boolean), _
-            Optional ByVal objCheck As Action(Of Form) = Nothing) As List(Of String)
-        Using frmMain As New PelreNex.HeroApplication, frmList As New PelreNex.Patients
-            frmList.Show()
-            Dim dtmEnd As Date = Now.AddSeconds(30)
-            Do Until frmList.Text.Contains("(") Or Now > dtmEnd
-                Application.DoEvents()
-            Loop
-            Using objAnswers As New DialogAnswers(Function(frmForm)
-                                                       If TypeOf frmForm Is PelreNex.FindReport Then
-                                                           DialogAnswers.Find(Of TextBox)(frmForm, "txtName").Text = mstrCode
-                                                           DialogAnswers.Find(Of Button)(frmForm, "cmdFind").PerformClick()
-                                                           DialogAnswers.Find(Of Button)(frmForm, "cmdOK").PerformClick()
-                                                           Return True
-                                                       End If
-                                                       Return objAnswer(frmForm)
-                                                   End Function)
-                CType(frmList, _Interface.IRecord).Print(intPrintType)
-                If objCheck IsNot Nothing Then objCheck(frmMain)
-                Return objAnswers.Messages
-            End Using
-        End Using
+    Private Shared Function Item(Of T)(ByVal objOwner As Object, ByVal strName As String) As T
+        Dim objProperty As Reflection.PropertyInfo = objOwner.GetType.GetProperty(strName, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public)
+        If objProperty IsNot Nothing Then Return CType(objProperty.GetValue(objOwner, Nothing), T)
+        Return CType(objOwner.GetType.GetField(strName, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).GetValue(objOwner), T)
     End Function
 
+    Private Sub Menu(ByVal strName As String)
+        Item(Of MenuItem)(mfrmMain, strName).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>FindReport gets the layout of the window's kind (named as its context); other dialogs go to the test's answer.</summary>
+    Private Function Answer(ByVal frmForm As Form) As Boolean
+        If TypeOf frmForm Is PelreNex.FindReport Then
+            DialogAnswers.Find(Of TextBox)(frmForm, "txtName").Text = DialogAnswers.Find(Of TextBox)(frmForm, "txtContext").Text
+            DialogAnswers.Find(Of Button)(frmForm, "cmdFind").PerformClick()
+            DialogAnswers.Find(Of Button)(frmForm, "cmdOK").PerformClick()
+            Return True
+        End If
+        Return mobjAnswer IsNot Nothing AndAlso mobjAnswer(frmForm)
+    End Function
+
+    Private Function Provider() As ProviderDataSet
+        Dim objDataSet As New ProviderDataSet With {.EnforceConstraints = False}
+        Dim objProvider As ProviderDataSet.Provider = objDataSet.Providers.NewProvider
+        objDataSet.Providers.AddProvider(objProvider)
+        Dim objRole As ProviderDataSet.Role = objDataSet.Roles.NewRole
+        objRole.SetParentRow(objProvider) : objDataSet.Roles.AddRole(objRole)
+        Dim objRoleID As ProviderDataSet.RoleID = objDataSet.RoleIDs.NewRoleID
+        objRoleID.SetParentRow(objRole) : objDataSet.RoleIDs.AddRoleID(objRoleID)
+        objRoleID.Identifier = mstrRun : objRoleID.SubIdentifier = "00"
+        Dim objRoleType As ProviderDataSet.RoleType = objDataSet.RoleTypes.NewRoleType
+        objRoleType.SetParentRow(objRole) : objDataSet.RoleTypes.AddRoleType(objRoleType)
+        objRoleType.Code = "GP"
+        Return objDataSet
+    End Function
+
+    ''' <summary>File›New›Patient typed and saved; the values its output must hold.</summary>
+    Private Function PatientRecord() As Tuple(Of Form, String())
+        Menu("mnuFileNewPatient")
+        Dim frmPatient As Form = mfrmMain.MdiChildren(mfrmMain.MdiChildren.Length - 1)
+        frmPatient.Activate()
+        Dim ctlDemographic As Object = Item(Of Object)(frmPatient, "Demographic")
+        Item(Of TextBox)(ctlDemographic, "txtLastName").Text = mstrLastName
+        Item(Of TextBox)(ctlDemographic, "txtFirstName").Text = "Ann"
+        Item(Of ComboBox)(ctlDemographic, "cboSex").Text = "F"
+        Item(Of HeroControl.DatePicker)(ctlDemographic, "dtpBirthDate").Value = #3/4/1970#
+        With CType(frmPatient, _Interface.IRecord)
+            Assert.True(Not .Compare() OrElse .Save(), "the patient was not saved")
+        End With
+        Return Tuple.Create(frmPatient, New String() {mstrLastName, "Ann"})
+    End Function
+
+    ''' <summary>A bill typed into a new Bill window for a patient as FindPatient hands it on, then File›List›Bill of the open
+    ''' bills; the values its output must hold.</summary>
+    Private Function BillList() As Tuple(Of Form, String())
+        Dim objPatient As New PatientsDataSet With {.EnforceConstraints = False}
+        objPatient.Patients.AddPatient(objPatient.Patients.NewPatient)
+        objPatient.Patients(0).BirthDate = #3/4/1970#
+        Dim objPatientID As PatientsDataSet.PatientID = objPatient.PatientIDs.NewPatientID
+        objPatientID.SetParentRow(objPatient.Patients(0)) : objPatient.PatientIDs.AddPatientID(objPatientID)
+        objPatientID.Identifier = "B" & mstrRun
+        Dim objType As PatientsDataSet.PatientIDType = objPatient.PatientIDTypes.NewPatientIDType
+        objType.SetParentRow(objPatientID) : objPatient.PatientIDTypes.AddPatientIDType(objType)
+        objType.Code = "LocalGuid"
+        Dim objName As PatientsDataSet.Name = objPatient.Names.NewName
+        objName.SetParentRow(objPatient.Patients(0)) : objPatient.Names.AddName(objName)
+        objName.LastName = "Bill" & mstrRun : objName.FirstName = "Bo"
+        Dim frmBill As Form = PelreNex.HeroApplication.LoadForm(New PelreNex.Bill, Nothing)
+        CType(frmBill, _Interface.IData).DataSet = objPatient
+        Dim ctlInvoice As Object = Item(Of Object)(frmBill, "Invoice")
+        Item(Of ComboBox)(ctlInvoice, "cboType").SelectedIndex = 0
+        Dim ctlGrid As PelreNex.Grid = Item(Of PelreNex.Grid)(ctlInvoice, "ctlGrid")
+        ctlGrid.RowCount += 1
+        ctlGrid(0, 0) = Today : ctlGrid(0, 1) = "A001" : ctlGrid(0, 3) = "A" : ctlGrid(0, 7) = 1 : ctlGrid(0, 10) = 30D
+        frmBill.Activate()
+        Assert.True(PelreNex.HeroApplication.Save(), "the bill was not saved: " & String.Join(" | ", mobjAnswers.Messages))
+        Dim strInvoiceNo As String = Item(Of Label)(ctlInvoice, "lblInvoiceNo").Text
+        frmBill.Close()
+        Menu("mnuFileListBill")
+        Dim frmBills As Form = mfrmMain.MdiChildren(mfrmMain.MdiChildren.Length - 1)
+        Item(Of ComboBox)(frmBills, "cboStatus").Text = "Open"
+        Dim dtmEnd As Date = Now.AddSeconds(30)
+        Do Until Item(Of PelreNex.Grid)(frmBills, "ctlGrid").RowCount > 0 Or Now > dtmEnd
+            Application.DoEvents()
+        Loop
+        Return Tuple.Create(frmBills, New String() {"Bill" & mstrRun, strInvoiceNo})
+    End Function
+
+    ''' <summary>The record's window made the active one, then the File menu command.</summary>
+    Private Sub Output(ByVal frmRecord As Form, ByVal strMenu As String)
+        frmRecord.Activate()
+        Dim dtmEnd As Date = Now.AddSeconds(5)
+        Do Until mfrmMain.ActiveMdiChild Is frmRecord Or Now > dtmEnd
+            Application.DoEvents()
+        Loop
+        Menu(strMenu)
+    End Sub
+
+    ''' <summary>The file once its writer is done with it (the job writes it on its own thread).</summary>
     Private Shared Function WaitForFile(ByVal strPathNFile As String) As String
+        Dim lngLength As Long = -1
         Dim dtmEnd As Date = Now.AddSeconds(60)
         Do Until Now > dtmEnd
-            Try
-                If IO.File.Exists(strPathNFile) AndAlso New IO.FileInfo(strPathNFile).Length > 0 Then Return IO.File.ReadAllText(strPathNFile)
-            Catch objException As IO.IOException
-            End Try
+            Application.DoEvents()
             Threading.Thread.Sleep(500)
+            If IO.File.Exists(strPathNFile) Then
+                Dim lngNow As Long = New IO.FileInfo(strPathNFile).Length
+                If lngNow > 0 And lngNow = lngLength Then Exit Do
+                lngLength = lngNow
+            End If
         Loop
-        Return ""
+        Return strPathNFile
     End Function
 
-    <Fact>
-    Public Sub ExportTextOfTheListHoldsItsPatients()
-        Dim strPathNFile As String = IO.Path.Combine(IO.Path.GetTempPath(), mstrCode & ".txt")
-        Print(PrintType.Text, Function(frmForm) DialogAnswers.SaveAs(frmForm, strPathNFile))
-
-        Dim strText As String = WaitForFile(strPathNFile)
-        Threading.Thread.Sleep(1000)
-        strText = IO.File.ReadAllText(strPathNFile)
-        Assert.Contains(mstrLastName, strText)
-        Assert.Contains("Ann", strText)
-        Assert.Contains("Bob", strText)
-        IO.File.Delete(strPathNFile)
+    ''' <summary>File›Export of each kind to the file the save dialog is given; the file's text holds the record's values.</summary>
+    Private Sub Export(ByVal strMenu As String, ByVal strExtension As String, Optional ByVal objRead As Func(Of String, String) = Nothing)
+        For Each objRecord As Tuple(Of Form, String()) In {PatientRecord(), BillList()}
+            Dim strPathNFile As String = IO.Path.Combine(IO.Path.GetTempPath(), mstrLastName & objRecord.Item1.Name & strExtension)
+            mobjAnswer = Function(frmForm) DialogAnswers.SaveAs(frmForm, strPathNFile)
+            Output(objRecord.Item1, strMenu)
+            Dim strText As String = If(objRead, AddressOf IO.File.ReadAllText)(WaitForFile(strPathNFile))
+            IO.File.Delete(strPathNFile)
+            For Each strValue As String In objRecord.Item2
+                Assert.Contains(strValue, strText)
+            Next
+        Next
+        Assert.Empty(mobjAnswers.Messages)
     End Sub
 
     <Fact>
-    Public Sub FaxWithoutANumberAsksForOneThenGoesToTheOutboxWithTheList()
-        Dim intTries As Integer
-        Dim lstMessages As List(Of String) = Print(PrintType.PdfFax, _
-            Function(frmForm)
-                If Not TypeOf frmForm Is PelreNex.Fax Then Return False
-                intTries += 1
-                If intTries > 1 Then DialogAnswers.Find(Of TextBox)(frmForm, "txtTo").Text = "4165550100,Front desk"
-                DialogAnswers.Find(Of TextBox)(frmForm, "txtSubject").Text = mstrCode
-                DialogAnswers.Find(Of RadioButton)(frmForm, "radRtf").Checked = True
-                DialogAnswers.Find(Of Button)(frmForm, "cmdOK").PerformClick()
-                Return True
-            End Function)
+    Public Sub ExportPdfHoldsTheRecords()
+        ' the page text stands uncompressed in the file
+        Export("mnuFileExportPdf", ".pdf", Function(strPathNFile) IO.File.ReadAllText(strPathNFile, Text.Encoding.GetEncoding(28591)))
+    End Sub
 
-        Assert.Equal("Please specify a To fax #.", Assert.Single(lstMessages))
-        Dim strOutbox As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "FaxOutbox")
-        Dim strFax As String = ""
-        Dim dtmEnd As Date = Now.AddSeconds(60)
-        Do Until Len(strFax) Or Now > dtmEnd
-            Threading.Thread.Sleep(500)
-            If IO.Directory.Exists(strOutbox) Then
-                For Each strFile As String In IO.Directory.GetFiles(strOutbox, "Fax.txt", IO.SearchOption.AllDirectories)
-                    If IO.File.ReadAllText(strFile).Contains(mstrCode) Then strFax = strFile
-                Next
-            End If
-        Loop
-        Assert.Contains("Recipient" & vbTab & "4165550100" & vbTab & "Front desk", IO.File.ReadAllText(strFax))
-        Dim strDocument As String = Assert.Single(IO.Directory.GetFiles(IO.Path.GetDirectoryName(strFax), "*.rtf"))
-        Assert.Contains(mstrLastName, IO.File.ReadAllText(strDocument))
+    <Fact>
+    Public Sub ExportRtfHoldsTheRecords()
+        Export("mnuFileExportRtf", ".rtf")
+    End Sub
+
+    <Fact>
+    Public Sub ExportTextHoldsTheRecords()
+        Export("mnuFileExportText", ".txt")
+    End Sub
+
+    <Fact>
+    Public Sub ExportXlsHoldsTheRecords()
+        Export("mnuFileExportXls", ".xls", Function(strPathNFile)
+                                               Using objStream As New IO.FileStream(strPathNFile, IO.FileMode.Open)
+                                                   Dim objSheet As NPOI.SS.UserModel.ISheet = New NPOI.HSSF.UserModel.HSSFWorkbook(objStream).GetSheetAt(0)
+                                                   Return String.Join(" ", Enumerable.Range(0, objSheet.LastRowNum + 1).Where(Function(i) objSheet.GetRow(i) IsNot Nothing) _
+                                                       .SelectMany(Function(i) objSheet.GetRow(i).Cells).Select(Function(c) c.ToString()))
+                                               End Using
+                                           End Function)
+    End Sub
+
+    <Fact>
+    Public Sub ExportXmlHoldsTheRecordsData()
+        Export("mnuFileExportXml", ".xml")
+    End Sub
+
+    <Fact>
+    Public Sub PreviewShowsTheRecordsPagesInAWindowOfTheMainWindow()
+        Dim intPreviews As Integer
+        For Each objRecord As Tuple(Of Form, String()) In {PatientRecord(), BillList()}
+            Output(objRecord.Item1, "mnuFilePrintPreview")
+            intPreviews += 1
+            Dim frmPreviews As PelreNex.PrintPreview() = mfrmMain.MdiChildren.OfType(Of PelreNex.PrintPreview).ToArray
+            Assert.Equal(intPreviews, frmPreviews.Length)
+            ' the pages the viewer shows, as text
+            Dim strPathNFile As String = IO.Path.Combine(IO.Path.GetTempPath(), mstrLastName & ".preview")
+            Call New DataDynamics.ActiveReports.Export.Text.TextExport().Export( _
+                DialogAnswers.Find(Of DataDynamics.ActiveReports.Viewer.Viewer)(frmPreviews.Last, "objViewer").Document, strPathNFile)
+            Dim strText As String = IO.File.ReadAllText(strPathNFile)
+            IO.File.Delete(strPathNFile)
+            For Each strValue As String In objRecord.Item2
+                Assert.Contains(strValue, strText)
+            Next
+        Next
+        Assert.Empty(mobjAnswers.Messages)
     End Sub
 
     ''' <summary>A mail server for one message: the SMTP dialogue of a client that sends it, and the message's text.</summary>
@@ -251,40 +315,182 @@ Public Class OutputTests
         Return objText.ToString
     End Function
 
+    ''' <summary>The text of the mail's uuencoded attachment (the lines between begin and end).</summary>
+    Private Shared Function UUDecode(ByVal strMail As String) As String
+        Dim lstBytes As New List(Of Byte)
+        Dim strLines() As String = strMail.Split(New String() {vbCrLf, vbLf}, StringSplitOptions.None)
+        Dim intLine As Integer = Array.FindIndex(strLines, Function(strLine) strLine.StartsWith("begin ")) + 1
+        Do While intLine > 0 AndAlso intLine < strLines.Length AndAlso strLines(intLine) <> "end"
+            Dim strLine As String = strLines(intLine)
+            If strLine.Length > 0 Then
+                Dim intCount As Integer = (AscW(strLine(0)) - 32) And 63
+                For intChar As Integer = 1 To strLine.Length - 4 Step 4
+                    Dim intBits As Integer = 0
+                    For intI As Integer = 0 To 3
+                        intBits = (intBits << 6) Or ((AscW(strLine(intChar + intI)) - 32) And 63)
+                    Next
+                    For intI As Integer = 2 To 0 Step -1
+                        If intCount > 0 Then lstBytes.Add(CByte((intBits >> (8 * intI)) And 255)) : intCount -= 1
+                    Next
+                Next
+            End If
+            intLine += 1
+        Loop
+        Return Text.Encoding.ASCII.GetString(lstBytes.ToArray)
+    End Function
+
     <Fact>
-    Public Sub EmailSendsTheListAsAnAttachmentToTheMailServer()
+    Public Sub EmailSendsTheRecordAsAnAttachmentToTheMailServer()
         Dim objListener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 25)
         objListener.Start()
         Try
-            Dim objMail As Threading.Tasks.Task(Of String) = Threading.Tasks.Task.Run(Function() ReceiveMail(objListener))
-            Print(PrintType.PdfAttachment, _
-                Function(frmForm)
-                    If Not TypeOf frmForm Is PelreNex.Email Then Return False
-                    DialogAnswers.Find(Of TextBox)(frmForm, "txtTo").Text = "doctor@example.com"
-                    DialogAnswers.Find(Of TextBox)(frmForm, "txtAttach").Text = mstrCode
-                    DialogAnswers.Find(Of TextBox)(frmForm, "txtSubject").Text = "Patients " & mstrCode
-                    DialogAnswers.Find(Of RadioButton)(frmForm, "radRtf").Checked = True
-                    DialogAnswers.Find(Of Button)(frmForm, "cmdOK").PerformClick()
-                    Return True
-                End Function)
-
-            Assert.True(objMail.Wait(60000), "no mail came")
-            Assert.Contains("Patients " & mstrCode, objMail.Result)
-            Assert.Contains("doctor@example.com", objMail.Result)
-            Assert.Contains(mstrCode & ".rtf", objMail.Result)
+            For Each objRecord As Tuple(Of Form, String()) In {PatientRecord(), BillList()}
+                Dim objMail As Threading.Tasks.Task(Of String) = Threading.Tasks.Task.Run(Function() ReceiveMail(objListener))
+                mobjAnswer = Function(frmForm)
+                                 If Not TypeOf frmForm Is PelreNex.Email Then Return False
+                                 DialogAnswers.Find(Of TextBox)(frmForm, "txtTo").Text = "doctor@example.com"
+                                 DialogAnswers.Find(Of TextBox)(frmForm, "txtAttach").Text = mstrLastName & objRecord.Item1.Name
+                                 DialogAnswers.Find(Of TextBox)(frmForm, "txtSubject").Text = "Report " & mstrRun
+                                 DialogAnswers.Find(Of RadioButton)(frmForm, "radRtf").Checked = True
+                                 DialogAnswers.Find(Of Button)(frmForm, "cmdOK").PerformClick()
+                                 Return True
+                             End Function
+                Output(objRecord.Item1, "mnuFileEMail")
+                Dim dtmEnd As Date = Now.AddSeconds(60)
+                Do Until objMail.IsCompleted Or Now > dtmEnd
+                    Application.DoEvents()
+                Loop
+                Assert.True(objMail.IsCompleted, "no mail came")
+                Assert.Contains("Report " & mstrRun, objMail.Result)
+                Assert.Contains("doctor@example.com", objMail.Result)
+                Assert.Contains(mstrLastName & objRecord.Item1.Name & ".rtf", objMail.Result)
+                Dim strText As String = UUDecode(objMail.Result)
+                For Each strValue As String In objRecord.Item2
+                    Assert.Contains(strValue, strText)
+                Next
+            Next
         Finally
             objListener.Stop()
         End Try
+        Assert.Empty(mobjAnswers.Messages)
+    End Sub
+
+    ''' <summary>The fax stand-in's outbox entry (Fax.txt and the document) whose subject is strSubject.</summary>
+    Private Shared Function Outbox(ByVal strSubject As String) As String
+        Dim strOutbox As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "FaxOutbox")
+        Dim dtmEnd As Date = Now.AddSeconds(60)
+        Do Until Now > dtmEnd
+            Application.DoEvents()
+            Threading.Thread.Sleep(500)
+            If IO.Directory.Exists(strOutbox) Then
+                For Each strFile As String In IO.Directory.GetFiles(strOutbox, "Fax.txt", IO.SearchOption.AllDirectories)
+                    If IO.File.ReadAllText(strFile).Contains("Subject" & vbTab & strSubject) Then Return IO.Path.GetDirectoryName(strFile)
+                Next
+            End If
+        Loop
+        Return strOutbox
+    End Function
+
+    <Fact>
+    Public Sub FaxPutsTheRecordInTheOutboxForItsRecipient()
+        For Each objRecord As Tuple(Of Form, String()) In {PatientRecord(), BillList()}
+            Dim strSubject As String = mstrRun & objRecord.Item1.Name
+            mobjAnswer = Function(frmForm)
+                             If Not TypeOf frmForm Is PelreNex.Fax Then Return False
+                             DialogAnswers.Find(Of TextBox)(frmForm, "txtTo").Text = "4165550100,Front desk"
+                             DialogAnswers.Find(Of TextBox)(frmForm, "txtSubject").Text = strSubject
+                             DialogAnswers.Find(Of RadioButton)(frmForm, "radRtf").Checked = True
+                             DialogAnswers.Find(Of Button)(frmForm, "cmdOK").PerformClick()
+                             Return True
+                         End Function
+            Output(objRecord.Item1, "mnuFileFax")
+            Dim strFax As String = Outbox(strSubject)
+            Assert.Contains("Recipient" & vbTab & "4165550100" & vbTab & "Front desk", IO.File.ReadAllText(IO.Path.Combine(strFax, "Fax.txt")))
+            Dim strText As String = IO.File.ReadAllText(Assert.Single(IO.Directory.GetFiles(strFax, "*.rtf")))
+            For Each strValue As String In objRecord.Item2
+                Assert.Contains(strValue, strText)
+            Next
+        Next
+        Assert.Empty(mobjAnswers.Messages)
     End Sub
 
     <Fact>
-    Public Sub PreviewOpensTheListsPagesInAWindowOfTheMainWindow()
-        Print(PrintType.Preview, Function(frmForm) False, _
-            Sub(frmMain)
-                Dim frmPreview As Form = Assert.Single(frmMain.MdiChildren)
-                Assert.IsType(Of PelreNex.PrintPreview)(frmPreview)
-                Assert.NotEmpty(DialogAnswers.Find(Of DataDynamics.ActiveReports.Viewer.Viewer)(frmPreview, "objViewer").Document.Pages)
-            End Sub)
+    Public Sub FaxWithoutANumberAsksForOne()
+        Dim frmRecord As Form = PatientRecord().Item1
+        Dim intTries As Integer
+        mobjAnswer = Function(frmForm)
+                         If Not TypeOf frmForm Is PelreNex.Fax Then Return False
+                         intTries += 1
+                         DialogAnswers.Find(Of Button)(frmForm, If(intTries = 1, "cmdOK", "cmdCancel")).PerformClick()
+                         Return True
+                     End Function
+        Output(frmRecord, "mnuFileFax")
+        Assert.Equal(2, intTries)
+        Assert.Equal("Please specify a To fax #.", Assert.Single(mobjAnswers.Messages))
+    End Sub
+
+    <Fact>
+    Public Sub ABillListWithoutAProviderAsksForOne()
+        GetType(PelreNex.HeroApplication).GetField("mobjProviderDataSet", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(mfrmMain, Nothing)
+        Menu("mnuFileListBill")
+        Output(mfrmMain.MdiChildren.Last, "mnuFilePrint")
+        Assert.Equal("Please select a Provider before running a report.", Assert.Single(mobjAnswers.Messages))
+    End Sub
+
+    ''' <summary>The machine's printer whose device is a file (lpstat -v), and that file.</summary>
+    Private Shared Function FilePrinter() As String()
+        Dim objInfo As New Diagnostics.ProcessStartInfo("lpstat", "-v") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using objProcess As Diagnostics.Process = Diagnostics.Process.Start(objInfo)
+            For Each strLine As String In objProcess.StandardOutput.ReadToEnd.Split(ControlChars.Lf)
+                Dim objMatch As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(strLine, "^device for (.+): (file:)?//(/.+)$")
+                If objMatch.Success Then Return New String() {objMatch.Groups(1).Value, objMatch.Groups(3).Value}
+            Next
+        End Using
+        Throw New Xunit.Sdk.XunitException("no printer prints to a file on this machine (lpstat -v)")
+    End Function
+
+    ''' <summary>The text of a PostScript file (ps2ascii).</summary>
+    Private Shared Function PostScriptText(ByVal strPathNFile As String) As String
+        Dim objInfo As New Diagnostics.ProcessStartInfo("ps2ascii", """" & strPathNFile & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using objProcess As Diagnostics.Process = Diagnostics.Process.Start(objInfo)
+            Return objProcess.StandardOutput.ReadToEnd
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub PrintSendsTheRecordsToThePrinterAndCopiesChosenInPrinterSetup()
+        Dim strPrinter() As String = FilePrinter()
+        Dim objKey As RegistryKey = PelreNex.HeroApplication.RegistryKey(mfrmMain)
+        Dim objOld() As Object = {objKey.GetValue("PrinterName"), objKey.GetValue("PrintCopies")}
+        Try
+            mobjAnswer = Function(frmForm)
+                             ' Mono's print dialog: the printer, the number of copies, OK
+                             Dim lstControls As List(Of Control) = DialogAnswers.Descendants(frmForm)
+                             Dim objCopies As NumericUpDown = lstControls.OfType(Of NumericUpDown).FirstOrDefault
+                             If objCopies Is Nothing Then Return False
+                             lstControls.OfType(Of ComboBox).First.SelectedItem = strPrinter(0)
+                             objCopies.Value = 2
+                             lstControls.OfType(Of Button).First(Function(c) c.Text = "OK").PerformClick()
+                             Return True
+                         End Function
+            Menu("mnuFilePrinterSetup")
+            Assert.Equal(strPrinter(0), CStr(objKey.GetValue("PrinterName")))
+            Assert.Equal(2, CInt(objKey.GetValue("PrintCopies")))
+            For Each objRecord As Tuple(Of Form, String()) In {PatientRecord(), BillList()}
+                IO.File.Delete(strPrinter(1))
+                Output(objRecord.Item1, "mnuFilePrint")
+                Dim strText As String = PostScriptText(WaitForFile(strPrinter(1)))
+                For Each strValue As String In objRecord.Item2
+                    Assert.Contains(strValue, strText)
+                Next
+                ' the two copies
+                Assert.Equal(2, Text.RegularExpressions.Regex.Matches(strText, objRecord.Item2(0)).Count)
+            Next
+        Finally
+            If objOld(0) Is Nothing Then objKey.DeleteValue("PrinterName", False) Else objKey.SetValue("PrinterName", objOld(0))
+            If objOld(1) Is Nothing Then objKey.DeleteValue("PrintCopies", False) Else objKey.SetValue("PrintCopies", objOld(1))
+        End Try
+        Assert.Empty(mobjAnswers.Messages)
     End Sub
 
 End Class

@@ -111,12 +111,33 @@ Public Class PatientsTests
         Dim strLastName As String = "Pat" & Guid.NewGuid.ToString("N").Substring(0, 8)
         Dim frmPatient As Patient = NewPatient(strLastName, "Ann", CStr(1000000000L + New Random().Next(1, 99999999)))
         Assert.True(Save(frmPatient))
+        ' a second Save of the open window updates the same record
+        Item(Of TextBox)(Item(Of PatientDemographic)(frmPatient, "Demographic"), "txtFirstName").Text = "Anna"
+        Assert.True(Save(frmPatient))
         HeroApplication.SaveAndClose()
         Assert.Empty(mfrmMain.MdiChildren)
 
         Assert.Equal(1, OpenPatient("txtLastName", strLastName))
         frmPatient = Assert.IsType(Of Patient)(Assert.Single(mfrmMain.MdiChildren))
         Assert.Equal(strLastName, Item(Of TextBox)(Item(Of PatientDemographic)(frmPatient, "Demographic"), "txtLastName").Text)
+        Assert.Equal("Anna", Item(Of TextBox)(Item(Of PatientDemographic)(frmPatient, "Demographic"), "txtFirstName").Text)
+    End Sub
+
+    <Fact>
+    Public Sub NewPatientWithATakenHealthNumberIsRefused()
+        Dim strHealthNo As String = CStr(1000000000L + New Random().Next(1, 99999999))
+        NewPatient("Pat" & Guid.NewGuid.ToString("N").Substring(0, 8), "Bo", strHealthNo)
+        HeroApplication.SaveAndClose()
+        Dim frmPatient As Patient = NewPatient("Pat" & Guid.NewGuid.ToString("N").Substring(0, 8), "Bea", strHealthNo)
+        Dim strMessage As String = Nothing
+        OnDialog(Sub(frmBox As Form)
+                     strMessage = CStr(frmBox.GetType.GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(frmBox))
+                     frmBox.DialogResult = DialogResult.No
+                 End Sub)
+        Assert.False(Save(frmPatient))
+        Assert.StartsWith("NEW FAILED: Record with same identifier", strMessage)
+        frmPatient.Dispose()
+        Assert.Equal(1, OpenPatient("txtHealthNo", strHealthNo))
     End Sub
 
     <Fact>
@@ -125,48 +146,87 @@ Public Class PatientsTests
         Assert.Empty(mfrmMain.MdiChildren)
     End Sub
 
+    ''' <summary>Selects a chart tab as a user clicks it; its view reads through Patient.FetchData.</summary>
+    Private Shared Function Tab(ByVal frmPatient As Patient, ByVal strTab As String) As Grid
+        Item(Of TabControl)(frmPatient, "tabControl").SelectedTab = Item(Of TabPage)(frmPatient, "tab" & strTab)
+        Application.DoEvents()
+        Return Item(Of Grid)(Item(Of Object)(frmPatient, strTab), "ctlGrid")
+    End Function
+
     <Fact>
-    Public Sub ChartTabReadsItsView()
+    Public Sub ChartTabSavesAndReadsItsRows()
         Dim strLastName As String = "Pat" & Guid.NewGuid.ToString("N").Substring(0, 8)
         Dim frmPatient As Patient = NewPatient(strLastName, "Cy", "")
-        Assert.True(Save(frmPatient))
-        frmPatient.Close()
-        Assert.Equal(1, OpenPatient("txtLastName", strLastName))
-        frmPatient = CType(mfrmMain.MdiChildren(0), Patient)
-        Dim objDataSet As CdsDataSet = Item(Of CdsDataSet)(frmPatient, "mobjDataSet")
-        Dim objAlert As CdsDataSet.Alert = objDataSet.Alerts.NewAlert
-        objAlert.SetParentRow(objDataSet.Patients(0))
-        objAlert.Notes = "Latex " & strLastName
-        objDataSet.Alerts.AddAlert(objAlert)
-        Assert.True(Save(frmPatient))
-        frmPatient.Close()
+        Dim ctlAlert As Grid = Tab(frmPatient, "Alert")
+        ctlAlert.Col = 0
+        ctlAlert.Row = 0
+        ctlAlert.Item(0, 0) = "LATEX"
+        ctlAlert.Item(0, 2) = Today
+        ctlAlert.Item(0, 5) = "Latex " & strLastName
+        Dim ctlContact As Grid = Tab(frmPatient, "Contact")
+        ctlContact.Col = 0
+        ctlContact.Row = 0
+        ctlContact.Item(0, 0) = Today
+        ctlContact.Item(0, 1) = "EMERGENCY"
+        ctlContact.Item(0, 8) = "Kin" & strLastName
+        HeroApplication.SaveAndClose()
+        Assert.Empty(mfrmMain.MdiChildren)
 
         Assert.Equal(1, OpenPatient("txtLastName", strLastName))
-        frmPatient = CType(mfrmMain.MdiChildren(0), Patient)
-        Item(Of TabControl)(frmPatient, "tabControl").SelectedTab = Item(Of TabPage)(frmPatient, "tabAlert")
-        Application.DoEvents()
-        Dim objRead As CdsDataSet = Item(Of CdsDataSet)(Item(Of Object)(frmPatient, "Alert"), "mobjDataSet")
-        Assert.Equal("Latex " & strLastName, Assert.Single(objRead.Alerts).Notes)
+        ctlAlert = Tab(CType(mfrmMain.MdiChildren(0), Patient), "Alert")
+        Assert.Equal(1, ctlAlert.RowCount)
+        Assert.Equal("LATEX", ctlAlert.Item(0, 0))
+        Assert.Equal("Latex " & strLastName, ctlAlert.Item(0, 5))
+        ctlContact = Tab(CType(mfrmMain.MdiChildren(0), Patient), "Contact")
+        Assert.Equal(1, ctlContact.RowCount)
+        Assert.Equal("Kin" & strLastName, ctlContact.Item(0, 8))
     End Sub
 
-    <Fact(Skip:="the list read races the window under Mono and may hang (issue 10)")>
-    Public Sub PatientsListShowsThePatientsOfAStatus()
+    ''' <summary>The Patients list shown in strStatus once its read has run.</summary>
+    Private Shared Function Status(ByVal frmPatients As Patients, ByVal strStatus As String) As PatientsDataSet
+        Item(Of ComboBox)(frmPatients, "cboStatus").Text = strStatus
+        Dim dtmEnd As Date = Now.AddSeconds(20)
+        Do
+            Application.DoEvents()
+        Loop Until Not Item(Of Timer)(frmPatients, "objTimer").Enabled Or Now > dtmEnd
+        Return Item(Of PatientsDataSet)(frmPatients, "mobjDataSet")
+    End Function
+
+    <Fact>
+    Public Sub PatientsListShowsAStatusAndItsNamedLists()
+        Dim strList As String = "L" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim objCode As New CodeDataSet
+        objCode.Codes.AddCode(objCode.Codes.NewCode)
+        objCode.Codes(0).Code = strList
+        objCode.Codes(0).CodeTable = "PATIENTLIST"
+        objCode.Codes(0).Description = "Flu clinic"
+        Call New Proxy().Execute(New HeroMessage With {.InDataSet = 10, .Operation = Operation.Add, .Data = New Xml.XmlDataDocument(objCode)})
         Dim strLastName As String = "Pat" & Guid.NewGuid.ToString("N").Substring(0, 8)
-        NewPatient(strLastName, "Di", CStr(1000000000L + New Random().Next(1, 99999999)))
+        NewPatient(strLastName, "Ed", CStr(1000000000L + New Random().Next(1, 99999999)))
         HeroApplication.SaveAndClose()
+
         Menu("mnuFileListPatient")
         Dim frmPatients As Patients = Assert.IsType(Of Patients)(mfrmMain.ActiveMdiChild)
-        Item(Of ComboBox)(frmPatients, "cboStatus").Text = "Open"
-        Dim dtmEnd As Date = Now.AddSeconds(20)
-        Do Until Item(Of PatientsDataSet)(frmPatients, "mobjDataSet") IsNot Nothing Or Now > dtmEnd
-            Application.DoEvents()
-        Loop
-        Assert.Single(Item(Of PatientsDataSet)(frmPatients, "mobjDataSet").Names.Select("LastName = '" & strLastName & "'"))
+        Dim objOpen As PatientsDataSet = Status(frmPatients, "Open")
+        Dim objName As DataRow = Assert.Single(objOpen.Names.Select("LastName = '" & strLastName & "'"))
+        Item(Of Grid)(frmPatients, "ctlGrid").Row = objOpen.Patients.Rows.IndexOf(objName.GetParentRow(objOpen.Names.ParentRelations(0)))
+        OnDialog(Sub(frmLookUp As Form)
+                     Item(Of TextBox)(frmLookUp, "txtCode").Text = strList
+                     Item(Of Button)(frmLookUp, "cmdFind").PerformClick()
+                     Item(Of Button)(frmLookUp, "cmdOK").PerformClick()
+                 End Sub)
+        GetType(Control).GetMethod("OnDoubleClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Item(Of TextBox)(frmPatients, "txtList"), New Object() {EventArgs.Empty})
+        Assert.Equal(strList & " - Flu clinic", Item(Of TextBox)(frmPatients, "txtList").Text)
+        Item(Of Button)(frmPatients, "cmdInsert").PerformClick()
+        Assert.Equal(strLastName, Assert.Single(Status(frmPatients, "List").Names).LastName)
+        Item(Of Button)(frmPatients, "cmdDelete").PerformClick()
+        Assert.Empty(Status(frmPatients, "List").Names)
     End Sub
 
-    <Fact(Skip:="the chosen provider does not reach the toolbar yet (issue 10)")>
+    <Fact>
     Public Sub ProviderChosenShowsOnTheToolbar()
         Dim strLastName As String = "Doc" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim strProviderNo As String = CStr(New Random().Next(100000, 999999))
         Dim objDataSet As New ProviderDataSet
         objDataSet.EnforceConstraints = False
         objDataSet.Providers.AddProvider(objDataSet.Providers.NewProvider)
@@ -179,14 +239,19 @@ Public Class PatientsTests
         objNameType.SetParentRow(objName)
         objDataSet.NameTypes.AddNameType(objNameType)
         objNameType.Code = "Legal"
+        objNameType.CodeTable = "NAMETYPE"
         Dim objRole As ProviderDataSet.Role = objDataSet.Roles.NewRole
         objRole.SetParentRow(objDataSet.Providers(0))
         objDataSet.Roles.AddRole(objRole)
         Dim objRoleID As ProviderDataSet.RoleID = objDataSet.RoleIDs.NewRoleID
         objRoleID.SetParentRow(objRole)
         objDataSet.RoleIDs.AddRoleID(objRoleID)
-        objRoleID.Identifier = "012345"
+        objRoleID.Identifier = strProviderNo
         objRoleID.SubIdentifier = "00"
+        Dim objRoleType As ProviderDataSet.RoleType = objDataSet.RoleTypes.NewRoleType
+        objRoleType.SetParentRow(objRole)
+        objDataSet.RoleTypes.AddRoleType(objRoleType)
+        objRoleType.Code = "GP"
         Dim objMessage As New HeroMessage With {.InDataSet = 13, .Operation = Operation.Add, .Data = New Xml.XmlDataDocument(objDataSet)}
         Assert.True(CInt(New Proxy().Execute(objMessage).RetValue) > 0)
 
@@ -196,7 +261,7 @@ Public Class PatientsTests
                      Item(Of Button)(frmFind, "cmdOK").PerformClick()
                  End Sub)
         Menu("mnuFileProvider")
-        Assert.Equal(strLastName & ", Eve - 012345.00", Item(Of Control)(mfrmMain, "lblProvider").Text)
+        Assert.Equal(strLastName & ", Eve - " & strProviderNo & ".00 - GP", Item(Of Control)(mfrmMain, "lblProvider").Text)
         Assert.Equal(strLastName, Assert.Single(HeroApplication.Provider.Names).LastName)
     End Sub
 
@@ -208,7 +273,7 @@ Public Class PatientsTests
         Application.DoEvents()
     End Sub
 
-    <Fact(Skip:="the card reader patient leaves typed columns empty (issue 10)")>
+    <Fact>
     Public Sub CardSwipeCreatesThenFindsThePatient()
         Dim strHealthNo As String = CStr(1000000000L + New Random().Next(1, 99999999))
         Dim strLastName As String = "Card" & Guid.NewGuid.ToString("N").Substring(0, 6)

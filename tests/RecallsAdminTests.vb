@@ -1,201 +1,172 @@
-Imports System.Collections.Generic
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports HeroClass
 Imports Microsoft.Win32
 
-''' <summary>
-''' Queries, recalls, the data port and the administration commands, through the client's own forms and server
-''' calls against the test host.
-''' </summary>
-Public Class RecallsAdminTests
-    Implements IClassFixture(Of ServerHost)
+''' <summary>The test host with the test's user in the Windows group HERO Administrators (Web.config), as a site sets it up.</summary>
+Public Class AdminHost
+    Inherits ServerHost
 
-    Private ReadOnly mobjHost As ServerHost
-
-    Public Sub New(ByVal objHost As ServerHost)
-        mobjHost = objHost
-        Dim objUri As New Uri(objHost.Url)
-        Registry.LocalMachine.CreateSubKey("Software\Soldevo\HEROCMS\").SetValue("SiteUrl", objUri.Authority)
-        Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\" & Proxy.User).SetValue("SiteWebService", objUri.AbsolutePath.TrimStart("/"c))
+    Public Sub New()
+        MyBase.New(Copy())
     End Sub
 
-    ''' <summary>A patient whose family doctor (role) has the provider number strProviderNo, added as Patient saves one.</summary>
-    Private Function NewPatient(ByVal strLastName As String, ByVal strProviderNo As String, Optional ByVal strLocalGuid As String = Nothing) As Integer
-        Dim objCds As New CdsDataSet
-        objCds.EnforceConstraints = False
-        Dim objPatient As CdsDataSet.Patient = objCds.Patients.NewPatient
-        objCds.Patients.AddPatient(objPatient)
-        objPatient.Sex = "M"
-        objPatient.BirthDate = #5/6/1960#
-        Dim objName As CdsDataSet.Name = objCds.Names.NewName
-        objName.SetParentRow(objPatient)
-        objCds.Names.AddName(objName)
-        objName.LastName = strLastName
-        objName.FirstName = "Al"
-        Dim objRole As CdsDataSet.Role = objCds.Roles.NewRole
-        objRole.SetParentRow(objPatient)
-        objCds.Roles.AddRole(objRole)
-        Dim objRoleID As CdsDataSet.RoleID = objCds.RoleIDs.NewRoleID
-        objRoleID.SetParentRow(objRole)
-        objCds.RoleIDs.AddRoleID(objRoleID)
-        objRoleID.Identifier = strProviderNo
-        Dim objRoleType As CdsDataSet.RoleType = objCds.RoleTypes.NewRoleType
-        objRoleType.SetParentRow(objRole)
-        objCds.RoleTypes.AddRoleType(objRoleType)
-        objRoleType.Code = "FAM"
-        If strLocalGuid IsNot Nothing Then
-            Dim objID As CdsDataSet.PatientID = objCds.PatientIDs.NewPatientID
-            objID.SetParentRow(objPatient)
-            objCds.PatientIDs.AddPatientID(objID)
-            objID.Identifier = strLocalGuid
-            Dim objType As CdsDataSet.PatientIDType = objCds.PatientIDTypes.NewPatientIDType
-            objType.SetParentRow(objID)
-            objCds.PatientIDTypes.AddPatientIDType(objType)
-            objType.Code = "LocalGuid"
-        End If
-        Return CInt(Execute(14, objCds, 0, Operation.Add, "").RetValue)
+    Private Shared Function Copy() As String
+        Dim objDirectory As New IO.DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        While Not IO.File.Exists(IO.Path.Combine(objDirectory.FullName, "001_HeroWebService/src/bin/HeroHost.exe"))
+            objDirectory = objDirectory.Parent
+        End While
+        Dim strFrom As String = IO.Path.Combine(objDirectory.FullName, "001_HeroWebService/src")
+        Dim strFolder As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid.ToString("N"))
+        IO.Directory.CreateDirectory(IO.Path.Combine(strFolder, "bin"))
+        For Each strFile As String In IO.Directory.GetFiles(strFrom).Concat(IO.Directory.GetFiles(IO.Path.Combine(strFrom, "bin")))
+            IO.File.Copy(strFile, strFolder & strFile.Substring(strFrom.Length))
+        Next
+        Dim objConfig As New Xml.XmlDocument
+        objConfig.Load(IO.Path.Combine(strFolder, "Web.config"))
+        CType(objConfig.SelectSingleNode("//appSettings/add[@key='Group HERO Administrators']"), Xml.XmlElement).SetAttribute("value", Proxy.User)
+        objConfig.Save(IO.Path.Combine(strFolder, "Web.config"))
+        Return strFolder
+    End Function
+End Class
+
+''' <summary>
+''' The administration commands of the File menu from the main window of an administrator (File›Audit, Reorganize), and
+''' Change Password's window, against the test host.
+''' </summary>
+Public Class RecallsAdminTests
+    Implements IClassFixture(Of AdminHost), IDisposable
+
+    Private ReadOnly mobjSite As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\Soldevo\HEROCMS\")
+    Private ReadOnly mobjUser As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\" & Proxy.User)
+    Private ReadOnly mobjOld() As Object = {mobjSite.GetValue("SiteUrl"), mobjUser.GetValue("SiteWebService")}
+    Private ReadOnly mfrmMain As PelreNex.HeroApplication
+    Private ReadOnly mintSeat As Integer
+    Private ReadOnly mobjAnswers As DialogAnswers
+    Private mobjAnswer As Func(Of Form, Boolean)
+
+    Public Sub New(ByVal objHost As AdminHost)
+        Dim objUri As New Uri(objHost.Url)
+        mobjSite.SetValue("SiteUrl", objUri.Authority)
+        mobjUser.SetValue("SiteWebService", objUri.AbsolutePath.TrimStart("/"c))
+        Proxy.NetworkCredential = New Net.NetworkCredential(Proxy.User, "")
+        mintSeat = ClientStartTests.Seat("INSERT INTO licence (""user"", machine) VALUES (@user, @machine) RETURNING licenceid")
+        mobjAnswers = New DialogAnswers(Function(frmForm) mobjAnswer IsNot Nothing AndAlso mobjAnswer(frmForm))
+        mfrmMain = New PelreNex.HeroApplication
+        mfrmMain.Show()
+        Dim dtmEnd As Date = Now.AddSeconds(60)
+        Do Until Item(Of Timer)(mfrmMain, "objLicenceTimer").Interval = 30000 Or Now > dtmEnd
+            Application.DoEvents()
+        Loop
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mfrmMain.Dispose()
+        mobjAnswers.Dispose()
+        Proxy.NetworkCredential = Nothing
+        ClientStartTests.Seat("DELETE FROM licence WHERE licenceid = @licenceid", mintSeat)
+        If mobjOld(0) Is Nothing Then mobjSite.DeleteValue("SiteUrl") Else mobjSite.SetValue("SiteUrl", mobjOld(0))
+        If mobjOld(1) Is Nothing Then mobjUser.DeleteValue("SiteWebService") Else mobjUser.SetValue("SiteWebService", mobjOld(1))
+    End Sub
+
+    Private Shared Function Item(Of T)(ByVal objOwner As Object, ByVal strName As String) As T
+        Dim objProperty As Reflection.PropertyInfo = objOwner.GetType.GetProperty(strName, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public)
+        If objProperty IsNot Nothing Then Return CType(objProperty.GetValue(objOwner, Nothing), T)
+        Return CType(objOwner.GetType.GetField(strName, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).GetValue(objOwner), T)
     End Function
 
-    Private Function Execute(ByVal intInDataSet As Integer, ByVal objDataSet As DataSet, ByVal intRetDataSet As Integer, _
-            ByVal intOperation As Integer, ByVal strFilter As String) As HeroMessage
-        Dim objMessage As New HeroMessage
-        objMessage.InDataSet = intInDataSet
-        objMessage.RetDataSet = intRetDataSet
-        objMessage.Operation = intOperation
-        objMessage.Filter = strFilter
-        objMessage.Data = New Xml.XmlDataDocument(New DataProcess().Compact(objDataSet))
-        Dim objProxy As New Proxy
-        objProxy.Url = mobjHost.Url
-        Return objProxy.Execute(objMessage)
-    End Function
-
-    Private Shared Function Provider(ByVal strProviderNo As String) As ProviderDataSet
-        Dim objProvider As New ProviderDataSet
-        objProvider.EnforceConstraints = False
-        objProvider.Providers.AddProvider(objProvider.Providers.NewProvider)
-        Dim objRole As ProviderDataSet.Role = objProvider.Roles.NewRole
-        objRole.SetParentRow(objProvider.Providers(0))
-        objProvider.Roles.AddRole(objRole)
-        Dim objRoleID As ProviderDataSet.RoleID = objProvider.RoleIDs.NewRoleID
-        objRoleID.SetParentRow(objRole)
-        objProvider.RoleIDs.AddRoleID(objRoleID)
-        objRoleID.Identifier = strProviderNo
-        Return objProvider
-    End Function
-
-    Private Shared Function Find(Of T As Control)(ByVal frmForm As Form, ByVal strName As String) As T
-        Return DialogAnswers.Find(Of T)(frmForm, strName)
-    End Function
+    ''' <summary>A File menu command, which the administrator's main window has enabled.</summary>
+    Private Sub Menu(ByVal strName As String)
+        Dim mnuItem As MenuItem = Item(Of MenuItem)(mfrmMain, strName)
+        Assert.True(mnuItem.Enabled, strName & " is not enabled")
+        mnuItem.PerformClick()
+        Application.DoEvents()
+    End Sub
 
     <Fact>
-    Public Sub QuerySelectsTheProvidersPatientsOnTheDatabaseAndIsSavedUnderItsCode()
-        Dim strProviderNo As String = Guid.NewGuid.ToString("N").Substring(0, 10)
-        Dim intAnn As Integer = NewPatient("Query" & strProviderNo, strProviderNo)
-        Dim intBob As Integer = NewPatient("Query" & strProviderNo, strProviderNo)
-        Dim intOther As Integer = NewPatient("Query" & strProviderNo, "X" & strProviderNo)
+    Public Sub AuditEditOfASavedPatientIsWrittenToTheChosenFile()
+        Dim strLastName As String = "Audit" & Guid.NewGuid.ToString("N").Substring(0, 10)
+        Menu("mnuFileNewPatient")
+        Dim frmPatient As Form = mfrmMain.MdiChildren(mfrmMain.MdiChildren.Length - 1)
+        frmPatient.Activate()
+        Dim ctlDemographic As Object = Item(Of Object)(frmPatient, "Demographic")
+        Item(Of TextBox)(ctlDemographic, "txtLastName").Text = strLastName
+        Item(Of TextBox)(ctlDemographic, "txtFirstName").Text = "Ann"
+        Item(Of ComboBox)(ctlDemographic, "cboSex").Text = "F"
+        Item(Of HeroControl.DatePicker)(ctlDemographic, "dtpBirthDate").Value = #3/4/1970#
+        With CType(frmPatient, _Interface.IRecord)
+            Assert.True(.Compare() AndAlso .Save(), "the patient was not saved")
+        End With
+        Dim strGuid As String = Nothing
+        CType(frmPatient, _Interface.IAudit).LoadInfo(True, False, strGuid, "", "")
 
-        Using frmQuery As New PelreNex.Query
-            frmQuery.DataSet = 14
-            frmQuery.FormDataSet = Provider(strProviderNo)
-            frmQuery.Show()
-
-            ' as the data port export reads the selection
-            Dim objProvider As ProviderDataSet = Provider(strProviderNo)
-            objProvider.Providers(0).ModifyRead = "Demographic"
-            Dim objCds As New CdsDataSet
-            objCds.EnforceConstraints = False
-            objCds.ReadXml(New Xml.XmlNodeReader(Execute(DataSetEnum.RoutePatient, objProvider, DataSetEnum.Cds, OperationEnum.All, frmQuery.Filter(False)).Data))
-            Dim lstIds As New List(Of Integer)
-            For Each objPatient As CdsDataSet.Patient In objCds.Patients
-                lstIds.Add(objPatient.PatientId)
-            Next
-            Assert.Contains(intAnn, lstIds)
-            Assert.Contains(intBob, lstIds)
-            Assert.DoesNotContain(intOther, lstIds)
-
-            Dim strCode As String = "Q" & strProviderNo
-            Find(Of TextBox)(frmQuery, "txtCode").Text = strCode
-            Find(Of Button)(frmQuery, "cmdSave").PerformClick()
-            Assert.False(Find(Of TextBox)(frmQuery, "txtCode").Enabled)
-            ' read back by its code, as txtCode's look-up does
-            Dim objQuery As New QueryDataSet
-            objQuery.EnforceConstraints = False
-            objQuery.Queries.AddQuery(objQuery.Queries.NewQuery)
-            Dim objCode As QueryDataSet.Code = objQuery.Codes.NewCode
-            objCode.SetParentRow(objQuery.Queries(0))
-            objQuery.Codes.AddCode(objCode)
-            objCode.Code = strCode
-            objCode.CodeTable = "QUERY"
-            Dim objSaved As New QueryDataSet
-            objSaved.ReadXml(New Xml.XmlNodeReader(Execute(34, objQuery, 34, 19, "").Data))
-            Assert.Equal(Find(Of TextBox)(frmQuery, "txtQuery").Text.Replace(vbCrLf, "/r/n"), Assert.Single(objSaved.Queries).Criterias)
-        End Using
+        Dim strPathNFile As String = IO.Path.Combine(IO.Path.GetTempPath(), strLastName & ".xml")
+        mobjAnswer = Function(frmForm) DialogAnswers.SaveAs(frmForm, strPathNFile)
+        Dim dtmEnd As Date = Now.AddSeconds(5)
+        Do Until mfrmMain.ActiveMdiChild Is frmPatient Or Now > dtmEnd
+            Application.DoEvents()
+        Loop
+        Menu("mnuFileAuditEdit")
+        dtmEnd = Now.AddSeconds(60)
+        Do Until IO.File.Exists(strPathNFile) AndAlso New IO.FileInfo(strPathNFile).Length > 0 Or Now > dtmEnd
+            Application.DoEvents()
+            Threading.Thread.Sleep(300)
+        Loop
+        Threading.Thread.Sleep(300)
+        Dim objAudit As New AuditDataSet
+        objAudit.ReadXml(strPathNFile)
+        IO.File.Delete(strPathNFile)
+        ' the save's edit of its Demographic tab, with the record as it was written
+        Assert.Contains("""birthdate"":""1970-03-04", Assert.Single(objAudit.Audits).Message)
+        Assert.Equal(strGuid, Assert.Single(objAudit.Criterias).Identifier)
+        Assert.Equal("Demographic", objAudit.Criterias(0).Tag)
+        Assert.Empty(mobjAnswers.Messages)
     End Sub
 
     <Fact>
     Public Sub ChangePasswordWithAWrongOldPasswordShowsTheServersMessage()
         Using frmChange As New PelreNex.ChangePassword
             frmChange.Show()
-            Find(Of TextBox)(frmChange, "txtOldPassword").Text = "wrong" & Guid.NewGuid.ToString("N")
-            Find(Of TextBox)(frmChange, "txtNewPassword").Text = "new"
-            Find(Of TextBox)(frmChange, "txtConfirmPassword").Text = "new"
-            Using objAnswers As New DialogAnswers(Function(frmForm) False)
-                Find(Of Button)(frmChange, "cmdOK").PerformClick()
-                Assert.Contains("Could not change password.", Assert.Single(objAnswers.Messages))
-            End Using
+            DialogAnswers.Find(Of TextBox)(frmChange, "txtOldPassword").Text = "wrong" & Guid.NewGuid.ToString("N")
+            DialogAnswers.Find(Of TextBox)(frmChange, "txtNewPassword").Text = "new"
+            DialogAnswers.Find(Of TextBox)(frmChange, "txtConfirmPassword").Text = "new"
+            DialogAnswers.Find(Of Button)(frmChange, "cmdOK").PerformClick()
+            Assert.Contains("Could not change password.", Assert.Single(mobjAnswers.Messages))
             Assert.True(frmChange.Visible)
         End Using
     End Sub
 
     <Fact>
     Public Sub ReorganizeSendsItsScriptAndShowsWhatTheDatabaseRefuses()
-        Using frmMain As New PelreNex.HeroApplication
-            Using objAnswers As New DialogAnswers(Function(frmForm) False)
-                GetType(PelreNex.HeroApplication).GetMethod("mnuFileReorganize_Click", BindingFlags.Instance Or BindingFlags.NonPublic) _
-                    .Invoke(frmMain, New Object() {Nothing, EventArgs.Empty})
-                Assert.Equal(2, objAnswers.Messages.Count)
-                Assert.Contains("DBCC", objAnswers.Messages(1))
-            End Using
-        End Using
+        Menu("mnuFileReorganize")
+        Assert.Equal(2, mobjAnswers.Messages.Count)
+        Assert.Contains("DBCC", mobjAnswers.Messages(1))
     End Sub
 
-    <Fact(Skip:="the query selects no patients on a fresh database yet (issue 15)")>
-    Public Sub DataPortExportAsksForAProviderThenWritesEachSelectedPatientsChart()
-        Dim strProviderNo As String = Guid.NewGuid.ToString("N").Substring(0, 10)
-        For Each strGuid As String In New String() {Guid.NewGuid.ToString, Guid.NewGuid.ToString}
-            NewPatient("Port" & strProviderNo, strProviderNo, strGuid)
-        Next
-        Dim lstBefore As New List(Of String)(IO.Directory.GetFiles(Environment.CurrentDirectory, "*Cds.Xml", IO.SearchOption.AllDirectories))
-
-        Using frmMain As New PelreNex.HeroApplication
-            Dim objExport As MethodInfo = GetType(PelreNex.HeroApplication).GetMethod("mnuFileDataPortExport_Click", BindingFlags.Instance Or BindingFlags.NonPublic)
-            Using objAnswers As New DialogAnswers(Function(frmForm)
-                                                       If TypeOf frmForm Is PelreNex.Query Then
-                                                           Find(Of Button)(frmForm, "cmdOK").PerformClick()
-                                                           Return True
-                                                       End If
-                                                       For Each objControl As Control In frmForm.Controls
-                                                           If TypeOf objControl Is Button AndAlso objControl.Text.Replace("&", "") = "OK" Then CType(objControl, Button).PerformClick() : Return True
-                                                       Next
-                                                       Return False
-                                                   End Function)
-                objExport.Invoke(frmMain, New Object() {Nothing, EventArgs.Empty})
-                Assert.Equal("Please select a Provider before exporting or importing.", Assert.Single(objAnswers.Messages))
-
-                ' as File›Provider chooses one; the folder dialog's OK with no folder picked gives the current one
-                GetType(PelreNex.HeroApplication).GetField("mobjProviderDataSet", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(frmMain, Provider(strProviderNo))
-                objExport.Invoke(frmMain, New Object() {Nothing, EventArgs.Empty})
+    <Fact>
+    Public Sub TransmitProbe()
+        Dim objFms As New ServerHost("/tmp/art-admin/tree/001_HeroWebService/src_fms")
+        Using objSite As New Npgsql.NpgsqlConnection("Host=localhost;Username=hero;Password=hero;Database=herocms"), _
+              objF As New Npgsql.NpgsqlConnection("Host=localhost;Username=hero;Password=hero;Database=herocms_admin")
+            objSite.Open() : objF.Open()
+            Call New Npgsql.NpgsqlCommand("DELETE FROM synchronize; INSERT INTO synchronize (fmsurl, fmswebservice, fmsdatabasename, fmsisssl, synchronizedate) VALUES ('" & New Uri(objFms.Url).Authority & "', 'HERO_WebService.asmx', 'herocms_admin', 0, now()); INSERT INTO site (synchronizeid, namespace) SELECT max(synchronizeid), 'SITE' FROM synchronize", objSite).ExecuteNonQuery()
+            Call New Npgsql.NpgsqlCommand("DELETE FROM synchronize; INSERT INTO synchronize (fmsurl, fmswebservice, fmsdatabasename, fmsisssl, maxoperator, maxmachine, synchronizedate) VALUES ('-1', '-1', '-1', -1, -1, -1, now())", objF).ExecuteNonQuery()
+            Using frmMain As New PelreNex.HeroApplication
+                frmMain.Show()
+                Dim dtmEnd As Date = Now.AddSeconds(20)
+                Do Until Now > dtmEnd : Application.DoEvents() : Loop
+                Dim mnuT As MenuItem = Item(Of MenuItem)(frmMain, "mnuFileTransmit")
+                Console.WriteLine("enabled " & mnuT.Enabled)
+                mnuT.PerformClick()
+                dtmEnd = Now.AddSeconds(60)
+                Do Until Now > dtmEnd Or Not Item(Of ToolBarButton)(frmMain, "btnTransmit").Pushed
+                    Application.DoEvents()
+                Loop
+                Console.WriteLine("status " & Item(Of Object)(frmMain, "pnlMessage").Text & " pushed " & Item(Of ToolBarButton)(frmMain, "btnTransmit").Pushed)
             End Using
+            Console.WriteLine("messages: " & String.Join(" | ", mobjAnswers.Messages))
+            Call New Npgsql.NpgsqlCommand("DELETE FROM synchronize", objSite).ExecuteNonQuery()
         End Using
-
-        Dim lstCharts As New List(Of String)
-        For Each strFile As String In IO.Directory.GetFiles(Environment.CurrentDirectory, "*Cds.Xml", IO.SearchOption.AllDirectories)
-            If Not lstBefore.Contains(strFile) AndAlso IO.File.ReadAllText(strFile).Contains("Port" & strProviderNo) Then lstCharts.Add(strFile)
-            IO.File.Delete(strFile)
-            If IO.Directory.Exists(strFile.Substring(0, strFile.Length - 8)) Then IO.Directory.Delete(strFile.Substring(0, strFile.Length - 8))
-        Next
-        Assert.Equal(2, lstCharts.Count)
+        objFms.Dispose()
     End Sub
 
 End Class

@@ -1,43 +1,104 @@
+Imports System.Linq
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports HeroClass
 Imports PelreNex
 
 ''' <summary>
-''' Scheduling (issue 11) against the test host: the Appointment form books and reopens, FindAppointment finds,
-''' the Appointments day view shows the provider's slots and appointments, the Schedule tab keeps the template.
+''' Scheduling (issue 11) from the main window as Sub Main starts it, against the test host: appointments booked, saved
+''' again and found for patients and providers made for the run; the Appointments day view with the slots of the
+''' provider's schedule; the month view; the Schedule tab.
 ''' </summary>
 Public Class SchedulingTests
     Implements IClassFixture(Of ServerHost), IDisposable
 
     Private ReadOnly mobjSite As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Soldevo\HEROCMS\")
     Private ReadOnly mobjUser As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\" & Proxy.User)
-    Private ReadOnly mobjOldUrl As Object = mobjSite.GetValue("SiteUrl")
-    Private ReadOnly mobjOldWebService As Object = mobjUser.GetValue("SiteWebService")
+    Private ReadOnly mobjOld() As Object = {mobjSite.GetValue("SiteUrl"), mobjUser.GetValue("SiteWebService")}
+    Private ReadOnly mstrRun As String = Guid.NewGuid.ToString("N").Substring(0, 8)
+    Private ReadOnly mfrmMain As HeroApplication
+    Private ReadOnly mintSeat As Integer
+    ''' <summary>What a modal window (a find dialog) is given; see Watch.</summary>
+    Private mobjAnswer As Func(Of Form, Boolean) = Function(frmF) False
+    Private ReadOnly mcolMessages As New List(Of String)
+    Private WithEvents mobjWatch As New Timer With {.Interval = 200}
 
+    ''' <summary>The main window as Sub Main starts it, on the seat an administrator grants (README).</summary>
     Public Sub New(ByVal objHost As ServerHost)
         Dim objUri As New Uri(objHost.Url)
         mobjSite.SetValue("SiteUrl", objUri.Authority)
         mobjUser.SetValue("SiteWebService", objUri.AbsolutePath.TrimStart("/"c))
+        mintSeat = ClientStartTests.Seat("INSERT INTO licence (""user"", machine) VALUES (@user, @machine) RETURNING licenceid")
+        mobjWatch.Start()
+        mfrmMain = New HeroApplication
+        mfrmMain.Show()
+        WaitFor(Function() Item(Of Timer)(mfrmMain, "objLicenceTimer").Interval = 30000)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If mobjOldUrl Is Nothing Then mobjSite.DeleteValue("SiteUrl") Else mobjSite.SetValue("SiteUrl", mobjOldUrl)
-        If mobjOldWebService Is Nothing Then mobjUser.DeleteValue("SiteWebService") Else mobjUser.SetValue("SiteWebService", mobjOldWebService)
+        For Each frmF As Form In mfrmMain.MdiChildren
+            frmF.Dispose()
+        Next
+        mfrmMain.Dispose()
+        mobjWatch.Dispose()
+        ClientStartTests.Seat("DELETE FROM licence WHERE licenceid = @licenceid", mintSeat)
+        If mobjOld(0) Is Nothing Then mobjSite.DeleteValue("SiteUrl") Else mobjSite.SetValue("SiteUrl", mobjOld(0))
+        If mobjOld(1) Is Nothing Then mobjUser.DeleteValue("SiteWebService") Else mobjUser.SetValue("SiteWebService", mobjOld(1))
     End Sub
 
-    ''' <summary>The main window as Sub Main starts it, once the seat check has passed.</summary>
-    Private Shared Function Start() As HeroApplication
-        Dim frmMain As New HeroApplication
-        Dim objLicenceTimer As Timer = CType(GetType(HeroApplication).GetProperty("objLicenceTimer", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(frmMain, Nothing), Timer)
-        Dim dtmEnd As Date = Now.AddSeconds(60)
+    ''' <summary>
+    ''' Answers the modal windows as a user would: a message box is read into mcolMessages and answered Yes (or OK),
+    ''' any other modal window is handed to mobjAnswer.
+    ''' </summary>
+    Private Sub mobjWatch_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles mobjWatch.Tick
+        For Each frmF As Form In Application.OpenForms.Cast(Of Form).ToArray
+            If frmF.GetType.Name = "MessageBoxForm" Then
+                mcolMessages.Add(CStr(frmF.GetType.GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(frmF)))
+                Dim btnYes As Button = frmF.Controls.OfType(Of Button).FirstOrDefault(Function(btnB) btnB.Text.Replace("&", "") = "Yes")
+                If btnYes Is Nothing Then btnYes = frmF.Controls.OfType(Of Button).FirstOrDefault(Function(btnB) btnB.Text.Replace("&", "") = "OK")
+                btnYes.PerformClick()
+            ElseIf frmF.Modal AndAlso mobjAnswer(frmF) Then
+                Exit For
+            End If
+        Next
+    End Sub
 
-        frmMain.Show()
-        Do Until objLicenceTimer.Enabled And objLicenceTimer.Interval = 30000 Or Now > dtmEnd
-            Application.DoEvents()
+    ''' <summary>A control or member of a window by its name (the designer's Friend WithEvents, a private field).</summary>
+    Private Shared Function Item(Of T)(ByVal objOwner As Object, ByVal strName As String) As T
+        Dim objProperty As PropertyInfo = objOwner.GetType.GetProperty(strName, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
+        If objProperty IsNot Nothing Then Return CType(objProperty.GetValue(objOwner, Nothing), T)
+        Return CType(objOwner.GetType.GetField(strName, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(objOwner), T)
+    End Function
+
+    ''' <summary>
+    ''' Lets the windows work (timers, dialogs, replies) until the condition holds. Mono hands the paint of a window that
+    ''' is gone (an earlier test's) on and fails marking it; that is let go, as ClientStartTests.Pump does.
+    ''' </summary>
+    Private Shared Sub WaitFor(ByVal objCondition As Func(Of Boolean))
+        Dim dtmEnd As Date = Now.AddSeconds(30)
+        Do Until objCondition() Or Now > dtmEnd
+            Try
+                Application.DoEvents()
+            Catch objException As ArgumentException When objException.Message = "Form must be MdiChild"
+            End Try
+            Threading.Thread.Sleep(20)
         Loop
-        Assert.True(objLicenceTimer.Enabled, "the seat check did not pass")
-        Return frmMain
+    End Sub
+
+    ''' <summary>A main window command, and the window it opens once Mono has made it active.</summary>
+    Private Function Menu(ByVal strName As String) As Form
+        Dim frmActive As Form = mfrmMain.ActiveMdiChild
+        Item(Of MenuItem)(mfrmMain, strName).PerformClick()
+        WaitFor(Function() mfrmMain.ActiveMdiChild IsNot Nothing AndAlso mfrmMain.ActiveMdiChild IsNot frmActive)
+        Return mfrmMain.ActiveMdiChild
+    End Function
+
+    ''' <summary>The record command Save on a window: its changes written, and no message shown.</summary>
+    Private Function Save(ByVal frmF As Form) As Boolean
+        Dim intMessages As Integer = mcolMessages.Count
+        With CType(frmF, _Interface.IRecord)
+            Return .Compare() AndAlso .Save() And mcolMessages.Count = intMessages
+        End With
     End Function
 
     ''' <summary>A message as the client's Utility sends it.</summary>
@@ -59,7 +120,7 @@ Public Class SchedulingTests
     End Function
 
     ''' <summary>A patient as the patient chart saves it (WriteExecute 14), found again as FindPatient finds it.</summary>
-    Private Shared Function NewPatient(ByVal strLastName As String) As PatientsDataSet
+    Private Function NewPatient(ByVal strLastName As String) As PatientsDataSet
         Dim objDataSet As New CdsDataSet
         objDataSet.EnforceConstraints = False
         Dim objPatient As CdsDataSet.Patient = objDataSet.Patients.NewPatient
@@ -76,7 +137,7 @@ Public Class SchedulingTests
         Dim objName As CdsDataSet.Name = objDataSet.Names.NewName
         objName.SetParentRow(objPatient)
         objDataSet.Names.AddName(objName)
-        objName.LastName = strLastName
+        objName.LastName = strLastName & mstrRun
         objName.FirstName = "Ann"
         Execute(14, objDataSet, 14, 0)
 
@@ -91,8 +152,11 @@ Public Class SchedulingTests
         Return Read(Of PatientsDataSet)(1001, objFind)
     End Function
 
-    ''' <summary>A provider as the provider form saves it (WriteExecute 13), read back as FindProvider reads it.</summary>
-    Private Shared Function NewProvider(ByVal strLastName As String) As ProviderDataSet
+    ''' <summary>
+    ''' A provider as the provider form saves it (WriteExecute 13), with a schedule of 15 minute slots on dtmSchedule's day
+    ''' from its time to an hour later when one is given, read back as FindProvider reads it.
+    ''' </summary>
+    Private Function NewProvider(ByVal strLastName As String, Optional ByVal dtmSchedule As Date = #12/30/1899#) As ProviderDataSet
         Dim objDataSet As New ProviderDataSet
         objDataSet.EnforceConstraints = False
         Dim objProvider As ProviderDataSet.Provider = objDataSet.Providers.NewProvider
@@ -100,7 +164,7 @@ Public Class SchedulingTests
         Dim objName As ProviderDataSet.Name = objDataSet.Names.NewName
         objName.SetParentRow(objProvider)
         objDataSet.Names.AddName(objName)
-        objName.LastName = strLastName
+        objName.LastName = strLastName & mstrRun
         objName.FirstName = "Dr"
         Dim objRole As ProviderDataSet.Role = objDataSet.Roles.NewRole
         objRole.SetParentRow(objProvider)
@@ -113,6 +177,20 @@ Public Class SchedulingTests
         objRoleType.SetParentRow(objRole)
         objDataSet.RoleTypes.AddRoleType(objRoleType)
         objRoleType.Code = "GP"
+        If dtmSchedule <> #12/30/1899# Then
+            Dim objSchedule As ProviderDataSet.Schedule = objDataSet.Schedules.NewSchedule
+            objSchedule.SetParentRow(objProvider)
+            objDataSet.Schedules.AddSchedule(objSchedule)
+            objSchedule.BegDate = dtmSchedule
+            objSchedule.EndDate = dtmSchedule.AddHours(1)
+            objSchedule.Duration = 15
+            objSchedule.DefaultDuration = 15
+            objSchedule.OverBook = 100
+            Dim objScheduleType As ProviderDataSet.ScheduleType = objDataSet.ScheduleTypes.NewScheduleType
+            objScheduleType.SetParentRow(objSchedule)
+            objDataSet.ScheduleTypes.AddScheduleType(objScheduleType)
+            objScheduleType.Code = ""
+        End If
         Execute(13, objDataSet, 13, 0)
 
         Dim objFind As New ProviderDataSet
@@ -129,41 +207,159 @@ Public Class SchedulingTests
         Return Read(Of ProviderDataSet)(13, objFind)
     End Function
 
-    ''' <summary>Books through the Appointment form as File›New›Appointment opens it, and saves with its IRecord.Save.</summary>
-    Private Shared Function Book(ByVal objPatient As PatientsDataSet, ByVal objProvider As ProviderDataSet, ByVal dtmDate As Date, _
+    ''' <summary>
+    ''' File›New›Appointment from a window that is not a patient's: the patient handed in, the provider, time and duration
+    ''' set as their pickers do, and Save.
+    ''' </summary>
+    Private Function Book(ByVal objPatient As PatientsDataSet, ByVal objProvider As ProviderDataSet, ByVal dtmDate As Date, _
             ByVal intDuration As Integer) As Appointment
-        Dim frmAppointment As Appointment = CType(HeroApplication.LoadForm(New Appointment, Nothing), Appointment)
+        Dim frmAppointment As Appointment = CType(Menu("mnuFileNewAppointment"), Appointment)
         CType(frmAppointment, _Interface.IData).DataSet = objPatient
         frmAppointment.ProviderDataSet = objProvider
         frmAppointment._Date = dtmDate
         frmAppointment.Duration = intDuration
-        With CType(frmAppointment, _Interface.IRecord)
-            Assert.True(.Compare())
-            Assert.True(.Save())
-        End With
+        Assert.True(Save(frmAppointment), String.Join(" | ", mcolMessages))
         Return frmAppointment
     End Function
 
-    <Fact(Skip:="the reopened appointment meets empty typed columns (issue 11)")>
-    Public Sub AppointmentIsBookedAndOpensAgain()
-        Dim dtmDate As Date = Today.AddDays(1).AddHours(9.5)
+    ''' <summary>File›Open›Appointment from the active window: FindAppointment searches its patient's appointments and opens the one found.</summary>
+    Private Function OpenAppointment(ByRef intFound As Integer) As Appointment
+        Dim intRows As Integer = -1
+        mobjAnswer = Function(frmF)
+                         If Not TypeOf frmF Is FindAppointment OrElse Item(Of AppointmentsDataSet)(frmF, "mobjDataSet") Is Nothing Then Return False
+                         intRows = Item(Of Grid)(frmF, "ctlGrid").RowCount
+                         Item(Of Button)(frmF, "cmdOK").PerformClick()
+                         Return True
+                     End Function
+        Dim frmOpen As Form = Menu("mnuFileOpenAppointment")
+        intFound = intRows
+        Return TryCast(frmOpen, Appointment)
+    End Function
 
-        Using frmMain As HeroApplication = Start()
-            Dim objPatient As PatientsDataSet = NewPatient("Booked")
-            Dim objProvider As ProviderDataSet = NewProvider("Booking")
-            Dim frmAppointment As Appointment = Book(objPatient, objProvider, dtmDate, 15)
-            Dim frmOpen As Appointment = CType(HeroApplication.LoadForm(New Appointment, CType(frmAppointment, _Interface.IDatas).DataSet), Appointment)
-            If True Then
-                Dim objRead As AppointmentDataSet = CType(CType(frmOpen, _Interface.IData).DataSet, AppointmentDataSet)
+    ''' <summary>File›Provider: FindProvider finds the provider by its number, and OK makes it the main window's provider.</summary>
+    Private Sub ChooseProvider(ByVal objProvider As ProviderDataSet)
+        mobjAnswer = Function(frmF)
+                         If Not TypeOf frmF Is FindProvider Then Return False
+                         Item(Of TextBox)(frmF, "txtLastName").Text = ""
+                         Item(Of TextBox)(frmF, "txtProviderNo").Text = objProvider.RoleIDs(0).Identifier
+                         Item(Of Button)(frmF, "cmdFind").PerformClick()
+                         Item(Of Button)(frmF, "cmdOK").PerformClick()
+                         Return True
+                     End Function
+        Menu("mnuFileProvider")
+        Assert.Equal(objProvider.RoleIDs(0).Identifier, HeroApplication.Provider.RoleIDs(0).Identifier)
+    End Sub
 
-                Assert.Equal(dtmDate, objRead.Appointments(0).BegDate)
-                Assert.Equal(dtmDate.AddMinutes(15), objRead.Appointments(0).EndDate)
-                Assert.Equal("Booked", objRead.PatientNames(0).LastName)
-                Assert.Equal("Booking", objRead.RoleNames(0).LastName)
-                Assert.Equal(15, frmOpen.Duration)
-                Assert.False(CType(frmOpen, _Interface.IRecord).Compare())
-            End If
+    ''' <summary>Enter on a grid's cell as a user presses it: a slot opened, or a lookup cell's list shown and strCode chosen in it.</summary>
+    Private Sub Open(ByVal ctlGrid As Grid, ByVal intRow As Integer, ByVal intCol As Integer, Optional ByVal strCode As String = Nothing)
+        Dim ctlFlexGrid As C1.Win.C1FlexGrid.C1FlexGrid = Item(Of C1.Win.C1FlexGrid.C1FlexGrid)(ctlGrid, "ctlFlexGrid")
+        mobjAnswer = Function(frmF)
+                         If Not TypeOf frmF Is LookUp Then Return False
+                         Dim ctlLookUp As Grid = Item(Of Grid)(frmF, "ctlGrid")
+                         For intIndex As Integer = 0 To ctlLookUp.RowCount - 1
+                             If CStr(ctlLookUp.Item(intIndex, 0, False)) = strCode Then ctlLookUp.Row = intIndex
+                         Next
+                         Item(Of Button)(frmF, "cmdOK").PerformClick()
+                         Return True
+                     End Function
+        ctlGrid.Row = intRow
+        For intIndex As Integer = 0 To ctlFlexGrid.Cols.Count - 1
+            If ctlFlexGrid.Cols(intIndex).Name = CStr(intCol) Then ctlGrid.Col = intIndex
+        Next
+        GetType(Grid).GetMethod("OpenExecute", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(ctlGrid, Nothing)
+    End Sub
+
+    ''' <summary>The bills in the site's database whose patient has this LocalGuid.</summary>
+    Private Shared Function Bills(ByVal strPatient As String) As Integer
+        Using objConnection As New Npgsql.NpgsqlConnection("Host=localhost;Username=hero;Password=hero;Database=herocms"), _
+              objCommand As New Npgsql.NpgsqlCommand("SELECT count(*) FROM invoice JOIN patient USING (invoiceid) " & _
+                "JOIN patientid USING (patientid) WHERE patientid.identifier = @patient", objConnection)
+            objConnection.Open()
+            objCommand.Parameters.AddWithValue("patient", strPatient)
+            Return CInt(objCommand.ExecuteScalar)
         End Using
+    End Function
+
+    <Fact>
+    Public Sub AppointmentsAreBookedSavedAgainAndFound()
+        Dim dtmDate As Date = Today.AddDays(1).AddHours(9.5)
+        Dim objProvider As ProviderDataSet = NewProvider("Booking")
+        Dim frmOther As Appointment = Book(NewPatient("Other"), NewProvider("Other"), dtmDate, 30)
+        frmOther.Close()
+
+        Dim frmAppointment As Appointment = Book(NewPatient("Booked"), objProvider, dtmDate, 15)
+        frmAppointment.Duration = 20
+        Assert.True(Save(frmAppointment), String.Join(" | ", mcolMessages))
+
+        Dim intFound As Integer
+        Dim frmOpen As Appointment = OpenAppointment(intFound)
+        Assert.Equal(1, intFound)
+        Assert.NotSame(frmAppointment, frmOpen)
+        Dim objRead As AppointmentDataSet = CType(CType(frmOpen, _Interface.IData).DataSet, AppointmentDataSet)
+        Assert.Equal(dtmDate, objRead.Appointments(0).BegDate)
+        Assert.Equal(20, frmOpen.Duration)
+        Assert.Equal("Booked" & mstrRun, objRead.PatientNames(0).LastName)
+        Assert.StartsWith("Booking" & mstrRun & ", Dr", Item(Of Label)(frmOpen, "lblProvider").Text)
+        Assert.False(CType(frmOpen, _Interface.IRecord).Compare())
+    End Sub
+
+    <Fact>
+    Public Sub DayViewShowsTheScheduleSlotsBooksIntoOneAndBillsTheCompleted()
+        Dim dtmDay As Date = Today.AddDays(2)
+        Dim objProvider As ProviderDataSet = NewProvider("Day", dtmDay.AddHours(9))
+        Dim objPatient As PatientsDataSet = NewPatient("Day")
+        ChooseProvider(objProvider)
+
+        Dim frmList As Appointments = CType(Menu("mnuFileListAppointment"), Appointments)
+        frmList._Date = dtmDay
+        Dim ctlDay As DayView = Item(Of DayView)(frmList, "DayView")
+        Dim ctlGrid As Grid = Item(Of Grid)(ctlDay, "ctlGrid")
+        WaitFor(Function() ctlGrid.RowCount = 4)
+        Assert.Equal(4, ctlGrid.RowCount)
+
+        ' Enter on the 9:15 slot asks to book there; the new appointment takes the slot's time and the provider
+        Open(ctlGrid, 1, 0)
+        Assert.Equal("Add an appointment at this date and time?", Assert.Single(mcolMessages))
+        Dim frmAppointment As Appointment = Assert.IsType(Of Appointment)(mfrmMain.ActiveMdiChild)
+        Assert.Equal(dtmDay.AddHours(9.25), frmAppointment._Date)
+        Assert.Equal(15, frmAppointment.Duration)
+        CType(frmAppointment, _Interface.IData).DataSet = objPatient
+        Assert.True(Save(frmAppointment), String.Join(" | ", mcolMessages))
+        WaitFor(Function() CStr(ctlGrid.Item(1, 9)) = "Day" & mstrRun & ", A")
+        Assert.Equal("Day" & mstrRun & ", A", CStr(ctlGrid.Item(1, 9)))
+
+        ' the status chosen in the slot is written (op 11); auto-bill makes the completed appointment's bill (op 10)
+        Open(ctlGrid, 1, 12, "Completed")
+        WaitFor(Function() CStr(ctlGrid.Item(1, 12)) = "Completed" And Not Item(Of Timer)(frmList, "objTimer").Enabled)
+        Assert.Equal("Completed", CStr(ctlGrid.Item(1, 12)))
+        Item(Of Button)(frmList, "cmdBill").PerformClick()
+        Assert.Equal(1, Bills(objPatient.PatientIDs(0).Identifier))
+    End Sub
+
+    <Fact>
+    Public Sub FreeSlotSearchWithoutADurationShowsItsMessage()
+        Dim frmAppointment As Appointment = CType(Menu("mnuFileNewAppointment"), Appointment)
+        frmAppointment.ProviderDataSet = NewProvider("Slot")
+        Dim intStep As Integer
+        mobjAnswer = Function(frmF)
+                         If Not TypeOf frmF Is FindSchedule OrElse Item(Of Timer)(frmF, "objTimer").Enabled Then Return False
+                         If intStep = 0 Then
+                             ' the duration emptied and Find pressed, once this answer has returned
+                             Item(Of TextBox)(frmF, "txtDuration").Text = ""
+                             frmF.BeginInvoke(New Action(AddressOf Item(Of Button)(frmF, "cmdFind").PerformClick))
+                         ElseIf intStep = 1 And mcolMessages.Count <> 0 Then
+                             Item(Of Button)(frmF, "cmdCancel").PerformClick()
+                         Else
+                             Return False
+                         End If
+                         intStep += 1
+                         Return True
+                     End Function
+        ' F9 away from the Re and Location boxes: the free-slot search
+        frmAppointment.ContextMenu.MenuItems(3).PerformClick()
+
+        Assert.Equal(2, intStep)
+        Assert.Equal("Please specify a non-zero duration.", Assert.Single(mcolMessages))
     End Sub
 
 End Class

@@ -1,7 +1,7 @@
 -- Saved queries, recalls and the data port (Query.vb, Recalls.vb, Utility.DataPort*): what their reads and writes need.
 
 -- QueryDataSet (34): a query's parts; its name is a code of the table QUERY (LookUpCode finds it there)
-CREATE TABLE "query" (
+CREATE TABLE IF NOT EXISTS "query" (
   queryid serial PRIMARY KEY,
   "criterias" text,
   "datasettype" integer,
@@ -10,7 +10,7 @@ CREATE TABLE "query" (
   "joins" text,
   "wheres" text
 );
-ALTER TABLE "code" ADD COLUMN queryid integer REFERENCES "query" ON DELETE CASCADE;
+ALTER TABLE "code" ADD COLUMN IF NOT EXISTS queryid integer REFERENCES "query" ON DELETE CASCADE;
 
 -- Query.vb joins a table to its parent as Parent.<Name>sId = Child.<Name>sId, Name the child's name less its parent's
 -- (RoleType under Role: Role.TypesId = RoleType.TypesId; a patient's first), and tests ISNULL(Table.Deleted, 0) = 0: each parent and
@@ -29,16 +29,53 @@ BEGIN
   END LOOP;
 END
 $$;
-CREATE FUNCTION isnull(boolean, integer) RETURNS integer AS 'SELECT COALESCE(CAST($1 AS integer), $2)' LANGUAGE sql IMMUTABLE;
+CREATE OR REPLACE FUNCTION isnull(boolean, integer) RETURNS integer AS 'SELECT COALESCE(CAST($1 AS integer), $2)' LANGUAGE sql IMMUTABLE;
 
 -- the patients that a Query's filter (its joins and WHERE clause, run as written; it ends in AND) selects
-CREATE FUNCTION queryfilterread(p_filter text) RETURNS SETOF integer AS $$
+CREATE OR REPLACE FUNCTION queryfilterread(p_filter text) RETURNS SETOF integer AS $$
 BEGIN
   RETURN QUERY EXECUTE 'SELECT DISTINCT Patient.PatientId FROM Patient ' || regexp_replace(COALESCE(p_filter, ''), '\s*AND\s*$', '', 'i');
 END
 $$ LANGUAGE plpgsql STABLE;
 
 -- File›Data Port›Export (ProviderDataSet with ModifyRead Demographic, read as CdsDataSet): the query's patients
-CREATE FUNCTION providerdemographicread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+CREATE OR REPLACE FUNCTION providerdemographicread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
   SELECT * FROM queryfilterread(p_filter)
 $$ LANGUAGE sql STABLE;
+
+-- File›Audit›Edit (AuditDataSet 2007, ModifyRead Patient<Edit|Access><module>, Criteria Identifier the LocalGuid, Tag
+-- the tab): each write of a patient leaves an edit audit of its Demographic tab, unless Setup's NoAuditPatient is set
+ALTER TABLE "audit" ADD COLUMN IF NOT EXISTS "modifyread" text;
+ALTER TABLE "audit" ADD COLUMN IF NOT EXISTS "message" text;
+CREATE OR REPLACE FUNCTION patientaudit() RETURNS trigger AS $$
+DECLARE v_patientid integer; v_guid text; v_auditid integer;
+BEGIN
+  IF TG_TABLE_NAME = 'patient' THEN v_patientid := NEW.patientid;
+  ELSE
+    IF NEW.code IS DISTINCT FROM 'LocalGuid' THEN RETURN NULL; END IF;
+    SELECT patientid INTO v_patientid FROM patientid WHERE patientidid = NEW.patientidid;
+  END IF;
+  SELECT i.identifier INTO v_guid FROM patientid i JOIN patientidtype t ON t.patientidid = i.patientidid
+    WHERE i.patientid = v_patientid AND t.code = 'LocalGuid' LIMIT 1;
+  IF v_guid IS NULL OR EXISTS (SELECT 1 FROM config WHERE COALESCE(noauditpatient, FALSE)) THEN RETURN NULL; END IF;
+  INSERT INTO audit (datetime, modifyread, message) VALUES (localtimestamp, 'PatientEdit',
+    (SELECT row_to_json(p)::text FROM patient p WHERE p.patientid = v_patientid)) RETURNING auditid INTO v_auditid;
+  INSERT INTO criteria (auditid, identifier, tag) VALUES (v_auditid, v_guid, 'Demographic');
+  RETURN NULL;
+END
+$$ LANGUAGE plpgsql;
+DROP TRIGGER IF EXISTS patientaudit ON patient;
+CREATE TRIGGER patientaudit AFTER UPDATE ON patient FOR EACH ROW EXECUTE FUNCTION patientaudit();
+DROP TRIGGER IF EXISTS patientaudit ON patientidtype;
+CREATE TRIGGER patientaudit AFTER INSERT ON patientidtype FOR EACH ROW EXECUTE FUNCTION patientaudit();
+-- the audits of one kind (ModifyRead) of a record (Criteria Identifier) and tab (Tag) that File›Audit›Edit / Access ask for
+CREATE OR REPLACE FUNCTION auditread(p_in xml) RETURNS SETOF integer AS $$
+  SELECT a.auditid FROM audit a JOIN criteria c ON c.auditid = a.auditid
+    WHERE a.modifyread = CAST((xpath('//Audit/ModifyRead/text()', p_in))[1] AS text)
+      AND c.identifier = CAST((xpath('//Criteria/Identifier/text()', p_in))[1] AS text)
+      AND c.tag IS NOT DISTINCT FROM CAST((xpath('//Criteria/Tag/text()', p_in))[1] AS text)
+$$ LANGUAGE sql STABLE;
+CREATE OR REPLACE FUNCTION auditpatienteditread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS
+  'SELECT * FROM auditread(p_in)' LANGUAGE sql STABLE;
+CREATE OR REPLACE FUNCTION auditpatientaccessread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS
+  'SELECT * FROM auditread(p_in)' LANGUAGE sql STABLE;

@@ -201,7 +201,7 @@ Public Class Files
 		If objFileOpen.ShowDialog() = DialogResult.OK Then
 			' DoEvents lets the form repaint where the dialog was before the file is read.
 			System.Windows.Forms.Application.DoEvents()
-			strFileName = Mid(objFileOpen.FileName, InStrRev(objFileOpen.FileName, "\") + 1)
+			strFileName = IO.Path.GetFileName(objFileOpen.FileName)
 			
 			stbNotes = New System.Text.StringBuilder
 			intFile = FreeFile()
