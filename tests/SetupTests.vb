@@ -97,8 +97,11 @@ Public Class SetupTests
     Private Function Menu(ByVal strItem As String) As Form
         Dim lstOld As New List(Of Form)(Application.OpenForms.Cast(Of Form))
         Member(Of MenuItem)(mfrmMain, strItem).PerformClick()
-        Pump()
-        Return Application.OpenForms.Cast(Of Form).Except(lstOld).SingleOrDefault(Function(frmF) frmF.MdiParent Is mfrmMain)
+        Dim dtmEnd As Date = Now.AddSeconds(5)
+        Do
+            Pump()
+            Menu = Application.OpenForms.Cast(Of Form).Except(lstOld).SingleOrDefault(Function(frmF) frmF.MdiParent Is mfrmMain)
+        Loop Until Menu IsNot Nothing Or Now > dtmEnd
     End Function
 
     ''' <summary>

@@ -121,10 +121,18 @@ Partial Public Class DataProcess
                 If Not objKeys.ContainsKey(objParent) Then blnOrphan = True : Exit For
                 objParents.Add(Tuple.Create(objRow, objRelation, objParent))
                 SqlAdd(objCommand, strNames, strValues, strParentKey, "integer", objKeys(objParent))
+                ' an Insert adds to a record found by its identifiers, but an identifier it has already is the same row
+                If objMatched.Contains(objParent) And mintOperation = HeroClass.Operation.Insert And intKey = 0 And _
+                    objTable.Columns.Contains("Identifier") AndAlso Not objRow.IsNull("Identifier") Then
+                  Dim objSame As New NpgsqlCommand("SELECT " & strTable & "id FROM " & SqlName(strTable) & " WHERE " & strParentKey & " = " & _
+                    objKeys(objParent) & " AND identifier = @identifier LIMIT 1", objConnection, objTransaction)
+                  objSame.Parameters.AddWithValue("identifier", CStr(objRow("Identifier")))
+                  intKey = CInt(If(objSame.ExecuteScalar(), 0))
+                End If
                 ' rows without a key of their own are written anew under a parent that is updated, as are the new rows
-                ' under a record found by its identifiers
+                ' under a record found by its identifiers (save by an Insert, which adds them)
                 If objUpdated.Contains(objParent) And (Not objTable.Columns.Contains(objTable.TableName & "Id") Or _
-                    (objMatched.Contains(objParent) And intKey = 0)) And _
+                    (objMatched.Contains(objParent) And intKey = 0 And mintOperation <> HeroClass.Operation.Insert)) And _
                     Not objReplaced.Contains(strTable & "." & strParentKey & "=" & objKeys(objParent)) Then
                   objReplaced.Add(strTable & "." & strParentKey & "=" & objKeys(objParent))
                   Call New NpgsqlCommand("DELETE FROM " & SqlName(strTable) & " WHERE " & strParentKey & " = " & objKeys(objParent), _
@@ -146,7 +154,14 @@ Partial Public Class DataProcess
             Next
             If intKey > 0 Then
               objCommand.CommandText = "UPDATE " & SqlName(strTable) & " SET (" & strNames & ") = ROW(" & strValues & ") WHERE " & strTable & "id = " & intKey
-              If Len(strNames) = 0 OrElse objCommand.ExecuteNonQuery() = 0 Then intKey = 0 Else objUpdated.Add(objRow)
+              ' a record found by its identifiers stays itself when the row carries nothing to change
+              If Len(strNames) = 0 And objMatched.Contains(objRow) Then
+                objUpdated.Add(objRow)
+              ElseIf Len(strNames) = 0 OrElse objCommand.ExecuteNonQuery() = 0 Then
+                intKey = 0
+              Else
+                objUpdated.Add(objRow)
+              End If
             End If
             If intKey = 0 Then
               objCommand.CommandText = "INSERT INTO " & SqlName(strTable) & IIf(Len(strNames), " (" & strNames & ") VALUES (" & strValues & ")", " DEFAULT VALUES") & _
