@@ -363,7 +363,7 @@ Public Class OutputTests
                 Assert.True(objMail.IsCompleted, "no mail came")
                 Assert.Contains("Report " & mstrRun, objMail.Result)
                 Assert.Contains("doctor@example.com", objMail.Result)
-                Assert.Contains(mstrLastName & objRecord.Item1.Name & ".rtf", objMail.Result)
+                Assert.Contains("filename=""" & mstrLastName & objRecord.Item1.Name & ".rtf""", objMail.Result)
                 Dim strText As String = UUDecode(objMail.Result)
                 For Each strValue As String In objRecord.Item2
                     Assert.Contains(strValue, strText)

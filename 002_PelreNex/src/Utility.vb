@@ -1098,7 +1098,7 @@ Friend Module Utility
                                     ' from the dialog's PDF choice, so a PDF request can
                                     ' become RTF.
                                     strPathNFile = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & _
-                                            "\" & objEmail.Attachment & IIf(objEmail.PDF, ".pdf", ".rtf")
+                                            Path.DirectorySeparatorChar & objEmail.Attachment & IIf(objEmail.PDF, ".pdf", ".rtf")
                                     intPrintType = IIf(objEmail.PDF, HERONote.PdfAttachment, HERONote.RtfAttachment)
                                 End If
                             End If
@@ -1125,7 +1125,7 @@ Friend Module Utility
                                     ' Every fax renders to the same fixed file name, and
                                     ' Execute deletes it after submission.
                                     strPathNFile = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & _
-                                            "\$$$" & IIf(objFax.PDF, ".pdf", ".rtf")
+                                            Path.DirectorySeparatorChar & "$$$" & IIf(objFax.PDF, ".pdf", ".rtf")
                                     intPrintType = IIf(objFax.PDF, HERONote.PdfFax, HERONote.RtfFax)
                                 End If
                             End If
