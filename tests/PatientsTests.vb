@@ -94,10 +94,12 @@ Public Class PatientsTests
     End Function
 
     ''' <summary>File›Open›Patient: the find dialog gets the text, searches and opens what it found.</summary>
-    Private Function OpenPatient(ByVal strBox As String, ByVal strText As String) As Integer
+    Private Function OpenPatient(ByVal ParamArray strBoxAndText() As String) As Integer
         Dim intRows As Integer = -1
         OnDialog(Sub(frmFind As Form)
-                     Item(Of TextBox)(frmFind, strBox).Text = strText
+                     For intBox As Integer = 0 To strBoxAndText.Length - 1 Step 2
+                         Item(Of TextBox)(frmFind, strBoxAndText(intBox)).Text = strBoxAndText(intBox + 1)
+                     Next
                      Item(Of Button)(frmFind, "cmdFind").PerformClick()
                      intRows = Item(Of Grid)(frmFind, "ctlGrid").RowCount
                      Item(Of Button)(frmFind, IIf(intRows > 0, "cmdOK", "cmdCancel")).PerformClick()
@@ -141,6 +143,53 @@ Public Class PatientsTests
     End Sub
 
     <Fact>
+    Public Sub ChartIsUndoneCopiedAndDeleted()
+        Dim strLastName As String = "Pat" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        NewPatient(strLastName, "Flo", CStr(1000000000L + New Random().Next(1, 99999999)))
+        HeroApplication.SaveAndClose()
+        Assert.Equal(1, OpenPatient("txtLastName", strLastName))
+        Dim ctlDemographic As PatientDemographic = Item(Of PatientDemographic)(mfrmMain.MdiChildren(0), "Demographic")
+        Item(Of TextBox)(ctlDemographic, "txtFirstName").Text = "Flora"
+        OnDialog(Sub(frmBox As Form) frmBox.DialogResult = DialogResult.OK)
+        Menu("mnuEditUndo")
+        Assert.Equal("Flo", Item(Of TextBox)(ctlDemographic, "txtFirstName").Text)
+
+        ' the copy keeps the last name and becomes a patient of its own
+        Menu("mnuFileCopy")
+        Assert.Equal(strLastName, Item(Of TextBox)(ctlDemographic, "txtLastName").Text)
+        Assert.Equal("", Item(Of TextBox)(ctlDemographic, "txtFirstName").Text)
+        Item(Of TextBox)(ctlDemographic, "txtFirstName").Text = "Flora"
+        Item(Of TextBox)(ctlDemographic, "txtHealthNo").Text = CStr(1000000000L + New Random().Next(1, 99999999))
+        Assert.True(Save(mfrmMain.MdiChildren(0)))
+        Assert.Equal(2, OpenPatient("txtLastName", strLastName))
+
+        OnDialog(Sub(frmBox As Form) frmBox.DialogResult = DialogResult.OK)
+        Menu("mnuFileDelete")
+        Assert.Single(mfrmMain.MdiChildren)
+        Assert.Equal(1, OpenPatient("txtLastName", strLastName))
+    End Sub
+
+    <Fact>
+    Public Sub PatientIsFoundByHealthChartAndPhoneNumber()
+        Dim strHealthNo As String = CStr(1000000000L + New Random().Next(1, 99999999))
+        Dim frmPatient As Patient = NewPatient("Pat" & Guid.NewGuid.ToString("N").Substring(0, 8), "Gus", strHealthNo)
+        Dim strPrefix As String = Mid(strHealthNo, 4, 3), strSuffix As String = Right(strHealthNo, 4)
+        Item(Of TextBox)(Item(Of PatientDemographic)(frmPatient, "Demographic"), "txtPrefix1").Text = strPrefix
+        Item(Of TextBox)(Item(Of PatientDemographic)(frmPatient, "Demographic"), "txtSuffix1").Text = strSuffix
+        Assert.True(Save(frmPatient))
+        ' the chart number the site gave it
+        Dim strChartNo As String = Item(Of TextBox)(Item(Of PatientDemographic)(frmPatient, "Demographic"), "txtChartNo").Text
+        Assert.NotEmpty(strChartNo)
+        HeroApplication.SaveAndClose()
+        For Each strFind As String() In New String()() {New String() {"txtHealthNo", strHealthNo}, New String() {"txtChartNo", strChartNo}, _
+                New String() {"txtArea", "416", "txtPrefix", strPrefix, "txtSuffix", strSuffix}}
+            Assert.Equal(1, OpenPatient(strFind))
+            Assert.Equal(strHealthNo, Item(Of TextBox)(Item(Of PatientDemographic)(mfrmMain.MdiChildren(0), "Demographic"), "txtHealthNo").Text)
+            mfrmMain.MdiChildren(0).Close()
+        Next
+    End Sub
+
+    <Fact>
     Public Sub FindWithEmptyFieldsIsRefused()
         Assert.Equal(0, OpenPatient("txtLastName", "   "))
         Assert.Empty(mfrmMain.MdiChildren)
@@ -169,6 +218,12 @@ Public Class PatientsTests
         ctlContact.Item(0, 0) = Today
         ctlContact.Item(0, 1) = "EMERGENCY"
         ctlContact.Item(0, 8) = "Kin" & strLastName
+        Dim ctlInsurance As Grid = Tab(frmPatient, "Insurance")
+        ctlInsurance.Col = 0
+        ctlInsurance.Row = 0
+        ctlInsurance.Item(0, 0) = Guid.NewGuid.ToString
+        ctlInsurance.Item(0, 1) = "Acme Life"
+        ctlInsurance.Item(0, 2) = "P" & strLastName
         HeroApplication.SaveAndClose()
         Assert.Empty(mfrmMain.MdiChildren)
 
@@ -180,6 +235,8 @@ Public Class PatientsTests
         ctlContact = Tab(CType(mfrmMain.MdiChildren(0), Patient), "Contact")
         Assert.Equal(1, ctlContact.RowCount)
         Assert.Equal("Kin" & strLastName, ctlContact.Item(0, 8))
+        ctlInsurance = Tab(CType(mfrmMain.MdiChildren(0), Patient), "Insurance")
+        Assert.Equal("P" & strLastName, ctlInsurance.Item(0, 2))
     End Sub
 
     ''' <summary>The Patients list shown in strStatus once its read has run.</summary>
@@ -202,7 +259,8 @@ Public Class PatientsTests
         objCode.Codes(0).Description = "Flu clinic"
         Call New Proxy().Execute(New HeroMessage With {.InDataSet = 10, .Operation = Operation.Add, .Data = New Xml.XmlDataDocument(objCode)})
         Dim strLastName As String = "Pat" & Guid.NewGuid.ToString("N").Substring(0, 8)
-        NewPatient(strLastName, "Ed", CStr(1000000000L + New Random().Next(1, 99999999)))
+        Dim strHealthNo As String = CStr(1000000000L + New Random().Next(1, 99999999))
+        NewPatient(strLastName, "Ed", strHealthNo)
         HeroApplication.SaveAndClose()
 
         Menu("mnuFileListPatient")
@@ -221,6 +279,8 @@ Public Class PatientsTests
         Assert.Equal(strLastName, Assert.Single(Status(frmPatients, "List").Names).LastName)
         Item(Of Button)(frmPatients, "cmdDelete").PerformClick()
         Assert.Empty(Status(frmPatients, "List").Names)
+        ' the list rows came and went without touching the patient's numbers
+        Assert.Single(Status(frmPatients, "Open").PatientIDs.Select("Identifier = '" & strHealthNo & "'"))
     End Sub
 
     <Fact>
@@ -266,18 +326,18 @@ Public Class PatientsTests
     End Sub
 
     ''' <summary>A health card's track typed into the main window, as the reader sends it.</summary>
-    Private Sub Swipe(ByVal strHealthNo As String, ByVal strName As String)
-        For Each chrKey As Char In "%B610054" & strHealthNo & "^" & strName & "^2812xxx119700304AB" & vbCr
+    Private Sub Swipe(ByVal strHealthNo As String, ByVal strName As String, ByVal strVersion As String)
+        For Each chrKey As Char In "%B610054" & strHealthNo & "^" & strName & "^2812xxx119700304" & strVersion & vbCr
             GetType(Control).GetMethod("OnKeyPress", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(mfrmMain, New Object() {New KeyPressEventArgs(chrKey)})
         Next
         Application.DoEvents()
     End Sub
 
     <Fact>
-    Public Sub CardSwipeCreatesThenFindsThePatient()
+    Public Sub CardSwipeCreatesThenFindsAndUpdatesThePatient()
         Dim strHealthNo As String = CStr(1000000000L + New Random().Next(1, 99999999))
         Dim strLastName As String = "Card" & Guid.NewGuid.ToString("N").Substring(0, 6)
-        Swipe(strHealthNo, UCase(strLastName) & "/JOHN PAUL")
+        Swipe(strHealthNo, UCase(strLastName) & "/JOHN PAUL", "AB")
         Dim frmPatient As Patient = Assert.IsType(Of Patient)(Assert.Single(mfrmMain.MdiChildren))
         Dim ctlDemographic As PatientDemographic = Item(Of PatientDemographic)(frmPatient, "Demographic")
         Assert.Equal(strLastName, Item(Of TextBox)(ctlDemographic, "txtLastName").Text)
@@ -285,11 +345,15 @@ Public Class PatientsTests
         HeroApplication.SaveAndClose()
         Assert.Empty(mfrmMain.MdiChildren)
 
+        ' the card re-issued with a new version code: the same patient, its version written
         Threading.Thread.Sleep(2600)
-        Swipe(strHealthNo, UCase(strLastName) & "/JOHN PAUL")
+        Swipe(strHealthNo, UCase(strLastName) & "/JOHN PAUL", "CD")
         frmPatient = Assert.IsType(Of Patient)(Assert.Single(mfrmMain.MdiChildren))
         Assert.Single(Item(Of CdsDataSet)(frmPatient, "mobjDataSet").Patients)
         Assert.Equal(strLastName, Item(Of TextBox)(Item(Of PatientDemographic)(frmPatient, "Demographic"), "txtLastName").Text)
+        frmPatient.Close()
+        Assert.Equal(1, OpenPatient("txtHealthNo", strHealthNo))
+        Assert.Equal("CD", Item(Of TextBox)(Item(Of PatientDemographic)(mfrmMain.MdiChildren(0), "Demographic"), "txtVersion").Text)
     End Sub
 
 End Class

@@ -181,3 +181,19 @@ $$ LANGUAGE sql;
 CREATE OR REPLACE FUNCTION providerproviderscheduleread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
   SELECT NULL::integer WHERE FALSE
 $$ LANGUAGE sql;
+
+-- a new patient's chart number is the site's number for it, its key: Patient.Save takes it from the write's answer
+-- (RetValue) and keeps it as the ChartNo identifier, which the site writes here at once (copies of a patient that hang
+-- under another record get none)
+CREATE OR REPLACE FUNCTION patientchartno() RETURNS trigger AS $$
+BEGIN
+  IF num_nonnulls(NEW.appointmentid, NEW.attachmentid, NEW.encounterid, NEW.invoiceid, NEW.labid, NEW.paymentid,
+      NEW.referralid, NEW.requisitionid, NEW.rxid, NEW.taskid) = 0 THEN
+    WITH i AS (INSERT INTO patientid (patientid, identifier, subidentifier, deleted)
+      VALUES (NEW.patientid, CAST(NEW.patientid AS text), '', FALSE) RETURNING patientidid)
+    INSERT INTO patientidtype (patientidid, code, codetable) SELECT patientidid, 'ChartNo', 'PATIENTIDTYPE' FROM i;
+  END IF;
+  RETURN NULL;
+END $$ LANGUAGE plpgsql;
+DROP TRIGGER IF EXISTS patientchartno ON patient;
+CREATE TRIGGER patientchartno AFTER INSERT ON patient FOR EACH ROW EXECUTE FUNCTION patientchartno();

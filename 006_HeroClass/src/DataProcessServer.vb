@@ -143,6 +143,14 @@ Partial Public Class DataProcess
             If blnOrphan Then Continue For
             If objTable.Columns.Contains("Deleted") AndAlso Not objRow.IsNull("Deleted") AndAlso CBool(objRow("Deleted")) Then
               If intKey > 0 Then SqlDelete(objCommand, strTable, intKey)
+              ' a deleted row without its key under a record found by its identifiers: the rows there that it matches
+              Dim objRecord As DataRow = If(objTable.ParentRelations.Count, objRow.GetParentRow(objTable.ParentRelations(0)), Nothing)
+              If intKey = 0 And objRecord IsNot Nothing AndAlso objMatched.Contains(objRecord) Then
+                Dim strCriteria As String = SqlCriteria(objCommand, objRow, "t0", 0)
+                objCommand.CommandText = "DELETE FROM " & SqlName(strTable) & " t0 WHERE t0." & LCase(objRecord.Table.TableName) & "id = " & objKeys(objRecord) & _
+                  IIf(Len(strCriteria), " AND " & strCriteria, "")
+                objCommand.ExecuteNonQuery()
+              End If
               Continue For
             End If
             For Each objColumn As DataColumn In objTable.Columns
