@@ -6,7 +6,7 @@ Imports PelreNex
 
 ''' <summary>
 ''' Billing (issue 12) against the test host: bills made and opened through the Bill window, the bill
-''' list, payments applied to bill items, the payment list and the billing files.
+''' list and its named lists, payments applied to bill items, the payment list and the billing files.
 ''' </summary>
 Public Class BillingTests
     Implements IClassFixture(Of ServerHost), IDisposable
@@ -19,6 +19,7 @@ Public Class BillingTests
     Private ReadOnly mcolMessages As New List(Of String)
     Private mstrFile As String
     Private mblnYes As Boolean
+    Private msubDialog As Action(Of Form)
 
     Public Sub New(ByVal objHost As ServerHost)
         Dim objUri As New Uri(objHost.Url)
@@ -49,11 +50,11 @@ Public Class BillingTests
         Return Enumerable.Range(0, ctlGrid.RowCount).Select(Function(intRow) CStr(ctlGrid(intRow, intCol))).ToArray
     End Function
 
-
     ''' <summary>
     ''' The main window started as Sub Main starts it (its seat granted for the run), the provider
-    ''' chosen; a message box that shows is closed (answered Yes with mblnYes) and its text kept in mcolMessages, a file dialog
-    ''' is given mstrFile and its OK pressed.
+    ''' chosen; a message box that shows is closed (answered Yes with mblnYes) and its text kept in
+    ''' mcolMessages, a file dialog is given mstrFile and its OK pressed, a find window is worked by
+    ''' msubDialog.
     ''' </summary>
     Private Sub Run(ByVal subTest As Action(Of HeroApplication))
         Dim objWatch As New Timer With {.Interval = 250}
@@ -65,6 +66,10 @@ Public Class BillingTests
                                           If TypeOf objDialog Is FileDialog Then
                                               CType(GetType(FileDialog).GetField("fileNameComboBox", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(objDialog), ComboBox).Text = mstrFile
                                               CType(GetType(FileDialog).GetField("openSaveButton", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(objDialog), Button).PerformClick()
+                                          ElseIf frmF.Modal And msubDialog IsNot Nothing And TypeOf frmF Is HeroClass._Interface.IData Then
+                                              Dim subDialog As Action(Of Form) = msubDialog
+                                              msubDialog = Nothing
+                                              frmF.BeginInvoke(New MethodInvoker(Sub() subDialog(frmF)))
                                           ElseIf frmF.Modal Then
                                               mcolMessages.Add(CStr(frmF.GetType.GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)?.GetValue(frmF)))
                                               If mblnYes Then frmF.DialogResult = DialogResult.Yes Else frmF.Close()
@@ -152,16 +157,22 @@ Public Class BillingTests
         Return frmBill
     End Function
 
-    ''' <summary>File›Open›Bill: the bill of this number read anew into a Bill window.</summary>
-    Private Shared Function OpenBill(ByVal strInvoiceNo As String) As Invoice
-        Dim objRead As New InvoicesDataSet With {.EnforceConstraints = False}
-        Dim objInvoice As InvoicesDataSet.Invoice = objRead.Invoices.NewInvoice
-        objRead.Invoices.AddInvoice(objInvoice)
-        objInvoice.ModifyRead = "ByInvoiceNo"
-        Dim objInvoiceNo As InvoicesDataSet.InvoiceNo = objRead.InvoiceNos.NewInvoiceNo
-        objInvoiceNo.SetParentRow(objInvoice) : objRead.InvoiceNos.AddInvoiceNo(objInvoiceNo)
-        objInvoiceNo.SiteInvoiceNo = strInvoiceNo
-        Return Member(Of Invoice)(HeroApplication.LoadForm(New Bill, objRead), "Invoice")
+    ''' <summary>A File›Open command: its find window worked by subFind; the window opened.</summary>
+    Private Function Open(ByVal strMenu As String, ByVal subFind As Action(Of Form)) As Form
+        Dim frmMain As Form = Application.OpenForms.OfType(Of HeroApplication).Single
+        Dim frmOpen() As Form = frmMain.MdiChildren
+        msubDialog = subFind
+        Member(Of MenuItem)(frmMain, strMenu).PerformClick()
+        Return frmMain.MdiChildren.Except(frmOpen).Single
+    End Function
+
+    ''' <summary>File›Open›Bill: the bill of this number found in FindBill and read anew into a Bill window.</summary>
+    Private Function OpenBill(ByVal strInvoiceNo As String) As Invoice
+        Return Member(Of Invoice)(Open("mnuFileOpenBill", Sub(frmFind)
+                                                              Member(Of TextBox)(frmFind, "txtInvoiceNo").Text = strInvoiceNo
+                                                              Member(Of Button)(frmFind, "cmdFind").PerformClick()
+                                                              Member(Of Button)(frmFind, "cmdOK").PerformClick()
+                                                          End Sub), "Invoice")
     End Function
 
     Private Shared Function Text(ByVal ctlInvoice As Invoice, ByVal strLabel As String) As String
@@ -190,8 +201,14 @@ Public Class BillingTests
                 ' 30 + 45.50
                 Assert.Equal("75.50", Text(ctlInvoice, "lblTotalAmt"))
                 Assert.Equal("Open", Text(ctlInvoice, "lblStatus"))
+                ' the Status tab: the bill's number and status
+                Dim frmOpen As Form = ctlInvoice.ParentForm
+                Member(Of TabControl)(frmOpen, "tabControl").SelectedTab = Member(Of TabPage)(frmOpen, "tabInvoiceStatus")
+                Dim lvwStatus As ListView = Member(Of ListView)(Member(Of InvoiceStatus)(frmOpen, "InvoiceStatus"), "lvwStatus")
+                Assert.Equal(New String() {strInvoiceNo, "Open"}, New String() {lvwStatus.Items(0).Text, lvwStatus.Items(0).SubItems(4).Text})
             End Sub)
     End Sub
+
     <Fact>
     Public Sub TheBillListShowsTheProvidersBillsByStatus()
         Run(Sub(frmMain)
@@ -208,44 +225,47 @@ Public Class BillingTests
             End Sub)
     End Sub
 
+    ''' <summary>File›List›Bill: the (only) Open bill of the provider put on a new bill list; the list shown.</summary>
+    Private Function ListBill() As Form
+        Dim frmBills As Form = HeroApplication.LoadForm(New Bills, Nothing)
+        ' the bill list as its look-up hands it on
+        Dim objList As New CodeDataSet With {.EnforceConstraints = False}
+        Dim objCode As CodeDataSet.Code = objList.Codes.NewCode
+        objList.Codes.AddCode(objCode)
+        objCode.Code = "L" & mstrRun : objCode.Description = "Monthly"
+        GetType(Bills).GetField("mobjListDataSet", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(frmBills, objList)
+        Member(Of TextBox)(frmBills, "txtList").Text = "?"
+        Member(Of ComboBox)(frmBills, "cboStatus").Text = "Open"
+        Listed(frmBills).Row = 0
+        Member(Of Button)(frmBills, "cmdInsert").PerformClick()
+        Member(Of ComboBox)(frmBills, "cboStatus").Text = "List"
+        Return frmBills
+    End Function
+
     <Fact>
-    Public Sub ABillPutOnANamedListIsBilledAgainFromIt()
+    Public Sub ABillPutOnANamedListIsShownInIt()
         Run(Sub(frmMain)
                 Dim strInvoiceNo As String = Text(Member(Of Invoice)(NewBill(Patient("Billsix"), 0, New Object() {1, "A001", 3, "A", 7, 1, 10, 30D}), "Invoice"), "lblInvoiceNo")
-                Dim frmBills As Form = HeroApplication.LoadForm(New Bills, Nothing)
-                ' the bill list as its look-up hands it on
-                Dim objList As New CodeDataSet With {.EnforceConstraints = False}
-                Dim objCode As CodeDataSet.Code = objList.Codes.NewCode
-                objList.Codes.AddCode(objCode)
-                objCode.Code = "L" & mstrRun : objCode.Description = "Monthly"
-                GetType(Bills).GetField("mobjListDataSet", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(frmBills, objList)
-                Member(Of TextBox)(frmBills, "txtList").Text = "?"
-                Member(Of ComboBox)(frmBills, "cboStatus").Text = "Open"
-                Listed(frmBills).Row = 0
-                Member(Of Button)(frmBills, "cmdInsert").PerformClick()
-                Member(Of ComboBox)(frmBills, "cboStatus").Text = "List"
+                Dim frmBills As Form = ListBill()
                 Assert.Equal(New String() {strInvoiceNo}, Column(Listed(frmBills), 1))
+            End Sub)
+    End Sub
 
-                ' Auto-bill: each bill of the list made anew
+    <Fact>
+    Public Sub AutoBillFromANamedListMakesEachBillAnew()
+        Run(Sub(frmMain)
+                Dim strInvoiceNo As String = Text(Member(Of Invoice)(NewBill(Patient("Billseven"), 0, New Object() {1, "A001", 3, "A", 7, 1, 10, 30D}), "Invoice"), "lblInvoiceNo")
+                Dim frmBills As Form = ListBill()
+                ' Auto-bill, answered Yes: each bill of the list made anew
                 mblnYes = True
                 Member(Of Button)(frmBills, "cmdBill").PerformClick()
                 Member(Of ComboBox)(frmBills, "cboStatus").Text = "Open"
                 Dim strBills() As String = Column(Listed(frmBills), 1)
-                Assert.True(strBills.Distinct.Count = 2, String.Join(" | ", mcolMessages))
+                Assert.Equal(2, strBills.Distinct.Count)
                 Assert.Contains(strInvoiceNo, strBills)
-                Assert.Equal(New String() {"Billsix", "Billsix"}, Column(Listed(frmBills), 2))
+                Assert.Equal(New String() {"Billseven", "Billseven"}, Column(Listed(frmBills), 2))
             End Sub)
     End Sub
-
-    ''' <summary>A list's read (operation 19) as the client's ReadExecute sends it.</summary>
-    Private Shared Function Read(ByVal blnRetry As Boolean, ByVal intInDataSet As Integer, ByVal objDataSet As DataSet, ByVal intRetDataSet As Integer, _
-            ByVal intOperation As Integer, ByVal strCaption As String, ByVal strFilter As String) As DataSet
-        Dim objMessage As New HeroMessage With {.User = Proxy.User, .InDataSet = intInDataSet, .RetDataSet = intRetDataSet, .Operation = intOperation}
-        objMessage.Data = New Xml.XmlDataDocument(New DataProcess().Compact(objDataSet))
-        Read = Factory.DataSet(intRetDataSet)
-        Read.EnforceConstraints = False
-        Read.ReadXml(New Xml.XmlNodeReader(New Proxy().Execute(objMessage).Data))
-    End Function
 
     ''' <summary>FindBillItem's read: the open items of the patient's Private bills with the provider.</summary>
     Private Shared Function BillItems(ByVal strPatient As String) As InvoiceItemsDataSet
@@ -259,7 +279,11 @@ Public Class BillingTests
         Dim objRoleID As InvoiceItemsDataSet.RoleID = objDataSet.RoleIDs.NewRoleID
         objRoleID.SetParentRow(objItem) : objDataSet.RoleIDs.AddRoleID(objRoleID)
         objRoleID.Identifier = HeroApplication.Provider.RoleIDs(0).Identifier
-        Return Read(False, 1015, objDataSet, 1015, 19, "", "")
+        ' sent as the client's ReadExecute sends it
+        Dim objMessage As New HeroMessage With {.User = Proxy.User, .InDataSet = 1015, .RetDataSet = 1015, .Operation = 19}
+        objMessage.Data = New Xml.XmlDataDocument(New DataProcess().Compact(objDataSet))
+        BillItems = New InvoiceItemsDataSet With {.EnforceConstraints = False}
+        BillItems.ReadXml(New Xml.XmlNodeReader(New Proxy().Execute(objMessage).Data))
     End Function
 
     ''' <summary>
@@ -313,6 +337,10 @@ Public Class BillingTests
                 Assert.Equal(New String() {"Billthree", "Billthree"}, Column(ctlGrid, 3))
                 Member(Of ComboBox)(frmPayments, "cboStatus").Text = "Open"
                 Assert.Equal(0, Listed(frmPayments).RowCount)
+                ' File>Open>Payment: the provider's first payment, with what it paid on each item
+                Dim frmPayment As Form = Open("mnuFileOpenPayment", Sub(frmFind) Member(Of Button)(frmFind, "cmdOK").PerformClick())
+                Assert.Equal(50D, Member(Of HeroControl.AmtEditor)(frmPayment, "amtPaid").Value)
+                Assert.Equal(New Decimal() {30D, 20D}, Column(Member(Of Grid)(frmPayment, "ctlGrid"), 9).Select(Function(strAmt) CDec(strAmt)).ToArray)
             End Sub)
     End Sub
 

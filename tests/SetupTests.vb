@@ -234,16 +234,10 @@ Public Class SetupTests
                 Assert.Equal("Setup A" & mstrRun, Find(Of Control)(Menu("mnuFileOpenSetupCodeDiagnosis"), "txtDescription").Text)
                 Assert.Equal(1, lstFound.Single)
 
-                ' a procedure with its fee; a colour, made from the look up of Open›Setup›Color
+                ' a procedure with its fee (the colour look up offers no New: colours are set on codes that exist)
                 Dim frmFee As Form = NewCode("mnuFileNewSetupCodeProcedure", "P" & mstrRun)
                 Assert.IsType(Of Fee)(frmFee)
                 Assert.True(Save(frmFee), String.Join(vbLf, mlstMessages))
-                mqueDialogs.Enqueue(Sub(frmLookUp) Find(Of Button)(frmLookUp, "cmdNew").PerformClick())
-                Dim frmColor As Form = Menu("mnuFileOpenSetupColor")
-                Assert.IsType(Of CodeComplex)(frmColor)
-                SetText(frmColor, "txtCode", "C" & mstrRun)
-                SetText(frmColor, "txtDescription", "Setup colour")
-                Assert.True(Save(frmColor), String.Join(vbLf, mlstMessages))
                 ' the super code editor, as the bill's SuperCode menu opens it
                 Dim frmSuperCode As Form
                 HeroApplication.NewCode(New HeroControl.LookUpInfo With {.Name = "SuperCode", .CodeTable = "SUPERCODE", .DataSet = 29})

@@ -38,10 +38,11 @@ ALTER TABLE "status" DROP CONSTRAINT IF EXISTS status_invoiceid_fkey, ADD CONSTR
 ALTER TABLE "patient" DROP CONSTRAINT IF EXISTS patient_invoiceid_fkey, ADD CONSTRAINT patient_invoiceid_fkey FOREIGN KEY (invoiceid) REFERENCES "invoice" ON DELETE CASCADE;
 ALTER TABLE "role" DROP CONSTRAINT IF EXISTS role_invoiceid_fkey, ADD CONSTRAINT role_invoiceid_fkey FOREIGN KEY (invoiceid) REFERENCES "invoice" ON DELETE CASCADE;
 
--- a new bill's number (the client sends "_______________") is its key, which Write also returns in RetValue
+-- a new bill's number (the client sends "_______________", an auto-bill "_1", "_2" ...) is its key, which Write also
+-- returns in RetValue
 CREATE OR REPLACE FUNCTION invoicenonumber() RETURNS trigger AS $$
 BEGIN
-  IF NEW.invoiceid IS NOT NULL AND (NEW.siteinvoiceno IS NULL OR NEW.siteinvoiceno LIKE '\_%\_') THEN
+  IF NEW.invoiceid IS NOT NULL AND (NEW.siteinvoiceno IS NULL OR NEW.siteinvoiceno LIKE '\_%') THEN
     NEW.siteinvoiceno := CAST(NEW.invoiceid AS text);
   END IF;
   RETURN NEW;
@@ -142,8 +143,8 @@ CREATE OR REPLACE FUNCTION billingdate(p_in xml, p_path text) RETURNS timestamp 
   SELECT CAST(substr(billingcriteria(p_in, p_path), 1, 19) AS timestamp)
 $$ LANGUAGE sql IMMUTABLE;
 
--- bills by bill no., patient (LocalGuid), provider (role id), status, type, dates and insurer; p_status names where the
--- status is kept (Bills.Datas: SiteStatus, FmsStatus, or either for ComboStatus)
+-- bills by bill no. (FindBill's ends in "*"), patient (LocalGuid), provider (role id), status, type, dates and insurer;
+-- p_status names where the status is kept (Bills.Datas: SiteStatus, FmsStatus, or either for ComboStatus)
 CREATE OR REPLACE FUNCTION invoicesbillingread(p_in xml, p_status text) RETURNS SETOF integer AS $$
   SELECT invoice.invoiceid FROM invoice,
     (SELECT billingcriteria(p_in, '//InvoiceNo/SiteInvoiceNo') AS invoiceno, billingcriteria(p_in, '//PatientID/Identifier') AS patient,
@@ -151,7 +152,8 @@ CREATE OR REPLACE FUNCTION invoicesbillingread(p_in xml, p_status text) RETURNS 
       NULLIF(billingcriteria(p_in, '//Type/Code'), 'All') AS type, billingcriteria(p_in, '//Insurer/Identifier') AS insurer,
       billingdate(p_in, '//DateRange/BegDate') AS begdate, billingdate(p_in, '//DateRange/EndDate') AS enddate) AS c
   WHERE NOT COALESCE(invoice.deleted, FALSE)
-    AND (c.invoiceno IS NULL OR EXISTS (SELECT 1 FROM invoiceno WHERE invoiceno.invoiceid = invoice.invoiceid AND invoiceno.siteinvoiceno = c.invoiceno))
+    AND (c.invoiceno IS NULL OR EXISTS (SELECT 1 FROM invoiceno WHERE invoiceno.invoiceid = invoice.invoiceid
+      AND invoiceno.siteinvoiceno LIKE replace(c.invoiceno, '*', '%')))
     AND (c.patient IS NULL OR EXISTS (SELECT 1 FROM patient JOIN patientid ON patientid.patientid = patient.patientid
       WHERE patient.invoiceid = invoice.invoiceid AND NOT COALESCE(patient.deleted, FALSE) AND patientid.identifier = c.patient))
     AND (c.role IS NULL OR EXISTS (SELECT 1 FROM role JOIN roleid ON roleid.roleid = role.roleid
@@ -179,7 +181,9 @@ CREATE OR REPLACE FUNCTION invoiceslistbyroleandtyperead(p_in xml, p_filter text
   SELECT * FROM invoicesbillingread(p_in, NULL) WHERE invoicesbillingread IN (SELECT list.invoiceid FROM list
     JOIN listcode ON listcode.listid = list.listid WHERE listcode.code = billingcriteria(p_in, '//Status/Code'))
 $$ LANGUAGE sql STABLE;
--- FindBill: by bill no., patient and/or provider, any status
+-- FindBill: by bill no., patient and/or provider, any status; the bill it hands on (no ModifyRead) by its number
+CREATE OR REPLACE FUNCTION invoicesread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT * FROM invoicesbillingread(p_in, NULL) $$ LANGUAGE sql STABLE;
 CREATE OR REPLACE FUNCTION invoicesbyinvoicenoread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
   SELECT * FROM invoicesbillingread(p_in, NULL) $$ LANGUAGE sql STABLE;
 CREATE OR REPLACE FUNCTION invoicesbypatientandroleread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
@@ -208,14 +212,17 @@ CREATE OR REPLACE FUNCTION invoiceitemsprivateread(p_in xml, p_filter text, p_si
 CREATE OR REPLACE FUNCTION invoiceitemsinsurerread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
   SELECT * FROM invoiceitemsbillingread(p_in, 'Insurer') $$ LANGUAGE sql STABLE;
 
--- the payment list (no ModifyRead) and FindPayment: by provider, patient, Open (not all applied) or Applied, Private or
--- Insurer, and dates
+-- the payment list, FindPayment and the payment it hands on (no ModifyRead, by its number): by provider, patient,
+-- Open (not all applied) or Applied, Private or Insurer, and dates
 CREATE OR REPLACE FUNCTION paymentsbillingread(p_in xml) RETURNS SETOF integer AS $$
   SELECT payment.paymentid FROM payment,
     (SELECT billingcriteria(p_in, '//PatientID/Identifier') AS patient, billingcriteria(p_in, '//RoleID/Identifier') AS role,
       billingcriteria(p_in, '//Status/Code') AS status, NULLIF(billingcriteria(p_in, '//Type/Code'), 'All') AS type,
-      billingdate(p_in, '//DateRange/BegDate') AS begdate, billingdate(p_in, '//DateRange/EndDate') AS enddate) AS c
+      billingdate(p_in, '//DateRange/BegDate') AS begdate, billingdate(p_in, '//DateRange/EndDate') AS enddate,
+      billingcriteria(p_in, '//PaymentNo/Identifier') AS paymentno) AS c
   WHERE NOT COALESCE(payment.deleted, FALSE)
+    AND (c.paymentno IS NULL OR EXISTS (SELECT 1 FROM paymentno WHERE paymentno.paymentid = payment.paymentid
+      AND paymentno.identifier = c.paymentno))
     AND (c.patient IS NULL OR EXISTS (SELECT 1 FROM patient JOIN patientid ON patientid.patientid = patient.patientid
       WHERE patient.paymentid = payment.paymentid AND patientid.identifier = c.patient))
     AND (c.role IS NULL OR EXISTS (SELECT 1 FROM role JOIN roleid ON roleid.roleid = role.roleid

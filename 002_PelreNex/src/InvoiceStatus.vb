@@ -2,7 +2,7 @@ Imports HeroClass
 
 ''' <summary>
 ''' The bill's status tab: each claim number of the invoice with its submit and response dates,
-''' the invoice's status codes and the amount paid. The data is read through the bill the first
+''' the invoice's status and the amount paid. The data is read through the bill the first
 ''' time the tab is shown after each load.
 ''' </summary>
 Public Class InvoiceStatus
@@ -18,8 +18,9 @@ Public Class InvoiceStatus
         mobjDataSet = CType(CType(ParentForm, _Interface.IRecord).FetchData(Nothing, FormBillIndex.InvoiceStatusView, intOperation, #12/30/1899#, #12/30/1899#, ""), InvoiceDataSet)
         lvwStatus.Items.Clear()
         If mobjDataSet Is Nothing Then Exit Sub
+        ' the last status is the bill's, as Bill.Save keeps it
         For Each objStatus As DataRow In mobjDataSet.SiteStatuses
-            strStatus &= IIf(Len(strStatus) <> 0, ", ", "") & objStatus("Code").ToString
+            strStatus = objStatus("Code").ToString
         Next
         For Each objResult As DataRow In mobjDataSet.InvoiceItemResults
             If Not IsDBNull(objResult("PaidAmt")) Then decPaidAmt += CDec(objResult("PaidAmt"))

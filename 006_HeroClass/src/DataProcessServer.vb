@@ -94,6 +94,8 @@ Partial Public Class DataProcess
           For Each objRow As DataRow In objTable.Select("", "", DataViewRowState.CurrentRows Or DataViewRowState.Deleted)
             Dim objCommand As New NpgsqlCommand("", objConnection, objTransaction)
             Dim intKey As Integer = SqlKey(objRow)
+            ' an Add makes a new record, also of rows copied from one that exists (auto-bill, bill from a list)
+            If mintOperation = HeroClass.Operation.Add And objRow.RowState <> DataRowState.Deleted Then intKey = 0
             ' a record sent again without its key (a second Save of an open window) is the one its identifiers name
             If intKey = 0 And objTable Is objDS.Tables(0) And objColumns IsNot Nothing AndAlso objRow.RowState <> DataRowState.Deleted Then
               intKey = SqlIdentity(objCommand, objRow)
