@@ -10,24 +10,26 @@ case "${1:-}" in
     dotnet build HERO.slnx -c Debug -nologo -v minimal
     ;;
   database)
-    # PostgreSQL with the database herocms, made anew from the schema whenever the schema changes
+    # PostgreSQL with the site's database herocms and an FMS's database herofms (the same schema), each made anew from the
+    # schema whenever the schema changes
     pg_ctlcluster 15 main start 2>/dev/null || true
     sql() { su postgres -c "psql -tAc \"$1\""; }
     sql "SELECT 1 FROM pg_roles WHERE rolname = 'hero'" | grep -q 1 || sql "CREATE ROLE hero LOGIN PASSWORD 'hero'" >/dev/null
     files="001_HeroWebService/db/schema.sql $(ls 001_HeroWebService/db/*.sql | grep -v /schema.sql || true)"
-    sum=$(cat $files | md5sum | cut -c1-32)
-    run() { for f in "$@"; do PGOPTIONS="-c client_min_messages=warning" PGPASSWORD=hero psql -q -v ON_ERROR_STOP=1 -h 127.0.0.1 -U hero -d herocms -f "$f" || return 1; done; }
-    # the same schema: the other files run again on the data (they are re-runnable); else, or when that fails, anew
-    sum="$(md5sum < 001_HeroWebService/db/schema.sql | cut -c1-32) $sum"
-    was="$(sql "SELECT shobj_description(oid, 'pg_database') FROM pg_database WHERE datname = 'herocms'")"
-    if [ "$was" != "$sum" ]; then
-      if [ "${was% *}" != "${sum% *}" ] || ! run ${files#* } 2>/dev/null; then
-        sql "DROP DATABASE IF EXISTS herocms WITH (FORCE)" >/dev/null
-        su postgres -c "createdb -O hero herocms"
-        run $files
+    sum="$(md5sum < 001_HeroWebService/db/schema.sql | cut -c1-32) $(cat $files | md5sum | cut -c1-32)"
+    run() { for f in $files; do PGOPTIONS="-c client_min_messages=warning" PGPASSWORD=hero psql -q -v ON_ERROR_STOP=1 -h 127.0.0.1 -U hero -d $db -f "$f" || return 1; done; }
+    for db in herocms herofms; do
+      # the same schema: the other files run again on the data (they are re-runnable); else, or when that fails, anew
+      was="$(sql "SELECT shobj_description(oid, 'pg_database') FROM pg_database WHERE datname = '$db'")"
+      if [ "$was" != "$sum" ]; then
+        if [ "${was% *}" != "${sum% *}" ] || ! files="${files#* }" run 2>/dev/null; then
+          sql "DROP DATABASE IF EXISTS $db WITH (FORCE)" >/dev/null
+          su postgres -c "createdb -O hero $db"
+          run
+        fi
+        sql "COMMENT ON DATABASE $db IS '$sum'" >/dev/null
       fi
-      sql "COMMENT ON DATABASE herocms IS '$sum'" >/dev/null
-    fi
+    done
     ;;
   server)
     "$0" database

@@ -30,8 +30,8 @@ Public Class AdminHost
 End Class
 
 ''' <summary>
-''' The administration commands of the File menu from the main window of an administrator (File›Audit, Reorganize), and
-''' Change Password's window, against the test host.
+''' The administration commands of the File menu from the main window of an administrator (File›Audit, Reorganize),
+''' Change Password's window, and a transmission's synchronize step between the test host and a second host as the FMS.
 ''' </summary>
 Public Class RecallsAdminTests
     Implements IClassFixture(Of AdminHost), IDisposable
@@ -142,31 +142,66 @@ Public Class RecallsAdminTests
         Assert.Contains("DBCC", mobjAnswers.Messages(1))
     End Sub
 
-    <Fact>
-    Public Sub TransmitProbe()
-        Dim objFms As New ServerHost("/tmp/art-admin/tree/001_HeroWebService/src_fms")
-        Using objSite As New Npgsql.NpgsqlConnection("Host=localhost;Username=hero;Password=hero;Database=herocms"), _
-              objF As New Npgsql.NpgsqlConnection("Host=localhost;Username=hero;Password=hero;Database=herocms_admin")
-            objSite.Open() : objF.Open()
-            Call New Npgsql.NpgsqlCommand("DELETE FROM synchronize; INSERT INTO synchronize (fmsurl, fmswebservice, fmsdatabasename, fmsisssl, synchronizedate) VALUES ('" & New Uri(objFms.Url).Authority & "', 'HERO_WebService.asmx', 'herocms_admin', 0, now()); INSERT INTO site (synchronizeid, namespace) SELECT max(synchronizeid), 'SITE' FROM synchronize", objSite).ExecuteNonQuery()
-            Call New Npgsql.NpgsqlCommand("DELETE FROM synchronize; INSERT INTO synchronize (fmsurl, fmswebservice, fmsdatabasename, fmsisssl, maxoperator, maxmachine, synchronizedate) VALUES ('-1', '-1', '-1', -1, -1, -1, now())", objF).ExecuteNonQuery()
-            Using frmMain As New PelreNex.HeroApplication
-                frmMain.Show()
-                Dim dtmEnd As Date = Now.AddSeconds(20)
-                Do Until Now > dtmEnd : Application.DoEvents() : Loop
-                Dim mnuT As MenuItem = Item(Of MenuItem)(frmMain, "mnuFileTransmit")
-                Console.WriteLine("enabled " & mnuT.Enabled)
-                mnuT.PerformClick()
-                dtmEnd = Now.AddSeconds(60)
-                Do Until Now > dtmEnd Or Not Item(Of ToolBarButton)(frmMain, "btnTransmit").Pushed
-                    Application.DoEvents()
-                Loop
-                Console.WriteLine("status " & Item(Of Object)(frmMain, "pnlMessage").Text & " pushed " & Item(Of ToolBarButton)(frmMain, "btnTransmit").Pushed)
-            End Using
-            Console.WriteLine("messages: " & String.Join(" | ", mobjAnswers.Messages))
-            Call New Npgsql.NpgsqlCommand("DELETE FROM synchronize", objSite).ExecuteNonQuery()
+    ''' <summary>SQL on the site's database (herocms) or the FMS's (herofms), as their administrators set them up; the first value back.</summary>
+    Private Shared Function Sql(ByVal strDataBase As String, ByVal strSql As String, ParamArray objValues() As Object) As Object
+        Using objConnection As New Npgsql.NpgsqlConnection("Host=localhost;Username=hero;Password=hero;Database=" & strDataBase), _
+              objCommand As New Npgsql.NpgsqlCommand(strSql, objConnection)
+            objConnection.Open()
+            For intValue As Integer = 0 To objValues.Length - 1
+                objCommand.Parameters.AddWithValue("p" & intValue, objValues(intValue))
+            Next
+            Return objCommand.ExecuteScalar
         End Using
-        objFms.Dispose()
+    End Function
+
+    ''' <summary>A database's synchronize row as it is now, and the SQL that puts it back so.</summary>
+    Private Shared Function Restore(ByVal strDataBase As String, ByVal intSynchronizeId As Integer) As Action
+        Dim strRow As String = CStr(Sql(strDataBase, "SELECT CAST(row_to_json(s) AS text) FROM synchronize s WHERE synchronizeid = @p0", intSynchronizeId))
+        Dim strColumns As String = CStr(Sql(strDataBase, "SELECT string_agg(quote_ident(column_name), ',') FROM information_schema.columns " & _
+            "WHERE table_name = 'synchronize' AND is_generated = 'NEVER' AND column_name <> 'synchronizeid'"))
+        Return Sub() Sql(strDataBase, "UPDATE synchronize SET (" & strColumns & ") = (SELECT " & strColumns & _
+            " FROM json_populate_record(NULL::synchronize, CAST(@p0 AS json))) WHERE synchronizeid = @p1", strRow, intSynchronizeId)
+    End Function
+
+    <Fact>
+    Public Sub TransmitSynchronizesTheSiteWithTheFmsAndNothingLicensedStaysSo()
+        Using objFms As New AdminHost
+            ' the site's record set to its FMS, as Setup does; the FMS's copy of it (same key) leaves the site's FMS settings
+            ' and limits as the site has them (-1)
+            Dim intSite As Integer = CInt(Sql("herocms", "SELECT min(synchronizeid) FROM synchronize"))
+            Dim objRestoreSite As Action = Restore("herocms", intSite), objRestoreFms As Action = Restore("herofms", intSite)
+            Try
+                Sql("herocms", "UPDATE synchronize SET fmsurl = @p0, fmswebservice = 'HERO_WebService.asmx', fmsdatabasename = 'herofms' " & _
+                    "WHERE synchronizeid = @p1", New Uri(objFms.Url).Authority, intSite)
+                Sql("herofms", "UPDATE synchronize SET fmsurl = '-1', fmswebservice = '-1', fmsdatabasename = '-1', fmsisssl = -1, " & _
+                    "maxoperator = -1, maxmachine = -1 WHERE synchronizeid = @p0", intSite)
+                Using frmMain As New PelreNex.HeroApplication
+                    frmMain.Show()
+                    Dim dtmEnd As Date = Now.AddSeconds(30)
+                    ' until the licence check has its answer (the timer runs again), so none comes to a closed window
+                    Do Until Item(Of Timer)(frmMain, "objLicenceTimer").Interval = 30000 And Item(Of Timer)(frmMain, "objLicenceTimer").Enabled Or Now > dtmEnd
+                        Application.DoEvents()
+                    Loop
+                    Assert.True(Item(Of MenuItem)(frmMain, "mnuFileTransmit").Enabled, "Transmit is not enabled for a site with an FMS")
+                End Using
+                ' the transmission's first step, as ProxyReplicateCallBack sends it
+                Dim objMessage As New HeroMessage
+                objMessage.User = Proxy.User
+                objMessage.ProcessID = Guid.NewGuid.ToString
+                objMessage.ReplicateID = Guid.NewGuid.ToString
+                objMessage.ReplicateCnt = 10
+                objMessage.Operation = Operation.TransmizeBatch
+                objMessage.RetDataSet = 2001
+                Call New Proxy().Execute(objMessage)
+                ' the site has the FMS's versions and keeps its FMS; the FMS has the site's versions; no licence came of it
+                Assert.Equal(New Uri(objFms.Url).Authority, Sql("herocms", "SELECT fmsurl FROM synchronize WHERE fmsversionserver > 0 AND synchronizeid = @p0", intSite))
+                Assert.Equal(1L, Sql("herofms", "SELECT count(*) FROM synchronize WHERE siteversionserver > 0 AND synchronizeid = @p0", intSite))
+                Assert.Equal(0L, Sql("herocms", "SELECT count(*) FROM synchronize WHERE COALESCE(iscms, 0) + COALESCE(isfhn, 0) + COALESCE(isquery, 0) + COALESCE(isreport, 0) <> 0"))
+            Finally
+                objRestoreSite()
+                objRestoreFms()
+            End Try
+        End Using
     End Sub
 
 End Class

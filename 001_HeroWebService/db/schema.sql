@@ -1201,7 +1201,7 @@ CREATE TABLE "namesite" (
 CREATE TABLE "schedule" (
   scheduleid serial PRIMARY KEY,
   providerid integer,
-  "access" text,
+  "access" boolean,
   "begdate" timestamp,
   "blocked" boolean,
   "cancelperiod" integer,

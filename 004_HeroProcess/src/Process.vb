@@ -372,6 +372,7 @@ Public Class Process
               objRetMessage.Data = objDP.TransmitRead(objRetDS, , 0 - mintUtcOffSet, objInMessage.RetDataSet <> HeroClass.DataSet.Synchronize)
               If objInMessage.RetDataSet = HeroClass.DataSet.Synchronize Then
                 VersionFms(CType(objInDS, HeroClass.SynchronizeDataSet), CType(objRetDS, HeroClass.SynchronizeDataSet))
+                If objRetMessage.Data IsNot Nothing Then objRetMessage.Data = New Xml.XmlDataDocument(objRetDS.Copy)
               End If
               Call Me.Execute(objInMessage.ProcessID, objInMessage.RetDataSet, objInMessage.Operation, objRetDS, strSiteNo)
             End If
@@ -917,6 +918,7 @@ Public Class Process
     objDP.UnClean(objRetDS)
     'update HERO transmission session record
     For Each objRetSynchronize As HeroClass.SynchronizeDataSet.Synchronize In objRetDS.Synchronizes
+      objRetSynchronize.SynchronizeDate = Now
       objRetSynchronize.UtcOffSet = mintUtcOffSet
       objRetSynchronize.FmsVersionClientToSite = mdecVersionClientToSite
       objRetSynchronize.FmsVersionSiteToFms = mdecVersionSiteToFms
