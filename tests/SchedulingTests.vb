@@ -153,10 +153,10 @@ Public Class SchedulingTests
     End Function
 
     ''' <summary>
-    ''' A provider as the provider form saves it (WriteExecute 13), with a schedule of 15 minute slots on dtmSchedule's day
-    ''' from its time to an hour later when one is given, read back as FindProvider reads it.
+    ''' A provider as the provider form saves it (WriteExecute 13), with a schedule of 15 minute slots from each of
+    ''' dtmSchedules to an hour later, read back as FindProvider reads it.
     ''' </summary>
-    Private Function NewProvider(ByVal strLastName As String, Optional ByVal dtmSchedule As Date = #12/30/1899#) As ProviderDataSet
+    Private Function NewProvider(ByVal strLastName As String, ByVal ParamArray dtmSchedules() As Date) As ProviderDataSet
         Dim objDataSet As New ProviderDataSet
         objDataSet.EnforceConstraints = False
         Dim objProvider As ProviderDataSet.Provider = objDataSet.Providers.NewProvider
@@ -177,7 +177,7 @@ Public Class SchedulingTests
         objRoleType.SetParentRow(objRole)
         objDataSet.RoleTypes.AddRoleType(objRoleType)
         objRoleType.Code = "GP"
-        If dtmSchedule <> #12/30/1899# Then
+        For Each dtmSchedule As Date In dtmSchedules
             Dim objSchedule As ProviderDataSet.Schedule = objDataSet.Schedules.NewSchedule
             objSchedule.SetParentRow(objProvider)
             objDataSet.Schedules.AddSchedule(objSchedule)
@@ -190,7 +190,7 @@ Public Class SchedulingTests
             objScheduleType.SetParentRow(objSchedule)
             objDataSet.ScheduleTypes.AddScheduleType(objScheduleType)
             objScheduleType.Code = ""
-        End If
+        Next
         Execute(13, objDataSet, 13, 0)
 
         Dim objFind As New ProviderDataSet
@@ -333,7 +333,8 @@ Public Class SchedulingTests
         WaitFor(Function() CStr(ctlGrid.Item(1, 12)) = "Completed" And Not Item(Of Timer)(frmList, "objTimer").Enabled)
         Assert.Equal("Completed", CStr(ctlGrid.Item(1, 12)))
         Item(Of Button)(frmList, "cmdBill").PerformClick()
-        Assert.Equal(1, Bills(objPatient.PatientIDs(0).Identifier))
+        Dim objLocalGuid As DataRow = objPatient.PatientIDTypes.Select("Code = 'LocalGuid'")(0).GetParentRow(objPatient.PatientIDs.ChildRelations(0))
+        Assert.Equal(1, Bills(CType(objLocalGuid, PatientsDataSet.PatientID).Identifier))
     End Sub
 
     <Fact>
@@ -360,6 +361,91 @@ Public Class SchedulingTests
 
         Assert.Equal(2, intStep)
         Assert.Equal("Please specify a non-zero duration.", Assert.Single(mcolMessages))
+    End Sub
+
+    ''' <summary>File›List›Appointment on the provider chosen on the main window, at a date on the Day (0) or Month (1) tab, once read.</summary>
+    Private Function List(ByVal dtmDate As Date, ByVal intTab As Integer) As Appointments
+        Dim frmList As Appointments = CType(Menu("mnuFileListAppointment"), Appointments)
+        frmList.SelectedIndex = intTab
+        frmList._Date = dtmDate
+        WaitFor(Function() Not Item(Of Timer)(frmList, "objTimer").Enabled)
+        Return frmList
+    End Function
+
+    ''' <summary>The day view's slots on a date, read anew (View›Refresh): their times, blocked ones marked "B".</summary>
+    Private Shared Function Slots(ByVal frmList As Appointments, ByVal dtmDate As Date) As String
+        Dim ctlDay As DayView = Item(Of DayView)(frmList, "DayView")
+        frmList.SelectedIndex = 0
+        frmList._Date = dtmDate
+        CType(frmList, _Interface.IRecord).Refresh()
+        WaitFor(Function() Item(Of Date)(ctlDay, "mdtmDate") = dtmDate And Not Item(Of Timer)(frmList, "objTimer").Enabled)
+        Dim ctlGrid As Grid = Item(Of Grid)(ctlDay, "ctlGrid")
+        Slots = ""
+        For intRow As Integer = 0 To ctlGrid.RowCount - 1
+            Slots &= Format(CDate(ctlGrid.Item(intRow, 0)), "HH:mm") & IIf(CBool(ctlGrid.Item(intRow, 3)), "B", "") & " "
+        Next
+    End Function
+
+    <Fact>
+    Public Sub MonthViewCopiesADayAndBlocksOne()
+        Dim dtmDay As Date = Today.AddDays(14 - Today.DayOfWeek + 2)
+        Dim objProvider As ProviderDataSet = NewProvider("Month", dtmDay.AddHours(9), dtmDay.AddDays(1).AddHours(9))
+        ChooseProvider(objProvider)
+        Dim frmList As Appointments = List(dtmDay, 1)
+        Dim ctlMonth As MonthView = Item(Of MonthView)(frmList, "MonthView")
+        Dim mnuMonth As ContextMenu = Item(Of ContextMenu)(ctlMonth, "mobjContextMenu")
+        WaitFor(Function() Item(Of ProviderDataSet)(ctlMonth, "mobjProviderDataSet") IsNot Nothing)
+
+        ' Copy day, then Paste day on the Thursday
+        mnuMonth.MenuItems(0).PerformClick()
+        frmList._Date = dtmDay.AddDays(2)
+        WaitFor(Function() Not Item(Of Timer)(frmList, "objTimer").Enabled)
+        mnuMonth.MenuItems(3).PerformClick()
+
+        ' Block on the Tuesday, with the reason the Block dialog takes
+        frmList._Date = dtmDay
+        WaitFor(Function() Not Item(Of Timer)(frmList, "objTimer").Enabled)
+        mobjAnswer = Function(frmF)
+                         If Not TypeOf frmF Is Block Then Return False
+                         Item(Of TextBox)(frmF, "txtDescription").Text = "Away"
+                         Item(Of Button)(frmF, "cmdOK").PerformClick()
+                         Return True
+                     End Function
+        mnuMonth.MenuItems(13).PerformClick()
+
+        Assert.Equal("09:00B 09:15B 09:30B 09:45B ", Slots(frmList, dtmDay))
+        Assert.Equal("09:00 09:15 09:30 09:45 ", Slots(frmList, dtmDay.AddDays(1)))
+        Assert.Equal("09:00 09:15 09:30 09:45 ", Slots(frmList, dtmDay.AddDays(2)))
+        Assert.Empty(mcolMessages)
+    End Sub
+
+    <Fact>
+    Public Sub ScheduleTabCopiesTheDayToTheNextWeekAndSaves()
+        Dim dtmDay As Date = Today.AddDays(21 - Today.DayOfWeek + 3)
+        ChooseProvider(NewProvider("Week", dtmDay.AddHours(14)))
+        Dim frmList As Appointments = List(dtmDay, 1)
+        Dim ctlMonth As MonthView = Item(Of MonthView)(frmList, "MonthView")
+        WaitFor(Function() Item(Of ProviderDataSet)(ctlMonth, "mobjProviderDataSet") IsNot Nothing)
+
+        ' the month view's Edit opens the provider on its Schedule tab at the day
+        Item(Of ContextMenu)(ctlMonth, "mobjContextMenu").MenuItems(9).PerformClick()
+        Dim frmProvider As Provider = Assert.IsType(Of Provider)(mfrmMain.ActiveMdiChild)
+        Dim ctlSchedule As Schedule = Item(Of Schedule)(frmProvider, "Schedule")
+        Assert.Equal(1, Item(Of Grid)(ctlSchedule, "ctlGrid").RowCount)
+
+        ' a repeat range before the selected day is refused; one a week on takes a copy of its row
+        Item(Of HeroControl.DatePicker)(ctlSchedule, "dtpBegRepeatDate").Value = dtmDay.AddDays(-7)
+        Item(Of HeroControl.DatePicker)(ctlSchedule, "dtpEndRepeatDate").Value = dtmDay.AddDays(-7)
+        Item(Of Button)(ctlSchedule, "cmdCopy").PerformClick()
+        Assert.Equal("WARNING: Please specify a repeat date range past select date range.", Assert.Single(mcolMessages))
+        Item(Of HeroControl.DatePicker)(ctlSchedule, "dtpBegRepeatDate").Value = dtmDay.AddDays(7)
+        Item(Of HeroControl.DatePicker)(ctlSchedule, "dtpEndRepeatDate").Value = dtmDay.AddDays(7)
+        Item(Of Button)(ctlSchedule, "cmdCopy").PerformClick()
+        Assert.Equal(2, Item(Of Grid)(ctlSchedule, "ctlGrid").RowCount)
+        mcolMessages.Clear()
+        Assert.True(Save(frmProvider), String.Join(" | ", mcolMessages))
+
+        Assert.Equal("14:00 14:15 14:30 14:45 ", Slots(frmList, dtmDay.AddDays(7)))
     End Sub
 
 End Class

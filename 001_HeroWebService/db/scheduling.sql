@@ -44,7 +44,7 @@ CREATE OR REPLACE TRIGGER appointmentrole BEFORE INSERT ON rolename FOR EACH ROW
 
 -- The appointments a list asks for (Appointments.Datas, FindAppointment): of the patient (LocalGuid) and/or the provider
 -- (role id, not as referring), from DateRange BegDate up to EndDate (12/30/1899: open); Billable only the completed ones.
-CREATE OR REPLACE FUNCTION appointmentsread(p_in xml, p_billable boolean) RETURNS SETOF integer AS $$
+CREATE OR REPLACE FUNCTION appointmentslist(p_in xml, p_billable boolean) RETURNS SETOF integer AS $$
   SELECT appointment.appointmentid FROM appointment,
     (SELECT billingcriteria(p_in, '//PatientID/Identifier') AS patient, billingcriteria(p_in, '//RoleID/Identifier') AS role,
       billingdate(p_in, '//DateRange/BegDate') AS begdate, billingdate(p_in, '//DateRange/EndDate') AS enddate) AS c
@@ -59,19 +59,51 @@ CREATE OR REPLACE FUNCTION appointmentsread(p_in xml, p_billable boolean) RETURN
   ORDER BY appointment.begdate, appointment.appointmentid
 $$ LANGUAGE sql STABLE;
 CREATE OR REPLACE FUNCTION appointmentsbyproviderread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
-  SELECT * FROM appointmentsread(p_in, FALSE) $$ LANGUAGE sql STABLE;
+  SELECT * FROM appointmentslist(p_in, FALSE) $$ LANGUAGE sql STABLE;
 CREATE OR REPLACE FUNCTION appointmentsbillablebyproviderread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
-  SELECT * FROM appointmentsread(p_in, TRUE) $$ LANGUAGE sql STABLE;
+  SELECT * FROM appointmentslist(p_in, TRUE) $$ LANGUAGE sql STABLE;
 CREATE OR REPLACE FUNCTION appointmentsbyproviderproviderread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
-  SELECT * FROM appointmentsread(p_in, FALSE) $$ LANGUAGE sql STABLE;
+  SELECT * FROM appointmentslist(p_in, FALSE) $$ LANGUAGE sql STABLE;
 CREATE OR REPLACE FUNCTION appointmentsbypatientread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
-  SELECT * FROM appointmentsread(p_in, FALSE) $$ LANGUAGE sql STABLE;
+  SELECT * FROM appointmentslist(p_in, FALSE) $$ LANGUAGE sql STABLE;
 CREATE OR REPLACE FUNCTION appointmentsbypatientandproviderread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
-  SELECT * FROM appointmentsread(p_in, FALSE) $$ LANGUAGE sql STABLE;
+  SELECT * FROM appointmentslist(p_in, FALSE) $$ LANGUAGE sql STABLE;
 
 -- A provider's schedules (ProviderDataSet, ModifyRead Schedule: the day and month views, the Schedule tab): the provider
--- of the role id asked for.
+-- of the role id asked for, with its schedules that begin in the DateRange.
 CREATE OR REPLACE FUNCTION providerscheduleread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
   SELECT DISTINCT role.providerid FROM role JOIN roleid ON roleid.roleid = role.roleid
   WHERE role.providerid IS NOT NULL AND roleid.identifier = billingcriteria(p_in, '//RoleID/Identifier')
+$$ LANGUAGE sql STABLE;
+CREATE OR REPLACE FUNCTION providerschedulescheduleread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT scheduleid FROM schedule, (SELECT billingdate(p_in, '//DateRange/BegDate') AS begdate, billingdate(p_in, '//DateRange/EndDate') AS enddate) AS c
+  WHERE (c.begdate IS NULL OR c.begdate <= '1900-01-01' OR schedule.begdate >= c.begdate)
+    AND (c.enddate IS NULL OR c.enddate <= '1900-01-01' OR schedule.begdate < c.enddate)
+$$ LANGUAGE sql STABLE;
+
+-- The free-slot search (FindSchedule, SchedulesDataSet 1005) and the month view's day fills: the schedules of the provider
+-- (ID, "*" any) and type ("*" any) in the DateRange, on the DayRange's weekday and in the TimeRange's hours when given,
+-- not blocked, with at least DurationRange's minutes (its EndDate past 12/30/1899) not taken by the provider's appointments.
+CREATE OR REPLACE FUNCTION schedulesread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT s.scheduleid FROM schedule s,
+    (SELECT billingcriteria(p_in, '//ID/Identifier') AS role, billingcriteria(p_in, '//ScheduleType/Code') AS type,
+      billingdate(p_in, '//DateRange/BegDate') AS begdate, billingdate(p_in, '//DateRange/EndDate') AS enddate,
+      billingdate(p_in, '//DayRange/BegDate') AS day, billingdate(p_in, '//TimeRange/BegDate') AS begtime,
+      billingdate(p_in, '//TimeRange/EndDate') AS endtime,
+      CAST(extract(epoch FROM billingdate(p_in, '//DurationRange/EndDate') - timestamp '1899-12-30') / 60 AS integer) AS minutes) AS c
+  WHERE NOT COALESCE(s.deleted, FALSE) AND NOT COALESCE(s.blocked, FALSE)
+    AND (c.role IS NULL OR s.providerid IN (SELECT role.providerid FROM role JOIN roleid ON roleid.roleid = role.roleid
+      WHERE roleid.identifier = c.role))
+    AND (c.type IS NULL OR EXISTS (SELECT 1 FROM scheduletype t WHERE t.scheduleid = s.scheduleid AND t.code = c.type))
+    AND (c.begdate IS NULL OR c.begdate <= '1900-01-01' OR s.begdate >= c.begdate)
+    AND (c.enddate IS NULL OR c.enddate <= '1900-01-01' OR s.begdate < c.enddate)
+    AND (c.day IS NULL OR c.day <= '1900-01-01' OR extract(dow FROM s.begdate) = extract(dow FROM c.day))
+    AND (c.begtime IS NULL OR c.begtime <= '1900-01-01' OR CAST(s.begdate AS time) >= CAST(c.begtime AS time))
+    AND (c.endtime IS NULL OR c.endtime <= '1900-01-01' OR CAST(s.begdate AS time) <= CAST(c.endtime AS time))
+    AND (COALESCE(c.minutes, 0) <= 0 OR extract(epoch FROM s.enddate - s.begdate) / 60 - COALESCE((SELECT
+      sum(extract(epoch FROM LEAST(a.enddate, s.enddate) - GREATEST(a.begdate, s.begdate)) / 60) FROM appointment a
+      WHERE a.begdate < s.enddate AND a.enddate > s.begdate AND EXISTS (SELECT 1 FROM role JOIN roleid ON roleid.roleid = role.roleid
+        WHERE role.appointmentid = a.appointmentid AND role.providerid IS NULL AND roleid.identifier IN (SELECT roleid.identifier
+          FROM role JOIN roleid ON roleid.roleid = role.roleid WHERE role.providerid = s.providerid))), 0) >= c.minutes)
+  ORDER BY s.begdate, s.scheduleid
 $$ LANGUAGE sql STABLE;

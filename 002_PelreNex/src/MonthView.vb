@@ -1040,6 +1040,8 @@ Public Class MonthView
         intDays = dtmDate.Subtract(dtmCopyDate).Days
         objProviderDataSet = ScheduleRead(dtmCopyDate, dtmCopyDate.AddDays(intRange))
         For Each objProviderSchedule As ProviderDataSet.Schedule In objProviderDataSet.Schedules
+            ' The copy is a new schedule: the read gave it the source's key, which its type rows follow.
+            objProviderSchedule.ScheduleId = -objProviderSchedule.ScheduleId
             objProviderSchedule.BegDate = objProviderSchedule.BegDate.AddDays(intDays)
             objProviderSchedule.EndDate = objProviderSchedule.EndDate.AddDays(intDays)
         Next

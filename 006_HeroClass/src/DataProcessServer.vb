@@ -237,7 +237,8 @@ Partial Public Class DataProcess
     SqlNoCopy = ""
     For Each objColumn As KeyValuePair(Of String, String) In SqlColumns(objConnection, strTable)
       ' the parents that are records known by their number (appointment, invoice, rx ...)
-      If objColumn.Key Like "*id" AndAlso SqlColumns(objConnection, Left(objColumn.Key, Len(objColumn.Key) - 2) & "no") IsNot Nothing Then
+      If objColumn.Key Like "*id" AndAlso objColumn.Key <> strTable & "id" AndAlso _
+          SqlColumns(objConnection, Left(objColumn.Key, Len(objColumn.Key) - 2) & "no") IsNot Nothing Then
         SqlNoCopy &= " AND " & strAlias & "." & SqlName(objColumn.Key) & " IS NULL"
       End If
     Next
