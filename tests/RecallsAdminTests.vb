@@ -204,4 +204,46 @@ Public Class RecallsAdminTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub MembershipOfASavedPatientIsKeptInThePortalStoreAndAShortPasswordIsRefused()
+        Dim strHealthNo As String = CStr(1000000000L + New Random().Next(1, 99999999))
+        Menu("mnuFileNewPatient")
+        Dim frmPatient As Form = mfrmMain.MdiChildren(mfrmMain.MdiChildren.Length - 1)
+        Dim ctlDemographic As Object = Item(Of Object)(frmPatient, "Demographic")
+        Item(Of TextBox)(ctlDemographic, "txtLastName").Text = "Portal" & strHealthNo
+        Item(Of TextBox)(ctlDemographic, "txtFirstName").Text = "Ann"
+        Item(Of ComboBox)(ctlDemographic, "cboSex").Text = "F"
+        Item(Of HeroControl.DatePicker)(ctlDemographic, "dtpBirthDate").Value = #3/4/1970#
+        Item(Of TextBox)(ctlDemographic, "txtHealthNo").Text = strHealthNo
+        Item(Of TextBox)(ctlDemographic, "txtEmail").Text = "ann@example.com"
+        With CType(frmPatient, _Interface.IRecord)
+            Assert.True(.Compare() AndAlso .Save(), "the patient was not saved")
+        End With
+
+        ' the Demographic toolbar's Membership: OK with a short password, then with a good one
+        Dim objPasswords As New Queue(Of String)({"abc", "pw" & Right(strHealthNo, 6)})
+        mobjAnswer = Function(frmForm)
+                         If frmForm.GetType.Name <> "Membership" OrElse objPasswords.Count = 0 OrElse _
+                             Application.OpenForms.Cast(Of Form).Any(Function(frmOpen) frmOpen.GetType.Name = "MessageBoxForm") Then Return False
+                         DialogAnswers.Find(Of TextBox)(frmForm, "txtPassword").Text = objPasswords.Dequeue()
+                         frmForm.BeginInvoke(New Action(AddressOf DialogAnswers.Find(Of Button)(frmForm, "cmdOK").PerformClick))
+                         Return True
+                     End Function
+        Dim cmdMembership As Action = Sub() GetType(ToolBar).GetMethod("OnButtonClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke( _
+            Item(Of ToolBar)(ctlDemographic, "tlbMain"), New Object() {New ToolBarButtonClickEventArgs(Item(Of ToolBarButton)(ctlDemographic, "btnMembership"))})
+        cmdMembership()
+        Assert.Equal("Password must be at least 4 characters long.  Please try again.", Assert.Single(mobjAnswers.Messages))
+        ' the patient's portal account, by health number, with the e-mail, and the password kept as a hash
+        Assert.Equal("ann@example.com", Sql("herocms", "SELECT email FROM membership WHERE username = @p0", strHealthNo))
+        Dim strHash As String = CStr(Sql("herocms", "SELECT password FROM membership WHERE username = @p0", strHealthNo))
+        Assert.DoesNotContain(Right(strHealthNo, 6), strHash)
+        ' again, with another e-mail: the account takes the new password and e-mail
+        Item(Of TextBox)(ctlDemographic, "txtEmail").Text = "ann@example.org"
+        objPasswords.Enqueue("pw" & Left(strHealthNo, 6))
+        cmdMembership()
+        Assert.Equal("ann@example.org", Sql("herocms", "SELECT email FROM membership WHERE username = @p0", strHealthNo))
+        Assert.NotEqual(strHash, Sql("herocms", "SELECT password FROM membership WHERE username = @p0", strHealthNo))
+        Assert.Single(mobjAnswers.Messages)
+    End Sub
+
 End Class

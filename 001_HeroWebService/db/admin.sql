@@ -79,3 +79,14 @@ CREATE OR REPLACE FUNCTION auditpatienteditread(p_in xml, p_filter text, p_siten
   'SELECT * FROM auditread(p_in)' LANGUAGE sql STABLE;
 CREATE OR REPLACE FUNCTION auditpatientaccessread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS
   'SELECT * FROM auditread(p_in)' LANGUAGE sql STABLE;
+
+-- The patient portal accounts (Membership, write 10010): ASP.NET's membership store as stubs/MembershipStore.vb keeps it,
+-- the password a salted hash
+CREATE TABLE IF NOT EXISTS "membership" (
+  membershipid serial PRIMARY KEY,
+  "username" text NOT NULL UNIQUE,
+  "password" text NOT NULL,
+  "email" text,
+  "creationdate" timestamp NOT NULL DEFAULT now(),
+  "passwordchangeddate" timestamp NOT NULL DEFAULT now()
+);

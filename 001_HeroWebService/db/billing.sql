@@ -272,7 +272,7 @@ BEGIN
     RETURN NULL;
   END IF;
   v_payment.openamt := COALESCE(v_payment.paidamt, 0);
-  UPDATE invoiceitemresult SET deleted = TRUE WHERE paymentid = NEW.paymentid AND NOT COALESCE(deleted, FALSE);
+  DELETE FROM invoiceitemresult WHERE paymentid = NEW.paymentid;
   v_in := xmlelement(name "Payment",
     xmlelement(name "PatientID", xmlelement(name "Identifier", (SELECT patientid.identifier FROM patient
       JOIN patientid ON patientid.patientid = patient.patientid WHERE patient.paymentid = NEW.paymentid LIMIT 1))),

@@ -32,6 +32,16 @@ Public Class Handler
         Loop
     End Sub
     Public Sub Process(ByVal objContext As Net.HttpListenerContext)
+        ' File›Update asks for the installer beside the web service (<site>/<its folder>/HEROCMS.msi): the one put in the web folder
+        Dim strInstaller As String = IO.Path.Combine(System.Web.HttpRuntime.AppDomainAppPath, "HEROCMS.msi")
+        If objContext.Request.Url.AbsolutePath.EndsWith("/HEROCMS.msi", StringComparison.OrdinalIgnoreCase) AndAlso IO.File.Exists(strInstaller) Then
+            objContext.Response.ContentType = "application/x-msi"
+            Using objFile As IO.Stream = IO.File.OpenRead(strInstaller)
+                objFile.CopyTo(objContext.Response.OutputStream)
+            End Using
+            objContext.Response.Close()
+            Return
+        End If
         Dim objWriter As New IO.StreamWriter(objContext.Response.OutputStream)
         System.Web.HttpRuntime.ProcessRequest(New Request(objContext, objWriter))
         objWriter.Flush()
