@@ -327,7 +327,11 @@ Public Class BillingTests
                 Assert.Equal("A007", Assert.Single(BillItems(objPatient.PatientIDs(0).Identifier).ItemFees).Code)
                 Pay(objPatient, 25.5D, 25.5D)
                 Assert.Empty(BillItems(objPatient.PatientIDs(0).Identifier).InvoiceItems)
-                Assert.Equal("0.00", Text(OpenBill(strInvoiceNo), "lblOpenAmt"))
+                Dim frmBill As Form = CType(OpenBill(strInvoiceNo).ParentForm, Form)
+                Assert.Equal("0.00", Text(Member(Of Invoice)(frmBill, "Invoice"), "lblOpenAmt"))
+                ' the Status tab shows what was paid, once
+                Member(Of TabControl)(frmBill, "tabControl").SelectedTab = Member(Of TabPage)(frmBill, "tabInvoiceStatus")
+                Assert.Equal("75.50", Member(Of ListView)(Member(Of InvoiceStatus)(frmBill, "InvoiceStatus"), "lvwStatus").Items(0).SubItems(5).Text)
 
                 ' File>List>Payment: the provider's Private payments, all applied
                 Dim frmPayments As Form = HeroApplication.LoadForm(New Payments, Nothing)

@@ -302,3 +302,8 @@ $$ LANGUAGE plpgsql;
 DROP TRIGGER IF EXISTS paymentapply ON "payment";
 CREATE CONSTRAINT TRIGGER paymentapply AFTER INSERT OR UPDATE OF paidamt ON "payment" DEFERRABLE INITIALLY DEFERRED
   FOR EACH ROW WHEN (NOT COALESCE(NEW.manual, FALSE)) EXECUTE FUNCTION paymentapply();
+
+-- the bill's Status tab merges its read (ModifyRead InvoiceStatus) into the bill, whose read holds the paid results already
+CREATE OR REPLACE FUNCTION invoicesinvoicestatusinvoiceitemresultread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT NULL::integer WHERE FALSE
+$$ LANGUAGE sql;
