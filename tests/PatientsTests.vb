@@ -101,6 +101,11 @@ Public Class PatientsTests
                          Item(Of TextBox)(frmFind, strBoxAndText(intBox)).Text = strBoxAndText(intBox + 1)
                      Next
                      Item(Of Button)(frmFind, "cmdFind").PerformClick()
+                     ' the rows found, once the grid has them
+                     Dim dtmEnd As Date = Now.AddSeconds(3)
+                     Do While Item(Of Grid)(frmFind, "ctlGrid").RowCount = 0 And Now < dtmEnd
+                         Application.DoEvents()
+                     Loop
                      intRows = Item(Of Grid)(frmFind, "ctlGrid").RowCount
                      Item(Of Button)(frmFind, IIf(intRows > 0, "cmdOK", "cmdCancel")).PerformClick()
                  End Sub)
@@ -174,6 +179,7 @@ Public Class PatientsTests
         Dim strHealthNo As String = CStr(1000000000L + New Random().Next(1, 99999999))
         Dim frmPatient As Patient = NewPatient("Pat" & Guid.NewGuid.ToString("N").Substring(0, 8), "Gus", strHealthNo)
         Dim strPrefix As String = Mid(strHealthNo, 4, 3), strSuffix As String = Right(strHealthNo, 4)
+        Item(Of TextBox)(Item(Of PatientDemographic)(frmPatient, "Demographic"), "txtArea1").Text = "416"
         Item(Of TextBox)(Item(Of PatientDemographic)(frmPatient, "Demographic"), "txtPrefix1").Text = strPrefix
         Item(Of TextBox)(Item(Of PatientDemographic)(frmPatient, "Demographic"), "txtSuffix1").Text = strSuffix
         Assert.True(Save(frmPatient))
@@ -183,7 +189,7 @@ Public Class PatientsTests
         HeroApplication.SaveAndClose()
         For Each strFind As String() In New String()() {New String() {"txtHealthNo", strHealthNo}, New String() {"txtChartNo", strChartNo}, _
                 New String() {"txtArea", "416", "txtPrefix", strPrefix, "txtSuffix", strSuffix}}
-            Assert.Equal(1, OpenPatient(strFind))
+            Assert.True(OpenPatient(strFind) = 1, "found by " & String.Join(" ", strFind) & ": not one")
             Assert.Equal(strHealthNo, Item(Of TextBox)(Item(Of PatientDemographic)(mfrmMain.MdiChildren(0), "Demographic"), "txtHealthNo").Text)
             mfrmMain.MdiChildren(0).Close()
         Next
