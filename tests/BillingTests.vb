@@ -11,10 +11,7 @@ Imports PelreNex
 Public Class BillingTests
     Implements IClassFixture(Of ServerHost), IDisposable
 
-    Private ReadOnly mobjSite As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Soldevo\HEROCMS\")
-    Private ReadOnly mobjUser As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\" & Proxy.User)
-    Private ReadOnly mobjOldUrl As Object = mobjSite.GetValue("SiteUrl")
-    Private ReadOnly mobjOldWebService As Object = mobjUser.GetValue("SiteWebService")
+    Private ReadOnly mobjClientSite As ClientSite
     Private ReadOnly mstrRun As String = Guid.NewGuid.ToString("N").Substring(0, 10)
     Private ReadOnly mcolMessages As New List(Of String)
     Private mstrFile As String
@@ -22,19 +19,12 @@ Public Class BillingTests
     Private msubDialog As Action(Of Form)
 
     Public Sub New(ByVal objHost As ServerHost)
-        Dim objUri As New Uri(objHost.Url)
-        mobjSite.SetValue("SiteUrl", objUri.Authority)
-        mobjUser.SetValue("SiteWebService", objUri.AbsolutePath.TrimStart("/"c))
+        mobjClientSite = New ClientSite(objHost.Url)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If mobjOldUrl Is Nothing Then mobjSite.DeleteValue("SiteUrl") Else mobjSite.SetValue("SiteUrl", mobjOldUrl)
-        If mobjOldWebService Is Nothing Then mobjUser.DeleteValue("SiteWebService") Else mobjUser.SetValue("SiteWebService", mobjOldWebService)
+        mobjClientSite.Dispose()
     End Sub
-
-    Private Shared Function Member(Of T)(ByVal objOwner As Object, ByVal strName As String) As T
-        Return CType(objOwner.GetType.GetProperty(strName, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(objOwner, Nothing), T)
-    End Function
 
     ''' <summary>A list window's read, started by its timer, done; its grid.</summary>
     Private Shared Function Listed(ByVal frmList As Form) As Grid

@@ -10,31 +10,21 @@ Imports PelreNex
 Public Class ClientStartTests
     Implements IClassFixture(Of ServerHost), IDisposable
 
-    Private ReadOnly mobjSite As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Soldevo\HEROCMS\")
-    Private ReadOnly mobjUser As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\" & HeroClass.Proxy.User)
-    Private ReadOnly mobjOldUrl As Object = mobjSite.GetValue("SiteUrl")
-    Private ReadOnly mobjOldWebService As Object = mobjUser.GetValue("SiteWebService")
+    Private ReadOnly mobjClientSite As ClientSite
 
     ''' <summary>
     ''' The client's settings point at the test host while a test runs, as Configuration would.
     ''' </summary>
     Public Sub New(ByVal objHost As ServerHost)
-        Dim objUri As New Uri(objHost.Url)
-        mobjSite.SetValue("SiteUrl", objUri.Authority)
-        mobjUser.SetValue("SiteWebService", objUri.AbsolutePath.TrimStart("/"c))
+        mobjClientSite = New ClientSite(objHost.Url)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If mobjOldUrl Is Nothing Then mobjSite.DeleteValue("SiteUrl") Else mobjSite.SetValue("SiteUrl", mobjOldUrl)
-        If mobjOldWebService Is Nothing Then mobjUser.DeleteValue("SiteWebService") Else mobjUser.SetValue("SiteWebService", mobjOldWebService)
+        mobjClientSite.Dispose()
     End Sub
 
-    Private Shared Function Item(Of T)(ByVal frmMain As HeroApplication, ByVal strName As String) As T
-        Return CType(GetType(HeroApplication).GetProperty(strName, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(frmMain, Nothing), T)
-    End Function
-
     Private Shared Function Tree(ByVal frmMain As HeroApplication) As TreeView
-        Return Item(Of TreeView)(frmMain, "trvMain")
+        Return Member(Of TreeView)(frmMain, "trvMain")
     End Function
 
     Private Shared Sub ButtonClick(ByVal tlbBar As ToolBar, ByVal btnButton As ToolBarButton)
@@ -71,7 +61,7 @@ Public Class ClientStartTests
         Try
             frmMain = New HeroApplication
             frmMain.Show()
-            Dim objLicenceTimer As Timer = Item(Of Timer)(frmMain, "objLicenceTimer")
+            Dim objLicenceTimer As Timer = Member(Of Timer)(frmMain, "objLicenceTimer")
             Do Until objLicenceTimer.Enabled And objLicenceTimer.Interval = 30000 Or Now > dtmEnd Or colMessages.Count <> 0
                 Pump()
             Loop
@@ -139,7 +129,7 @@ Public Class ClientStartTests
     <Fact>
     Public Sub NewCodeOpensTheCodeEditorOfTheLookUp()
         Run(Sub(frmMain)
-            Item(Of MenuItem)(frmMain, "mnuFileNewSetupCodeDiagnosis").PerformClick()
+            Member(Of MenuItem)(frmMain, "mnuFileNewSetupCodeDiagnosis").PerformClick()
 
             Dim frmChild As Form = Assert.Single(frmMain.MdiChildren)
             Assert.IsType(Of Code)(frmChild)
@@ -151,7 +141,7 @@ Public Class ClientStartTests
     <Fact>
     Public Sub OpenConfigurationOpensItsWindow()
         Run(Sub(frmMain)
-            Item(Of MenuItem)(frmMain, "mnuFileOpenSetupConfiguration").PerformClick()
+            Member(Of MenuItem)(frmMain, "mnuFileOpenSetupConfiguration").PerformClick()
 
             Assert.IsType(Of Configuration)(Assert.Single(frmMain.MdiChildren))
             End Sub)
@@ -160,7 +150,7 @@ Public Class ClientStartTests
     <Fact>
     Public Sub ListPatientOpensThePatientList()
         Run(Sub(frmMain)
-            Item(Of MenuItem)(frmMain, "mnuFileListPatient").PerformClick()
+            Member(Of MenuItem)(frmMain, "mnuFileListPatient").PerformClick()
 
             Assert.IsType(Of Patients)(Assert.Single(frmMain.MdiChildren))
             ' A list shows with the tree's Lists image (TreeViewImageIndex.Lists).
@@ -174,7 +164,7 @@ Public Class ClientStartTests
             Dim frmFirst As Form = HeroApplication.LoadForm(New Configuration, Nothing)
             Dim frmSecond As Form = HeroApplication.LoadForm(New Configuration, Nothing)
 
-            Item(Of MenuItem)(frmMain, "mnuFileClose").PerformClick()
+            Member(Of MenuItem)(frmMain, "mnuFileClose").PerformClick()
 
             Assert.Same(frmFirst, Assert.Single(frmMain.MdiChildren))
             Assert.Same(frmFirst, Assert.Single(Tree(frmMain).Nodes.Cast(Of TreeNode)).Tag)
@@ -184,13 +174,13 @@ Public Class ClientStartTests
     <Fact>
     Public Sub ToolBarsDispatchByButton()
         Run(Sub(frmMain)
-            ButtonClick(Item(Of ToolBar)(frmMain, "tlbAction"), Item(Of ToolBarButton)(frmMain, "btnListPatient"))
+            ButtonClick(Member(Of ToolBar)(frmMain, "tlbAction"), Member(Of ToolBarButton)(frmMain, "btnListPatient"))
             Assert.IsType(Of Patients)(Assert.Single(frmMain.MdiChildren))
 
-            Dim blnPushed As Boolean = Item(Of ToolBarButton)(frmMain, "btnViewStatus").Pushed
-            ButtonClick(Item(Of ToolBar)(frmMain, "tlbMain"), Item(Of ToolBarButton)(frmMain, "btnViewStatus"))
-            Assert.NotEqual(blnPushed, Item(Of ToolBarButton)(frmMain, "btnViewStatus").Pushed)
-            Assert.Equal(Not blnPushed, Item(Of MenuItem)(frmMain, "mnuViewStatus").Checked)
+            Dim blnPushed As Boolean = Member(Of ToolBarButton)(frmMain, "btnViewStatus").Pushed
+            ButtonClick(Member(Of ToolBar)(frmMain, "tlbMain"), Member(Of ToolBarButton)(frmMain, "btnViewStatus"))
+            Assert.NotEqual(blnPushed, Member(Of ToolBarButton)(frmMain, "btnViewStatus").Pushed)
+            Assert.Equal(Not blnPushed, Member(Of MenuItem)(frmMain, "mnuViewStatus").Checked)
             End Sub)
     End Sub
 
@@ -203,11 +193,11 @@ Public Class ClientStartTests
         Run(Sub(frmMain)
             For Each strName As String In New String() {"mnuFileNewEncounter", "mnuFileListRx", "mnuFileListLab", "mnuFileNewTask", _
                 "mnuFileNewAttachment", "mnuFileNewSetupTemplate", "mnuFileDataPort", "mnuFileListRecall", "mnuFileNewSetupReport"}
-                Assert.False(Item(Of MenuItem)(frmMain, strName).Enabled, strName)
+                Assert.False(Member(Of MenuItem)(frmMain, strName).Enabled, strName)
             Next
-            Assert.False(Item(Of ToolBarButton)(frmMain, "btnNewEncounter").Enabled)
-            Assert.False(Item(Of ToolBarButton)(frmMain, "btnListRecall").Enabled)
-            Assert.True(Item(Of MenuItem)(frmMain, "mnuFileNewPatient").Enabled)
+            Assert.False(Member(Of ToolBarButton)(frmMain, "btnNewEncounter").Enabled)
+            Assert.False(Member(Of ToolBarButton)(frmMain, "btnListRecall").Enabled)
+            Assert.True(Member(Of MenuItem)(frmMain, "mnuFileNewPatient").Enabled)
             End Sub)
     End Sub
 

@@ -55,15 +55,7 @@ Public Class ReportTests
         objProxy.Execute(objMessage)
 
         ' The client's own proxy finds the site through its settings, pointed at the host for this test.
-        Dim objUri As New Uri(mobjHost.Url)
-        Dim objSite As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\Soldevo\HEROCMS\")
-        Dim objUser As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\" & Proxy.User)
-        Dim objOldUrl As Object = objSite.GetValue("SiteUrl")
-        Dim objOldWebService As Object = objUser.GetValue("SiteWebService")
-        objSite.SetValue("SiteUrl", objUri.Authority)
-        objUser.SetValue("SiteWebService", objUri.AbsolutePath.TrimStart("/"c))
-        objSite.Flush()
-        objUser.Flush()
+        Dim objClientSite As New ClientSite(mobjHost.Url)
 
         Dim objData As New DataSet("Patients")
         objData.Namespace = "http://tempuri.org/PatientsDataSet.xsd"
@@ -79,10 +71,7 @@ Public Class ReportTests
             Run(strCode, objData, 0, strPdf)
             Run(strCode, objData, 6, strText)
         Finally
-            If objOldUrl Is Nothing Then objSite.DeleteValue("SiteUrl") Else objSite.SetValue("SiteUrl", objOldUrl)
-            If objOldWebService Is Nothing Then objUser.DeleteValue("SiteWebService") Else objUser.SetValue("SiteWebService", objOldWebService)
-            objSite.Close()
-            objUser.Close()
+            objClientSite.Dispose()
         End Try
 
         Dim strLines As String() = IO.File.ReadAllLines(strText)

@@ -69,9 +69,7 @@ End Class
 Public Class OutputTests
     Implements IClassFixture(Of ServerHost), IDisposable
 
-    Private ReadOnly mobjSite As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\Soldevo\HEROCMS\")
-    Private ReadOnly mobjUser As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\" & Proxy.User)
-    Private ReadOnly mobjOld() As Object = {mobjSite.GetValue("SiteUrl"), mobjUser.GetValue("SiteWebService")}
+    Private ReadOnly mobjClientSite As ClientSite
     Private ReadOnly mstrRun As String = Guid.NewGuid.ToString("N").Substring(0, 10)
     Private ReadOnly mstrLastName As String = "Out" & mstrRun
     Private ReadOnly mfrmMain As PelreNex.HeroApplication
@@ -80,17 +78,15 @@ Public Class OutputTests
     Private mobjAnswer As Func(Of Form, Boolean)
 
     Public Sub New(ByVal objHost As ServerHost)
-        Dim objUri As New Uri(objHost.Url)
-        mobjSite.SetValue("SiteUrl", objUri.Authority)
-        mobjUser.SetValue("SiteWebService", objUri.AbsolutePath.TrimStart("/"c))
-        mobjSite.SetValue("Smtp", "127.0.0.1")
-        mobjSite.SetValue("Return", "office@example.com")
+        mobjClientSite = New ClientSite(objHost.Url)
+        mobjClientSite.SetValue("Smtp", "127.0.0.1")
+        mobjClientSite.SetValue("Return", "office@example.com")
         mintSeat = ClientStartTests.Seat("INSERT INTO licence (""user"", machine) VALUES (@user, @machine) RETURNING licenceid")
         mobjAnswers = New DialogAnswers(AddressOf Answer)
         mfrmMain = New PelreNex.HeroApplication
         mfrmMain.Show()
         Dim dtmEnd As Date = Now.AddSeconds(60)
-        Do Until Item(Of Timer)(mfrmMain, "objLicenceTimer").Interval = 30000 Or Now > dtmEnd
+        Do Until Member(Of Timer)(mfrmMain, "objLicenceTimer").Interval = 30000 Or Now > dtmEnd
             Application.DoEvents()
         Loop
         ' the working provider, as File›Provider chooses it
@@ -101,20 +97,11 @@ Public Class OutputTests
         mfrmMain.Dispose()
         mobjAnswers.Dispose()
         ClientStartTests.Seat("DELETE FROM licence WHERE licenceid = @licenceid", mintSeat)
-        mobjSite.DeleteValue("Smtp", False)
-        mobjSite.DeleteValue("Return", False)
-        If mobjOld(0) Is Nothing Then mobjSite.DeleteValue("SiteUrl") Else mobjSite.SetValue("SiteUrl", mobjOld(0))
-        If mobjOld(1) Is Nothing Then mobjUser.DeleteValue("SiteWebService") Else mobjUser.SetValue("SiteWebService", mobjOld(1))
+        mobjClientSite.Dispose()
     End Sub
 
-    Private Shared Function Item(Of T)(ByVal objOwner As Object, ByVal strName As String) As T
-        Dim objProperty As Reflection.PropertyInfo = objOwner.GetType.GetProperty(strName, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public)
-        If objProperty IsNot Nothing Then Return CType(objProperty.GetValue(objOwner, Nothing), T)
-        Return CType(objOwner.GetType.GetField(strName, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).GetValue(objOwner), T)
-    End Function
-
     Private Sub Menu(ByVal strName As String)
-        Item(Of MenuItem)(mfrmMain, strName).PerformClick()
+        Member(Of MenuItem)(mfrmMain, strName).PerformClick()
         Application.DoEvents()
     End Sub
 
@@ -149,11 +136,11 @@ Public Class OutputTests
         Menu("mnuFileNewPatient")
         Dim frmPatient As Form = mfrmMain.MdiChildren(mfrmMain.MdiChildren.Length - 1)
         frmPatient.Activate()
-        Dim ctlDemographic As Object = Item(Of Object)(frmPatient, "Demographic")
-        Item(Of TextBox)(ctlDemographic, "txtLastName").Text = mstrLastName
-        Item(Of TextBox)(ctlDemographic, "txtFirstName").Text = "Ann"
-        Item(Of ComboBox)(ctlDemographic, "cboSex").Text = "F"
-        Item(Of HeroControl.DatePicker)(ctlDemographic, "dtpBirthDate").Value = #3/4/1970#
+        Dim ctlDemographic As Object = Member(Of Object)(frmPatient, "Demographic")
+        Member(Of TextBox)(ctlDemographic, "txtLastName").Text = mstrLastName
+        Member(Of TextBox)(ctlDemographic, "txtFirstName").Text = "Ann"
+        Member(Of ComboBox)(ctlDemographic, "cboSex").Text = "F"
+        Member(Of HeroControl.DatePicker)(ctlDemographic, "dtpBirthDate").Value = #3/4/1970#
         With CType(frmPatient, _Interface.IRecord)
             Assert.True(Not .Compare() OrElse .Save(), "the patient was not saved")
         End With
@@ -177,20 +164,20 @@ Public Class OutputTests
         objName.LastName = "Bill" & mstrRun : objName.FirstName = "Bo"
         Dim frmBill As Form = PelreNex.HeroApplication.LoadForm(New PelreNex.Bill, Nothing)
         CType(frmBill, _Interface.IData).DataSet = objPatient
-        Dim ctlInvoice As Object = Item(Of Object)(frmBill, "Invoice")
-        Item(Of ComboBox)(ctlInvoice, "cboType").SelectedIndex = 0
-        Dim ctlGrid As PelreNex.Grid = Item(Of PelreNex.Grid)(ctlInvoice, "ctlGrid")
+        Dim ctlInvoice As Object = Member(Of Object)(frmBill, "Invoice")
+        Member(Of ComboBox)(ctlInvoice, "cboType").SelectedIndex = 0
+        Dim ctlGrid As PelreNex.Grid = Member(Of PelreNex.Grid)(ctlInvoice, "ctlGrid")
         ctlGrid.RowCount += 1
         ctlGrid(0, 0) = Today : ctlGrid(0, 1) = "A001" : ctlGrid(0, 3) = "A" : ctlGrid(0, 7) = 1 : ctlGrid(0, 10) = 30D
         frmBill.Activate()
         Assert.True(PelreNex.HeroApplication.Save(), "the bill was not saved: " & String.Join(" | ", mobjAnswers.Messages))
-        Dim strInvoiceNo As String = Item(Of Label)(ctlInvoice, "lblInvoiceNo").Text
+        Dim strInvoiceNo As String = Member(Of Label)(ctlInvoice, "lblInvoiceNo").Text
         frmBill.Close()
         Menu("mnuFileListBill")
         Dim frmBills As Form = mfrmMain.MdiChildren(mfrmMain.MdiChildren.Length - 1)
-        Item(Of ComboBox)(frmBills, "cboStatus").Text = "Open"
+        Member(Of ComboBox)(frmBills, "cboStatus").Text = "Open"
         Dim dtmEnd As Date = Now.AddSeconds(30)
-        Do Until Item(Of PelreNex.Grid)(frmBills, "ctlGrid").RowCount > 0 Or Now > dtmEnd
+        Do Until Member(Of PelreNex.Grid)(frmBills, "ctlGrid").RowCount > 0 Or Now > dtmEnd
             Application.DoEvents()
         Loop
         Return Tuple.Create(frmBills, New String() {"Bill" & mstrRun, strInvoiceNo})

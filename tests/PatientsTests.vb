@@ -10,25 +10,21 @@ Imports PelreNex
 Public Class PatientsTests
     Implements IClassFixture(Of ServerHost), IDisposable
 
-    Private ReadOnly mobjSite As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Soldevo\HEROCMS\")
-    Private ReadOnly mobjUser As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\" & Proxy.User)
-    Private ReadOnly mobjOld() As Object = {mobjSite.GetValue("SiteUrl"), mobjUser.GetValue("SiteWebService"), mobjSite.GetValue("CardReader")}
+    Private ReadOnly mobjClientSite As ClientSite
     Private ReadOnly mfrmMain As HeroApplication
 
     Private mintSeat As Integer
 
     Public Sub New(ByVal objHost As ServerHost)
-        Dim objUri As New Uri(objHost.Url)
-        mobjSite.SetValue("SiteUrl", objUri.Authority)
-        mobjUser.SetValue("SiteWebService", objUri.AbsolutePath.TrimStart("/"c))
-        mobjSite.SetValue("CardReader", True)
+        mobjClientSite = New ClientSite(objHost.Url)
+        mobjClientSite.SetValue("CardReader", True)
         ' each test starts from the default window sizes, not a layout saved by an earlier run
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Soldevo\HEROCMS\FormLayout\" & Proxy.User & "\Patient", False)
         mintSeat = ClientStartTests.Seat("INSERT INTO licence (""user"", machine) VALUES (@user, @machine) RETURNING licenceid")
         mfrmMain = New HeroApplication
         mfrmMain.Show()
         Dim dtmEnd As Date = Now.AddSeconds(60)
-        Do Until Item(Of Timer)(mfrmMain, "objLicenceTimer").Interval = 30000 Or Now > dtmEnd
+        Do Until Member(Of Timer)(mfrmMain, "objLicenceTimer").Interval = 30000 Or Now > dtmEnd
             Application.DoEvents()
         Loop
     End Sub
@@ -36,18 +32,10 @@ Public Class PatientsTests
     Public Sub Dispose() Implements IDisposable.Dispose
         mfrmMain.Dispose()
         ClientStartTests.Seat("DELETE FROM licence WHERE licenceid = @licenceid", mintSeat)
-        If mobjOld(0) Is Nothing Then mobjSite.DeleteValue("SiteUrl") Else mobjSite.SetValue("SiteUrl", mobjOld(0))
-        If mobjOld(1) Is Nothing Then mobjUser.DeleteValue("SiteWebService") Else mobjUser.SetValue("SiteWebService", mobjOld(1))
-        If mobjOld(2) Is Nothing Then mobjSite.DeleteValue("CardReader") Else mobjSite.SetValue("CardReader", mobjOld(2))
+        mobjClientSite.Dispose()
     End Sub
 
     ''' <summary>A control or member of a form by its name (the designer's Friend WithEvents).</summary>
-    Private Shared Function Item(Of T)(ByVal objOwner As Object, ByVal strName As String) As T
-        Dim objProperty As PropertyInfo = objOwner.GetType.GetProperty(strName, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
-        If objProperty IsNot Nothing Then Return CType(objProperty.GetValue(objOwner, Nothing), T)
-        Return CType(objOwner.GetType.GetField(strName, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(objOwner), T)
-    End Function
-
     ''' <summary>Runs objAction on the next modal window (a find dialog or a message box) once it shows.</summary>
     Private Shared Sub OnDialog(ByVal objAction As Action(Of Form))
         Dim objTimer As New Timer With {.Interval = 200}
@@ -64,7 +52,7 @@ Public Class PatientsTests
     End Sub
 
     Private Sub Menu(ByVal strName As String)
-        Item(Of MenuItem)(mfrmMain, strName).PerformClick()
+        Member(Of MenuItem)(mfrmMain, strName).PerformClick()
         Application.DoEvents()
     End Sub
 
@@ -73,16 +61,16 @@ Public Class PatientsTests
         Menu("mnuFileNewPatient")
         Dim frmPatient As Patient = CType(mfrmMain.MdiChildren(mfrmMain.MdiChildren.Length - 1), Patient)
         frmPatient.Activate()
-        Dim ctlDemographic As PatientDemographic = Item(Of PatientDemographic)(frmPatient, "Demographic")
-        Item(Of TextBox)(ctlDemographic, "txtLastName").Text = strLastName
-        Item(Of TextBox)(ctlDemographic, "txtFirstName").Text = strFirstName
-        Item(Of TextBox)(ctlDemographic, "txtHealthNo").Text = strHealthNo
-        Item(Of TextBox)(ctlDemographic, "txtVersion").Text = "AB"
-        Item(Of ComboBox)(ctlDemographic, "cboSex").Text = "F"
-        Item(Of HeroControl.DatePicker)(ctlDemographic, "dtpBirthDate").Value = #3/4/1970#
-        Item(Of TextBox)(ctlDemographic, "txtArea1").Text = "416"
-        Item(Of TextBox)(ctlDemographic, "txtPrefix1").Text = "555"
-        Item(Of TextBox)(ctlDemographic, "txtSuffix1").Text = "0199"
+        Dim ctlDemographic As PatientDemographic = Member(Of PatientDemographic)(frmPatient, "Demographic")
+        Member(Of TextBox)(ctlDemographic, "txtLastName").Text = strLastName
+        Member(Of TextBox)(ctlDemographic, "txtFirstName").Text = strFirstName
+        Member(Of TextBox)(ctlDemographic, "txtHealthNo").Text = strHealthNo
+        Member(Of TextBox)(ctlDemographic, "txtVersion").Text = "AB"
+        Member(Of ComboBox)(ctlDemographic, "cboSex").Text = "F"
+        Member(Of HeroControl.DatePicker)(ctlDemographic, "dtpBirthDate").Value = #3/4/1970#
+        Member(Of TextBox)(ctlDemographic, "txtArea1").Text = "416"
+        Member(Of TextBox)(ctlDemographic, "txtPrefix1").Text = "555"
+        Member(Of TextBox)(ctlDemographic, "txtSuffix1").Text = "0199"
         Return frmPatient
     End Function
 
@@ -98,16 +86,16 @@ Public Class PatientsTests
         Dim intRows As Integer = -1
         OnDialog(Sub(frmFind As Form)
                      For intBox As Integer = 0 To strBoxAndText.Length - 1 Step 2
-                         Item(Of TextBox)(frmFind, strBoxAndText(intBox)).Text = strBoxAndText(intBox + 1)
+                         Member(Of TextBox)(frmFind, strBoxAndText(intBox)).Text = strBoxAndText(intBox + 1)
                      Next
-                     Item(Of Button)(frmFind, "cmdFind").PerformClick()
+                     Member(Of Button)(frmFind, "cmdFind").PerformClick()
                      ' the rows found, once the grid has them
                      Dim dtmEnd As Date = Now.AddSeconds(3)
-                     Do While Item(Of Grid)(frmFind, "ctlGrid").RowCount = 0 And Now < dtmEnd
+                     Do While Member(Of Grid)(frmFind, "ctlGrid").RowCount = 0 And Now < dtmEnd
                          Application.DoEvents()
                      Loop
-                     intRows = Item(Of Grid)(frmFind, "ctlGrid").RowCount
-                     Item(Of Button)(frmFind, IIf(intRows > 0, "cmdOK", "cmdCancel")).PerformClick()
+                     intRows = Member(Of Grid)(frmFind, "ctlGrid").RowCount
+                     Member(Of Button)(frmFind, IIf(intRows > 0, "cmdOK", "cmdCancel")).PerformClick()
                  End Sub)
         Menu("mnuFileOpenPatient")
         Return intRows
@@ -119,15 +107,15 @@ Public Class PatientsTests
         Dim frmPatient As Patient = NewPatient(strLastName, "Ann", CStr(1000000000L + New Random().Next(1, 99999999)))
         Assert.True(Save(frmPatient))
         ' a second Save of the open window updates the same record
-        Item(Of TextBox)(Item(Of PatientDemographic)(frmPatient, "Demographic"), "txtFirstName").Text = "Anna"
+        Member(Of TextBox)(Member(Of PatientDemographic)(frmPatient, "Demographic"), "txtFirstName").Text = "Anna"
         Assert.True(Save(frmPatient))
         HeroApplication.SaveAndClose()
         Assert.Empty(mfrmMain.MdiChildren)
 
         Assert.Equal(1, OpenPatient("txtLastName", strLastName))
         frmPatient = Assert.IsType(Of Patient)(Assert.Single(mfrmMain.MdiChildren))
-        Assert.Equal(strLastName, Item(Of TextBox)(Item(Of PatientDemographic)(frmPatient, "Demographic"), "txtLastName").Text)
-        Assert.Equal("Anna", Item(Of TextBox)(Item(Of PatientDemographic)(frmPatient, "Demographic"), "txtFirstName").Text)
+        Assert.Equal(strLastName, Member(Of TextBox)(Member(Of PatientDemographic)(frmPatient, "Demographic"), "txtLastName").Text)
+        Assert.Equal("Anna", Member(Of TextBox)(Member(Of PatientDemographic)(frmPatient, "Demographic"), "txtFirstName").Text)
     End Sub
 
     <Fact>
@@ -153,18 +141,18 @@ Public Class PatientsTests
         NewPatient(strLastName, "Flo", CStr(1000000000L + New Random().Next(1, 99999999)))
         HeroApplication.SaveAndClose()
         Assert.Equal(1, OpenPatient("txtLastName", strLastName))
-        Dim ctlDemographic As PatientDemographic = Item(Of PatientDemographic)(mfrmMain.MdiChildren(0), "Demographic")
-        Item(Of TextBox)(ctlDemographic, "txtFirstName").Text = "Flora"
+        Dim ctlDemographic As PatientDemographic = Member(Of PatientDemographic)(mfrmMain.MdiChildren(0), "Demographic")
+        Member(Of TextBox)(ctlDemographic, "txtFirstName").Text = "Flora"
         OnDialog(Sub(frmBox As Form) frmBox.DialogResult = DialogResult.OK)
         Menu("mnuEditUndo")
-        Assert.Equal("Flo", Item(Of TextBox)(ctlDemographic, "txtFirstName").Text)
+        Assert.Equal("Flo", Member(Of TextBox)(ctlDemographic, "txtFirstName").Text)
 
         ' the copy keeps the last name and becomes a patient of its own
         Menu("mnuFileCopy")
-        Assert.Equal(strLastName, Item(Of TextBox)(ctlDemographic, "txtLastName").Text)
-        Assert.Equal("", Item(Of TextBox)(ctlDemographic, "txtFirstName").Text)
-        Item(Of TextBox)(ctlDemographic, "txtFirstName").Text = "Flora"
-        Item(Of TextBox)(ctlDemographic, "txtHealthNo").Text = CStr(1000000000L + New Random().Next(1, 99999999))
+        Assert.Equal(strLastName, Member(Of TextBox)(ctlDemographic, "txtLastName").Text)
+        Assert.Equal("", Member(Of TextBox)(ctlDemographic, "txtFirstName").Text)
+        Member(Of TextBox)(ctlDemographic, "txtFirstName").Text = "Flora"
+        Member(Of TextBox)(ctlDemographic, "txtHealthNo").Text = CStr(1000000000L + New Random().Next(1, 99999999))
         Assert.True(Save(mfrmMain.MdiChildren(0)))
         Assert.Equal(2, OpenPatient("txtLastName", strLastName))
 
@@ -179,18 +167,18 @@ Public Class PatientsTests
         Dim strHealthNo As String = CStr(1000000000L + New Random().Next(1, 99999999))
         Dim frmPatient As Patient = NewPatient("Pat" & Guid.NewGuid.ToString("N").Substring(0, 8), "Gus", strHealthNo)
         Dim strPrefix As String = Mid(strHealthNo, 4, 3), strSuffix As String = Right(strHealthNo, 4)
-        Item(Of TextBox)(Item(Of PatientDemographic)(frmPatient, "Demographic"), "txtArea1").Text = "416"
-        Item(Of TextBox)(Item(Of PatientDemographic)(frmPatient, "Demographic"), "txtPrefix1").Text = strPrefix
-        Item(Of TextBox)(Item(Of PatientDemographic)(frmPatient, "Demographic"), "txtSuffix1").Text = strSuffix
+        Member(Of TextBox)(Member(Of PatientDemographic)(frmPatient, "Demographic"), "txtArea1").Text = "416"
+        Member(Of TextBox)(Member(Of PatientDemographic)(frmPatient, "Demographic"), "txtPrefix1").Text = strPrefix
+        Member(Of TextBox)(Member(Of PatientDemographic)(frmPatient, "Demographic"), "txtSuffix1").Text = strSuffix
         Assert.True(Save(frmPatient))
         ' the chart number the site gave it
-        Dim strChartNo As String = Item(Of TextBox)(Item(Of PatientDemographic)(frmPatient, "Demographic"), "txtChartNo").Text
+        Dim strChartNo As String = Member(Of TextBox)(Member(Of PatientDemographic)(frmPatient, "Demographic"), "txtChartNo").Text
         Assert.NotEmpty(strChartNo)
         HeroApplication.SaveAndClose()
         For Each strFind As String() In New String()() {New String() {"txtHealthNo", strHealthNo}, New String() {"txtChartNo", strChartNo}, _
                 New String() {"txtArea", "416", "txtPrefix", strPrefix, "txtSuffix", strSuffix}}
             Assert.True(OpenPatient(strFind) = 1, "found by " & String.Join(" ", strFind) & ": not one")
-            Assert.Equal(strHealthNo, Item(Of TextBox)(Item(Of PatientDemographic)(mfrmMain.MdiChildren(0), "Demographic"), "txtHealthNo").Text)
+            Assert.Equal(strHealthNo, Member(Of TextBox)(Member(Of PatientDemographic)(mfrmMain.MdiChildren(0), "Demographic"), "txtHealthNo").Text)
             mfrmMain.MdiChildren(0).Close()
         Next
     End Sub
@@ -203,9 +191,9 @@ Public Class PatientsTests
 
     ''' <summary>Selects a chart tab as a user clicks it; its view reads through Patient.FetchData.</summary>
     Private Shared Function Tab(ByVal frmPatient As Patient, ByVal strTab As String) As Grid
-        Item(Of TabControl)(frmPatient, "tabControl").SelectedTab = Item(Of TabPage)(frmPatient, "tab" & strTab)
+        Member(Of TabControl)(frmPatient, "tabControl").SelectedTab = Member(Of TabPage)(frmPatient, "tab" & strTab)
         Application.DoEvents()
-        Return Item(Of Grid)(Item(Of Object)(frmPatient, strTab), "ctlGrid")
+        Return Member(Of Grid)(Member(Of Object)(frmPatient, strTab), "ctlGrid")
     End Function
 
     <Fact>
@@ -247,12 +235,12 @@ Public Class PatientsTests
 
     ''' <summary>The Patients list shown in strStatus once its read has run.</summary>
     Private Shared Function Status(ByVal frmPatients As Patients, ByVal strStatus As String) As PatientsDataSet
-        Item(Of ComboBox)(frmPatients, "cboStatus").Text = strStatus
+        Member(Of ComboBox)(frmPatients, "cboStatus").Text = strStatus
         Dim dtmEnd As Date = Now.AddSeconds(20)
         Do
             Application.DoEvents()
-        Loop Until Not Item(Of Timer)(frmPatients, "objTimer").Enabled Or Now > dtmEnd
-        Return Item(Of PatientsDataSet)(frmPatients, "mobjDataSet")
+        Loop Until Not Member(Of Timer)(frmPatients, "objTimer").Enabled Or Now > dtmEnd
+        Return Member(Of PatientsDataSet)(frmPatients, "mobjDataSet")
     End Function
 
     <Fact>
@@ -273,17 +261,17 @@ Public Class PatientsTests
         Dim frmPatients As Patients = Assert.IsType(Of Patients)(mfrmMain.ActiveMdiChild)
         Dim objOpen As PatientsDataSet = Status(frmPatients, "Open")
         Dim objName As DataRow = Assert.Single(objOpen.Names.Select("LastName = '" & strLastName & "'"))
-        Item(Of Grid)(frmPatients, "ctlGrid").Row = objOpen.Patients.Rows.IndexOf(objName.GetParentRow(objOpen.Names.ParentRelations(0)))
+        Member(Of Grid)(frmPatients, "ctlGrid").Row = objOpen.Patients.Rows.IndexOf(objName.GetParentRow(objOpen.Names.ParentRelations(0)))
         OnDialog(Sub(frmLookUp As Form)
-                     Item(Of TextBox)(frmLookUp, "txtCode").Text = strList
-                     Item(Of Button)(frmLookUp, "cmdFind").PerformClick()
-                     Item(Of Button)(frmLookUp, "cmdOK").PerformClick()
+                     Member(Of TextBox)(frmLookUp, "txtCode").Text = strList
+                     Member(Of Button)(frmLookUp, "cmdFind").PerformClick()
+                     Member(Of Button)(frmLookUp, "cmdOK").PerformClick()
                  End Sub)
-        GetType(Control).GetMethod("OnDoubleClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Item(Of TextBox)(frmPatients, "txtList"), New Object() {EventArgs.Empty})
-        Assert.Equal(strList & " - Flu clinic", Item(Of TextBox)(frmPatients, "txtList").Text)
-        Item(Of Button)(frmPatients, "cmdInsert").PerformClick()
+        GetType(Control).GetMethod("OnDoubleClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Member(Of TextBox)(frmPatients, "txtList"), New Object() {EventArgs.Empty})
+        Assert.Equal(strList & " - Flu clinic", Member(Of TextBox)(frmPatients, "txtList").Text)
+        Member(Of Button)(frmPatients, "cmdInsert").PerformClick()
         Assert.Equal(strLastName, Assert.Single(Status(frmPatients, "List").Names).LastName)
-        Item(Of Button)(frmPatients, "cmdDelete").PerformClick()
+        Member(Of Button)(frmPatients, "cmdDelete").PerformClick()
         Assert.Empty(Status(frmPatients, "List").Names)
         ' the list rows came and went without touching the patient's numbers
         Assert.Single(Status(frmPatients, "Open").PatientIDs.Select("Identifier = '" & strHealthNo & "'"))
@@ -322,12 +310,12 @@ Public Class PatientsTests
         Assert.True(CInt(New Proxy().Execute(objMessage).RetValue) > 0)
 
         OnDialog(Sub(frmFind As Form)
-                     Item(Of TextBox)(frmFind, "txtLastName").Text = strLastName
-                     Item(Of Button)(frmFind, "cmdFind").PerformClick()
-                     Item(Of Button)(frmFind, "cmdOK").PerformClick()
+                     Member(Of TextBox)(frmFind, "txtLastName").Text = strLastName
+                     Member(Of Button)(frmFind, "cmdFind").PerformClick()
+                     Member(Of Button)(frmFind, "cmdOK").PerformClick()
                  End Sub)
         Menu("mnuFileProvider")
-        Assert.Equal(strLastName & ", Eve - " & strProviderNo & ".00 - GP", Item(Of Control)(mfrmMain, "lblProvider").Text)
+        Assert.Equal(strLastName & ", Eve - " & strProviderNo & ".00 - GP", Member(Of Control)(mfrmMain, "lblProvider").Text)
         Assert.Equal(strLastName, Assert.Single(HeroApplication.Provider.Names).LastName)
     End Sub
 
@@ -345,9 +333,9 @@ Public Class PatientsTests
         Dim strLastName As String = "Card" & Guid.NewGuid.ToString("N").Substring(0, 6)
         Swipe(strHealthNo, UCase(strLastName) & "/JOHN PAUL", "AB")
         Dim frmPatient As Patient = Assert.IsType(Of Patient)(Assert.Single(mfrmMain.MdiChildren))
-        Dim ctlDemographic As PatientDemographic = Item(Of PatientDemographic)(frmPatient, "Demographic")
-        Assert.Equal(strLastName, Item(Of TextBox)(ctlDemographic, "txtLastName").Text)
-        Assert.Equal(strHealthNo, Item(Of TextBox)(ctlDemographic, "txtHealthNo").Text)
+        Dim ctlDemographic As PatientDemographic = Member(Of PatientDemographic)(frmPatient, "Demographic")
+        Assert.Equal(strLastName, Member(Of TextBox)(ctlDemographic, "txtLastName").Text)
+        Assert.Equal(strHealthNo, Member(Of TextBox)(ctlDemographic, "txtHealthNo").Text)
         HeroApplication.SaveAndClose()
         Assert.Empty(mfrmMain.MdiChildren)
 
@@ -355,11 +343,11 @@ Public Class PatientsTests
         Threading.Thread.Sleep(2600)
         Swipe(strHealthNo, UCase(strLastName) & "/JOHN PAUL", "CD")
         frmPatient = Assert.IsType(Of Patient)(Assert.Single(mfrmMain.MdiChildren))
-        Assert.Single(Item(Of CdsDataSet)(frmPatient, "mobjDataSet").Patients)
-        Assert.Equal(strLastName, Item(Of TextBox)(Item(Of PatientDemographic)(frmPatient, "Demographic"), "txtLastName").Text)
+        Assert.Single(Member(Of CdsDataSet)(frmPatient, "mobjDataSet").Patients)
+        Assert.Equal(strLastName, Member(Of TextBox)(Member(Of PatientDemographic)(frmPatient, "Demographic"), "txtLastName").Text)
         frmPatient.Close()
         Assert.Equal(1, OpenPatient("txtHealthNo", strHealthNo))
-        Assert.Equal("CD", Item(Of TextBox)(Item(Of PatientDemographic)(mfrmMain.MdiChildren(0), "Demographic"), "txtVersion").Text)
+        Assert.Equal("CD", Member(Of TextBox)(Member(Of PatientDemographic)(mfrmMain.MdiChildren(0), "Demographic"), "txtVersion").Text)
     End Sub
 
 End Class

@@ -36,25 +36,21 @@ End Class
 Public Class RecallsAdminTests
     Implements IClassFixture(Of AdminHost), IDisposable
 
-    Private ReadOnly mobjSite As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\Soldevo\HEROCMS\")
-    Private ReadOnly mobjUser As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\" & Proxy.User)
-    Private ReadOnly mobjOld() As Object = {mobjSite.GetValue("SiteUrl"), mobjUser.GetValue("SiteWebService")}
+    Private ReadOnly mobjClientSite As ClientSite
     Private ReadOnly mfrmMain As PelreNex.HeroApplication
     Private ReadOnly mintSeat As Integer
     Private ReadOnly mobjAnswers As DialogAnswers
     Private mobjAnswer As Func(Of Form, Boolean)
 
     Public Sub New(ByVal objHost As AdminHost)
-        Dim objUri As New Uri(objHost.Url)
-        mobjSite.SetValue("SiteUrl", objUri.Authority)
-        mobjUser.SetValue("SiteWebService", objUri.AbsolutePath.TrimStart("/"c))
+        mobjClientSite = New ClientSite(objHost.Url)
         Proxy.NetworkCredential = New Net.NetworkCredential(Proxy.User, "")
         mintSeat = ClientStartTests.Seat("INSERT INTO licence (""user"", machine) VALUES (@user, @machine) RETURNING licenceid")
         mobjAnswers = New DialogAnswers(Function(frmForm) mobjAnswer IsNot Nothing AndAlso mobjAnswer(frmForm))
         mfrmMain = New PelreNex.HeroApplication
         mfrmMain.Show()
         Dim dtmEnd As Date = Now.AddSeconds(60)
-        Do Until Item(Of Timer)(mfrmMain, "objLicenceTimer").Interval = 30000 Or Now > dtmEnd
+        Do Until Member(Of Timer)(mfrmMain, "objLicenceTimer").Interval = 30000 Or Now > dtmEnd
             Application.DoEvents()
         Loop
     End Sub
@@ -64,19 +60,12 @@ Public Class RecallsAdminTests
         mobjAnswers.Dispose()
         Proxy.NetworkCredential = Nothing
         ClientStartTests.Seat("DELETE FROM licence WHERE licenceid = @licenceid", mintSeat)
-        If mobjOld(0) Is Nothing Then mobjSite.DeleteValue("SiteUrl") Else mobjSite.SetValue("SiteUrl", mobjOld(0))
-        If mobjOld(1) Is Nothing Then mobjUser.DeleteValue("SiteWebService") Else mobjUser.SetValue("SiteWebService", mobjOld(1))
+        mobjClientSite.Dispose()
     End Sub
-
-    Private Shared Function Item(Of T)(ByVal objOwner As Object, ByVal strName As String) As T
-        Dim objProperty As Reflection.PropertyInfo = objOwner.GetType.GetProperty(strName, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public)
-        If objProperty IsNot Nothing Then Return CType(objProperty.GetValue(objOwner, Nothing), T)
-        Return CType(objOwner.GetType.GetField(strName, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).GetValue(objOwner), T)
-    End Function
 
     ''' <summary>A File menu command, which the administrator's main window has enabled.</summary>
     Private Sub Menu(ByVal strName As String)
-        Dim mnuItem As MenuItem = Item(Of MenuItem)(mfrmMain, strName)
+        Dim mnuItem As MenuItem = Member(Of MenuItem)(mfrmMain, strName)
         Assert.True(mnuItem.Enabled, strName & " is not enabled")
         mnuItem.PerformClick()
         Application.DoEvents()
@@ -88,11 +77,11 @@ Public Class RecallsAdminTests
         Menu("mnuFileNewPatient")
         Dim frmPatient As Form = mfrmMain.MdiChildren(mfrmMain.MdiChildren.Length - 1)
         frmPatient.Activate()
-        Dim ctlDemographic As Object = Item(Of Object)(frmPatient, "Demographic")
-        Item(Of TextBox)(ctlDemographic, "txtLastName").Text = strLastName
-        Item(Of TextBox)(ctlDemographic, "txtFirstName").Text = "Ann"
-        Item(Of ComboBox)(ctlDemographic, "cboSex").Text = "F"
-        Item(Of HeroControl.DatePicker)(ctlDemographic, "dtpBirthDate").Value = #3/4/1970#
+        Dim ctlDemographic As Object = Member(Of Object)(frmPatient, "Demographic")
+        Member(Of TextBox)(ctlDemographic, "txtLastName").Text = strLastName
+        Member(Of TextBox)(ctlDemographic, "txtFirstName").Text = "Ann"
+        Member(Of ComboBox)(ctlDemographic, "cboSex").Text = "F"
+        Member(Of HeroControl.DatePicker)(ctlDemographic, "dtpBirthDate").Value = #3/4/1970#
         With CType(frmPatient, _Interface.IRecord)
             Assert.True(.Compare() AndAlso .Save(), "the patient was not saved")
         End With
@@ -179,10 +168,10 @@ Public Class RecallsAdminTests
                     frmMain.Show()
                     Dim dtmEnd As Date = Now.AddSeconds(30)
                     ' until the licence check has its answer (the timer runs again), so none comes to a closed window
-                    Do Until Item(Of Timer)(frmMain, "objLicenceTimer").Interval = 30000 And Item(Of Timer)(frmMain, "objLicenceTimer").Enabled Or Now > dtmEnd
+                    Do Until Member(Of Timer)(frmMain, "objLicenceTimer").Interval = 30000 And Member(Of Timer)(frmMain, "objLicenceTimer").Enabled Or Now > dtmEnd
                         Application.DoEvents()
                     Loop
-                    Assert.True(Item(Of MenuItem)(frmMain, "mnuFileTransmit").Enabled, "Transmit is not enabled for a site with an FMS")
+                    Assert.True(Member(Of MenuItem)(frmMain, "mnuFileTransmit").Enabled, "Transmit is not enabled for a site with an FMS")
                 End Using
                 ' the transmission's first step, as ProxyReplicateCallBack sends it
                 Dim objMessage As New HeroMessage
@@ -209,13 +198,13 @@ Public Class RecallsAdminTests
         Dim strHealthNo As String = CStr(1000000000L + New Random().Next(1, 99999999))
         Menu("mnuFileNewPatient")
         Dim frmPatient As Form = mfrmMain.MdiChildren(mfrmMain.MdiChildren.Length - 1)
-        Dim ctlDemographic As Object = Item(Of Object)(frmPatient, "Demographic")
-        Item(Of TextBox)(ctlDemographic, "txtLastName").Text = "Portal" & strHealthNo
-        Item(Of TextBox)(ctlDemographic, "txtFirstName").Text = "Ann"
-        Item(Of ComboBox)(ctlDemographic, "cboSex").Text = "F"
-        Item(Of HeroControl.DatePicker)(ctlDemographic, "dtpBirthDate").Value = #3/4/1970#
-        Item(Of TextBox)(ctlDemographic, "txtHealthNo").Text = strHealthNo
-        Item(Of TextBox)(ctlDemographic, "txtEmail").Text = "ann@example.com"
+        Dim ctlDemographic As Object = Member(Of Object)(frmPatient, "Demographic")
+        Member(Of TextBox)(ctlDemographic, "txtLastName").Text = "Portal" & strHealthNo
+        Member(Of TextBox)(ctlDemographic, "txtFirstName").Text = "Ann"
+        Member(Of ComboBox)(ctlDemographic, "cboSex").Text = "F"
+        Member(Of HeroControl.DatePicker)(ctlDemographic, "dtpBirthDate").Value = #3/4/1970#
+        Member(Of TextBox)(ctlDemographic, "txtHealthNo").Text = strHealthNo
+        Member(Of TextBox)(ctlDemographic, "txtEmail").Text = "ann@example.com"
         With CType(frmPatient, _Interface.IRecord)
             Assert.True(.Compare() AndAlso .Save(), "the patient was not saved")
         End With
@@ -230,7 +219,7 @@ Public Class RecallsAdminTests
                          Return True
                      End Function
         Dim cmdMembership As Action = Sub() GetType(ToolBar).GetMethod("OnButtonClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke( _
-            Item(Of ToolBar)(ctlDemographic, "tlbMain"), New Object() {New ToolBarButtonClickEventArgs(Item(Of ToolBarButton)(ctlDemographic, "btnMembership"))})
+            Member(Of ToolBar)(ctlDemographic, "tlbMain"), New Object() {New ToolBarButtonClickEventArgs(Member(Of ToolBarButton)(ctlDemographic, "btnMembership"))})
         cmdMembership()
         Assert.Equal("Password must be at least 4 characters long.  Please try again.", Assert.Single(mobjAnswers.Messages))
         ' the patient's portal account, by health number, with the e-mail, and the password kept as a hash
@@ -238,7 +227,7 @@ Public Class RecallsAdminTests
         Dim strHash As String = CStr(Sql("herocms", "SELECT password FROM membership WHERE username = @p0", strHealthNo))
         Assert.DoesNotContain(Right(strHealthNo, 6), strHash)
         ' again, with another e-mail: the account takes the new password and e-mail
-        Item(Of TextBox)(ctlDemographic, "txtEmail").Text = "ann@example.org"
+        Member(Of TextBox)(ctlDemographic, "txtEmail").Text = "ann@example.org"
         objPasswords.Enqueue("pw" & Left(strHealthNo, 6))
         cmdMembership()
         Assert.Equal("ann@example.org", Sql("herocms", "SELECT email FROM membership WHERE username = @p0", strHealthNo))

@@ -12,9 +12,7 @@ Imports PelreNex
 Public Class SchedulingTests
     Implements IClassFixture(Of ServerHost), IDisposable
 
-    Private ReadOnly mobjSite As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Soldevo\HEROCMS\")
-    Private ReadOnly mobjUser As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\" & Proxy.User)
-    Private ReadOnly mobjOld() As Object = {mobjSite.GetValue("SiteUrl"), mobjUser.GetValue("SiteWebService")}
+    Private ReadOnly mobjClientSite As ClientSite
     Private ReadOnly mstrRun As String = Guid.NewGuid.ToString("N").Substring(0, 8)
     Private ReadOnly mfrmMain As HeroApplication
     Private ReadOnly mintSeat As Integer
@@ -25,14 +23,12 @@ Public Class SchedulingTests
 
     ''' <summary>The main window as Sub Main starts it, on the seat an administrator grants (README).</summary>
     Public Sub New(ByVal objHost As ServerHost)
-        Dim objUri As New Uri(objHost.Url)
-        mobjSite.SetValue("SiteUrl", objUri.Authority)
-        mobjUser.SetValue("SiteWebService", objUri.AbsolutePath.TrimStart("/"c))
+        mobjClientSite = New ClientSite(objHost.Url)
         mintSeat = ClientStartTests.Seat("INSERT INTO licence (""user"", machine) VALUES (@user, @machine) RETURNING licenceid")
         mobjWatch.Start()
         mfrmMain = New HeroApplication
         mfrmMain.Show()
-        WaitFor(Function() Item(Of Timer)(mfrmMain, "objLicenceTimer").Interval = 30000)
+        WaitFor(Function() Member(Of Timer)(mfrmMain, "objLicenceTimer").Interval = 30000)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -42,8 +38,7 @@ Public Class SchedulingTests
         mfrmMain.Dispose()
         mobjWatch.Dispose()
         ClientStartTests.Seat("DELETE FROM licence WHERE licenceid = @licenceid", mintSeat)
-        If mobjOld(0) Is Nothing Then mobjSite.DeleteValue("SiteUrl") Else mobjSite.SetValue("SiteUrl", mobjOld(0))
-        If mobjOld(1) Is Nothing Then mobjUser.DeleteValue("SiteWebService") Else mobjUser.SetValue("SiteWebService", mobjOld(1))
+        mobjClientSite.Dispose()
     End Sub
 
     ''' <summary>
@@ -64,12 +59,6 @@ Public Class SchedulingTests
     End Sub
 
     ''' <summary>A control or member of a window by its name (the designer's Friend WithEvents, a private field).</summary>
-    Private Shared Function Item(Of T)(ByVal objOwner As Object, ByVal strName As String) As T
-        Dim objProperty As PropertyInfo = objOwner.GetType.GetProperty(strName, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
-        If objProperty IsNot Nothing Then Return CType(objProperty.GetValue(objOwner, Nothing), T)
-        Return CType(objOwner.GetType.GetField(strName, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(objOwner), T)
-    End Function
-
     ''' <summary>
     ''' Lets the windows work (timers, dialogs, replies) until the condition holds. Mono hands the paint of a window that
     ''' is gone (an earlier test's) on and fails marking it; that is let go, as ClientStartTests.Pump does.
@@ -88,7 +77,7 @@ Public Class SchedulingTests
     ''' <summary>A main window command, and the window it opens once Mono has made it active.</summary>
     Private Function Menu(ByVal strName As String) As Form
         Dim frmActive As Form = mfrmMain.ActiveMdiChild
-        Item(Of MenuItem)(mfrmMain, strName).PerformClick()
+        Member(Of MenuItem)(mfrmMain, strName).PerformClick()
         WaitFor(Function() mfrmMain.ActiveMdiChild IsNot Nothing AndAlso mfrmMain.ActiveMdiChild IsNot frmActive)
         Return mfrmMain.ActiveMdiChild
     End Function
@@ -226,9 +215,9 @@ Public Class SchedulingTests
     Private Function OpenAppointment(ByRef intFound As Integer) As Appointment
         Dim intRows As Integer = -1
         mobjAnswer = Function(frmF)
-                         If Not TypeOf frmF Is FindAppointment OrElse Item(Of AppointmentsDataSet)(frmF, "mobjDataSet") Is Nothing Then Return False
-                         intRows = Item(Of Grid)(frmF, "ctlGrid").RowCount
-                         Item(Of Button)(frmF, "cmdOK").PerformClick()
+                         If Not TypeOf frmF Is FindAppointment OrElse Member(Of AppointmentsDataSet)(frmF, "mobjDataSet") Is Nothing Then Return False
+                         intRows = Member(Of Grid)(frmF, "ctlGrid").RowCount
+                         Member(Of Button)(frmF, "cmdOK").PerformClick()
                          Return True
                      End Function
         Dim frmOpen As Form = Menu("mnuFileOpenAppointment")
@@ -240,10 +229,10 @@ Public Class SchedulingTests
     Private Sub ChooseProvider(ByVal objProvider As ProviderDataSet)
         mobjAnswer = Function(frmF)
                          If Not TypeOf frmF Is FindProvider Then Return False
-                         Item(Of TextBox)(frmF, "txtLastName").Text = ""
-                         Item(Of TextBox)(frmF, "txtProviderNo").Text = objProvider.RoleIDs(0).Identifier
-                         Item(Of Button)(frmF, "cmdFind").PerformClick()
-                         Item(Of Button)(frmF, "cmdOK").PerformClick()
+                         Member(Of TextBox)(frmF, "txtLastName").Text = ""
+                         Member(Of TextBox)(frmF, "txtProviderNo").Text = objProvider.RoleIDs(0).Identifier
+                         Member(Of Button)(frmF, "cmdFind").PerformClick()
+                         Member(Of Button)(frmF, "cmdOK").PerformClick()
                          Return True
                      End Function
         Menu("mnuFileProvider")
@@ -252,14 +241,14 @@ Public Class SchedulingTests
 
     ''' <summary>Enter on a grid's cell as a user presses it: a slot opened, or a lookup cell's list shown and strCode chosen in it.</summary>
     Private Sub Open(ByVal ctlGrid As Grid, ByVal intRow As Integer, ByVal intCol As Integer, Optional ByVal strCode As String = Nothing)
-        Dim ctlFlexGrid As C1.Win.C1FlexGrid.C1FlexGrid = Item(Of C1.Win.C1FlexGrid.C1FlexGrid)(ctlGrid, "ctlFlexGrid")
+        Dim ctlFlexGrid As C1.Win.C1FlexGrid.C1FlexGrid = Member(Of C1.Win.C1FlexGrid.C1FlexGrid)(ctlGrid, "ctlFlexGrid")
         mobjAnswer = Function(frmF)
                          If Not TypeOf frmF Is LookUp Then Return False
-                         Dim ctlLookUp As Grid = Item(Of Grid)(frmF, "ctlGrid")
+                         Dim ctlLookUp As Grid = Member(Of Grid)(frmF, "ctlGrid")
                          For intIndex As Integer = 0 To ctlLookUp.RowCount - 1
                              If CStr(ctlLookUp.Item(intIndex, 0, False)) = strCode Then ctlLookUp.Row = intIndex
                          Next
-                         Item(Of Button)(frmF, "cmdOK").PerformClick()
+                         Member(Of Button)(frmF, "cmdOK").PerformClick()
                          Return True
                      End Function
         ctlGrid.Row = intRow
@@ -299,7 +288,7 @@ Public Class SchedulingTests
         Assert.Equal(dtmDate, objRead.Appointments(0).BegDate)
         Assert.Equal(20, frmOpen.Duration)
         Assert.Equal("Booked" & mstrRun, objRead.PatientNames(0).LastName)
-        Assert.StartsWith("Booking" & mstrRun & ", Dr", Item(Of Label)(frmOpen, "lblProvider").Text)
+        Assert.StartsWith("Booking" & mstrRun & ", Dr", Member(Of Label)(frmOpen, "lblProvider").Text)
         Assert.False(CType(frmOpen, _Interface.IRecord).Compare())
     End Sub
 
@@ -312,8 +301,8 @@ Public Class SchedulingTests
 
         Dim frmList As Appointments = CType(Menu("mnuFileListAppointment"), Appointments)
         frmList._Date = dtmDay
-        Dim ctlDay As DayView = Item(Of DayView)(frmList, "DayView")
-        Dim ctlGrid As Grid = Item(Of Grid)(ctlDay, "ctlGrid")
+        Dim ctlDay As DayView = Member(Of DayView)(frmList, "DayView")
+        Dim ctlGrid As Grid = Member(Of Grid)(ctlDay, "ctlGrid")
         WaitFor(Function() ctlGrid.RowCount = 4)
         Assert.Equal(4, ctlGrid.RowCount)
 
@@ -330,9 +319,9 @@ Public Class SchedulingTests
 
         ' the status chosen in the slot is written (op 11); auto-bill makes the completed appointment's bill (op 10)
         Open(ctlGrid, 1, 12, "Completed")
-        WaitFor(Function() CStr(ctlGrid.Item(1, 12)) = "Completed" And Not Item(Of Timer)(frmList, "objTimer").Enabled)
+        WaitFor(Function() CStr(ctlGrid.Item(1, 12)) = "Completed" And Not Member(Of Timer)(frmList, "objTimer").Enabled)
         Assert.Equal("Completed", CStr(ctlGrid.Item(1, 12)))
-        Item(Of Button)(frmList, "cmdBill").PerformClick()
+        Member(Of Button)(frmList, "cmdBill").PerformClick()
         Dim objLocalGuid As DataRow = objPatient.PatientIDTypes.Select("Code = 'LocalGuid'")(0).GetParentRow(objPatient.PatientIDs.ChildRelations(0))
         Assert.Equal(1, Bills(CType(objLocalGuid, PatientsDataSet.PatientID).Identifier))
     End Sub
@@ -343,13 +332,13 @@ Public Class SchedulingTests
         frmAppointment.ProviderDataSet = NewProvider("Slot")
         Dim intStep As Integer
         mobjAnswer = Function(frmF)
-                         If Not TypeOf frmF Is FindSchedule OrElse Item(Of Timer)(frmF, "objTimer").Enabled Then Return False
+                         If Not TypeOf frmF Is FindSchedule OrElse Member(Of Timer)(frmF, "objTimer").Enabled Then Return False
                          If intStep = 0 Then
                              ' the duration emptied and Find pressed, once this answer has returned
-                             Item(Of TextBox)(frmF, "txtDuration").Text = ""
-                             frmF.BeginInvoke(New Action(AddressOf Item(Of Button)(frmF, "cmdFind").PerformClick))
+                             Member(Of TextBox)(frmF, "txtDuration").Text = ""
+                             frmF.BeginInvoke(New Action(AddressOf Member(Of Button)(frmF, "cmdFind").PerformClick))
                          ElseIf intStep = 1 And mcolMessages.Count <> 0 Then
-                             Item(Of Button)(frmF, "cmdCancel").PerformClick()
+                             Member(Of Button)(frmF, "cmdCancel").PerformClick()
                          Else
                              Return False
                          End If
@@ -368,18 +357,18 @@ Public Class SchedulingTests
         Dim frmList As Appointments = CType(Menu("mnuFileListAppointment"), Appointments)
         frmList.SelectedIndex = intTab
         frmList._Date = dtmDate
-        WaitFor(Function() Not Item(Of Timer)(frmList, "objTimer").Enabled)
+        WaitFor(Function() Not Member(Of Timer)(frmList, "objTimer").Enabled)
         Return frmList
     End Function
 
     ''' <summary>The day view's slots on a date, read anew (View›Refresh): their times, blocked ones marked "B".</summary>
     Private Shared Function Slots(ByVal frmList As Appointments, ByVal dtmDate As Date) As String
-        Dim ctlDay As DayView = Item(Of DayView)(frmList, "DayView")
+        Dim ctlDay As DayView = Member(Of DayView)(frmList, "DayView")
         frmList.SelectedIndex = 0
         frmList._Date = dtmDate
         CType(frmList, _Interface.IRecord).Refresh()
-        WaitFor(Function() Item(Of Date)(ctlDay, "mdtmDate") = dtmDate And Not Item(Of Timer)(frmList, "objTimer").Enabled)
-        Dim ctlGrid As Grid = Item(Of Grid)(ctlDay, "ctlGrid")
+        WaitFor(Function() Member(Of Date)(ctlDay, "mdtmDate") = dtmDate And Not Member(Of Timer)(frmList, "objTimer").Enabled)
+        Dim ctlGrid As Grid = Member(Of Grid)(ctlDay, "ctlGrid")
         Slots = ""
         For intRow As Integer = 0 To ctlGrid.RowCount - 1
             Slots &= Format(CDate(ctlGrid.Item(intRow, 0)), "HH:mm") & IIf(CBool(ctlGrid.Item(intRow, 3)), "B", "") & " "
@@ -392,23 +381,23 @@ Public Class SchedulingTests
         Dim objProvider As ProviderDataSet = NewProvider("Month", dtmDay.AddHours(9), dtmDay.AddDays(1).AddHours(9))
         ChooseProvider(objProvider)
         Dim frmList As Appointments = List(dtmDay, 1)
-        Dim ctlMonth As MonthView = Item(Of MonthView)(frmList, "MonthView")
-        Dim mnuMonth As ContextMenu = Item(Of ContextMenu)(ctlMonth, "mobjContextMenu")
-        WaitFor(Function() Item(Of ProviderDataSet)(ctlMonth, "mobjProviderDataSet") IsNot Nothing)
+        Dim ctlMonth As MonthView = Member(Of MonthView)(frmList, "MonthView")
+        Dim mnuMonth As ContextMenu = Member(Of ContextMenu)(ctlMonth, "mobjContextMenu")
+        WaitFor(Function() Member(Of ProviderDataSet)(ctlMonth, "mobjProviderDataSet") IsNot Nothing)
 
         ' Copy day, then Paste day on the Thursday
         mnuMonth.MenuItems(0).PerformClick()
         frmList._Date = dtmDay.AddDays(2)
-        WaitFor(Function() Not Item(Of Timer)(frmList, "objTimer").Enabled)
+        WaitFor(Function() Not Member(Of Timer)(frmList, "objTimer").Enabled)
         mnuMonth.MenuItems(3).PerformClick()
 
         ' Block on the Tuesday, with the reason the Block dialog takes
         frmList._Date = dtmDay
-        WaitFor(Function() Not Item(Of Timer)(frmList, "objTimer").Enabled)
+        WaitFor(Function() Not Member(Of Timer)(frmList, "objTimer").Enabled)
         mobjAnswer = Function(frmF)
                          If Not TypeOf frmF Is Block Then Return False
-                         Item(Of TextBox)(frmF, "txtDescription").Text = "Away"
-                         Item(Of Button)(frmF, "cmdOK").PerformClick()
+                         Member(Of TextBox)(frmF, "txtDescription").Text = "Away"
+                         Member(Of Button)(frmF, "cmdOK").PerformClick()
                          Return True
                      End Function
         mnuMonth.MenuItems(13).PerformClick()
@@ -424,24 +413,24 @@ Public Class SchedulingTests
         Dim dtmDay As Date = Today.AddDays(21 - Today.DayOfWeek + 3)
         ChooseProvider(NewProvider("Week", dtmDay.AddHours(14)))
         Dim frmList As Appointments = List(dtmDay, 1)
-        Dim ctlMonth As MonthView = Item(Of MonthView)(frmList, "MonthView")
-        WaitFor(Function() Item(Of ProviderDataSet)(ctlMonth, "mobjProviderDataSet") IsNot Nothing)
+        Dim ctlMonth As MonthView = Member(Of MonthView)(frmList, "MonthView")
+        WaitFor(Function() Member(Of ProviderDataSet)(ctlMonth, "mobjProviderDataSet") IsNot Nothing)
 
         ' the month view's Edit opens the provider on its Schedule tab at the day
-        Item(Of ContextMenu)(ctlMonth, "mobjContextMenu").MenuItems(9).PerformClick()
+        Member(Of ContextMenu)(ctlMonth, "mobjContextMenu").MenuItems(9).PerformClick()
         Dim frmProvider As Provider = Assert.IsType(Of Provider)(mfrmMain.ActiveMdiChild)
-        Dim ctlSchedule As Schedule = Item(Of Schedule)(frmProvider, "Schedule")
-        Assert.Equal(1, Item(Of Grid)(ctlSchedule, "ctlGrid").RowCount)
+        Dim ctlSchedule As Schedule = Member(Of Schedule)(frmProvider, "Schedule")
+        Assert.Equal(1, Member(Of Grid)(ctlSchedule, "ctlGrid").RowCount)
 
         ' a repeat range before the selected day is refused; one a week on takes a copy of its row
-        Item(Of HeroControl.DatePicker)(ctlSchedule, "dtpBegRepeatDate").Value = dtmDay.AddDays(-7)
-        Item(Of HeroControl.DatePicker)(ctlSchedule, "dtpEndRepeatDate").Value = dtmDay.AddDays(-7)
-        Item(Of Button)(ctlSchedule, "cmdCopy").PerformClick()
+        Member(Of HeroControl.DatePicker)(ctlSchedule, "dtpBegRepeatDate").Value = dtmDay.AddDays(-7)
+        Member(Of HeroControl.DatePicker)(ctlSchedule, "dtpEndRepeatDate").Value = dtmDay.AddDays(-7)
+        Member(Of Button)(ctlSchedule, "cmdCopy").PerformClick()
         Assert.Equal("WARNING: Please specify a repeat date range past select date range.", Assert.Single(mcolMessages))
-        Item(Of HeroControl.DatePicker)(ctlSchedule, "dtpBegRepeatDate").Value = dtmDay.AddDays(7)
-        Item(Of HeroControl.DatePicker)(ctlSchedule, "dtpEndRepeatDate").Value = dtmDay.AddDays(7)
-        Item(Of Button)(ctlSchedule, "cmdCopy").PerformClick()
-        Assert.Equal(2, Item(Of Grid)(ctlSchedule, "ctlGrid").RowCount)
+        Member(Of HeroControl.DatePicker)(ctlSchedule, "dtpBegRepeatDate").Value = dtmDay.AddDays(7)
+        Member(Of HeroControl.DatePicker)(ctlSchedule, "dtpEndRepeatDate").Value = dtmDay.AddDays(7)
+        Member(Of Button)(ctlSchedule, "cmdCopy").PerformClick()
+        Assert.Equal(2, Member(Of Grid)(ctlSchedule, "ctlGrid").RowCount)
         mcolMessages.Clear()
         Assert.True(Save(frmProvider), String.Join(" | ", mcolMessages))
 

@@ -13,10 +13,7 @@ Imports PelreNex
 Public Class SetupTests
     Implements IClassFixture(Of ServerHost), IDisposable
 
-    Private ReadOnly mobjSite As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Soldevo\HEROCMS\")
-    Private ReadOnly mobjUser As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\" & Proxy.User)
-    Private ReadOnly mobjOldUrl As Object = mobjSite.GetValue("SiteUrl")
-    Private ReadOnly mobjOldWebService As Object = mobjUser.GetValue("SiteWebService")
+    Private ReadOnly mobjClientSite As ClientSite
     Private ReadOnly mstrRun As String = Guid.NewGuid.ToString("N").Substring(0, 8)
     Private ReadOnly mlstMessages As New List(Of String)
     Private ReadOnly mqueDialogs As New Queue(Of Action(Of Form))
@@ -24,14 +21,11 @@ Public Class SetupTests
 
     ''' <summary>The client's settings point at the test host.</summary>
     Public Sub New(ByVal objHost As ServerHost)
-        Dim objUri As New Uri(objHost.Url)
-        mobjSite.SetValue("SiteUrl", objUri.Authority)
-        mobjUser.SetValue("SiteWebService", objUri.AbsolutePath.TrimStart("/"c))
+        mobjClientSite = New ClientSite(objHost.Url)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If mobjOldUrl Is Nothing Then mobjSite.DeleteValue("SiteUrl") Else mobjSite.SetValue("SiteUrl", mobjOldUrl)
-        If mobjOldWebService Is Nothing Then mobjUser.DeleteValue("SiteWebService") Else mobjUser.SetValue("SiteWebService", mobjOldWebService)
+        mobjClientSite.Dispose()
     End Sub
 
     ''' <summary>
@@ -80,10 +74,6 @@ Public Class SetupTests
             ClientStartTests.Seat("DELETE FROM licence WHERE licenceid = @licenceid", intLicenceId)
         End Try
     End Sub
-
-    Private Shared Function Member(Of T)(ByVal objOwner As Object, ByVal strName As String) As T
-        Return CType(objOwner.GetType.GetProperty(strName, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(objOwner, Nothing), T)
-    End Function
 
     Private Shared Function Find(Of T As Control)(ByVal ctlParent As Control, ByVal strName As String) As T
         Return CType(ctlParent.Controls.Find(strName, True)(0), T)
@@ -252,26 +242,26 @@ Public Class SetupTests
     <Fact>
     Public Sub ConfigurationSaveWritesTheRegistryAndExits()
         Dim objOld As New Dictionary(Of String, Object)
-        For Each strName As String In mobjSite.GetValueNames()
-            objOld(strName) = mobjSite.GetValue(strName)
+        For Each strName As String In mobjClientSite.Site.GetValueNames()
+            objOld(strName) = mobjClientSite.Site.GetValue(strName)
         Next
         Try
             Run(Sub()
                     Dim frmConfiguration As Form = Menu("mnuFileOpenSetupConfiguration")
-                    Assert.Equal(mobjSite.GetValue("SiteUrl"), Find(Of Control)(frmConfiguration, "txtSiteUrl").Text)
+                    Assert.Equal(mobjClientSite.Site.GetValue("SiteUrl"), Find(Of Control)(frmConfiguration, "txtSiteUrl").Text)
                     SetText(frmConfiguration, "txtSmtp", "smtp" & mstrRun)
 
                     Assert.True(Save(frmConfiguration))
                     Pump() ' the quit that Application.Exit posts is taken here
-                    Assert.Equal("smtp" & mstrRun, mobjSite.GetValue("Smtp"))
+                    Assert.Equal("smtp" & mstrRun, mobjClientSite.Site.GetValue("Smtp"))
                     Assert.Contains("exited", Assert.Single(mlstMessages))
                 End Sub)
         Finally
-            For Each strName As String In mobjSite.GetValueNames()
-                If Not objOld.ContainsKey(strName) Then mobjSite.DeleteValue(strName)
+            For Each strName As String In mobjClientSite.Site.GetValueNames()
+                If Not objOld.ContainsKey(strName) Then mobjClientSite.Site.DeleteValue(strName)
             Next
             For Each objValue As KeyValuePair(Of String, Object) In objOld
-                mobjSite.SetValue(objValue.Key, objValue.Value)
+                mobjClientSite.SetValue(objValue.Key, objValue.Value)
             Next
         End Try
     End Sub
