@@ -166,7 +166,8 @@ Public Class PatientsTests
     Public Sub PatientIsFoundByHealthChartAndPhoneNumber()
         Dim strHealthNo As String = CStr(1000000000L + New Random().Next(1, 99999999))
         Dim frmPatient As Patient = NewPatient("Pat" & Guid.NewGuid.ToString("N").Substring(0, 8), "Gus", strHealthNo)
-        Dim strPrefix As String = Mid(strHealthNo, 4, 3), strSuffix As String = Right(strHealthNo, 4)
+        ' a local exchange never begins with 0
+        Dim strPrefix As String = "5" & Mid(strHealthNo, 5, 2), strSuffix As String = Right(strHealthNo, 4)
         Member(Of TextBox)(Member(Of PatientDemographic)(frmPatient, "Demographic"), "txtArea1").Text = "416"
         Member(Of TextBox)(Member(Of PatientDemographic)(frmPatient, "Demographic"), "txtPrefix1").Text = strPrefix
         Member(Of TextBox)(Member(Of PatientDemographic)(frmPatient, "Demographic"), "txtSuffix1").Text = strSuffix
