@@ -313,6 +313,8 @@ Public Class BillingTests
                 Assert.Equal("75.50", Text(ctlInvoice, "lblTotalAmt"))
                 Assert.Equal("50.00", Text(ctlInvoice, "lblPaidAmt"))
                 Assert.Equal("25.50", Text(ctlInvoice, "lblOpenAmt"))
+                ' closed, so File›Open›Bill reads it anew rather than bringing this window forward
+                ctlInvoice.ParentForm.Close()
                 ' only the second item is left to pay, and then nothing
                 Assert.Equal("A007", Assert.Single(BillItems(objPatient.PatientIDs(0).Identifier).ItemFees).Code)
                 Pay(objPatient, 25.5D, 25.5D)
