@@ -6,8 +6,9 @@ Imports PelreNex
 
 ''' <summary>
 ''' Scheduling (issue 11) from the main window as Sub Main starts it, against the test host: appointments booked, saved
-''' again and found for patients and providers made for the run; the Appointments day view with the slots of the
-''' provider's schedule; the month view; the Schedule tab.
+''' again and found for patients and providers made for the run, with a referring provider, recurring, or in a free slot
+''' (F9); the Appointments day view with the slots of the provider's schedule, its options and print; the month view;
+''' the Schedule tab.
 ''' </summary>
 Public Class SchedulingTests
     Implements IClassFixture(Of ServerHost), IDisposable
@@ -165,7 +166,7 @@ Public Class SchedulingTests
         Dim objRoleType As ProviderDataSet.RoleType = objDataSet.RoleTypes.NewRoleType
         objRoleType.SetParentRow(objRole)
         objDataSet.RoleTypes.AddRoleType(objRoleType)
-        objRoleType.Code = "GP"
+        objRoleType.Code = IIf(strLastName = "Referring", "REF", "GP")
         For Each dtmSchedule As Date In dtmSchedules
             Dim objSchedule As ProviderDataSet.Schedule = objDataSet.Schedules.NewSchedule
             objSchedule.SetParentRow(objProvider)
@@ -235,7 +236,7 @@ Public Class SchedulingTests
                          Member(Of Button)(frmF, "cmdOK").PerformClick()
                          Return True
                      End Function
-        Menu("mnuFileProvider")
+        Member(Of MenuItem)(mfrmMain, "mnuFileProvider").PerformClick()
         Assert.Equal(objProvider.RoleIDs(0).Identifier, HeroApplication.Provider.RoleIDs(0).Identifier)
     End Sub
 
@@ -293,7 +294,40 @@ Public Class SchedulingTests
     End Sub
 
     <Fact>
-    Public Sub DayViewShowsTheScheduleSlotsBooksIntoOneAndBillsTheCompleted()
+    Public Sub AnAppointmentWithAReferringProviderRecursWeekly()
+        Dim objReferring As ProviderDataSet = NewProvider("Referring")
+        Dim frmAppointment As Appointment = Book(NewPatient("Recur"), NewProvider("Recur"), Today.AddDays(1).AddHours(11), 15)
+
+        ' Referring: FindProvider finds the referring provider by number
+        mobjAnswer = Function(frmF)
+                         If Not TypeOf frmF Is FindProvider Then Return False
+                         Member(Of TextBox)(frmF, "txtProviderNo").Text = objReferring.RoleIDs(0).Identifier
+                         Member(Of Button)(frmF, "cmdFind").PerformClick()
+                         Member(Of Button)(frmF, "cmdOK").PerformClick()
+                         Return True
+                     End Function
+        Member(Of Button)(frmAppointment, "cmdRefering").PerformClick()
+        Assert.True(Save(frmAppointment), String.Join(" | ", mcolMessages))
+
+        ' the Recurrent button: twice more, a week apart
+        mobjAnswer = Function(frmF)
+                         If Not TypeOf frmF Is Recurrent Then Return False
+                         Member(Of NumericUpDown)(frmF, "nudTimes").Value = 2
+                         Member(Of Button)(frmF, "cmdOK").PerformClick()
+                         Return True
+                     End Function
+        GetType(Appointment).GetMethod("tlbMain_ButtonClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(frmAppointment, _
+            {Nothing, New ToolBarButtonClickEventArgs(Member(Of ToolBarButton)(frmAppointment, "btnRecurrent"))})
+
+        Dim intFound As Integer
+        Dim frmOpen As Appointment = OpenAppointment(intFound)
+        Assert.Equal(3, intFound)
+        Assert.StartsWith("Referring" & mstrRun & ", Dr", Member(Of Label)(frmOpen, "lblRefering").Text)
+        Assert.Empty(mcolMessages)
+    End Sub
+
+    <Fact>
+    Public Sub DayViewShowsTheScheduleSlotsBooksIntoOneBillsTheCompletedAndPrints()
         Dim dtmDay As Date = Today.AddDays(2)
         Dim objProvider As ProviderDataSet = NewProvider("Day", dtmDay.AddHours(9))
         Dim objPatient As PatientsDataSet = NewPatient("Day")
@@ -324,12 +358,30 @@ Public Class SchedulingTests
         Member(Of Button)(frmList, "cmdBill").PerformClick()
         Dim objLocalGuid As DataRow = objPatient.PatientIDTypes.Select("Code = 'LocalGuid'")(0).GetParentRow(objPatient.PatientIDs.ChildRelations(0))
         Assert.Equal(1, Bills(CType(objLocalGuid, PatientsDataSet.PatientID).Identifier))
+
+        ' File›Print Preview of the day view: the day sheet (db/scheduling.sql) with the day's appointment
+        mobjAnswer = Function(frmF)
+                         If Not TypeOf frmF Is FindReport Then Return False
+                         Member(Of TextBox)(frmF, "txtName").Text = "Appointments"
+                         Member(Of Button)(frmF, "cmdFind").PerformClick()
+                         Member(Of Button)(frmF, "cmdOK").PerformClick()
+                         Return True
+                     End Function
+        frmList.Activate()
+        Dim frmPreview As PrintPreview = Assert.IsType(Of PrintPreview)(Menu("mnuFilePrintPreview"))
+        Dim strPathNFile As String = IO.Path.GetTempFileName()
+        Call New DataDynamics.ActiveReports.Export.Text.TextExport().Export(DialogAnswers.Find(Of DataDynamics.ActiveReports.Viewer.Viewer)(frmPreview, "objViewer").Document, strPathNFile)
+        Assert.Contains("Day" & mstrRun, IO.File.ReadAllText(strPathNFile))
+        IO.File.Delete(strPathNFile)
     End Sub
 
     <Fact>
-    Public Sub FreeSlotSearchWithoutADurationShowsItsMessage()
+    Public Sub FreeSlotSearchRefusesNoDurationAndPicksASlotWithItsProvider()
+        Dim dtmDay As Date = Today.AddDays(3)
         Dim frmAppointment As Appointment = CType(Menu("mnuFileNewAppointment"), Appointment)
-        frmAppointment.ProviderDataSet = NewProvider("Slot")
+        frmAppointment.ProviderDataSet = NewProvider("Slot", dtmDay.AddHours(9))
+        frmAppointment._Date = dtmDay.AddHours(12)
+        CType(frmAppointment, _Interface.IData).DataSet = NewPatient("Slot")
         Dim intStep As Integer
         mobjAnswer = Function(frmF)
                          If Not TypeOf frmF Is FindSchedule OrElse Member(Of Timer)(frmF, "objTimer").Enabled Then Return False
@@ -338,7 +390,10 @@ Public Class SchedulingTests
                              Member(Of TextBox)(frmF, "txtDuration").Text = ""
                              frmF.BeginInvoke(New Action(AddressOf Member(Of Button)(frmF, "cmdFind").PerformClick))
                          ElseIf intStep = 1 And mcolMessages.Count <> 0 Then
-                             Member(Of Button)(frmF, "cmdCancel").PerformClick()
+                             ' 15 minutes found in the provider's 9:00 schedule, and picked
+                             Member(Of TextBox)(frmF, "txtDuration").Text = "15"
+                             Member(Of Button)(frmF, "cmdFind").PerformClick()
+                             Member(Of Button)(frmF, "cmdOK").PerformClick()
                          Else
                              Return False
                          End If
@@ -350,6 +405,10 @@ Public Class SchedulingTests
 
         Assert.Equal(2, intStep)
         Assert.Equal("Please specify a non-zero duration.", Assert.Single(mcolMessages))
+        Assert.Equal(dtmDay.AddHours(9), frmAppointment._Date)
+        Assert.StartsWith("Slot" & mstrRun & ", Dr", Member(Of Label)(frmAppointment, "lblProvider").Text)
+        mcolMessages.Clear()
+        Assert.True(Save(frmAppointment), String.Join(" | ", mcolMessages))
     End Sub
 
     ''' <summary>File›List›Appointment on the provider chosen on the main window, at a date on the Day (0) or Month (1) tab, once read.</summary>
@@ -374,6 +433,59 @@ Public Class SchedulingTests
             Slots &= Format(CDate(ctlGrid.Item(intRow, 0)), "HH:mm") & IIf(CBool(ctlGrid.Item(intRow, 3)), "B", "") & " "
         Next
     End Function
+
+    ''' <summary>A click on one of the Appointments window's option boxes, as a user's click checks or clears it.</summary>
+    Private Shared Sub Click(ByVal frmList As Appointments, ByVal strName As String)
+        Dim chkOption As CheckBox = Member(Of CheckBox)(frmList, strName)
+        chkOption.Checked = Not chkOption.Checked
+        GetType(Appointments).GetMethod(strName & "_Click", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(frmList, {chkOption, EventArgs.Empty})
+        WaitFor(Function() Not Member(Of Timer)(frmList, "objTimer").Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub DayViewOptionsShowTheBillableWithoutSlotsOrPersonalColumnsAndKeepTheirOwnDate()
+        Dim dtmDay As Date = Today.AddDays(4)
+        Dim objProvider As ProviderDataSet = NewProvider("Options", dtmDay.AddHours(9))
+        Dim frmCompleted As Appointment = Book(NewPatient("Completed"), objProvider, dtmDay.AddHours(9), 15)
+        Member(Of ComboBox)(frmCompleted, "cboStatus").Text = "Completed"
+        Assert.True(Save(frmCompleted), String.Join(" | ", mcolMessages))
+        Book(NewPatient("Booked"), objProvider, dtmDay.AddHours(9.5), 15)
+        ChooseProvider(objProvider)
+        Dim frmList As Appointments = List(dtmDay, 0)
+        Dim ctlGrid As Grid = Member(Of Grid)(Member(Of DayView)(frmList, "DayView"), "ctlGrid")
+        Dim ctlFlexGrid As C1.Win.C1FlexGrid.C1FlexGrid = Member(Of C1.Win.C1FlexGrid.C1FlexGrid)(ctlGrid, "ctlFlexGrid")
+        For Each strOption As String In {"chkNoSlot", "chkNoPersonal", "chkNoSynch"}
+            If Member(Of CheckBox)(frmList, strOption).Checked Then Click(frmList, strOption)
+        Next
+        Assert.Equal(4, ctlGrid.RowCount)
+
+        ' No Slots: a row an appointment; Billable: the completed one alone
+        Click(frmList, "chkNoSlot")
+        Assert.Equal(2, ctlGrid.RowCount)
+        Click(frmList, "chkBillable")
+        Assert.Equal(1, ctlGrid.RowCount)
+        Assert.Equal("Completed" & mstrRun & ", A", CStr(ctlGrid.Item(0, 9)))
+        Click(frmList, "chkBillable")
+        Click(frmList, "chkNoSlot")
+        Assert.Equal(4, ctlGrid.RowCount)
+
+        ' No Personal: three columns for each of a slot's eight appointments instead of seven
+        Assert.Equal(9 + 8 * 7, ctlFlexGrid.Cols.Count)
+        Click(frmList, "chkNoPersonal")
+        Assert.Equal(9 + 8 * 3, ctlFlexGrid.Cols.Count)
+        Click(frmList, "chkNoPersonal")
+
+        ' No Synch: another day view keeps its date when this one moves
+        Dim frmOther As Appointments = List(dtmDay, 0)
+        Click(frmList, "chkNoSynch")
+        frmOther._Date = dtmDay.AddDays(1)
+        Assert.Equal(dtmDay, frmList._Date)
+        Click(frmList, "chkNoSynch")
+        frmOther._Date = dtmDay
+        frmOther._Date = dtmDay.AddDays(1)
+        Assert.Equal(dtmDay.AddDays(1), frmList._Date)
+        Assert.Empty(mcolMessages)
+    End Sub
 
     <Fact>
     Public Sub MonthViewCopiesADayAndBlocksOne()

@@ -107,3 +107,37 @@ CREATE OR REPLACE FUNCTION schedulesread(p_in xml, p_filter text, p_siteno text)
           FROM role JOIN roleid ON roleid.roleid = role.roleid WHERE role.providerid = s.providerid))), 0) >= c.minutes)
   ORDER BY s.begdate, s.scheduleid
 $$ LANGUAGE sql STABLE;
+
+-- The free-slot search's reply carries each schedule's provider (ProviderSchedule with its Role/RoleType/RoleID and
+-- Name; FindSchedule hands the picked slot's provider to the appointment): a ProviderSchedule a schedule, under which
+-- the provider's roles and names are copied when the schedule is written (or given to a provider; and once for the
+-- schedules written before).
+CREATE OR REPLACE VIEW "providerschedule" AS SELECT scheduleid AS providerscheduleid, scheduleid FROM schedule;
+ALTER TABLE "role" ADD IF NOT EXISTS "providerscheduleid" integer REFERENCES "schedule" ON DELETE CASCADE;
+ALTER TABLE "name" ADD IF NOT EXISTS "providerscheduleid" integer REFERENCES "schedule" ON DELETE CASCADE;
+CREATE OR REPLACE FUNCTION scheduleprovider() RETURNS trigger AS $$
+DECLARE r record; v_role integer;
+BEGIN
+  DELETE FROM role WHERE providerscheduleid = NEW.scheduleid;
+  DELETE FROM name WHERE providerscheduleid = NEW.scheduleid;
+  FOR r IN SELECT roleid FROM role WHERE providerid = NEW.providerid LOOP
+    INSERT INTO role (providerscheduleid) VALUES (NEW.scheduleid) RETURNING roleid INTO v_role;
+    INSERT INTO roleid (roleid, identifier) SELECT v_role, identifier FROM roleid WHERE roleid = r.roleid;
+    INSERT INTO roletype (roleid, code) SELECT v_role, code FROM roletype WHERE roleid = r.roleid;
+  END LOOP;
+  INSERT INTO name (providerscheduleid, firstname, lastname) SELECT NEW.scheduleid, firstname, lastname FROM name WHERE providerid = NEW.providerid;
+  RETURN NULL;
+END $$ LANGUAGE plpgsql;
+CREATE OR REPLACE TRIGGER scheduleprovider AFTER INSERT OR UPDATE OF providerid ON schedule FOR EACH ROW EXECUTE FUNCTION scheduleprovider();
+UPDATE schedule s SET providerid = providerid WHERE NOT EXISTS (SELECT 1 FROM name WHERE name.providerscheduleid = s.scheduleid);
+
+-- The day view's print (Appointments, File›Print): the provider's day sheet, each slot's appointments (ScheduleDay).
+INSERT INTO report (alldata, code, context, datasettype, daterange, description, override, query, xmltext, deleted)
+SELECT FALSE, 'Appointments', 'Appointments', 33, TRUE, 'Day sheet', '', FALSE,
+  '<Report><DataSource RecordsetPattern="/Root/*/ScheduleDay/ScheduleSlot/Appointment" /><Sections>'
+  '<Section Type="PageHeader" Name="PageHeader"><Control Type="Label" Name="lblTitle" Text="Appointments" /></Section>'
+  '<Section Type="Detail" Name="Detail"><Control Type="TextBox" Name="txtBegDate" DataField="BegDate" />'
+  '<Control Type="TextBox" Name="txtLastName" DataField="PatientName/LastName" /><Control Type="TextBox" Name="txtFirstName" DataField="PatientName/FirstName" />'
+  '<Control Type="TextBox" Name="txtStatus" DataField="Status/Code" /><Control Type="TextBox" Name="txtProvider" DataField="../../RoleName/LastName" />'
+  '</Section></Sections></Report>', FALSE
+WHERE NOT EXISTS (SELECT 1 FROM report WHERE code = 'Appointments' AND context = 'Appointments');
