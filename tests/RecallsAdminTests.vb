@@ -2,7 +2,10 @@ Imports System.Windows.Forms
 Imports HeroClass
 Imports Microsoft.Win32
 
-''' <summary>The test host with the test's user in the Windows group HERO Administrators (Web.config), as a site sets it up.</summary>
+''' <summary>
+''' The test host with the test's user and the machine user that SetupTests logs on as in the Windows group HERO
+''' Administrators (Web.config), as a site sets it up.
+''' </summary>
 Public Class AdminHost
     Inherits ServerHost
 
@@ -23,7 +26,7 @@ Public Class AdminHost
         Next
         Dim objConfig As New Xml.XmlDocument
         objConfig.Load(IO.Path.Combine(strFolder, "Web.config"))
-        CType(objConfig.SelectSingleNode("//appSettings/add[@key='Group HERO Administrators']"), Xml.XmlElement).SetAttribute("value", Proxy.User)
+        CType(objConfig.SelectSingleNode("//appSettings/add[@key='Group HERO Administrators']"), Xml.XmlElement).SetAttribute("value", Proxy.User & "," & SetupTests.LogOnUser)
         objConfig.Save(IO.Path.Combine(strFolder, "Web.config"))
         Return strFolder
     End Function

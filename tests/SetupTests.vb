@@ -11,7 +11,10 @@ Imports PelreNex
 ''' windows through the main window's File menus, Save and Print, and the find dialogs those menus show.
 ''' </summary>
 Public Class SetupTests
-    Implements IClassFixture(Of ServerHost), IDisposable
+    Implements IClassFixture(Of AdminHost), IDisposable
+
+    ''' <summary>A user of this machine with its password (.ci/run makes it, README), who logs on as an administrator.</summary>
+    Friend Const LogOnUser As String = "herotest"
 
     Private ReadOnly mobjClientSite As ClientSite
     Private ReadOnly mstrRun As String = Guid.NewGuid.ToString("N").Substring(0, 8)
@@ -20,7 +23,7 @@ Public Class SetupTests
     Private mfrmMain As HeroApplication
 
     ''' <summary>The client's settings point at the test host.</summary>
-    Public Sub New(ByVal objHost As ServerHost)
+    Public Sub New(ByVal objHost As AdminHost)
         mobjClientSite = New ClientSite(objHost.Url)
     End Sub
 
@@ -267,53 +270,67 @@ Public Class SetupTests
     End Sub
 
     ''' <summary>
-    ''' Configuration's Misc and Domain, as its buttons show them to an administrator who logged on (a Windows log on,
-    ''' which this machine has not: the buttons stay disabled here, so the dialogs are shown as the buttons show them).
+    ''' Configuration's Misc and Domain, whose buttons show to an administrator who logged on (the LogOn setting): a wrong
+    ''' password is refused, then the right one is taken.
     ''' </summary>
     <Fact>
-    Public Sub MiscAndDomainWriteTheSiteSettings()
-        Run(Sub()
-                Dim frmConfiguration As Form = Menu("mnuFileOpenSetupConfiguration")
-                Dim strWait As String = CStr(New Random().Next(1, 1000))
-                mqueDialogs.Enqueue(Sub(frmMisc)
-                                        SetText(frmMisc, "txtLetter1Wait", strWait)
-                                        Find(Of Button)(frmMisc, "cmdOK").PerformClick()
-                                    End Sub)
-                Using frmMisc As New Misc
-                    frmMisc.ShowDialog(frmConfiguration)
-                End Using
-                Dim strShown As String = Nothing
-                mqueDialogs.Enqueue(Sub(frmMisc)
-                                        strShown = Find(Of Control)(frmMisc, "txtLetter1Wait").Text
-                                        frmMisc.Close()
-                                    End Sub)
-                Using frmMisc As New Misc
-                    frmMisc.ShowDialog(frmConfiguration)
-                End Using
-                Assert.Equal(strWait, strShown)
+    Public Sub MiscAndDomainWriteTheSiteSettingsOfAnAdministratorWhoLoggedOn()
+        Dim strUser As String = Proxy.User
+        mobjClientSite.SetValue("LogOn", True)
+        Proxy.User = LogOnUser
+        Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\" & LogOnUser).SetValue("SiteWebService", _
+            Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Soldevo\HEROCMS\" & strUser).GetValue("SiteWebService"))
+        For Each strPassword As String In New String() {"wrong", LogOnUser}
+            mqueDialogs.Enqueue(Sub(frmLogOn)
+                                    SetText(frmLogOn, "txtUserName", LogOnUser)
+                                    SetText(frmLogOn, "txtPassword", strPassword)
+                                    Find(Of Button)(frmLogOn, "cmdOk").PerformClick()
+                                End Sub)
+        Next
+        Try
+            Run(Sub()
+                    Assert.Contains("incorrect", Assert.Single(mlstMessages))
+                    mlstMessages.Clear()
+                    Dim frmConfiguration As Form = Menu("mnuFileOpenSetupConfiguration")
+                    Dim strWait As String = CStr(New Random().Next(1, 1000))
+                    Dim strShown As String = Nothing
+                    mqueDialogs.Enqueue(Sub(frmMisc)
+                                            SetText(frmMisc, "txtLetter1Wait", strWait)
+                                            Find(Of Button)(frmMisc, "cmdOK").PerformClick()
+                                        End Sub)
+                    mqueDialogs.Enqueue(Sub(frmMisc)
+                                            strShown = Find(Of Control)(frmMisc, "txtLetter1Wait").Text
+                                            frmMisc.Close()
+                                        End Sub)
+                    For intTime As Integer = 1 To 2
+                        Find(Of Button)(frmConfiguration, "cmdMisc").PerformClick()
+                    Next
+                    Assert.Equal(strWait, strShown)
 
-                ' two domains added are listed when the dialog shows again; a domain added twice is refused
-                Dim lstDomains As New List(Of String)
-                For Each strCode As String In New String() {"D", "E", "D"}
+                    ' two domains added are listed when the dialog shows again; a domain added twice is refused
+                    Dim lstDomains As New List(Of String)
+                    For Each strCode As String In New String() {"D", "E", "D"}
+                        mqueDialogs.Enqueue(Sub(frmDomain)
+                                                SetText(frmDomain, "txtCode", strCode & mstrRun)
+                                                Find(Of Button)(frmDomain, "cmdAdd").PerformClick()
+                                                frmDomain.Close()
+                                            End Sub)
+                    Next
                     mqueDialogs.Enqueue(Sub(frmDomain)
-                                            SetText(frmDomain, "txtCode", strCode & mstrRun)
-                                            Find(Of Button)(frmDomain, "cmdAdd").PerformClick()
+                                            lstDomains.AddRange(Find(Of ListBox)(frmDomain, "lstDomain").Items.Cast(Of String))
                                             frmDomain.Close()
                                         End Sub)
-                    Using frmDomain As New Domain
-                        frmDomain.ShowDialog(frmConfiguration)
-                    End Using
-                Next
-                Assert.Contains("already exists", Assert.Single(mlstMessages))
-                mqueDialogs.Enqueue(Sub(frmDomain)
-                                        lstDomains.AddRange(Find(Of ListBox)(frmDomain, "lstDomain").Items.Cast(Of String))
-                                        frmDomain.Close()
-                                    End Sub)
-                Using frmDomain As New Domain
-                    frmDomain.ShowDialog(frmConfiguration)
-                End Using
-                Assert.Equal(2, lstDomains.Where(Function(strDomain) strDomain.Contains(mstrRun)).Count)
-            End Sub)
+                    For intTime As Integer = 1 To 4
+                        Find(Of Button)(frmConfiguration, "cmdDomain").PerformClick()
+                    Next
+                    Assert.Contains("already exists", Assert.Single(mlstMessages))
+                    Assert.Equal(2, lstDomains.Where(Function(strDomain) strDomain.Contains(mstrRun)).Count)
+                End Sub)
+        Finally
+            Proxy.User = strUser
+            Proxy.NetworkCredential = Nothing
+            Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Soldevo\HEROCMS\" & LogOnUser, False)
+        End Try
     End Sub
 
 End Class
