@@ -34,7 +34,7 @@ End Class
 
 ''' <summary>
 ''' The administration commands of the File menu from the main window of an administrator (File›Audit, Reorganize),
-''' Change Password's window, and a transmission's synchronize step between the test host and a second host as the FMS.
+''' Change Password's window, and File›Transmit between the test host as the site and a second host as the FMS.
 ''' </summary>
 Public Class RecallsAdminTests
     Implements IClassFixture(Of AdminHost), IDisposable
@@ -156,12 +156,15 @@ Public Class RecallsAdminTests
     End Function
 
     <Fact>
-    Public Sub TransmitSynchronizesTheSiteWithTheFmsAndNothingLicensedStaysSo()
+    Public Sub TransmitFromTheMenuSynchronizesTheSiteWithTheFmsEndsAndNothingLicensedStaysSo()
         Using objFms As New AdminHost
             ' the site's record set to its FMS, as Setup does; the FMS's copy of it (same key) leaves the site's FMS settings
             ' and limits as the site has them (-1)
             Dim intSite As Integer = CInt(Sql("herocms", "SELECT min(synchronizeid) FROM synchronize"))
             Dim objRestoreSite As Action = Restore("herocms", intSite), objRestoreFms As Action = Restore("herofms", intSite)
+            ' a database update at the FMS, as its administrator adds one
+            Dim strScript As String = "SELECT 'Transmit" & Guid.NewGuid.ToString("N") & "'"
+            Sql("herofms", "INSERT INTO ""update"" (notes, versionno) VALUES (@p0, 1016)", strScript)
             Try
                 Sql("herocms", "UPDATE synchronize SET fmsurl = @p0, fmswebservice = 'HERO_WebService.asmx', fmsdatabasename = 'herofms' " & _
                     "WHERE synchronizeid = @p1", New Uri(objFms.Url).Authority, intSite)
@@ -174,17 +177,21 @@ Public Class RecallsAdminTests
                     Do Until Member(Of Timer)(frmMain, "objLicenceTimer").Interval = 30000 And Member(Of Timer)(frmMain, "objLicenceTimer").Enabled Or Now > dtmEnd
                         Application.DoEvents()
                     Loop
-                    Assert.True(Member(Of MenuItem)(frmMain, "mnuFileTransmit").Enabled, "Transmit is not enabled for a site with an FMS")
+                    ' File›Transmit, Yes to its questions, until it releases its button with what it counted
+                    Dim mnuTransmit As MenuItem = Member(Of MenuItem)(frmMain, "mnuFileTransmit")
+                    Assert.True(mnuTransmit.Enabled, "Transmit is not enabled for a site with an FMS")
+                    mnuTransmit.PerformClick()
+                    dtmEnd = Now.AddSeconds(120)
+                    Do While mnuTransmit.Checked And Now < dtmEnd
+                        Application.DoEvents()
+                    Loop
+                    Assert.False(mnuTransmit.Checked, "the transmission did not end")
+                    Assert.Matches("^Transmit: \d+ sent, [1-9]\d* received$", Member(Of StatusBarPanel)(frmMain, "pnlMessage").Text)
+                    Assert.All(mobjAnswers.Messages, Sub(strMessage) Assert.EndsWith("?", strMessage))
                 End Using
-                ' the transmission's first step, as ProxyReplicateCallBack sends it
-                Dim objMessage As New HeroMessage
-                objMessage.User = Proxy.User
-                objMessage.ProcessID = Guid.NewGuid.ToString
-                objMessage.ReplicateID = Guid.NewGuid.ToString
-                objMessage.ReplicateCnt = 10
-                objMessage.Operation = Operation.TransmizeBatch
-                objMessage.RetDataSet = 2001
-                Call New Proxy().Execute(objMessage)
+                ' the site has the update once, and what it sent back added none at the FMS
+                Assert.Equal(1L, Sql("herocms", "SELECT count(*) FROM ""update"" WHERE notes = @p0", strScript))
+                Assert.Equal(1L, Sql("herofms", "SELECT count(*) FROM ""update"" WHERE notes = @p0", strScript))
                 ' the site has the FMS's versions and keeps its FMS; the FMS has the site's versions; no licence came of it
                 Assert.Equal(New Uri(objFms.Url).Authority, Sql("herocms", "SELECT fmsurl FROM synchronize WHERE fmsversionserver > 0 AND synchronizeid = @p0", intSite))
                 Assert.Equal(1L, Sql("herofms", "SELECT count(*) FROM synchronize WHERE siteversionserver > 0 AND synchronizeid = @p0", intSite))
@@ -192,6 +199,8 @@ Public Class RecallsAdminTests
             Finally
                 objRestoreSite()
                 objRestoreFms()
+                Sql("herocms", "DELETE FROM ""update"" WHERE notes = @p0", strScript)
+                Sql("herofms", "DELETE FROM ""update"" WHERE notes = @p0", strScript)
             End Try
         End Using
     End Sub

@@ -90,3 +90,25 @@ CREATE TABLE IF NOT EXISTS "membership" (
   "creationdate" timestamp NOT NULL DEFAULT now(),
   "passwordchangeddate" timestamp NOT NULL DEFAULT now()
 );
+
+-- File›Transmit: the site sends its files (MRO reports, with Bills) that are not yet Replicated, and marks them so
+ALTER TABLE "file" ADD COLUMN IF NOT EXISTS "replicated" boolean;
+-- the FMS hands each site its database updates and files once (DataProcess.TransmitRead on TransmizeUpDateSiteDate
+-- keeps here what it handed which site); the site sends back what it received, and an update that a database holds
+-- already (same version and script) is not added again
+CREATE TABLE IF NOT EXISTS "transmitted" (
+  "siteno" text NOT NULL,
+  "tablename" text NOT NULL,
+  "id" integer NOT NULL,
+  PRIMARY KEY (siteno, tablename, id)
+);
+CREATE OR REPLACE FUNCTION updatesame() RETURNS trigger AS $$
+BEGIN
+  IF EXISTS (SELECT 1 FROM "update" WHERE versionno IS NOT DISTINCT FROM NEW.versionno AND notes IS NOT DISTINCT FROM NEW.notes) THEN
+    RETURN NULL;
+  END IF;
+  RETURN NEW;
+END
+$$ LANGUAGE plpgsql;
+DROP TRIGGER IF EXISTS updatesame ON "update";
+CREATE TRIGGER updatesame BEFORE INSERT ON "update" FOR EACH ROW EXECUTE FUNCTION updatesame();

@@ -282,6 +282,7 @@ Public Class Process
 
             If Not CBool(Me("VersionDataBaseInvalid")) Then
               Dim objOutProcessMessage As New HeroClass.HeroMessage
+              objOutProcessMessage.SiteNo = objInMessage.SiteNo
               objOutProcessMessage.InDataSet = objInMessage.InDataSet
               objOutProcessMessage.Operation = HeroClass.Operation.TransmizeWrite
               While objRetMessage.ReplicateCnt < objInMessage.ReplicateCnt
@@ -340,6 +341,7 @@ Public Class Process
             objDP.ExecuteSql(Replace(objInMessage.Command, "/r/n", vbCrLf))
 
           Case HeroClass.Operation.TransmizeWrite
+            objDP.SiteNo = objInMessage.SiteNo
             objDP.RetWarningNo = objInMessage.RetWarningNo
             objDP.Write(objInDS)
             objRetMessage.RetValue = objDP.RetValue

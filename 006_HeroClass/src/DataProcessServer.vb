@@ -40,9 +40,10 @@ Partial Public Class DataProcess
 
   ''' <summary>
   ''' Reads for a transmission: the rows that the SQL function strProc (SiteNo, SynchronizeDate) names, or else the
-  ''' root rows not yet Replicated. Nothing when there are none, which ends the callers' loops.
+  ''' root rows not yet Replicated; the FMS answering a site (TransmizeUpDateSiteDate) hands the site each row once, as
+  ''' the table transmitted keeps. Nothing when there are none, which ends the callers' loops.
   ''' </summary>
-  ''' <param name="blnAll">The callers' flag; this server reads the same either way.</param>
+  ''' <param name="blnAll">False for the site's synchronize row, which the FMS hands each time.</param>
   Public Function TransmitRead(ByVal objDS As DataSet, Optional ByVal strProc As String = Nothing, _
       Optional ByVal intUtcOffSet As Integer = 0, Optional ByVal blnAll As Boolean = True) As XmlDocument
     Using objConnection As NpgsqlConnection = SqlConnection()
@@ -55,6 +56,12 @@ Partial Public Class DataProcess
       ElseIf SqlColumns(objConnection, strRoot) IsNot Nothing Then
         objCommand.CommandText = "SELECT " & strRoot & "id FROM " & SqlName(strRoot) & _
           IIf(SqlColumns(objConnection, strRoot).ContainsKey("replicated"), " WHERE NOT COALESCE(replicated, FALSE)", "")
+        If blnAll And (mintOperation = HeroClass.Operation.TransmizeUpDateSiteDate Or mintOperation = HeroClass.Operation.TransmizeUpDateSite) _
+            And SqlColumns(objConnection, "transmitted") IsNot Nothing Then
+          objCommand.CommandText = "INSERT INTO transmitted (siteno, tablename, id) SELECT COALESCE(@siteno, ''), '" & strRoot & "', id FROM (" & _
+            objCommand.CommandText & ") t (id) ORDER BY id ON CONFLICT DO NOTHING RETURNING id"
+          objCommand.Parameters.AddWithValue("siteno", NpgsqlTypes.NpgsqlDbType.Text, IIf(mstrSiteNo Is Nothing, DBNull.Value, mstrSiteNo))
+        End If
       End If
       SqlFill(objConnection, objDS, SqlIds(objCommand))
     End Using
@@ -76,6 +83,21 @@ Partial Public Class DataProcess
       ' a key that is taken: the client (Utility.WriteExecute) offers to find the record that exists
       Throw New HeroException(HeroException.ErrorEnum.RecordExist, objException.MessageText, objException)
     End Try
+    ' what a site receives from the FMS (TransmizeRead) is Replicated, not sent back as the site's own; what the FMS
+    ' receives from a site (TransmizeWrite) is transmitted to that site, not handed back to it
+    Dim strRoot As String = LCase(objDS.Tables(0).TableName)
+    If (mintOperation = HeroClass.Operation.TransmizeRead Or mintOperation = HeroClass.Operation.TransmizeWrite) And objDS.Tables(0).Columns.Contains(strRoot & "id") Then
+      Using objConnection As NpgsqlConnection = SqlConnection()
+        Dim objCommand As New NpgsqlCommand(IIf(mintOperation = HeroClass.Operation.TransmizeRead, _
+          "UPDATE " & SqlName(strRoot) & " SET replicated = TRUE WHERE " & strRoot & "id = ANY(@ids)", _
+          "INSERT INTO transmitted (siteno, tablename, id) SELECT COALESCE(@siteno, ''), '" & strRoot & "', unnest(@ids) ON CONFLICT DO NOTHING"), objConnection)
+        objCommand.Parameters.AddWithValue("ids", (From objRow As DataRow In objDS.Tables(0).Select() Where Not objRow.IsNull(strRoot & "id") Select CInt(objRow(strRoot & "id"))).ToArray())
+        objCommand.Parameters.AddWithValue("siteno", NpgsqlTypes.NpgsqlDbType.Text, IIf(mstrSiteNo Is Nothing, DBNull.Value, mstrSiteNo))
+        Dim objColumns As Dictionary(Of String, String) = SqlColumns(objConnection, strRoot)
+        If objColumns IsNot Nothing AndAlso objColumns.ContainsKey("replicated") AndAlso _
+            (mintOperation = HeroClass.Operation.TransmizeRead OrElse SqlColumns(objConnection, "transmitted") IsNot Nothing) Then objCommand.ExecuteNonQuery()
+      End Using
+    End If
   End Sub
 
   Private Sub SqlWrite(ByVal objDS As DataSet, ByVal blnAll As Boolean)
