@@ -34,7 +34,7 @@ End Class
 
 ''' <summary>
 ''' The administration commands of the File menu from the main window of an administrator (File›Audit, Reorganize),
-''' Change Password's window, and File›Transmit between the test host as the site and a second host as the FMS.
+''' membership, and File›Transmit between the test host as the site and a second host as the FMS.
 ''' </summary>
 Public Class RecallsAdminTests
     Implements IClassFixture(Of AdminHost), IDisposable
@@ -112,19 +112,6 @@ Public Class RecallsAdminTests
         Assert.Equal(strGuid, Assert.Single(objAudit.Criterias).Identifier)
         Assert.Equal("Demographic", objAudit.Criterias(0).Tag)
         Assert.Empty(mobjAnswers.Messages)
-    End Sub
-
-    <Fact>
-    Public Sub ChangePasswordWithAWrongOldPasswordShowsTheServersMessage()
-        Using frmChange As New PelreNex.ChangePassword
-            frmChange.Show()
-            DialogAnswers.Find(Of TextBox)(frmChange, "txtOldPassword").Text = "wrong" & Guid.NewGuid.ToString("N")
-            DialogAnswers.Find(Of TextBox)(frmChange, "txtNewPassword").Text = "new"
-            DialogAnswers.Find(Of TextBox)(frmChange, "txtConfirmPassword").Text = "new"
-            DialogAnswers.Find(Of Button)(frmChange, "cmdOK").PerformClick()
-            Assert.Contains("Could not change password.", Assert.Single(mobjAnswers.Messages))
-            Assert.True(frmChange.Visible)
-        End Using
     End Sub
 
     <Fact>

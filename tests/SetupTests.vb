@@ -271,10 +271,10 @@ Public Class SetupTests
 
     ''' <summary>
     ''' Configuration's Misc and Domain, whose buttons show to an administrator who logged on (the LogOn setting): a wrong
-    ''' password is refused, then the right one is taken.
+    ''' password is refused, then the right one is taken; and File›Change Password, which the log on enables.
     ''' </summary>
     <Fact>
-    Public Sub MiscAndDomainWriteTheSiteSettingsOfAnAdministratorWhoLoggedOn()
+    Public Sub AnAdministratorWhoLoggedOnWritesMiscAndDomainAndIsToldAWrongOldPassword()
         Dim strUser As String = Proxy.User
         mobjClientSite.SetValue("LogOn", True)
         Proxy.User = LogOnUser
@@ -325,6 +325,18 @@ Public Class SetupTests
                     Next
                     Assert.Contains("already exists", Assert.Single(mlstMessages))
                     Assert.Equal(2, lstDomains.Where(Function(strDomain) strDomain.Contains(mstrRun)).Count)
+
+                    ' File›Change Password, which the log on enables: a wrong old password shows the server's message
+                    mlstMessages.Clear()
+                    mqueDialogs.Enqueue(Sub(frmChange)
+                                            SetText(frmChange, "txtOldPassword", "wrong")
+                                            SetText(frmChange, "txtNewPassword", "new")
+                                            SetText(frmChange, "txtConfirmPassword", "new")
+                                            Find(Of Button)(frmChange, "cmdOK").PerformClick()
+                                            frmChange.Close()
+                                        End Sub)
+                    Member(Of MenuItem)(mfrmMain, "mnuFileChangePassword").PerformClick()
+                    Assert.Contains("Could not change password.", Assert.Single(mlstMessages))
                 End Sub)
         Finally
             Proxy.User = strUser
