@@ -488,7 +488,7 @@ Public Class SchedulingTests
     End Sub
 
     <Fact>
-    Public Sub MonthViewCopiesADayAndBlocksOne()
+    Public Sub MonthViewCopiesPastesClearsBlocksAndUnblocks()
         Dim dtmDay As Date = Today.AddDays(14 - Today.DayOfWeek + 2)
         Dim objProvider As ProviderDataSet = NewProvider("Month", dtmDay.AddHours(9), dtmDay.AddDays(1).AddHours(9))
         ChooseProvider(objProvider)
@@ -517,6 +517,18 @@ Public Class SchedulingTests
         Assert.Equal("09:00B 09:15B 09:30B 09:45B ", Slots(frmList, dtmDay))
         Assert.Equal("09:00 09:15 09:30 09:45 ", Slots(frmList, dtmDay.AddDays(1)))
         Assert.Equal("09:00 09:15 09:30 09:45 ", Slots(frmList, dtmDay.AddDays(2)))
+
+        ' Unblock the Tuesday, Clear the Thursday, Copy week, then Paste from the next Sunday to that week's Wednesday
+        frmList.SelectedIndex = 1
+        For Each intClick() As Integer In New Integer()() {({0, 14}), ({2, 11}), ({1, 1}), ({5, 6}), ({8, 7})}
+            frmList._Date = dtmDay.AddDays(intClick(0))
+            WaitFor(Function() Not Member(Of Timer)(frmList, "objTimer").Enabled)
+            mnuMonth.MenuItems(intClick(1)).PerformClick()
+        Next
+        Assert.Equal("09:00 09:15 09:30 09:45 ", Slots(frmList, dtmDay))
+        Assert.Equal("", Slots(frmList, dtmDay.AddDays(2)))
+        Assert.Equal("09:00 09:15 09:30 09:45 ", Slots(frmList, dtmDay.AddDays(7)))
+        Assert.Equal("09:00 09:15 09:30 09:45 ", Slots(frmList, dtmDay.AddDays(8)))
         Assert.Empty(mcolMessages)
     End Sub
 
