@@ -237,6 +237,11 @@ Public Class PatientsTests
     ''' <summary>The Patients list shown in strStatus once its read has run.</summary>
     Private Shared Function Status(ByVal frmPatients As Patients, ByVal strStatus As String) As PatientsDataSet
         Member(Of ComboBox)(frmPatients, "cboStatus").Text = strStatus
+        Return Shown(frmPatients)
+    End Function
+
+    ''' <summary>The Patients list once the read that a click started has run.</summary>
+    Private Shared Function Shown(ByVal frmPatients As Patients) As PatientsDataSet
         Dim dtmEnd As Date = Now.AddSeconds(20)
         Do
             Application.DoEvents()
@@ -276,6 +281,51 @@ Public Class PatientsTests
         Assert.Empty(Status(frmPatients, "List").Names)
         ' the list rows came and went without touching the patient's numbers
         Assert.Single(Status(frmPatients, "Open").PatientIDs.Select("Identifier = '" & strHealthNo & "'"))
+        ' an Open patient is not Pending
+        Assert.Empty(Status(frmPatients, "Pending").Names.Select("LastName = '" & strLastName & "'"))
+    End Sub
+
+    <Fact>
+    Public Sub PatientsListPagesByLastName()
+        ' a page and one more of patients that have no health number (Incomplete), written at once
+        Dim strTag As String = "Zz" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim objDataSet As New CdsDataSet
+        objDataSet.EnforceConstraints = False
+        For intPatient As Integer = 0 To 500
+            Dim objPatient As CdsDataSet.Patient = objDataSet.Patients.NewPatient
+            objDataSet.Patients.AddPatient(objPatient)
+            Dim objName As CdsDataSet.Name = objDataSet.Names.NewName
+            objName.SetParentRow(objPatient)
+            objDataSet.Names.AddName(objName)
+            objName.LastName = strTag & Format(intPatient, "000")
+        Next
+        Call New Proxy().Execute(New HeroMessage With {.InDataSet = 14, .Operation = Operation.Add, .Data = New Xml.XmlDataDocument(objDataSet)})
+        Try
+            Menu("mnuFileListPatient")
+            Dim frmPatients As Patients = Assert.IsType(Of Patients)(mfrmMain.ActiveMdiChild)
+            Dim objPage As PatientsDataSet = Status(frmPatients, "Incomplete")
+            Dim strFirst As String = objPage.Names(0).LastName
+            Dim colMine As New List(Of String)
+            For intPage As Integer = 1 To 10
+                Assert.InRange(objPage.Patients.Count, 1, 500)
+                For Each objName As PatientsDataSet.Name In objPage.Names
+                    If objName.LastName.StartsWith(strTag) Then colMine.Add(objName.LastName)
+                Next
+                If Not Member(Of Button)(frmPatients, "cmdMore").Enabled Then Exit For
+                Member(Of Button)(frmPatients, "cmdMore").PerformClick()
+                objPage = Shown(frmPatients)
+            Next
+            Assert.Equal(Enumerable.Range(0, 501).Select(Function(intPatient) strTag & Format(intPatient, "000")), colMine)
+            Member(Of Button)(frmPatients, "cmdTop").PerformClick()
+            Assert.Equal(strFirst, Shown(frmPatients).Names(0).LastName)
+        Finally
+            Using objConnection As New Npgsql.NpgsqlConnection("Host=localhost;Username=hero;Password=hero;Database=herocms"), _
+                  objCommand As New Npgsql.NpgsqlCommand("DELETE FROM patient WHERE patientid IN (SELECT patientid FROM name WHERE lastname LIKE @tag || '%')", objConnection)
+                objConnection.Open()
+                objCommand.Parameters.AddWithValue("tag", strTag)
+                objCommand.ExecuteNonQuery()
+            End Using
+        End Try
     End Sub
 
     <Fact>

@@ -4,7 +4,8 @@
 INSERT INTO config (ignorebillablewait, letter1wait, letter2wait, obecwindow, noauditappointment, noauditattachment,
   noauditdomain, noauditencounter, noauditinvoice, noauditlab, noauditpatient, noauditprovider, noauditread,
   noauditreferral, noauditrx, noaudittask, noautoincchartno, norasdisconnect, deleted)
-VALUES (0, 0, 0, 0, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE);
+SELECT 0, 0, 0, 0, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE, FALSE
+  WHERE NOT EXISTS (SELECT 1 FROM config);
 
 -- insurers (Insurer, FindInsurer; InsurerDataSet 24): the insurer with its IDs, and its name, address and phone numbers
 CREATE TABLE IF NOT EXISTS "insurer" (
@@ -129,12 +130,12 @@ CREATE TABLE IF NOT EXISTS "itemdiagnosis" (
 ALTER TABLE "code" ADD IF NOT EXISTS "supercodeid" integer;
 
 -- a code is one row of its code table: a second one is refused (RecordExist, "Record with same identifier already exists")
-CREATE UNIQUE INDEX codeunique ON "code" (codetable, lower(code)) WHERE NOT COALESCE(deleted, FALSE);
+CREATE UNIQUE INDEX IF NOT EXISTS codeunique ON "code" (codetable, lower(code)) WHERE NOT COALESCE(deleted, FALSE);
 
 -- The setup windows read "none" as "", #12/30/1899#, 0 and False, never as NULL (a provider's ApprovedDisk, which only
 -- the MRI approval sets; a drug generic's BrandName, which the Drug window leaves unset): a provider's or master drug's
 -- row gets these for what it left out
-CREATE FUNCTION setupnotnull() RETURNS trigger AS $$
+CREATE OR REPLACE FUNCTION setupnotnull() RETURNS trigger AS $$
 BEGIN
   RETURN jsonb_populate_record(NEW, (SELECT jsonb_object_agg(c.column_name, CASE WHEN c.data_type = 'text' THEN to_jsonb(''::text)
       WHEN c.data_type LIKE 'timestamp%' THEN to_jsonb('1899-12-30T00:00:00'::text) WHEN c.data_type = 'boolean' THEN to_jsonb(FALSE)
@@ -143,11 +144,12 @@ BEGIN
     WHERE c.table_schema = 'public' AND c.table_name = TG_TABLE_NAME AND v.value = 'null' AND c.column_name NOT LIKE '%id'));
 END
 $$ LANGUAGE plpgsql;
-CREATE TRIGGER setupnotnull BEFORE INSERT OR UPDATE ON "provider" FOR EACH ROW EXECUTE FUNCTION setupnotnull();
-CREATE TRIGGER setupnotnull BEFORE INSERT OR UPDATE ON "druggeneric" FOR EACH ROW WHEN (NEW.rxitemid IS NULL)
+CREATE OR REPLACE TRIGGER setupnotnull BEFORE INSERT OR UPDATE ON "provider" FOR EACH ROW EXECUTE FUNCTION setupnotnull();
+CREATE OR REPLACE TRIGGER setupnotnull BEFORE INSERT OR UPDATE ON "druggeneric" FOR EACH ROW WHEN (NEW.rxitemid IS NULL)
   EXECUTE FUNCTION setupnotnull();
 
--- a record deleted takes its rows with it
+-- a record deleted takes its rows with it (once)
+DO $$ BEGIN IF NOT EXISTS (SELECT 1 FROM pg_constraint WHERE conrelid = '"insurerid"'::regclass AND contype = 'f') THEN
 ALTER TABLE "insurerid" ADD FOREIGN KEY (insurerid) REFERENCES "insurer" ON DELETE CASCADE;
 ALTER TABLE "insurerassignor" ADD FOREIGN KEY (insureridid) REFERENCES "insurerid" ON DELETE CASCADE;
 ALTER TABLE "insureridtype" ADD FOREIGN KEY (insureridid) REFERENCES "insurerid" ON DELETE CASCADE;
@@ -168,6 +170,7 @@ ALTER TABLE "code" ADD FOREIGN KEY (codecomplexid) REFERENCES "codecomplex" ON D
 ALTER TABLE "itemfee" ADD FOREIGN KEY (supercodeitemid) REFERENCES "supercodeitem" ON DELETE CASCADE;
 ALTER TABLE "itemsuffix" ADD FOREIGN KEY (supercodeitemid) REFERENCES "supercodeitem" ON DELETE CASCADE;
 ALTER TABLE "code" ADD FOREIGN KEY (supercodeid) REFERENCES "supercode" ON DELETE CASCADE;
+END IF; END $$;
 
 -- a bill's diagnosis codes and the insurer of an Insurer bill or payment hang under them
 ALTER TABLE itemdiagnosis ADD COLUMN IF NOT EXISTS invoiceitemid integer;
@@ -197,3 +200,32 @@ BEGIN
 END $$ LANGUAGE plpgsql;
 DROP TRIGGER IF EXISTS patientchartno ON patient;
 CREATE TRIGGER patientchartno AFTER INSERT ON patient FOR EACH ROW EXECUTE FUNCTION patientchartno();
+
+-- the Patients list (Patients.vb) by status: a patient's is its health number's (Open as the chart and the card reader
+-- write it; Pending, 50, 51 and Non-MOHLTC as a health card validation would answer; Error any other), Incomplete when it
+-- has none. Incomplete, Open and Error come 500 at a time (MaxPatientCount) by last name, after the one in Status.Code
+-- (More); Pending (Status.Code itself) at once.
+CREATE OR REPLACE FUNCTION patientsbystatus(p_status text) RETURNS TABLE (patientid integer, lastname text) AS $$
+  SELECT p.patientid, COALESCE((SELECT n.lastname FROM name n WHERE n.patientid = p.patientid ORDER BY n.nameid DESC LIMIT 1), '')
+  FROM patient p LEFT JOIN LATERAL (SELECT s.code FROM patientid i JOIN patientstatus s ON s.patientidid = i.patientidid
+    WHERE i.patientid = p.patientid AND NOT COALESCE(i.deleted, FALSE) AND s.code <> '' ORDER BY s.patientstatusid DESC LIMIT 1) s ON TRUE
+  WHERE num_nonnulls(p.appointmentid, p.attachmentid, p.encounterid, p.invoiceid, p.labid, p.paymentid, p.referralid,
+      p.requisitionid, p.rxid, p.taskid) = 0 AND NOT COALESCE(p.deleted, FALSE)
+    AND CASE p_status WHEN 'Incomplete' THEN COALESCE(s.code, 'Incomplete') = 'Incomplete'
+      WHEN 'Error' THEN s.code NOT IN ('Incomplete', 'Open', 'Pending', '50', '51', 'Non-MOHLTC') ELSE s.code = p_status END
+$$ LANGUAGE sql STABLE;
+CREATE OR REPLACE FUNCTION patientsmore(p_in xml, p_lastname text) RETURNS boolean AS $$
+  SELECT COALESCE(p_lastname > CAST((xpath('//Status/Code/text()', p_in))[1] AS text), TRUE)
+$$ LANGUAGE sql IMMUTABLE;
+CREATE OR REPLACE FUNCTION patientsincompleteread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT patientid FROM patientsbystatus('Incomplete') WHERE patientsmore(p_in, lastname) ORDER BY lastname, patientid LIMIT 500
+$$ LANGUAGE sql STABLE;
+CREATE OR REPLACE FUNCTION patientsopenread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT patientid FROM patientsbystatus('Open') WHERE patientsmore(p_in, lastname) ORDER BY lastname, patientid LIMIT 500
+$$ LANGUAGE sql STABLE;
+CREATE OR REPLACE FUNCTION patientserrorread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT patientid FROM patientsbystatus('Error') WHERE patientsmore(p_in, lastname) ORDER BY lastname, patientid LIMIT 500
+$$ LANGUAGE sql STABLE;
+CREATE OR REPLACE FUNCTION patientspendingread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT patientid FROM patientsbystatus('Pending') ORDER BY lastname, patientid
+$$ LANGUAGE sql STABLE;

@@ -116,8 +116,10 @@ Partial Public Class DataProcess
           For Each objRow As DataRow In objTable.Select("", "", DataViewRowState.CurrentRows Or DataViewRowState.Deleted)
             Dim objCommand As New NpgsqlCommand("", objConnection, objTransaction)
             Dim intKey As Integer = SqlKey(objRow)
-            ' an Add makes a new record, also of rows copied from one that exists (auto-bill, bill from a list)
-            If mintOperation = HeroClass.Operation.Add And objRow.RowState <> DataRowState.Deleted Then intKey = 0
+            ' an Add makes a new record, also of rows copied from one that exists (auto-bill, bill from a list); the keys of rows
+            ' that a site and its FMS hand each other (TransmizeWrite, TransmizeRead) are the other database's
+            If (mintOperation = HeroClass.Operation.Add Or mintOperation = HeroClass.Operation.TransmizeWrite Or mintOperation = HeroClass.Operation.TransmizeRead) _
+                And objRow.RowState <> DataRowState.Deleted Then intKey = 0
             ' a record sent again without its key (a second Save of an open window) is the one its identifiers name
             If intKey = 0 And objTable Is objDS.Tables(0) And objColumns IsNot Nothing AndAlso objRow.RowState <> DataRowState.Deleted Then
               intKey = SqlIdentity(objCommand, objRow)
@@ -296,7 +298,7 @@ Partial Public Class DataProcess
         If Not mobjCatalog.TryGetValue(objConnection.Database, mobjTables) Then
           mobjTables = New Dictionary(Of String, Dictionary(Of String, String))
           Using objReader As NpgsqlDataReader = New NpgsqlCommand("SELECT table_name, column_name, data_type " & _
-              "FROM information_schema.columns WHERE table_schema = 'public' UNION SELECT proname || '()', '', '' FROM pg_proc " & _
+              "FROM information_schema.columns WHERE table_schema = 'public' UNION SELECT proname || '()', '', CASE WHEN prosrc ~* 'order\s+by' THEN 'ordered' ELSE '' END FROM pg_proc " & _
               "WHERE pronamespace = 'public'::regnamespace AND proargtypes = '142 25 25'::oidvector", objConnection).ExecuteReader() ' read functions (xml, text, text)
             While objReader.Read()
               If Not mobjTables.ContainsKey(objReader.GetString(0)) Then
@@ -318,9 +320,20 @@ Partial Public Class DataProcess
   Private Function SqlRootIds(ByVal objConnection As NpgsqlConnection, ByVal objInDS As DataSet, ByVal objRetRoot As DataTable) As List(Of Integer)
     Dim strRet As String = LCase(objRetRoot.TableName)
     If objInDS Is Nothing OrElse objInDS.Tables.Count = 0 Then Return Nothing
-    ' a read option (ModifyRead) for which the database has a function <DataSet><ModifyRead>Read picks the rows itself
-    If objInDS.Tables(0).Rows.Count AndAlso SqlColumns(objConnection, SqlReadFunction(objInDS) & "read()") IsNot Nothing Then
-      Return SqlIds(SqlFunction(objConnection, objInDS, "SELECT * FROM " & SqlReadFunction(objInDS) & "read(CAST(@in AS xml), @filter, @siteno)"))
+    ' a read option (ModifyRead) for which the database has a function <DataSet><ModifyRead>Read picks the rows itself,
+    ' in the order it gives them when it orders them (ORDER BY), else by key
+    Dim strFunction As String = SqlReadFunction(objInDS)
+    Dim objStatus As DataTable = objInDS.Tables("Status")
+    ' without a read option, the status asked for is one when the database has its function (the Patients list's Pending
+    ' sends only Status.Code)
+    If strFunction = LCase(Replace(objInDS.DataSetName, "DataSet", "")) AndAlso objStatus IsNot Nothing AndAlso objStatus.Rows.Count AndAlso _
+        objStatus.Columns.Contains("Code") AndAlso SqlColumns(objConnection, strFunction & objStatus.Rows(0)("Code").ToString & "read()") IsNot Nothing Then
+      strFunction &= LCase(objStatus.Rows(0)("Code").ToString)
+    End If
+    Dim objFunction As Dictionary(Of String, String) = SqlColumns(objConnection, strFunction & "read()")
+    If objInDS.Tables(0).Rows.Count AndAlso objFunction IsNot Nothing Then
+      Return SqlIds(SqlFunction(objConnection, objInDS, "SELECT * FROM " & strFunction & "read(CAST(@in AS xml), @filter, @siteno)" & _
+        IIf(objFunction("") = "ordered", "", " ORDER BY 1")))
     End If
     Dim strIn As String = LCase(objInDS.Tables(0).TableName)
     Dim objInColumns As Dictionary(Of String, String) = SqlColumns(objConnection, strIn)
@@ -342,6 +355,7 @@ Partial Public Class DataProcess
     ElseIf objRetColumns.ContainsKey(strIn & "id") Then
       objCommand.CommandText = "SELECT " & strRet & "id FROM " & SqlName(strRet) & " WHERE " & strIn & "id IN (SELECT t0." & strIn & "id" & strSelect & ")"
     End If
+    If Len(objCommand.CommandText) Then objCommand.CommandText &= " ORDER BY 1"
     Return SqlIds(objCommand)
   End Function
 
@@ -428,7 +442,8 @@ Partial Public Class DataProcess
     Dim objRoot As DataTable = objDS.Tables(0)
     If SqlColumns(objConnection, objRoot.TableName) Is Nothing Then Exit Sub
     Dim objCommand As New NpgsqlCommand("SELECT * FROM " & SqlName(objRoot.TableName) & _
-      IIf(objRootIds Is Nothing, "", " WHERE " & LCase(objRoot.TableName) & "id = ANY(@ids)") & " ORDER BY " & LCase(objRoot.TableName) & "id", objConnection)
+      IIf(objRootIds Is Nothing, "", " WHERE " & LCase(objRoot.TableName) & "id = ANY(@ids)") & " ORDER BY " & _
+      IIf(objRootIds Is Nothing Or objInDS Is Nothing, "", "array_position(@ids, " & LCase(objRoot.TableName) & "id), ") & LCase(objRoot.TableName) & "id", objConnection)
     If objRootIds IsNot Nothing Then objCommand.Parameters.AddWithValue("ids", objRootIds.ToArray())
     SqlLoad(objCommand, objRoot, objLoaded)
     objQueue.Enqueue(objRoot)
