@@ -257,6 +257,34 @@ Public Class BillingTests
             End Sub)
     End Sub
 
+    <Fact>
+    Public Sub APatientsBillShowsOnItsChartBillTab()
+        Run(Sub(frmMain)
+                ' File›New›Patient, saved; the chart stays open
+                Member(Of MenuItem)(frmMain, "mnuFileNewPatient").PerformClick()
+                Dim frmPatient As Patient = frmMain.MdiChildren.OfType(Of Patient).Single
+                Dim ctlDemographic As PatientDemographic = Member(Of PatientDemographic)(frmPatient, "Demographic")
+                Member(Of TextBox)(ctlDemographic, "txtLastName").Text = "Billeight" & mstrRun
+                Member(Of TextBox)(ctlDemographic, "txtFirstName").Text = "Ann"
+                Member(Of ComboBox)(ctlDemographic, "cboSex").Text = "F"
+                Member(Of HeroControl.DatePicker)(ctlDemographic, "dtpBirthDate").Value = #3/4/1970#
+                Assert.True(HeroApplication.Save(), "the patient was not saved: " & String.Join(" | ", mcolMessages))
+                Dim strInvoiceNo As String = Text(Member(Of Invoice)(NewBill(CType(CType(frmPatient, HeroClass._Interface.IDatas).DataSet, PatientsDataSet), 0, _
+                    New Object() {1, "A001", 3, "A", 7, 1, 10, 30D}), "Invoice"), "lblInvoiceNo")
+                NewBill(Patient("Billnine"), 0, New Object() {1, "A007", 3, "A", 7, 1, 10, 25D})
+                ' the chart's Bill tab lists this patient's bill only
+                frmPatient.Activate()
+                Member(Of TabControl)(frmPatient, "tabControl").SelectedTab = Member(Of TabPage)(frmPatient, "tabBill")
+                Dim ctlBill As PatientBill = Member(Of PatientBill)(frmPatient, "Bill")
+                Dim dtmEnd As Date = Now.AddSeconds(10)
+                Do
+                    Application.DoEvents()
+                Loop While Member(Of Timer)(ctlBill, "objTimer").Enabled And Now < dtmEnd
+                Assert.Equal(New String() {strInvoiceNo}, Column(Member(Of Grid)(ctlBill, "ctlGridBills"), 1))
+                Assert.Equal("30.00", Member(Of Label)(ctlBill, "lblTotalAmt").Text)
+            End Sub)
+    End Sub
+
     ''' <summary>FindBillItem's read: the open items of the patient's Private bills with the provider.</summary>
     Private Shared Function BillItems(ByVal strPatient As String) As InvoiceItemsDataSet
         Dim objDataSet As New InvoiceItemsDataSet With {.EnforceConstraints = False}

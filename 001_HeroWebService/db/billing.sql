@@ -307,3 +307,46 @@ CREATE CONSTRAINT TRIGGER paymentapply AFTER INSERT OR UPDATE OF paidamt ON "pay
 CREATE OR REPLACE FUNCTION invoicesinvoicestatusinvoiceitemresultread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
   SELECT NULL::integer WHERE FALSE
 $$ LANGUAGE sql;
+
+-- the patient chart's Bill tab (PatientBill) reads InvoicesDataSet with ModifyRead Statement into a CdsDataSet: a statement
+-- item per bill and per payment of the patient (LocalGuid) with the provider and type asked for, hung under the patient as
+-- that bill or payment holds it, with its date; the read makes the items that are missing, copies each bill's type, patient
+-- name and providers into the tables the statement's bill reads, and returns those patients
+ALTER TABLE "statementitem" ADD IF NOT EXISTS patientid integer;
+CREATE OR REPLACE FUNCTION invoicesstatementread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+DECLARE
+  v_row record;
+  v_role record;
+  v_statementitemid integer;
+  v_invoiceroleid integer;
+BEGIN
+  FOR v_row IN SELECT patient.patientid, patient.invoiceid, patient.paymentid, COALESCE(invoice.statementitemid, payment.statementitemid) AS statementitemid,
+      COALESCE(invoice.invoicedate, payment.paymentdate) AS itemdate
+    FROM patient LEFT JOIN invoice ON invoice.invoiceid = patient.invoiceid LEFT JOIN payment ON payment.paymentid = patient.paymentid
+    WHERE EXISTS (SELECT 1 FROM patientid WHERE patientid.patientid = patient.patientid AND patientid.identifier = billingcriteria(p_in, '//PatientID/Identifier'))
+      AND (invoice.invoiceid IN (SELECT * FROM invoicesbillingread(p_in, NULL)) OR payment.paymentid IN (SELECT * FROM paymentsbillingread(p_in)))
+    ORDER BY 5, 1
+  LOOP
+    v_statementitemid := v_row.statementitemid;
+    IF v_statementitemid IS NULL THEN
+      INSERT INTO statementitem DEFAULT VALUES RETURNING statementitemid INTO v_statementitemid;
+      UPDATE invoice SET statementitemid = v_statementitemid WHERE invoiceid = v_row.invoiceid;
+      UPDATE payment SET statementitemid = v_statementitemid WHERE paymentid = v_row.paymentid;
+    END IF;
+    UPDATE statementitem SET patientid = v_row.patientid, ispayment = v_row.paymentid IS NOT NULL, itemdate = v_row.itemdate
+      WHERE statementitemid = v_statementitemid;
+    -- the bill's type, patient name and providers as the tab shows them
+    DELETE FROM invoicetype WHERE invoiceid = v_row.invoiceid;
+    INSERT INTO invoicetype (invoiceid, code) SELECT invoiceid, code FROM type WHERE invoiceid = v_row.invoiceid;
+    DELETE FROM invoicepatientname WHERE invoiceid = v_row.invoiceid;
+    INSERT INTO invoicepatientname (invoiceid, firstname, lastname) SELECT invoiceid, firstname, lastname FROM patientname WHERE invoiceid = v_row.invoiceid;
+    DELETE FROM invoicerole WHERE invoiceid = v_row.invoiceid;
+    FOR v_role IN SELECT roleid FROM role WHERE invoiceid = v_row.invoiceid AND NOT COALESCE(deleted, FALSE) LOOP
+      INSERT INTO invoicerole (invoiceid) VALUES (v_row.invoiceid) RETURNING invoiceroleid INTO v_invoiceroleid;
+      INSERT INTO invoiceroletype (invoiceroleid, code) SELECT v_invoiceroleid, code FROM roletype WHERE roleid = v_role.roleid;
+      INSERT INTO invoicerolename (invoiceroleid, firstname, lastname) SELECT v_invoiceroleid, firstname, lastname FROM rolename WHERE roleid = v_role.roleid;
+    END LOOP;
+    RETURN NEXT v_row.patientid;
+  END LOOP;
+END
+$$ LANGUAGE plpgsql;
