@@ -8,7 +8,7 @@ Imports PelreNex
 ''' Scheduling (issue 11) from the main window as Sub Main starts it, against the test host: appointments booked, saved
 ''' again and found for patients and providers made for the run, with a referring provider, recurring, or in a free slot
 ''' (F9); the Appointments day view with the slots of the provider's schedule, its options and print; the month view;
-''' the Schedule tab.
+''' the Schedule tab; the patient chart's Appointment tab.
 ''' </summary>
 Public Class SchedulingTests
     Implements IClassFixture(Of ServerHost), IDisposable
@@ -559,6 +559,36 @@ Public Class SchedulingTests
         Assert.True(Save(frmProvider), String.Join(" | ", mcolMessages))
 
         Assert.Equal("14:00 14:15 14:30 14:45 ", Slots(frmList, dtmDay.AddDays(7)))
+    End Sub
+
+    <Fact>
+    Public Sub ChartAppointmentTabShowsThePatientsAppointmentsOnly()
+        Dim dtmDate As Date = Today.AddDays(5).AddHours(10)
+        Dim objProvider As ProviderDataSet = NewProvider("Tab")
+        Book(NewPatient("Tab"), objProvider, dtmDate, 15).Close()
+        Book(NewPatient("Other"), objProvider, dtmDate.AddHours(1), 15).Close()
+
+        ' File›Open›Patient finds the patient by name; the chart's Appointment tab reads through Patient.FetchData
+        mobjAnswer = Function(frmF)
+                         If Not TypeOf frmF Is FindPatient Then Return False
+                         Member(Of TextBox)(frmF, "txtLastName").Text = "Tab" & mstrRun
+                         Member(Of Button)(frmF, "cmdFind").PerformClick()
+                         Member(Of Button)(frmF, "cmdOK").PerformClick()
+                         Return True
+                     End Function
+        Dim frmPatient As Patient = Assert.IsType(Of Patient)(Menu("mnuFileOpenPatient"))
+        Member(Of TabControl)(frmPatient, "tabControl").SelectedTab = Member(Of TabPage)(frmPatient, "tabAppointment")
+        Dim ctlGrid As Grid = Member(Of Grid)(Member(Of PatientAppointment)(frmPatient, "Appointment"), "ctlGrid")
+        WaitFor(Function() ctlGrid.RowCount > 0)
+        Assert.Equal(1, ctlGrid.RowCount)
+        Assert.Equal(dtmDate.Date, CDate(ctlGrid.Item(0, 0)))
+        Assert.Equal("Tab" & mstrRun & ", Dr", CStr(ctlGrid.Item(0, 9)))
+
+        ' Enter on the row opens that appointment in the Appointment window
+        Open(ctlGrid, 0, 0)
+        WaitFor(Function() TypeOf mfrmMain.ActiveMdiChild Is Appointment)
+        Assert.Equal(dtmDate, Assert.IsType(Of Appointment)(mfrmMain.ActiveMdiChild)._Date)
+        Assert.Empty(mcolMessages)
     End Sub
 
 End Class

@@ -141,3 +141,35 @@ SELECT FALSE, 'Appointments', 'Appointments', 33, TRUE, 'Day sheet', '', FALSE,
   '<Control Type="TextBox" Name="txtStatus" DataField="Status/Code" /><Control Type="TextBox" Name="txtProvider" DataField="../../RoleName/LastName" />'
   '</Section></Sections></Report>', FALSE
 WHERE NOT EXISTS (SELECT 1 FROM report WHERE code = 'Appointments' AND context = 'Appointments');
+
+-- The patient chart's Appointment tab (CdsDataSet 14, ModifyRead Appointment) reads the patient's appointments under the
+-- patient, with their status, type, roles ... as Appointment<Table>: an appointment carries the patient whose copy the
+-- Appointment window writes under it (the record with the copy's identifier), and the tab's tables are the window's.
+ALTER TABLE "appointment" ADD IF NOT EXISTS "patientid" integer;
+CREATE OR REPLACE FUNCTION appointmentpatientid() RETURNS trigger AS $$
+BEGIN
+  UPDATE appointment SET patientid = p.patientid FROM (SELECT min(patient.patientid) AS patientid FROM patient JOIN patientid USING (patientid)
+    WHERE patientid.identifier = NEW.identifier AND patient.appointmentid IS NULL) p
+  WHERE appointment.appointmentid = NEW.appointmentid AND p.patientid IS NOT NULL;
+  RETURN NULL;
+END $$ LANGUAGE plpgsql;
+CREATE OR REPLACE TRIGGER appointmentpatientid AFTER INSERT OR UPDATE OF identifier ON patientid FOR EACH ROW
+  WHEN (NEW.appointmentid IS NOT NULL AND NEW.identifier <> '') EXECUTE FUNCTION appointmentpatientid();
+UPDATE patientid SET identifier = identifier WHERE appointmentid IN (SELECT appointmentid FROM appointment WHERE patientid IS NULL);
+DO $$ DECLARE v_table text;
+BEGIN
+  FOREACH v_table IN ARRAY ARRAY['appointmentrolename', 'appointmentroletype', 'appointmentrole', 'appointmenttype', 'appointmentstatus',
+      'appointmentpriority', 'appointmentuser', 'appointmentdomain'] LOOP
+    IF EXISTS (SELECT 1 FROM pg_tables WHERE schemaname = 'public' AND tablename = v_table) THEN
+      EXECUTE format('DROP TABLE %I CASCADE', v_table);
+    END IF;
+  END LOOP;
+END $$;
+CREATE OR REPLACE VIEW "appointmentrole" AS SELECT roleid AS appointmentroleid, appointmentid FROM role;
+CREATE OR REPLACE VIEW "appointmentroletype" AS SELECT roletypeid AS appointmentroletypeid, roleid AS appointmentroleid, code FROM roletype;
+CREATE OR REPLACE VIEW "appointmentrolename" AS SELECT rolenameid AS appointmentrolenameid, roleid AS appointmentroleid, firstname, lastname FROM rolename;
+CREATE OR REPLACE VIEW "appointmenttype" AS SELECT typeid AS appointmenttypeid, appointmentid, code, description FROM "type";
+CREATE OR REPLACE VIEW "appointmentstatus" AS SELECT statusid AS appointmentstatusid, appointmentid, code FROM status;
+CREATE OR REPLACE VIEW "appointmentpriority" AS SELECT priorityid AS appointmentpriorityid, appointmentid, code FROM priority;
+CREATE OR REPLACE VIEW "appointmentuser" AS SELECT userid AS appointmentuserid, appointmentid, code FROM "user";
+CREATE OR REPLACE VIEW "appointmentdomain" AS SELECT domainid AS appointmentdomainid, appointmentid, code FROM domain;

@@ -941,7 +941,8 @@ Partial Public Class HeroApplication
         Dim blnLicence As Boolean
 
         If InvokeRequired Then
-            Invoke(New ProxyInvoke(AddressOf ProxyLicenceCallBack), objAsyncResult)
+            ' an answer that comes after the window closed has nothing left to check
+            If Not IsDisposed Then Invoke(New ProxyInvoke(AddressOf ProxyLicenceCallBack), objAsyncResult)
             Exit Sub
         End If
         Try
