@@ -270,11 +270,11 @@ Public Class SetupTests
     End Sub
 
     ''' <summary>
-    ''' Configuration's Misc and Domain, whose buttons show to an administrator who logged on (the LogOn setting): a wrong
-    ''' password is refused, then the right one is taken; and File›Change Password, which the log on enables.
+    ''' Configuration's Server, Misc and Domain, whose buttons show to an administrator who logged on (the LogOn setting):
+    ''' a wrong password is refused, then the right one is taken; and File›Change Password, which the log on enables.
     ''' </summary>
     <Fact>
-    Public Sub AnAdministratorWhoLoggedOnWritesMiscAndDomainAndIsToldAWrongOldPassword()
+    Public Sub AnAdministratorWhoLoggedOnRunsServerMiscAndDomainAndIsToldAWrongOldPassword()
         Dim strUser As String = Proxy.User
         mobjClientSite.SetValue("LogOn", True)
         Proxy.User = LogOnUser
@@ -325,6 +325,30 @@ Public Class SetupTests
                     Next
                     Assert.Contains("already exists", Assert.Single(mlstMessages))
                     Assert.Equal(2, lstDomains.Where(Function(strDomain) strDomain.Contains(mstrRun)).Count)
+
+                    ' Server: the database file picked in the file dialog is attached; each of its two SQL Server scripts shows
+                    ' the error it meets
+                    Dim strFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "site" & mstrRun & ".mdf")
+                    IO.File.WriteAllText(strFile, "")
+                    mlstMessages.Clear()
+                    mqueDialogs.Enqueue(Sub(frmServer) frmServer.BeginInvoke(New MethodInvoker(Sub() Find(Of Button)(frmServer, "cmdFile").PerformClick())))
+                    mqueDialogs.Enqueue(Sub(frmServer)
+                                            Dim frmPick As Form = Application.OpenForms.Cast(Of Form).Last
+                                            Dim colControls As New List(Of Control)(frmPick.Controls.Cast(Of Control))
+                                            For intControl As Integer = 0 To Integer.MaxValue
+                                                If intControl = colControls.Count Then Exit For
+                                                colControls.AddRange(colControls(intControl).Controls.Cast(Of Control))
+                                            Next
+                                            colControls.OfType(Of ComboBox).First(Function(cboBox) cboBox.DropDownStyle = ComboBoxStyle.DropDown).Text = strFile
+                                            colControls.OfType(Of Button).First(Function(cmdButton) cmdButton.Text.Contains("Open")).PerformClick()
+                                        End Sub)
+                    mqueDialogs.Enqueue(Sub(frmServer)
+                                            Find(Of Button)(frmServer, "cmdOK").PerformClick()
+                                            frmServer.Close()
+                                        End Sub)
+                    Find(Of Button)(frmConfiguration, "cmdServer").PerformClick()
+                    IO.File.Delete(strFile)
+                    Assert.Equal(2, mlstMessages.Count)
 
                     ' File›Change Password, which the log on enables: a wrong old password shows the server's message
                     mlstMessages.Clear()
