@@ -226,8 +226,8 @@ Public Class SchedulingTests
         Return TryCast(frmOpen, Appointment)
     End Function
 
-    ''' <summary>File›Provider: FindProvider finds the provider by its number, and OK makes it the main window's provider.</summary>
-    Private Sub ChooseProvider(ByVal objProvider As ProviderDataSet)
+    ''' <summary>The next FindProvider shown finds the provider by its number, and OK takes it.</summary>
+    Private Sub PickProvider(ByVal objProvider As ProviderDataSet)
         mobjAnswer = Function(frmF)
                          If Not TypeOf frmF Is FindProvider Then Return False
                          Member(Of TextBox)(frmF, "txtLastName").Text = ""
@@ -236,6 +236,11 @@ Public Class SchedulingTests
                          Member(Of Button)(frmF, "cmdOK").PerformClick()
                          Return True
                      End Function
+    End Sub
+
+    ''' <summary>File›Provider: the provider picked becomes the main window's provider.</summary>
+    Private Sub ChooseProvider(ByVal objProvider As ProviderDataSet)
+        PickProvider(objProvider)
         Member(Of MenuItem)(mfrmMain, "mnuFileProvider").PerformClick()
         Assert.Equal(objProvider.RoleIDs(0).Identifier, HeroApplication.Provider.RoleIDs(0).Identifier)
     End Sub
@@ -299,13 +304,7 @@ Public Class SchedulingTests
         Dim frmAppointment As Appointment = Book(NewPatient("Recur"), NewProvider("Recur"), Today.AddDays(1).AddHours(11), 15)
 
         ' Referring: FindProvider finds the referring provider by number
-        mobjAnswer = Function(frmF)
-                         If Not TypeOf frmF Is FindProvider Then Return False
-                         Member(Of TextBox)(frmF, "txtProviderNo").Text = objReferring.RoleIDs(0).Identifier
-                         Member(Of Button)(frmF, "cmdFind").PerformClick()
-                         Member(Of Button)(frmF, "cmdOK").PerformClick()
-                         Return True
-                     End Function
+        PickProvider(objReferring)
         Member(Of Button)(frmAppointment, "cmdRefering").PerformClick()
         Assert.True(Save(frmAppointment), String.Join(" | ", mcolMessages))
 
