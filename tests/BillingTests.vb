@@ -49,7 +49,6 @@ Public Class BillingTests
     Private Sub Run(ByVal subTest As Action(Of HeroApplication))
         Dim objWatch As New Timer With {.Interval = 250}
         Dim frmMain As HeroApplication = Nothing
-        Dim dtmEnd As Date = Now.AddSeconds(60)
         AddHandler objWatch.Tick, Sub()
                                       For Each frmF As Form In Application.OpenForms.Cast(Of Form).ToArray
                                           Dim objDialog As Object = frmF.GetType.GetField("owner", BindingFlags.Instance Or BindingFlags.NonPublic)?.GetValue(frmF)
@@ -73,13 +72,8 @@ Public Class BillingTests
         Next
         Dim intLicenceId As Integer = ClientStartTests.Seat("INSERT INTO licence (""user"", machine) VALUES (@user, @machine) RETURNING licenceid")
         Try
-            frmMain = New HeroApplication
-            frmMain.Show()
-            Dim objLicenceTimer As Timer = Member(Of Timer)(frmMain, "objLicenceTimer")
-            Do Until objLicenceTimer.Enabled And objLicenceTimer.Interval = 30000 Or Now > dtmEnd
-                Application.DoEvents()
-            Loop
-            GetType(HeroApplication).GetField("mobjProviderDataSet", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(frmMain, Provider())
+            frmMain = ShowMain()
+            SetWorkingProvider(frmMain, mstrRun)
             subTest(frmMain)
         Finally
             If frmMain IsNot Nothing Then frmMain.Dispose()
@@ -87,25 +81,6 @@ Public Class BillingTests
             ClientStartTests.Seat("DELETE FROM licence WHERE licenceid = @licenceid", intLicenceId)
         End Try
     End Sub
-
-    ''' <summary>The working provider of the run, with its billing number.</summary>
-    Private Function Provider() As ProviderDataSet
-        Dim objDataSet As New ProviderDataSet With {.EnforceConstraints = False}
-        Dim objProvider As ProviderDataSet.Provider = objDataSet.Providers.NewProvider
-        objDataSet.Providers.AddProvider(objProvider)
-        Dim objRole As ProviderDataSet.Role = objDataSet.Roles.NewRole
-        objRole.SetParentRow(objProvider) : objDataSet.Roles.AddRole(objRole)
-        Dim objRoleID As ProviderDataSet.RoleID = objDataSet.RoleIDs.NewRoleID
-        objRoleID.SetParentRow(objRole) : objDataSet.RoleIDs.AddRoleID(objRoleID)
-        objRoleID.Identifier = mstrRun : objRoleID.SubIdentifier = "00"
-        Dim objRoleType As ProviderDataSet.RoleType = objDataSet.RoleTypes.NewRoleType
-        objRoleType.SetParentRow(objRole) : objDataSet.RoleTypes.AddRoleType(objRoleType)
-        objRoleType.Code = "GP"
-        Dim objName As ProviderDataSet.Name = objDataSet.Names.NewName
-        objName.SetParentRow(objProvider) : objDataSet.Names.AddName(objName)
-        objName.LastName = "Billing" : objName.FirstName = "Test"
-        Return objDataSet
-    End Function
 
     ''' <summary>A patient as FindPatient hands it on: its name and its LocalGuid id.</summary>
     Private Function Patient(ByVal strLastName As String) As PatientsDataSet
@@ -261,13 +236,7 @@ Public Class BillingTests
     Public Sub APatientsBillShowsOnItsChartBillTab()
         Run(Sub(frmMain)
                 ' File›New›Patient, saved; the chart stays open
-                Member(Of MenuItem)(frmMain, "mnuFileNewPatient").PerformClick()
-                Dim frmPatient As Patient = frmMain.MdiChildren.OfType(Of Patient).Single
-                Dim ctlDemographic As PatientDemographic = Member(Of PatientDemographic)(frmPatient, "Demographic")
-                Member(Of TextBox)(ctlDemographic, "txtLastName").Text = "Billeight" & mstrRun
-                Member(Of TextBox)(ctlDemographic, "txtFirstName").Text = "Ann"
-                Member(Of ComboBox)(ctlDemographic, "cboSex").Text = "F"
-                Member(Of HeroControl.DatePicker)(ctlDemographic, "dtpBirthDate").Value = #3/4/1970#
+                Dim frmPatient As Patient = CType(TypeNewPatient(frmMain, "Billeight" & mstrRun), Patient)
                 Assert.True(HeroApplication.Save(), "the patient was not saved: " & String.Join(" | ", mcolMessages))
                 Dim strInvoiceNo As String = Text(Member(Of Invoice)(NewBill(CType(CType(frmPatient, HeroClass._Interface.IDatas).DataSet, PatientsDataSet), 0, _
                     New Object() {1, "A001", 3, "A", 7, 1, 10, 30D}), "Invoice"), "lblInvoiceNo")

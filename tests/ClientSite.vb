@@ -42,4 +42,52 @@ Public Module ClientMembers
         If objProperty IsNot Nothing Then Return CType(objProperty.GetValue(objOwner, Nothing), T)
         Return CType(objOwner.GetType.GetField(strName, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(objOwner), T)
     End Function
+
+    ''' <summary>
+    ''' As Sub Main: the main window made and shown (Load reads the site from the server), its messages handled until the
+    ''' licence check had the server's answer and timed the next one (at most a minute), so none comes to a closed window.
+    ''' </summary>
+    Public Function ShowMain() As PelreNex.HeroApplication
+        ShowMain = New PelreNex.HeroApplication
+        ShowMain.Show()
+        Dim objLicenceTimer As System.Windows.Forms.Timer = Member(Of System.Windows.Forms.Timer)(ShowMain, "objLicenceTimer")
+        Dim dtmEnd As Date = Now.AddSeconds(60)
+        Do Until objLicenceTimer.Enabled And objLicenceTimer.Interval = 30000 Or Now > dtmEnd
+            System.Windows.Forms.Application.DoEvents()
+        Loop
+    End Function
+
+    ''' <summary>File›New›Patient of the main window, with the names, sex F and birth date 1970-03-04 typed.</summary>
+    Public Function TypeNewPatient(ByVal frmMain As PelreNex.HeroApplication, ByVal strLastName As String, _
+            Optional ByVal strFirstName As String = "Ann") As System.Windows.Forms.Form
+        Member(Of System.Windows.Forms.MenuItem)(frmMain, "mnuFileNewPatient").PerformClick()
+        System.Windows.Forms.Application.DoEvents()
+        TypeNewPatient = frmMain.MdiChildren(frmMain.MdiChildren.Length - 1)
+        TypeNewPatient.Activate()
+        Dim ctlDemographic As Object = Member(Of Object)(TypeNewPatient, "Demographic")
+        Member(Of System.Windows.Forms.TextBox)(ctlDemographic, "txtLastName").Text = strLastName
+        Member(Of System.Windows.Forms.TextBox)(ctlDemographic, "txtFirstName").Text = strFirstName
+        Member(Of System.Windows.Forms.ComboBox)(ctlDemographic, "cboSex").Text = "F"
+        Member(Of HeroControl.DatePicker)(ctlDemographic, "dtpBirthDate").Value = #3/4/1970#
+    End Function
+
+    ''' <summary>The working provider of a run (a GP with the billing number strNo), made the main window's as File›Provider
+    ''' chooses it.</summary>
+    Public Sub SetWorkingProvider(ByVal frmMain As PelreNex.HeroApplication, ByVal strNo As String)
+        Dim objDataSet As New HeroClass.ProviderDataSet With {.EnforceConstraints = False}
+        Dim objProvider As HeroClass.ProviderDataSet.Provider = objDataSet.Providers.NewProvider
+        objDataSet.Providers.AddProvider(objProvider)
+        Dim objRole As HeroClass.ProviderDataSet.Role = objDataSet.Roles.NewRole
+        objRole.SetParentRow(objProvider) : objDataSet.Roles.AddRole(objRole)
+        Dim objRoleID As HeroClass.ProviderDataSet.RoleID = objDataSet.RoleIDs.NewRoleID
+        objRoleID.SetParentRow(objRole) : objDataSet.RoleIDs.AddRoleID(objRoleID)
+        objRoleID.Identifier = strNo : objRoleID.SubIdentifier = "00"
+        Dim objRoleType As HeroClass.ProviderDataSet.RoleType = objDataSet.RoleTypes.NewRoleType
+        objRoleType.SetParentRow(objRole) : objDataSet.RoleTypes.AddRoleType(objRoleType)
+        objRoleType.Code = "GP"
+        Dim objName As HeroClass.ProviderDataSet.Name = objDataSet.Names.NewName
+        objName.SetParentRow(objProvider) : objDataSet.Names.AddName(objName)
+        objName.LastName = "Billing" : objName.FirstName = "Test"
+        GetType(PelreNex.HeroApplication).GetField("mobjProviderDataSet", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(frmMain, objDataSet)
+    End Sub
 End Module

@@ -83,14 +83,8 @@ Public Class OutputTests
         mobjClientSite.SetValue("Return", "office@example.com")
         mintSeat = ClientStartTests.Seat("INSERT INTO licence (""user"", machine) VALUES (@user, @machine) RETURNING licenceid")
         mobjAnswers = New DialogAnswers(AddressOf Answer)
-        mfrmMain = New PelreNex.HeroApplication
-        mfrmMain.Show()
-        Dim dtmEnd As Date = Now.AddSeconds(60)
-        Do Until Member(Of Timer)(mfrmMain, "objLicenceTimer").Interval = 30000 Or Now > dtmEnd
-            Application.DoEvents()
-        Loop
-        ' the working provider, as File›Provider chooses it
-        GetType(PelreNex.HeroApplication).GetField("mobjProviderDataSet", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(mfrmMain, Provider())
+        mfrmMain = ShowMain()
+        SetWorkingProvider(mfrmMain, mstrRun)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -116,31 +110,9 @@ Public Class OutputTests
         Return mobjAnswer IsNot Nothing AndAlso mobjAnswer(frmForm)
     End Function
 
-    Private Function Provider() As ProviderDataSet
-        Dim objDataSet As New ProviderDataSet With {.EnforceConstraints = False}
-        Dim objProvider As ProviderDataSet.Provider = objDataSet.Providers.NewProvider
-        objDataSet.Providers.AddProvider(objProvider)
-        Dim objRole As ProviderDataSet.Role = objDataSet.Roles.NewRole
-        objRole.SetParentRow(objProvider) : objDataSet.Roles.AddRole(objRole)
-        Dim objRoleID As ProviderDataSet.RoleID = objDataSet.RoleIDs.NewRoleID
-        objRoleID.SetParentRow(objRole) : objDataSet.RoleIDs.AddRoleID(objRoleID)
-        objRoleID.Identifier = mstrRun : objRoleID.SubIdentifier = "00"
-        Dim objRoleType As ProviderDataSet.RoleType = objDataSet.RoleTypes.NewRoleType
-        objRoleType.SetParentRow(objRole) : objDataSet.RoleTypes.AddRoleType(objRoleType)
-        objRoleType.Code = "GP"
-        Return objDataSet
-    End Function
-
     ''' <summary>File›New›Patient typed and saved; the values its output must hold.</summary>
     Private Function PatientRecord() As Tuple(Of Form, String())
-        Menu("mnuFileNewPatient")
-        Dim frmPatient As Form = mfrmMain.MdiChildren(mfrmMain.MdiChildren.Length - 1)
-        frmPatient.Activate()
-        Dim ctlDemographic As Object = Member(Of Object)(frmPatient, "Demographic")
-        Member(Of TextBox)(ctlDemographic, "txtLastName").Text = mstrLastName
-        Member(Of TextBox)(ctlDemographic, "txtFirstName").Text = "Ann"
-        Member(Of ComboBox)(ctlDemographic, "cboSex").Text = "F"
-        Member(Of HeroControl.DatePicker)(ctlDemographic, "dtpBirthDate").Value = #3/4/1970#
+        Dim frmPatient As Form = TypeNewPatient(mfrmMain, mstrLastName)
         With CType(frmPatient, _Interface.IRecord)
             Assert.True(Not .Compare() OrElse .Save(), "the patient was not saved")
         End With

@@ -21,12 +21,7 @@ Public Class PatientsTests
         ' each test starts from the default window sizes, not a layout saved by an earlier run
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Soldevo\HEROCMS\FormLayout\" & Proxy.User & "\Patient", False)
         mintSeat = ClientStartTests.Seat("INSERT INTO licence (""user"", machine) VALUES (@user, @machine) RETURNING licenceid")
-        mfrmMain = New HeroApplication
-        mfrmMain.Show()
-        Dim dtmEnd As Date = Now.AddSeconds(60)
-        Do Until Member(Of Timer)(mfrmMain, "objLicenceTimer").Interval = 30000 Or Now > dtmEnd
-            Application.DoEvents()
-        Loop
+        mfrmMain = ShowMain()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -58,16 +53,10 @@ Public Class PatientsTests
 
     ''' <summary>File›New›Patient, the demographic tab filled as a user types it, then Save.</summary>
     Private Function NewPatient(ByVal strLastName As String, ByVal strFirstName As String, ByVal strHealthNo As String) As Patient
-        Menu("mnuFileNewPatient")
-        Dim frmPatient As Patient = CType(mfrmMain.MdiChildren(mfrmMain.MdiChildren.Length - 1), Patient)
-        frmPatient.Activate()
+        Dim frmPatient As Patient = CType(TypeNewPatient(mfrmMain, strLastName, strFirstName), Patient)
         Dim ctlDemographic As PatientDemographic = Member(Of PatientDemographic)(frmPatient, "Demographic")
-        Member(Of TextBox)(ctlDemographic, "txtLastName").Text = strLastName
-        Member(Of TextBox)(ctlDemographic, "txtFirstName").Text = strFirstName
         Member(Of TextBox)(ctlDemographic, "txtHealthNo").Text = strHealthNo
         Member(Of TextBox)(ctlDemographic, "txtVersion").Text = "AB"
-        Member(Of ComboBox)(ctlDemographic, "cboSex").Text = "F"
-        Member(Of HeroControl.DatePicker)(ctlDemographic, "dtpBirthDate").Value = #3/4/1970#
         Member(Of TextBox)(ctlDemographic, "txtArea1").Text = "416"
         Member(Of TextBox)(ctlDemographic, "txtPrefix1").Text = "555"
         Member(Of TextBox)(ctlDemographic, "txtSuffix1").Text = "0199"

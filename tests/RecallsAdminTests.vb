@@ -50,12 +50,7 @@ Public Class RecallsAdminTests
         Proxy.NetworkCredential = New Net.NetworkCredential(Proxy.User, "")
         mintSeat = ClientStartTests.Seat("INSERT INTO licence (""user"", machine) VALUES (@user, @machine) RETURNING licenceid")
         mobjAnswers = New DialogAnswers(Function(frmForm) mobjAnswer IsNot Nothing AndAlso mobjAnswer(frmForm))
-        mfrmMain = New PelreNex.HeroApplication
-        mfrmMain.Show()
-        Dim dtmEnd As Date = Now.AddSeconds(60)
-        Do Until Member(Of Timer)(mfrmMain, "objLicenceTimer").Interval = 30000 Or Now > dtmEnd
-            Application.DoEvents()
-        Loop
+        mfrmMain = ShowMain()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -77,14 +72,7 @@ Public Class RecallsAdminTests
     <Fact>
     Public Sub AuditEditOfASavedPatientIsWrittenToTheChosenFile()
         Dim strLastName As String = "Audit" & Guid.NewGuid.ToString("N").Substring(0, 10)
-        Menu("mnuFileNewPatient")
-        Dim frmPatient As Form = mfrmMain.MdiChildren(mfrmMain.MdiChildren.Length - 1)
-        frmPatient.Activate()
-        Dim ctlDemographic As Object = Member(Of Object)(frmPatient, "Demographic")
-        Member(Of TextBox)(ctlDemographic, "txtLastName").Text = strLastName
-        Member(Of TextBox)(ctlDemographic, "txtFirstName").Text = "Ann"
-        Member(Of ComboBox)(ctlDemographic, "cboSex").Text = "F"
-        Member(Of HeroControl.DatePicker)(ctlDemographic, "dtpBirthDate").Value = #3/4/1970#
+        Dim frmPatient As Form = TypeNewPatient(mfrmMain, strLastName)
         With CType(frmPatient, _Interface.IRecord)
             Assert.True(.Compare() AndAlso .Save(), "the patient was not saved")
         End With
@@ -157,18 +145,12 @@ Public Class RecallsAdminTests
                     "WHERE synchronizeid = @p1", New Uri(objFms.Url).Authority, intSite)
                 Sql("herofms", "UPDATE synchronize SET fmsurl = '-1', fmswebservice = '-1', fmsdatabasename = '-1', fmsisssl = -1, " & _
                     "maxoperator = -1, maxmachine = -1 WHERE synchronizeid = @p0", intSite)
-                Using frmMain As New PelreNex.HeroApplication
-                    frmMain.Show()
-                    Dim dtmEnd As Date = Now.AddSeconds(30)
-                    ' until the licence check has its answer (the timer runs again), so none comes to a closed window
-                    Do Until Member(Of Timer)(frmMain, "objLicenceTimer").Interval = 30000 And Member(Of Timer)(frmMain, "objLicenceTimer").Enabled Or Now > dtmEnd
-                        Application.DoEvents()
-                    Loop
+                Using frmMain As PelreNex.HeroApplication = ShowMain()
                     ' File›Transmit, Yes to its questions, until it releases its button with what it counted
                     Dim mnuTransmit As MenuItem = Member(Of MenuItem)(frmMain, "mnuFileTransmit")
                     Assert.True(mnuTransmit.Enabled, "Transmit is not enabled for a site with an FMS")
                     mnuTransmit.PerformClick()
-                    dtmEnd = Now.AddSeconds(120)
+                    Dim dtmEnd As Date = Now.AddSeconds(120)
                     Do While mnuTransmit.Checked And Now < dtmEnd
                         Application.DoEvents()
                     Loop
@@ -195,13 +177,8 @@ Public Class RecallsAdminTests
     <Fact>
     Public Sub MembershipOfASavedPatientIsKeptInThePortalStoreAndAShortPasswordIsRefused()
         Dim strHealthNo As String = CStr(1000000000L + New Random().Next(1, 99999999))
-        Menu("mnuFileNewPatient")
-        Dim frmPatient As Form = mfrmMain.MdiChildren(mfrmMain.MdiChildren.Length - 1)
+        Dim frmPatient As Form = TypeNewPatient(mfrmMain, "Portal" & strHealthNo)
         Dim ctlDemographic As Object = Member(Of Object)(frmPatient, "Demographic")
-        Member(Of TextBox)(ctlDemographic, "txtLastName").Text = "Portal" & strHealthNo
-        Member(Of TextBox)(ctlDemographic, "txtFirstName").Text = "Ann"
-        Member(Of ComboBox)(ctlDemographic, "cboSex").Text = "F"
-        Member(Of HeroControl.DatePicker)(ctlDemographic, "dtpBirthDate").Value = #3/4/1970#
         Member(Of TextBox)(ctlDemographic, "txtHealthNo").Text = strHealthNo
         Member(Of TextBox)(ctlDemographic, "txtEmail").Text = "ann@example.com"
         With CType(frmPatient, _Interface.IRecord)

@@ -27,9 +27,7 @@ Public Class SchedulingTests
         mobjClientSite = New ClientSite(objHost.Url)
         mintSeat = ClientStartTests.Seat("INSERT INTO licence (""user"", machine) VALUES (@user, @machine) RETURNING licenceid")
         mobjWatch.Start()
-        mfrmMain = New HeroApplication
-        mfrmMain.Show()
-        WaitFor(Function() Member(Of Timer)(mfrmMain, "objLicenceTimer").Interval = 30000)
+        mfrmMain = ShowMain()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
