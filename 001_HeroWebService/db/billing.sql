@@ -310,15 +310,26 @@ $$ LANGUAGE sql;
 
 -- the patient chart's Bill tab (PatientBill) reads InvoicesDataSet with ModifyRead Statement into a CdsDataSet: a statement
 -- item per bill and per payment of the patient (LocalGuid) with the provider and type asked for, hung under the patient as
--- that bill or payment holds it, with its date; the read makes the items that are missing, copies each bill's type, patient
--- name and providers into the tables the statement's bill reads, and returns those patients
+-- that bill or payment holds it, with its date; the read makes the items that are missing and returns those patients. The
+-- statement's bill reads its type, patient name and providers as Invoice<Table>: the Bill window's tables
 ALTER TABLE "statementitem" ADD IF NOT EXISTS patientid integer;
+DO $$ DECLARE v_table text;
+BEGIN
+  FOREACH v_table IN ARRAY ARRAY['invoicerolename', 'invoiceroletype', 'invoicerole', 'invoicetype', 'invoicepatientname'] LOOP
+    IF EXISTS (SELECT 1 FROM pg_tables WHERE schemaname = 'public' AND tablename = v_table) THEN
+      EXECUTE format('DROP TABLE %I CASCADE', v_table);
+    END IF;
+  END LOOP;
+END $$;
+CREATE OR REPLACE VIEW "invoicetype" AS SELECT typeid AS invoicetypeid, invoiceid, code FROM "type";
+CREATE OR REPLACE VIEW "invoicepatientname" AS SELECT patientnameid AS invoicepatientnameid, invoiceid, firstname, lastname FROM patientname;
+CREATE OR REPLACE VIEW "invoicerole" AS SELECT roleid AS invoiceroleid, invoiceid FROM role WHERE NOT COALESCE(deleted, FALSE);
+CREATE OR REPLACE VIEW "invoiceroletype" AS SELECT roletypeid AS invoiceroletypeid, roleid AS invoiceroleid, code FROM roletype;
+CREATE OR REPLACE VIEW "invoicerolename" AS SELECT rolenameid AS invoicerolenameid, roleid AS invoiceroleid, firstname, lastname FROM rolename;
 CREATE OR REPLACE FUNCTION invoicesstatementread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
 DECLARE
   v_row record;
-  v_role record;
   v_statementitemid integer;
-  v_invoiceroleid integer;
 BEGIN
   FOR v_row IN SELECT patient.patientid, patient.invoiceid, patient.paymentid, COALESCE(invoice.statementitemid, payment.statementitemid) AS statementitemid,
       COALESCE(invoice.invoicedate, payment.paymentdate) AS itemdate
@@ -335,17 +346,6 @@ BEGIN
     END IF;
     UPDATE statementitem SET patientid = v_row.patientid, ispayment = v_row.paymentid IS NOT NULL, itemdate = v_row.itemdate
       WHERE statementitemid = v_statementitemid;
-    -- the bill's type, patient name and providers as the tab shows them
-    DELETE FROM invoicetype WHERE invoiceid = v_row.invoiceid;
-    INSERT INTO invoicetype (invoiceid, code) SELECT invoiceid, code FROM type WHERE invoiceid = v_row.invoiceid;
-    DELETE FROM invoicepatientname WHERE invoiceid = v_row.invoiceid;
-    INSERT INTO invoicepatientname (invoiceid, firstname, lastname) SELECT invoiceid, firstname, lastname FROM patientname WHERE invoiceid = v_row.invoiceid;
-    DELETE FROM invoicerole WHERE invoiceid = v_row.invoiceid;
-    FOR v_role IN SELECT roleid FROM role WHERE invoiceid = v_row.invoiceid AND NOT COALESCE(deleted, FALSE) LOOP
-      INSERT INTO invoicerole (invoiceid) VALUES (v_row.invoiceid) RETURNING invoiceroleid INTO v_invoiceroleid;
-      INSERT INTO invoiceroletype (invoiceroleid, code) SELECT v_invoiceroleid, code FROM roletype WHERE roleid = v_role.roleid;
-      INSERT INTO invoicerolename (invoiceroleid, firstname, lastname) SELECT v_invoiceroleid, firstname, lastname FROM rolename WHERE roleid = v_role.roleid;
-    END LOOP;
     RETURN NEXT v_row.patientid;
   END LOOP;
 END
