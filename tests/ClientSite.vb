@@ -57,6 +57,18 @@ Public Module ClientMembers
         Loop
     End Function
 
+    ''' <summary>
+    ''' ShowMain behind the licence gate: the feature flag strFlag (mblnIsCms, mblnIsFhn, mblnIsQuery, mblnIsReport) set
+    ''' in this process as the FMS's answer would set it, and the menu items that Load enables by that flag enabled.
+    ''' </summary>
+    Public Function ShowMainLicensed(ByVal strFlag As String, ParamArray strMenus() As String) As PelreNex.HeroApplication
+        ShowMainLicensed = ShowMain()
+        GetType(PelreNex.HeroApplication).GetField(strFlag, BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(ShowMainLicensed, True)
+        For Each strMenu As String In strMenus
+            Member(Of System.Windows.Forms.MenuItem)(ShowMainLicensed, strMenu).Enabled = True
+        Next
+    End Function
+
     ''' <summary>File›New›Patient of the main window, with the names, sex F and birth date 1970-03-04 typed.</summary>
     Public Function TypeNewPatient(ByVal frmMain As PelreNex.HeroApplication, ByVal strLastName As String, _
             Optional ByVal strFirstName As String = "Ann") As System.Windows.Forms.Form
