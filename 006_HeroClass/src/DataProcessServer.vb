@@ -433,7 +433,8 @@ Partial Public Class DataProcess
 
   ''' <summary>
   ''' Loads the root rows with these keys (Nothing: all), then each child table by its parents' keys: of a table for which
-  ''' the read has a function &lt;DataSet&gt;&lt;ModifyRead&gt;&lt;Table&gt;Read, the rows whose keys it returns.
+  ''' the read option has a function &lt;DataSet&gt;&lt;ModifyRead&gt;&lt;Table&gt;Read, the rows whose keys it returns (a read
+  ''' without a ModifyRead has none: &lt;DataSet&gt;&lt;Table&gt;Read is the read option Table's, as patientsphonenoread).
   ''' </summary>
   Private Sub SqlFill(ByVal objConnection As NpgsqlConnection, ByVal objDS As DataSet, ByVal objRootIds As List(Of Integer), _
       Optional ByVal objInDS As DataSet = Nothing)
@@ -455,7 +456,8 @@ Partial Public Class DataProcess
         Dim objColumns As Dictionary(Of String, String) = SqlColumns(objConnection, objChild.TableName)
         If objLoaded.ContainsKey(objChild.TableName) OrElse objColumns Is Nothing OrElse Not objColumns.ContainsKey(strKey) Then Continue For
         Dim strSql As String = "SELECT * FROM " & SqlName(objChild.TableName) & " WHERE " & strKey & " = ANY(@ids)"
-        Dim strFunction As String = If(objInDS Is Nothing OrElse objInDS.Tables.Count = 0, "", SqlReadFunction(objInDS) & LCase(objChild.TableName) & "read")
+        Dim strFunction As String = If(objInDS Is Nothing OrElse objInDS.Tables.Count = 0 OrElse _
+          SqlReadFunction(objInDS) = LCase(Replace(objInDS.DataSetName, "DataSet", "")), "", SqlReadFunction(objInDS) & LCase(objChild.TableName) & "read")
         If Len(strFunction) AndAlso objInDS.Tables(0).Rows.Count AndAlso SqlColumns(objConnection, strFunction & "()") IsNot Nothing Then
           objCommand = SqlFunction(objConnection, objInDS, strSql & " AND " & LCase(objChild.TableName) & "id IN (SELECT * FROM " & _
             strFunction & "(CAST(@in AS xml), @filter, @siteno))")

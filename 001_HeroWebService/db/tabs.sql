@@ -1,0 +1,77 @@
+-- The patient chart's clinical tabs (CdsDataSet 14, ModifyRead Encounter, Rx, Requisition, Lab ... and Progress) read the
+-- patient's records under the patient, with their names, statuses, users and domains as <Record><Table>: a record
+-- carries the patient whose copy its window writes under it (the record with the copy's identifier), and the tab's
+-- tables are views over the window's.
+DO $$ DECLARE v_table text;
+BEGIN
+  FOREACH v_table IN ARRAY ARRAY['encounter', 'rx', 'requisition', 'lab', 'task', 'referral', 'attachment'] LOOP
+    EXECUTE format('ALTER TABLE %I ADD IF NOT EXISTS patientid integer', v_table);
+  END LOOP;
+  FOREACH v_table IN ARRAY ARRAY['encounterrolename', 'encounterstatus', 'encounteruser', 'encounterdomain', 'rxrolename', 'rxuser',
+      'rxdomain', 'requisitionrolename', 'requisitionstatus', 'requisitionuser', 'requisitiondomain', 'labstatus', 'progressrolename',
+      'progressuser', 'progressdomain', 'progress'] LOOP
+    IF EXISTS (SELECT 1 FROM pg_tables WHERE schemaname = 'public' AND tablename = v_table) THEN
+      EXECUTE format('DROP TABLE %I CASCADE', v_table);
+    END IF;
+  END LOOP;
+END $$;
+CREATE OR REPLACE FUNCTION recordpatientid() RETURNS trigger AS $$
+DECLARE
+  v_copy jsonb := (SELECT to_jsonb(patient) FROM patient WHERE patientid = NEW.patientid);
+  v_patientid integer := (SELECT min(p.patientid) FROM patient p JOIN patientid i ON i.patientid = p.patientid
+    WHERE i.identifier = NEW.identifier AND num_nonnulls(p.appointmentid, p.attachmentid, p.encounterid, p.invoiceid, p.labid,
+      p.paymentid, p.referralid, p.requisitionid, p.rxid, p.taskid) = 0);
+  v_table text;
+BEGIN
+  FOREACH v_table IN ARRAY ARRAY['encounter', 'rx', 'requisition', 'lab', 'task', 'referral', 'attachment'] LOOP
+    IF v_patientid IS NOT NULL AND v_copy ->> (v_table || 'id') IS NOT NULL THEN
+      EXECUTE format('UPDATE %I SET patientid = $1 WHERE %I = $2', v_table, v_table || 'id')
+        USING v_patientid, CAST(v_copy ->> (v_table || 'id') AS integer);
+    END IF;
+  END LOOP;
+  RETURN NULL;
+END $$ LANGUAGE plpgsql;
+CREATE OR REPLACE TRIGGER recordpatientid AFTER INSERT OR UPDATE OF identifier ON patientid FOR EACH ROW
+  WHEN (NEW.identifier <> '') EXECUTE FUNCTION recordpatientid();
+UPDATE patientid SET identifier = identifier WHERE patientid IN (SELECT patientid FROM patient
+  WHERE num_nonnulls(attachmentid, encounterid, labid, referralid, requisitionid, rxid, taskid) > 0);
+
+CREATE OR REPLACE VIEW "encounterrolename" AS SELECT n.rolenameid AS encounterrolenameid, r.encounterid, n.firstname, n.lastname FROM rolename n JOIN role r ON r.roleid = n.roleid;
+CREATE OR REPLACE VIEW "encounterstatus" AS SELECT statusid AS encounterstatusid, encounterid, code FROM status;
+CREATE OR REPLACE VIEW "encounteruser" AS SELECT userid AS encounteruserid, encounterid, code FROM "user";
+CREATE OR REPLACE VIEW "encounterdomain" AS SELECT domainid AS encounterdomainid, encounterid, code FROM domain;
+CREATE OR REPLACE VIEW "rxrolename" AS SELECT n.rolenameid AS rxrolenameid, r.rxid, n.firstname, n.lastname FROM rolename n JOIN role r ON r.roleid = n.roleid;
+CREATE OR REPLACE VIEW "rxuser" AS SELECT userid AS rxuserid, rxid, code FROM "user";
+CREATE OR REPLACE VIEW "rxdomain" AS SELECT domainid AS rxdomainid, rxid, code FROM domain;
+CREATE OR REPLACE VIEW "requisitionrolename" AS SELECT n.rolenameid AS requisitionrolenameid, r.requisitionid, n.firstname, n.lastname FROM rolename n JOIN role r ON r.roleid = n.roleid;
+CREATE OR REPLACE VIEW "requisitionstatus" AS SELECT statusid AS requisitionstatusid, requisitionid, code FROM status;
+CREATE OR REPLACE VIEW "requisitionuser" AS SELECT userid AS requisitionuserid, requisitionid, code FROM "user";
+CREATE OR REPLACE VIEW "requisitiondomain" AS SELECT domainid AS requisitiondomainid, requisitionid, code FROM domain;
+CREATE OR REPLACE VIEW "labstatus" AS SELECT statusid AS labstatusid, labitemid, code, description FROM status;
+
+-- the Progress tab: one row per record of the patient, keyed by the record's key and its type (HeroApplication.Types),
+-- with the record's number, which opens it
+CREATE OR REPLACE VIEW "progress" AS
+  SELECT appointmentid * 100 + 3 AS progressid, patientid, active, editdate, begdate AS progressdate, 3 AS type,
+    (SELECT min(identifier) FROM appointmentno n WHERE n.appointmentid = r.appointmentid) AS progressno FROM appointment r
+  UNION ALL SELECT encounterid * 100 + 5, patientid, active, editdate, encounterdate, 5,
+    (SELECT min(identifier) FROM encounterno n WHERE n.encounterid = r.encounterid) FROM encounter r
+  UNION ALL SELECT rxid * 100 + 7, patientid, EXISTS (SELECT 1 FROM rxitem i WHERE i.rxid = r.rxid AND i.active), editdate, rxdate, 7,
+    (SELECT min(identifier) FROM rxno n WHERE n.rxid = r.rxid) FROM rx r
+  UNION ALL SELECT requisitionid * 100 + 8, patientid, active, editdate, requisitiondate, 8,
+    (SELECT min(identifier) FROM requisitionno n WHERE n.requisitionid = r.requisitionid) FROM requisition r
+  UNION ALL SELECT labid * 100 + 9, patientid, EXISTS (SELECT 1 FROM labitem i WHERE i.labid = r.labid AND i.active), NULL, labdate, 9,
+    (SELECT min(identifier) FROM labno n WHERE n.labid = r.labid) FROM lab r
+  UNION ALL SELECT taskid * 100 + 16, patientid, active, editdate, duedate, 16,
+    (SELECT min(identifier) FROM taskno n WHERE n.taskid = r.taskid) FROM task r
+  UNION ALL SELECT referralid * 100 + 17, patientid, active, editdate, referraldate, 17,
+    (SELECT min(identifier) FROM referralno n WHERE n.referralid = r.referralid) FROM referral r
+  UNION ALL SELECT attachmentid * 100 + 18, patientid, active, editdate, receivedate, 18,
+    (SELECT min(identifier) FROM attachmentno n WHERE n.attachmentid = r.attachmentid) FROM attachment r;
+CREATE OR REPLACE VIEW "progressrolename" AS SELECT n.rolenameid AS progressrolenameid, COALESCE(r.appointmentid * 100 + 3,
+    r.encounterid * 100 + 5, r.rxid * 100 + 7, r.requisitionid * 100 + 8, r.labid * 100 + 9, r.referralid * 100 + 17,
+    r.attachmentid * 100 + 18) AS progressid, n.firstname, n.lastname FROM rolename n JOIN role r ON r.roleid = n.roleid;
+CREATE OR REPLACE VIEW "progressuser" AS SELECT userid AS progressuserid, COALESCE(appointmentid * 100 + 3, encounterid * 100 + 5,
+    rxid * 100 + 7, requisitionid * 100 + 8, taskid * 100 + 16, referralid * 100 + 17, attachmentid * 100 + 18) AS progressid, code FROM "user";
+CREATE OR REPLACE VIEW "progressdomain" AS SELECT domainid AS progressdomainid, COALESCE(appointmentid * 100 + 3, encounterid * 100 + 5,
+    rxid * 100 + 7, requisitionid * 100 + 8, taskid * 100 + 16, referralid * 100 + 17, attachmentid * 100 + 18) AS progressid, code FROM domain;

@@ -1,0 +1,159 @@
+Imports System.Linq
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports HeroClass
+Imports PelreNex
+
+''' <summary>
+''' The clinical records (issues 28, 29) from the main window as Sub Main starts it, behind the licence gate: IsCms set in
+''' this process as the FMS's answer would set it. Patients are typed in through File›New›Patient, the working provider
+''' chosen; each clinical window is opened from its menu with no chart active and given its patient with its Patient
+''' button, as a user can.
+''' </summary>
+Public Class ClinicalTests
+    Implements IClassFixture(Of ServerHost), IDisposable
+
+    Private ReadOnly mobjClientSite As ClientSite
+    Private ReadOnly mstrRun As String = Guid.NewGuid.ToString("N").Substring(0, 8)
+    Private ReadOnly mfrmMain As HeroApplication
+    Private ReadOnly mintSeat As Integer
+    ''' <summary>What a modal window (a find dialog) is given; see mobjWatch_Tick.</summary>
+    Private mobjAnswer As Func(Of Form, Boolean) = Function(frmF) False
+    Private ReadOnly mcolMessages As New List(Of String)
+    Private WithEvents mobjWatch As New Timer With {.Interval = 200}
+
+    Public Sub New(ByVal objHost As ServerHost)
+        mobjClientSite = New ClientSite(objHost.Url)
+        mintSeat = ClientStartTests.Seat("INSERT INTO licence (""user"", machine) VALUES (@user, @machine) RETURNING licenceid")
+        mobjWatch.Start()
+        mfrmMain = ShowMainLicensed("mblnIsCms", "mnuFileNewEncounter", "mnuFileListEncounter", "mnuFileNewRx", "mnuFileListRx", _
+            "mnuFileNewRequisition", "mnuFileListLab")
+        SetWorkingProvider(mfrmMain, CStr(New Random().Next(100000, 999999)))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each frmF As Form In mfrmMain.MdiChildren
+            frmF.Dispose()
+        Next
+        mfrmMain.Dispose()
+        mobjWatch.Dispose()
+        ClientStartTests.Seat("DELETE FROM licence WHERE licenceid = @licenceid", mintSeat)
+        mobjClientSite.Dispose()
+    End Sub
+
+    ''' <summary>A message box is read into mcolMessages and answered Yes (or OK); any other modal window goes to mobjAnswer.</summary>
+    Private Sub mobjWatch_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles mobjWatch.Tick
+        For Each frmF As Form In Application.OpenForms.Cast(Of Form).ToArray
+            If frmF.GetType.Name = "MessageBoxForm" Then
+                mcolMessages.Add(CStr(frmF.GetType.GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(frmF)))
+                Dim btnYes As Button = frmF.Controls.OfType(Of Button).FirstOrDefault(Function(btnB) btnB.Text.Replace("&", "") = "Yes")
+                If btnYes Is Nothing Then btnYes = frmF.Controls.OfType(Of Button).FirstOrDefault(Function(btnB) btnB.Text.Replace("&", "") = "OK")
+                btnYes.PerformClick()
+            ElseIf frmF.Modal AndAlso mobjAnswer(frmF) Then
+                Exit For
+            End If
+        Next
+    End Sub
+
+    Private Shared Sub WaitFor(ByVal objCondition As Func(Of Boolean))
+        Dim dtmEnd As Date = Now.AddSeconds(30)
+        Do Until objCondition() Or Now > dtmEnd
+            Try
+                Application.DoEvents()
+            Catch objException As ArgumentException When objException.Message = "Form must be MdiChild"
+            End Try
+            Threading.Thread.Sleep(20)
+        Loop
+    End Sub
+
+    ''' <summary>A main window command, and the window it opens once Mono has made it active.</summary>
+    Private Function Menu(ByVal strName As String) As Form
+        Dim frmActive As Form = mfrmMain.ActiveMdiChild
+        Member(Of MenuItem)(mfrmMain, strName).PerformClick()
+        WaitFor(Function() mfrmMain.ActiveMdiChild IsNot Nothing AndAlso mfrmMain.ActiveMdiChild IsNot frmActive)
+        Return mfrmMain.ActiveMdiChild
+    End Function
+
+    ''' <summary>File›Save on a window: its changes written, and no message shown.</summary>
+    Private Function Save(ByVal frmF As Form) As Boolean
+        Dim intMessages As Integer = mcolMessages.Count
+        frmF.Activate()
+        Return HeroApplication.Save() And mcolMessages.Count = intMessages
+    End Function
+
+    ''' <summary>A patient typed in through File›New›Patient and saved; its last name.</summary>
+    Private Function NewPatient(ByVal strName As String) As String
+        NewPatient = strName & mstrRun
+        Assert.True(Save(TypeNewPatient(mfrmMain, NewPatient)))
+        HeroApplication.SaveAndClose()
+    End Function
+
+    ''' <summary>FindPatient answered with the patient of this last name.</summary>
+    Private Sub FindPatient(ByVal strLastName As String)
+        mobjAnswer = Function(frmF)
+                         If Not TypeOf frmF Is FindPatient Then Return False
+                         Member(Of TextBox)(frmF, "txtLastName").Text = strLastName
+                         Member(Of Button)(frmF, "cmdFind").PerformClick()
+                         Member(Of Button)(frmF, "cmdOK").PerformClick()
+                         mobjAnswer = Function(frmG) False
+                         Return True
+                     End Function
+    End Sub
+
+    ''' <summary>A clinical window from File›New with no chart active, its patient picked with its Patient button.</summary>
+    Private Function NewDocument(ByVal strMenu As String, ByVal strLastName As String) As Form
+        NewDocument = Menu(strMenu)
+        FindPatient(strLastName)
+        Member(Of Button)(NewDocument, "cmdPatient").PerformClick()
+    End Function
+
+    ''' <summary>File›Open›Patient by last name, then a chart tab as a user clicks it; its view's grid once it has rows.</summary>
+    Private Function ChartTab(ByVal strLastName As String, ByVal strTab As String, Optional ByVal strView As String = Nothing) As Grid
+        FindPatient(strLastName)
+        Dim frmPatient As Patient = Assert.IsType(Of Patient)(Menu("mnuFileOpenPatient"))
+        Member(Of TabControl)(frmPatient, "tabControl").SelectedTab = Member(Of TabPage)(frmPatient, "tab" & strTab)
+        ChartTab = Member(Of Grid)(Member(Of Object)(frmPatient, If(strView, strTab)), "ctlGrid")
+        Dim ctlGrid As Grid = ChartTab
+        WaitFor(Function() ctlGrid.RowCount > 0)
+    End Function
+
+    <Fact>
+    Public Sub ChartsReopenWithTheirThreePhones()
+        Dim strLastNames As New List(Of String)
+        For intPatient As Integer = 1 To 2
+            strLastNames.Add("Phone" & intPatient & mstrRun)
+            Dim frmPatient As Form = TypeNewPatient(mfrmMain, strLastNames(intPatient - 1))
+            Dim ctlDemographic As Object = Member(Of Object)(frmPatient, "Demographic")
+            For intPhone As Integer = 1 To 3
+                Member(Of TextBox)(ctlDemographic, "txtArea" & intPhone).Text = "41" & intPhone
+                Member(Of TextBox)(ctlDemographic, "txtPrefix" & intPhone).Text = "55" & intPatient
+                Member(Of TextBox)(ctlDemographic, "txtSuffix" & intPhone).Text = "010" & intPhone
+            Next
+            Assert.True(Save(frmPatient))
+            HeroApplication.SaveAndClose()
+        Next
+        For intPatient As Integer = 1 To 2
+            FindPatient(strLastNames(intPatient - 1))
+            Dim ctlDemographic As Object = Member(Of Object)(Menu("mnuFileOpenPatient"), "Demographic")
+            For intPhone As Integer = 1 To 3
+                Assert.Equal("41" & intPhone & " 55" & intPatient & " 010" & intPhone, Member(Of TextBox)(ctlDemographic, "txtArea" & intPhone).Text & _
+                    " " & Member(Of TextBox)(ctlDemographic, "txtPrefix" & intPhone).Text & " " & Member(Of TextBox)(ctlDemographic, "txtSuffix" & intPhone).Text)
+            Next
+            HeroApplication.SaveAndClose()
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub EncounterIsSavedListedAndShownOnItsPatientsChart()
+        Dim strLastName As String = NewPatient("Enc")
+        NewPatient("Other")
+        Dim frmEncounter As Encounter = Assert.IsType(Of Encounter)(NewDocument("mnuFileNewEncounter", strLastName))
+        Member(Of TemplateEditor)(frmEncounter, "tpeNotes").Text = "Cough for three days"
+        Assert.True(Save(frmEncounter), String.Join(" | ", mcolMessages))
+        frmEncounter.Close()
+
+        Dim ctlGrid As Grid = ChartTab(strLastName, "Encounter")
+        Assert.Equal(1, ctlGrid.RowCount)
+    End Sub
+
+End Class
