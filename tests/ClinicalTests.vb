@@ -143,6 +143,48 @@ Public Class ClinicalTests
         Next
     End Sub
 
+    ''' <summary>A chart tab's grid, its tab selected as a user clicks it.</summary>
+    Private Shared Function Tab(ByVal frmPatient As Form, ByVal strTab As String) As Grid
+        Member(Of TabControl)(frmPatient, "tabControl").SelectedTab = Member(Of TabPage)(frmPatient, "tab" & strTab)
+        Application.DoEvents()
+        Return Member(Of Grid)(Member(Of Object)(frmPatient, strTab), "ctlGrid")
+    End Function
+
+    <Fact>
+    Public Sub ProfileShowsTheChartsProblemsRisksAndAllergies()
+        Dim strLastName As String = "Cpp" & mstrRun
+        Dim frmPatient As Form = TypeNewPatient(mfrmMain, strLastName)
+        Dim ctlGrid As Grid = Tab(frmPatient, "Problem")
+        ctlGrid.Col = 0 : ctlGrid.Row = 0
+        ctlGrid.Item(0, 0) = Today.AddYears(-1)
+        ctlGrid.Item(0, 4) = "250"
+        ctlGrid.Item(0, 5) = "Diabetes"
+        ctlGrid = Tab(frmPatient, "Risk")
+        ctlGrid.Col = 0 : ctlGrid.Row = 0
+        ctlGrid.Item(0, 0) = "SMOKER"
+        ctlGrid.Item(0, 1) = "Smokes"
+        ctlGrid.Item(0, 3) = Today.AddYears(-2)
+        ctlGrid = Tab(frmPatient, "Allergy")
+        ctlGrid.Col = 0 : ctlGrid.Row = 0
+        ctlGrid.Item(0, 0) = "PEANUT"
+        ctlGrid.Item(0, 1) = "PEANUT"
+        ctlGrid.Item(0, 2) = "UDF"
+        ctlGrid.Item(0, 7) = Today
+        Assert.True(Save(frmPatient), String.Join(" | ", mcolMessages))
+        HeroApplication.SaveAndClose()
+
+        FindPatient(strLastName)
+        frmPatient = Menu("mnuFileOpenPatient")
+        Member(Of TabControl)(frmPatient, "tabControl").SelectedTab = Member(Of TabPage)(frmPatient, "tabProfile")
+        Application.DoEvents()
+        Dim ctlProfile As Object = Member(Of Object)(frmPatient, "Profile")
+        For Each strView As String In New String() {"Problem", "Risk", "Allergy"}
+            Dim ctlView As Grid = Member(Of Grid)(Member(Of Object)(ctlProfile, strView), "ctlGrid")
+            Assert.True(ctlView.RowCount = 1, strView & " " & ctlView.RowCount)
+        Next
+        Assert.Equal("SMOKER", Tab(frmPatient, "Risk").Item(0, 0))
+    End Sub
+
     <Fact>
     Public Sub EncounterIsSavedListedAndShownOnItsPatientsChart()
         Dim strLastName As String = NewPatient("Enc")

@@ -136,7 +136,7 @@ Public Class Problem
 #Region " Color "
 
     Private Function DisplayRowSub(ByVal strStatus As String, ByVal dtmDate As Date) As Boolean
-        Return strStatus <> ProblemStatusInactive And strStatus <> ProblemStatusResolved And (dtmDate = #1/1/1900# Or dtmDate >= Today)
+        Return strStatus <> ProblemStatusInactive And strStatus <> ProblemStatusResolved And (dtmDate = #12/30/1899# Or dtmDate >= Today)
     End Function
 
 #End Region

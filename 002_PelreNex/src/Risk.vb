@@ -328,6 +328,43 @@ Public Class Risk
         strCaption = Me.Name
     End Sub
 
+    ''' <summary>
+    ''' One grid row per shown risk, as LoadDataSet writes it back: its type, dates with their parts, user and domain
+    ''' (the Risks child relations 0, 1 and 2), in the colour of an active or inactive risk.
+    ''' </summary>
+    Private Sub ctlGrid_DataLoad() Handles ctlGrid.DataLoad
+        Dim intRow As Integer
+
+        For Each objRisk As HeroClass.CdsDataSet.Risk In mobjDataSet.Risks
+            If DisplayRow(objRisk) Then
+                If DisplayRowSub(objRisk.EndDate) Then
+                    ctlGrid.Color("Internal$RISK-ACT", HeroApplication.Color("RISK-ACT", DisplayAllItem))
+                Else
+                    ctlGrid.Color("Internal$RISK-INACT", HeroApplication.Color("RISK-INACT", DisplayAllItem))
+                End If
+                For Each objRiskType As HeroClass.CdsDataSet.RiskType In objRisk.GetChildRows(mobjDataSet.Risks.ChildRelations(0))
+                    ctlGrid.Item(intRow, ColumnIndex.Code) = objRiskType.Code
+                    ctlGrid.Item(intRow, ColumnIndex.Description) = objRiskType.Description
+                Next
+                ctlGrid.Item(intRow, ColumnIndex.Quantity) = objRisk.Quantity
+                ctlGrid.Item(intRow, ColumnIndex.BegDate, objRisk.BegDatePart) = objRisk.BegDate
+                ctlGrid.Item(intRow, ColumnIndex.EndDate, objRisk.EndDatePart) = objRisk.EndDate
+                ctlGrid.Item(intRow, ColumnIndex.Confidential) = objRisk.Confidential
+                ctlGrid.Item(intRow, ColumnIndex.Notes) = objRisk.Notes
+                ctlGrid.Item(intRow, ColumnIndex.EditDate) = objRisk.EditDate
+                ctlGrid.Item(intRow, ColumnIndex.EditTime) = objRisk.EditDate
+                For Each objRiskUser As HeroClass.CdsDataSet.RiskUser In objRisk.GetChildRows(mobjDataSet.Risks.ChildRelations(1))
+                    ctlGrid.Item(intRow, ColumnIndex.User) = objRiskUser.Code
+                Next
+                For Each objRiskDomain As HeroClass.CdsDataSet.RiskDomain In objRisk.GetChildRows(mobjDataSet.Risks.ChildRelations(2))
+                    ctlGrid.Item(intRow, ColumnIndex.Domain) = objRiskDomain.Code
+                Next
+                intRow = intRow + 1
+            End If
+        Next
+        ctlGrid_RowChange(0)
+    End Sub
+
     Private Sub ctlGrid_DefaultLoad() Handles ctlGrid.DefaultLoad
 
         With ctlGrid
