@@ -27,7 +27,7 @@ Public Class ClinicalTests
         mintSeat = ClientStartTests.Seat("INSERT INTO licence (""user"", machine) VALUES (@user, @machine) RETURNING licenceid")
         mobjWatch.Start()
         mfrmMain = ShowMainLicensed("mblnIsCms", "mnuFileNewEncounter", "mnuFileListEncounter", "mnuFileNewRx", "mnuFileListRx", _
-            "mnuFileNewRequisition", "mnuFileListLab")
+            "mnuFileNewRequisition", "mnuFileListLab", "mnuFileNewSetupCodeDrug")
         SetWorkingProvider(mfrmMain, CStr(New Random().Next(100000, 999999)))
     End Sub
 
@@ -164,12 +164,24 @@ Public Class ClinicalTests
         ctlGrid.Item(0, 0) = "SMOKER"
         ctlGrid.Item(0, 1) = "Smokes"
         ctlGrid.Item(0, 3) = Today.AddYears(-2)
+        ' an allergen the look-up lacks, added with its New (a code of the table ALLERGY), then picked
+        Dim strAllergen As String = "PEANUT" & mstrRun
         ctlGrid = Tab(frmPatient, "Allergy")
-        ctlGrid.Col = 0 : ctlGrid.Row = 0
-        ctlGrid.Item(0, 0) = "PEANUT"
-        ctlGrid.Item(0, 1) = "PEANUT"
-        ctlGrid.Item(0, 2) = "UDF"
-        ctlGrid.Item(0, 7) = Today
+        ctlGrid.Col = 1 : ctlGrid.Row = 0
+        mobjAnswer = Function(frmF)
+                         If Not TypeOf frmF Is FindAllergy Then Return False
+                         Member(Of Button)(frmF, "cmdNew").PerformClick()
+                         Return True
+                     End Function
+        ctlGrid.LookUpCode()
+        Dim frmCode As Form = mfrmMain.ActiveMdiChild
+        Member(Of TextBox)(frmCode, "txtCode").Text = strAllergen
+        Member(Of TextBox)(frmCode, "txtDescription").Text = "Peanuts"
+        Assert.True(Save(frmCode), String.Join(" | ", mcolMessages))
+        frmCode.Close()
+        LookUp(Of FindAllergy)("txtAllergy", strAllergen)
+        ctlGrid.LookUpCode()
+        Assert.Equal("UDF", ctlGrid.Item(0, 2))
         Assert.True(Save(frmPatient), String.Join(" | ", mcolMessages))
         HeroApplication.SaveAndClose()
 
@@ -183,6 +195,85 @@ Public Class ClinicalTests
             Assert.True(ctlView.RowCount = 1, strView & " " & ctlView.RowCount)
         Next
         Assert.Equal("SMOKER", Tab(frmPatient, "Risk").Item(0, 0))
+    End Sub
+
+    ''' <summary>A look-up dialog of type T answered with strText in its box strBox, Find and OK.</summary>
+    Private Sub LookUp(Of T As Form)(ByVal strBox As String, ByVal strText As String)
+        mobjAnswer = Function(frmF)
+                         If Not TypeOf frmF Is T Then Return False
+                         Member(Of TextBox)(frmF, strBox).Text = strText
+                         Member(Of Button)(frmF, "cmdFind").PerformClick()
+                         Member(Of Button)(frmF, "cmdOK").PerformClick()
+                         mobjAnswer = Function(frmG) False
+                         Return True
+                     End Function
+    End Sub
+
+    ''' <summary>File›New›Rx for the patient, the drug picked with FindDrug by its generic, then Save; the DUR dialog's
+    ''' warning (Nothing for none) answered with its button strButton.</summary>
+    Private Function Prescribe(ByVal strLastName As String, ByVal strGeneric As String, ByVal strButton As String, ByRef blnSaved As Boolean) As String
+        Dim frmRx As Rx = Assert.IsType(Of Rx)(Menu("mnuFileNewRx"))
+        Dim ctlScript As Script = Member(Of Script)(frmRx, "Script")
+        FindPatient(strLastName)
+        Member(Of Button)(ctlScript, "cmdPatient").PerformClick()
+        Dim ctlGrid As Grid = Member(Of Grid)(ctlScript, "ctlGrid")
+        ctlGrid.Col = 2 : ctlGrid.Row = 0
+        LookUp(Of FindDrug)("txtGeneric", strGeneric)
+        ctlGrid.LookUpCode()
+        Dim strWarning As String = Nothing
+        mobjAnswer = Function(frmF)
+                         If Not TypeOf frmF Is Dur Then Return False
+                         strWarning = Member(Of TextBox)(frmF, "txtData").Text
+                         Member(Of Button)(frmF, strButton).PerformClick()
+                         Return True
+                     End Function
+        blnSaved = Save(frmRx)
+        mobjAnswer = Function(frmF) False
+        frmRx.Dispose()
+        Return strWarning
+    End Function
+
+    <Fact>
+    Public Sub RxWarnsOfAnAllergyAndADrugThePatientHasAndIsListed()
+        ' a drug of the site's drug master, File›New›Setup›Code›Drug
+        Dim strGeneric As String = "Amox" & mstrRun
+        Dim frmDrug As Form = Menu("mnuFileNewSetupCodeDrug")
+        Member(Of TextBox)(frmDrug, "txtGeneric").Text = strGeneric
+        Member(Of TextBox)(frmDrug, "txtStrength").Text = "500 MG"
+        Assert.True(Save(frmDrug))
+        frmDrug.Close()
+        ' the patient's allergy to it, its allergen found with FindAllergy
+        Dim strLastName As String = NewPatient("Rx")
+        FindPatient(strLastName)
+        Dim frmPatient As Form = Menu("mnuFileOpenPatient")
+        Dim ctlAllergy As Grid = Tab(frmPatient, "Allergy")
+        ctlAllergy.Col = 1 : ctlAllergy.Row = 0
+        LookUp(Of FindAllergy)("txtAllergy", strGeneric)
+        ctlAllergy.LookUpCode()
+        Assert.Equal("Generic", ctlAllergy.Item(0, 2))
+        Assert.True(Save(frmPatient))
+        frmPatient.Close()
+
+        Dim blnSaved As Boolean
+        Dim strWarning As String = Prescribe(strLastName, strGeneric, "cmdOK", blnSaved)
+        Assert.True(blnSaved)
+        Assert.Equal("ALLERGY: " & strGeneric & " - the patient is allergic to " & strGeneric, strWarning)
+        ' the second prescription of the drug warns of the first too; cancelled, it is not saved
+        strWarning = Prescribe(strLastName, strGeneric, "cmdCancel", blnSaved)
+        Assert.False(blnSaved)
+        Assert.Contains("DUPLICATE: " & strGeneric & " - the patient has it on the Rx of " & Format(Today, "yyyy-MM-dd"), strWarning)
+
+        ' File›List›Rx lists the working provider's prescription; opened from there, its DUR tab shows what was accepted
+        Dim frmList As Form = Menu("mnuFileListRx")
+        WaitFor(Function() Member(Of RxsDataSet)(frmList, "mobjDataSet") IsNot Nothing)
+        Dim objList As RxsDataSet = Member(Of RxsDataSet)(frmList, "mobjDataSet")
+        Dim objName As DataRow = Assert.Single(objList.PatientNames.Select("LastName = '" & strLastName & "'"))
+        Dim ctlList As Grid = Member(Of Grid)(frmList, "ctlGrid")
+        ctlList.Col = 0 : ctlList.Row = objList.Rxs.Count - objList.Rxs.Rows.IndexOf(objName.GetParentRow(objList.PatientNames.ParentRelations(0))) - 1
+        GetType(Grid).GetMethod("OpenExecute", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(ctlList, Nothing)
+        Dim frmRx As Rx = Assert.IsType(Of Rx)(mfrmMain.ActiveMdiChild)
+        Member(Of TabControl)(frmRx, "tabControl").SelectedTab = Member(Of TabPage)(frmRx, "tabScriptDur")
+        Assert.Equal("ALLERGY: " & strGeneric & " - the patient is allergic to " & strGeneric, Member(Of TextBox)(Member(Of Object)(frmRx, "ScriptDur"), "txtDur").Text)
     End Sub
 
     <Fact>

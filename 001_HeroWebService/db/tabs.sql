@@ -15,12 +15,16 @@ BEGIN
     END IF;
   END LOOP;
 END $$;
+-- the patient record (not a copy under another record) with an identifier
+CREATE OR REPLACE FUNCTION patientrecord(p_identifier text) RETURNS integer AS $$
+  SELECT min(p.patientid) FROM patient p JOIN patientid i ON i.patientid = p.patientid WHERE i.identifier = p_identifier
+    AND num_nonnulls(p.appointmentid, p.attachmentid, p.encounterid, p.invoiceid, p.labid, p.paymentid, p.referralid,
+      p.requisitionid, p.rxid, p.taskid) = 0
+$$ LANGUAGE sql STABLE;
 CREATE OR REPLACE FUNCTION recordpatientid() RETURNS trigger AS $$
 DECLARE
   v_copy jsonb := (SELECT to_jsonb(patient) FROM patient WHERE patientid = NEW.patientid);
-  v_patientid integer := (SELECT min(p.patientid) FROM patient p JOIN patientid i ON i.patientid = p.patientid
-    WHERE i.identifier = NEW.identifier AND num_nonnulls(p.appointmentid, p.attachmentid, p.encounterid, p.invoiceid, p.labid,
-      p.paymentid, p.referralid, p.requisitionid, p.rxid, p.taskid) = 0);
+  v_patientid integer := patientrecord(NEW.identifier);
   v_table text;
 BEGIN
   FOREACH v_table IN ARRAY ARRAY['encounter', 'rx', 'requisition', 'lab', 'task', 'referral', 'attachment'] LOOP
@@ -56,7 +60,7 @@ CREATE OR REPLACE VIEW "progress" AS
     (SELECT min(identifier) FROM appointmentno n WHERE n.appointmentid = r.appointmentid) AS progressno FROM appointment r
   UNION ALL SELECT encounterid * 100 + 5, patientid, active, editdate, encounterdate, 5,
     (SELECT min(identifier) FROM encounterno n WHERE n.encounterid = r.encounterid) FROM encounter r
-  UNION ALL SELECT rxid * 100 + 7, patientid, EXISTS (SELECT 1 FROM rxitem i WHERE i.rxid = r.rxid AND i.active), editdate, rxdate, 7,
+  UNION ALL SELECT rxid * 100 + 7, patientid, EXISTS (SELECT 1 FROM rxitem i WHERE i.rxid = r.rxid AND rxitemactive(i.longterm, i.enddate)), editdate, rxdate, 7,
     (SELECT min(identifier) FROM rxno n WHERE n.rxid = r.rxid) FROM rx r
   UNION ALL SELECT requisitionid * 100 + 8, patientid, active, editdate, requisitiondate, 8,
     (SELECT min(identifier) FROM requisitionno n WHERE n.requisitionid = r.requisitionid) FROM requisition r
@@ -75,3 +79,13 @@ CREATE OR REPLACE VIEW "progressuser" AS SELECT userid AS progressuserid, COALES
     rxid * 100 + 7, requisitionid * 100 + 8, taskid * 100 + 16, referralid * 100 + 17, attachmentid * 100 + 18) AS progressid, code FROM "user";
 CREATE OR REPLACE VIEW "progressdomain" AS SELECT domainid AS progressdomainid, COALESCE(appointmentid * 100 + 3, encounterid * 100 + 5,
     rxid * 100 + 7, requisitionid * 100 + 8, taskid * 100 + 16, referralid * 100 + 17, attachmentid * 100 + 18) AS progressid, code FROM domain;
+
+-- The Rx and CPP tabs (ModifyRead Rx, Profile) show a prescription's items active while they run (rxitemactive): the read
+-- marks them as of today, for the patient of the ID asked for.
+CREATE OR REPLACE FUNCTION patientsrxread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  UPDATE rxitem SET active = rxitemactive(longterm, enddate) FROM rx
+  WHERE rx.rxid = rxitem.rxid AND rx.patientid = patientrecord(billingcriteria(p_in, '//PatientID/Identifier'));
+  SELECT patientrecord(billingcriteria(p_in, '//PatientID/Identifier'));
+$$ LANGUAGE sql;
+CREATE OR REPLACE FUNCTION patientsprofileread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS
+  'SELECT * FROM patientsrxread(p_in, p_filter, p_siteno)' LANGUAGE sql;

@@ -77,6 +77,18 @@ Partial Public Class DataProcess
   ''' </summary>
   ''' <param name="blnAll">Also the unchanged rows (Process.UpDate writes back the updates it read and ran).</param>
   Public Sub Write(ByVal objDS As DataSet, Optional ByVal blnAll As Boolean = False)
+    ' the check of a window's save that the database has as a function &lt;DataSet&gt;Warning (the Rx's drug utilization
+    ' review): its warning comes back (RetWarningNo -1) and nothing is written, until the rows come again with that number
+    If mintRetWarningNo = 0 And objDS.Tables.Count > 0 And New Integer() {HeroClass.Operation.Write, HeroClass.Operation.Add, _
+        HeroClass.Operation.Update, HeroClass.Operation.Insert}.Contains(mintOperation) Then
+      Using objConnection As NpgsqlConnection = SqlConnection()
+        Dim strFunction As String = LCase(Replace(objDS.DataSetName, "DataSet", "")) & "warning"
+        If SqlColumns(objConnection, strFunction & "()") IsNot Nothing Then
+          mstrRetWarning = If(SqlFunction(objConnection, objDS, "SELECT " & strFunction & "(CAST(@in AS xml), @filter, @siteno)").ExecuteScalar(), "").ToString
+          If Len(mstrRetWarning) Then mintRetWarningNo = -1 : mstrRetValue = Nothing : Exit Sub
+        End If
+      End Using
+    End If
     Try
       SqlWrite(objDS, blnAll)
     Catch objException As PostgresException When objException.SqlState = PostgresErrorCodes.UniqueViolation
