@@ -107,16 +107,6 @@ Public Class ClinicalTests
         Member(Of Button)(NewDocument, "cmdPatient").PerformClick()
     End Function
 
-    ''' <summary>File›Open›Patient by last name, then a chart tab as a user clicks it; its view's grid once it has rows.</summary>
-    Private Function ChartTab(ByVal strLastName As String, ByVal strTab As String, Optional ByVal strView As String = Nothing) As Grid
-        FindPatient(strLastName)
-        Dim frmPatient As Patient = Assert.IsType(Of Patient)(Menu("mnuFileOpenPatient"))
-        Member(Of TabControl)(frmPatient, "tabControl").SelectedTab = Member(Of TabPage)(frmPatient, "tab" & strTab)
-        ChartTab = Member(Of Grid)(Member(Of Object)(frmPatient, If(strView, strTab)), "ctlGrid")
-        Dim ctlGrid As Grid = ChartTab
-        WaitFor(Function() ctlGrid.RowCount > 0)
-    End Function
-
     <Fact>
     Public Sub ChartsReopenWithTheirThreePhones()
         Dim strLastNames As New List(Of String)
@@ -276,17 +266,41 @@ Public Class ClinicalTests
         Assert.Equal("ALLERGY: " & strGeneric & " - the patient is allergic to " & strGeneric, Member(Of TextBox)(Member(Of Object)(frmRx, "ScriptDur"), "txtDur").Text)
     End Sub
 
-    <Fact>
-    Public Sub EncounterIsSavedListedAndShownOnItsPatientsChart()
-        Dim strLastName As String = NewPatient("Enc")
-        NewPatient("Other")
+    ''' <summary>File›New›Encounter for the patient, its notes typed, then Save.</summary>
+    Private Sub NewEncounter(ByVal strLastName As String, ByVal strNotes As String)
         Dim frmEncounter As Encounter = Assert.IsType(Of Encounter)(NewDocument("mnuFileNewEncounter", strLastName))
-        Member(Of TemplateEditor)(frmEncounter, "tpeNotes").Text = "Cough for three days"
+        Member(Of TemplateEditor)(frmEncounter, "tpeNotes").Text = strNotes
         Assert.True(Save(frmEncounter), String.Join(" | ", mcolMessages))
         frmEncounter.Close()
+    End Sub
 
-        Dim ctlGrid As Grid = ChartTab(strLastName, "Encounter")
-        Assert.Equal(1, ctlGrid.RowCount)
+    <Fact>
+    Public Sub EncountersAreListedAndTheChartShowsItsPatientsRecords()
+        Dim strLastName As String = NewPatient("Enc"), strOther As String = NewPatient("Other")
+        NewEncounter(strLastName, "Cough for three days")
+        NewEncounter(strOther, "Sore throat")
+        Dim frmRequisition As Requisition = Assert.IsType(Of Requisition)(NewDocument("mnuFileNewRequisition", strLastName))
+        Member(Of ComboBox)(frmRequisition, "cboLab").SelectedIndex = 2
+        Member(Of TemplateEditor)(frmRequisition, "tpeNotes").Text = "Fasting glucose"
+        Assert.True(Save(frmRequisition), String.Join(" | ", mcolMessages))
+        frmRequisition.Close()
+
+        ' File›List›Encounter: the working provider's encounters
+        Dim frmList As Form = Menu("mnuFileListEncounter")
+        WaitFor(Function() Member(Of EncountersDataSet)(frmList, "mobjDataSet") IsNot Nothing)
+        Dim objList As EncountersDataSet = Member(Of EncountersDataSet)(frmList, "mobjDataSet")
+        Assert.Single(objList.PatientNames.Select("LastName = '" & strLastName & "'"))
+        Assert.Single(objList.PatientNames.Select("LastName = '" & strOther & "'"))
+        frmList.Close()
+
+        ' the chart's Encounter and Requisition tabs and its Progress list its patient's records only
+        FindPatient(strLastName)
+        Dim frmPatient As Form = Menu("mnuFileOpenPatient")
+        Assert.Equal(1, Tab(frmPatient, "Encounter").RowCount)
+        Assert.Equal(1, Tab(frmPatient, "Requisition").RowCount)
+        Dim ctlProgress As Grid = Tab(frmPatient, "Progress")
+        Assert.Equal(2, ctlProgress.RowCount)
+        Assert.Equal("Encounter Requisition", String.Join(" ", Enumerable.Range(0, 2).Select(Function(intRow) CStr(ctlProgress.Item(intRow, 1))).OrderBy(Function(strType) strType)))
     End Sub
 
 End Class

@@ -40,6 +40,17 @@ CREATE OR REPLACE TRIGGER recordpatientid AFTER INSERT OR UPDATE OF identifier O
 UPDATE patientid SET identifier = identifier WHERE patientid IN (SELECT patientid FROM patient
   WHERE num_nonnulls(attachmentid, encounterid, labid, referralid, requisitionid, rxid, taskid) > 0);
 
+-- an encounter is active until it is archived, a requisition while it is pending (their windows' Status)
+CREATE OR REPLACE FUNCTION recordactive() RETURNS trigger AS $$
+BEGIN
+  UPDATE encounter SET active = NEW.code <> 'Archive' WHERE encounterid = NEW.encounterid;
+  UPDATE requisition SET active = NEW.code = 'Pending' WHERE requisitionid = NEW.requisitionid;
+  RETURN NULL;
+END $$ LANGUAGE plpgsql;
+CREATE OR REPLACE TRIGGER recordactive AFTER INSERT OR UPDATE OF code ON status FOR EACH ROW
+  WHEN (NEW.encounterid IS NOT NULL OR NEW.requisitionid IS NOT NULL) EXECUTE FUNCTION recordactive();
+UPDATE status SET code = code WHERE encounterid IS NOT NULL OR requisitionid IS NOT NULL;
+
 CREATE OR REPLACE VIEW "encounterrolename" AS SELECT n.rolenameid AS encounterrolenameid, r.encounterid, n.firstname, n.lastname FROM rolename n JOIN role r ON r.roleid = n.roleid;
 CREATE OR REPLACE VIEW "encounterstatus" AS SELECT statusid AS encounterstatusid, encounterid, code FROM status;
 CREATE OR REPLACE VIEW "encounteruser" AS SELECT userid AS encounteruserid, encounterid, code FROM "user";
