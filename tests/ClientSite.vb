@@ -69,6 +69,29 @@ Public Module ClientMembers
         Next
     End Function
 
+    ''' <summary>
+    ''' Lets the windows work (timers, dialogs, replies) until the condition holds, 30 seconds at most. Mono hands the paint
+    ''' of a window that is gone (an earlier test's) on and fails marking it; that is let go, as ClientStartTests.Pump does.
+    ''' </summary>
+    Public Sub WaitFor(ByVal objCondition As Func(Of Boolean))
+        Dim dtmEnd As Date = Now.AddSeconds(30)
+        Do Until objCondition() Or Now > dtmEnd
+            Try
+                System.Windows.Forms.Application.DoEvents()
+            Catch objException As ArgumentException When objException.Message = "Form must be MdiChild"
+            End Try
+            Threading.Thread.Sleep(20)
+        Loop
+    End Sub
+
+    ''' <summary>A main window command, and the window it opens once Mono has made it active.</summary>
+    Public Function MenuWindow(ByVal frmMain As PelreNex.HeroApplication, ByVal strName As String) As System.Windows.Forms.Form
+        Dim frmActive As System.Windows.Forms.Form = frmMain.ActiveMdiChild
+        Member(Of System.Windows.Forms.MenuItem)(frmMain, strName).PerformClick()
+        WaitFor(Function() frmMain.ActiveMdiChild IsNot Nothing AndAlso frmMain.ActiveMdiChild IsNot frmActive)
+        Return frmMain.ActiveMdiChild
+    End Function
+
     ''' <summary>File›New›Patient of the main window, with the names, sex F and birth date 1970-03-04 typed.</summary>
     Public Function TypeNewPatient(ByVal frmMain As PelreNex.HeroApplication, ByVal strLastName As String, _
             Optional ByVal strFirstName As String = "Ann") As System.Windows.Forms.Form

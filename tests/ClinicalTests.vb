@@ -1,4 +1,3 @@
-Imports System.Linq
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports HeroClass
@@ -13,22 +12,29 @@ Imports PelreNex
 Public Class ClinicalTests
     Implements IClassFixture(Of ServerHost), IDisposable
 
+    Private ReadOnly mobjHost As ServerHost
     Private ReadOnly mobjClientSite As ClientSite
     Private ReadOnly mstrRun As String = Guid.NewGuid.ToString("N").Substring(0, 8)
-    Private ReadOnly mfrmMain As HeroApplication
+    Private ReadOnly mstrProviderNo As String = CStr(New Random().Next(100000, 999999))
     Private ReadOnly mintSeat As Integer
-    ''' <summary>What a modal window (a find dialog) is given; see mobjWatch_Tick.</summary>
+    Private mfrmMain As HeroApplication
+    ''' <summary>What a modal window (a find dialog) is given; message boxes are answered Yes and kept.</summary>
     Private mobjAnswer As Func(Of Form, Boolean) = Function(frmF) False
-    Private ReadOnly mcolMessages As New List(Of String)
-    Private WithEvents mobjWatch As New Timer With {.Interval = 200}
+    Private ReadOnly mobjAnswers As DialogAnswers
 
     Public Sub New(ByVal objHost As ServerHost)
+        mobjHost = objHost
         mobjClientSite = New ClientSite(objHost.Url)
         mintSeat = ClientStartTests.Seat("INSERT INTO licence (""user"", machine) VALUES (@user, @machine) RETURNING licenceid")
-        mobjWatch.Start()
+        mobjAnswers = New DialogAnswers(Function(frmF) mobjAnswer(frmF))
+        Start()
+    End Sub
+
+    ''' <summary>The main window behind the licence gate, IsCms as the FMS's answer sets it, and a working provider.</summary>
+    Private Sub Start()
         mfrmMain = ShowMainLicensed("mblnIsCms", "mnuFileNewEncounter", "mnuFileListEncounter", "mnuFileNewRx", "mnuFileListRx", _
             "mnuFileNewRequisition", "mnuFileListLab", "mnuFileNewSetupCodeDrug")
-        SetWorkingProvider(mfrmMain, CStr(New Random().Next(100000, 999999)))
+        SetWorkingProvider(mfrmMain, mstrProviderNo)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -36,49 +42,20 @@ Public Class ClinicalTests
             frmF.Dispose()
         Next
         mfrmMain.Dispose()
-        mobjWatch.Dispose()
+        mobjAnswers.Dispose()
         ClientStartTests.Seat("DELETE FROM licence WHERE licenceid = @licenceid", mintSeat)
         mobjClientSite.Dispose()
     End Sub
 
-    ''' <summary>A message box is read into mcolMessages and answered Yes (or OK); any other modal window goes to mobjAnswer.</summary>
-    Private Sub mobjWatch_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles mobjWatch.Tick
-        For Each frmF As Form In Application.OpenForms.Cast(Of Form).ToArray
-            If frmF.GetType.Name = "MessageBoxForm" Then
-                mcolMessages.Add(CStr(frmF.GetType.GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(frmF)))
-                Dim btnYes As Button = frmF.Controls.OfType(Of Button).FirstOrDefault(Function(btnB) btnB.Text.Replace("&", "") = "Yes")
-                If btnYes Is Nothing Then btnYes = frmF.Controls.OfType(Of Button).FirstOrDefault(Function(btnB) btnB.Text.Replace("&", "") = "OK")
-                btnYes.PerformClick()
-            ElseIf frmF.Modal AndAlso mobjAnswer(frmF) Then
-                Exit For
-            End If
-        Next
-    End Sub
-
-    Private Shared Sub WaitFor(ByVal objCondition As Func(Of Boolean))
-        Dim dtmEnd As Date = Now.AddSeconds(30)
-        Do Until objCondition() Or Now > dtmEnd
-            Try
-                Application.DoEvents()
-            Catch objException As ArgumentException When objException.Message = "Form must be MdiChild"
-            End Try
-            Threading.Thread.Sleep(20)
-        Loop
-    End Sub
-
-    ''' <summary>A main window command, and the window it opens once Mono has made it active.</summary>
     Private Function Menu(ByVal strName As String) As Form
-        Dim frmActive As Form = mfrmMain.ActiveMdiChild
-        Member(Of MenuItem)(mfrmMain, strName).PerformClick()
-        WaitFor(Function() mfrmMain.ActiveMdiChild IsNot Nothing AndAlso mfrmMain.ActiveMdiChild IsNot frmActive)
-        Return mfrmMain.ActiveMdiChild
+        Return MenuWindow(mfrmMain, strName)
     End Function
 
     ''' <summary>File›Save on a window: its changes written, and no message shown.</summary>
     Private Function Save(ByVal frmF As Form) As Boolean
-        Dim intMessages As Integer = mcolMessages.Count
+        Dim intMessages As Integer = mobjAnswers.Messages.Count
         frmF.Activate()
-        Return HeroApplication.Save() And mcolMessages.Count = intMessages
+        Return HeroApplication.Save() And mobjAnswers.Messages.Count = intMessages
     End Function
 
     ''' <summary>A patient typed in through File›New›Patient and saved; its last name.</summary>
@@ -88,11 +65,11 @@ Public Class ClinicalTests
         HeroApplication.SaveAndClose()
     End Function
 
-    ''' <summary>FindPatient answered with the patient of this last name.</summary>
-    Private Sub FindPatient(ByVal strLastName As String)
+    ''' <summary>The next look-up dialog of type T answered with strText in its box strBox, Find and OK.</summary>
+    Private Sub LookUp(Of T As Form)(ByVal strBox As String, ByVal strText As String)
         mobjAnswer = Function(frmF)
-                         If Not TypeOf frmF Is FindPatient Then Return False
-                         Member(Of TextBox)(frmF, "txtLastName").Text = strLastName
+                         If Not TypeOf frmF Is T Then Return False
+                         Member(Of TextBox)(frmF, strBox).Text = strText
                          Member(Of Button)(frmF, "cmdFind").PerformClick()
                          Member(Of Button)(frmF, "cmdOK").PerformClick()
                          mobjAnswer = Function(frmG) False
@@ -100,12 +77,32 @@ Public Class ClinicalTests
                      End Function
     End Sub
 
-    ''' <summary>A clinical window from File›New with no chart active, its patient picked with its Patient button.</summary>
-    Private Function NewDocument(ByVal strMenu As String, ByVal strLastName As String) As Form
-        NewDocument = Menu(strMenu)
-        FindPatient(strLastName)
-        Member(Of Button)(NewDocument, "cmdPatient").PerformClick()
+    ''' <summary>File›Open›Patient, the patient found by last name.</summary>
+    Private Function OpenPatient(ByVal strLastName As String) As Patient
+        LookUp(Of FindPatient)("txtLastName", strLastName)
+        Return Assert.IsType(Of Patient)(Menu("mnuFileOpenPatient"))
     End Function
+
+    ''' <summary>A clinical window from File›New with no chart active, its patient picked with its Patient button.</summary>
+    Private Function NewDocument(ByVal strMenu As String, ByVal strLastName As String, Optional ByVal strPatientOf As String = Nothing) As Form
+        NewDocument = Menu(strMenu)
+        LookUp(Of FindPatient)("txtLastName", strLastName)
+        Member(Of Button)(If(strPatientOf Is Nothing, NewDocument, Member(Of Control)(NewDocument, strPatientOf)), "cmdPatient").PerformClick()
+    End Function
+
+    ''' <summary>A File›List window once its read is in; its list.</summary>
+    Private Function List(Of T As DataSet)(ByVal strMenu As String) As T
+        Dim frmList As Form = Menu(strMenu)
+        WaitFor(Function() Member(Of T)(frmList, "mobjDataSet") IsNot Nothing)
+        Return Member(Of T)(frmList, "mobjDataSet")
+    End Function
+
+    ''' <summary>Enter on a list's row as a user presses it (reversed: the list's first record is its last row).</summary>
+    Private Shared Sub Open(ByVal ctlGrid As Grid, ByVal objList As DataTable, ByVal objRecord As DataRow)
+        ctlGrid.Col = 0
+        ctlGrid.Row = objList.Rows.Count - objList.Rows.IndexOf(objRecord) - 1
+        GetType(Grid).GetMethod("OpenExecute", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(ctlGrid, Nothing)
+    End Sub
 
     <Fact>
     Public Sub ChartsReopenWithTheirThreePhones()
@@ -123,8 +120,7 @@ Public Class ClinicalTests
             HeroApplication.SaveAndClose()
         Next
         For intPatient As Integer = 1 To 2
-            FindPatient(strLastNames(intPatient - 1))
-            Dim ctlDemographic As Object = Member(Of Object)(Menu("mnuFileOpenPatient"), "Demographic")
+            Dim ctlDemographic As Object = Member(Of Object)(OpenPatient(strLastNames(intPatient - 1)), "Demographic")
             For intPhone As Integer = 1 To 3
                 Assert.Equal("41" & intPhone & " 55" & intPatient & " 010" & intPhone, Member(Of TextBox)(ctlDemographic, "txtArea" & intPhone).Text & _
                     " " & Member(Of TextBox)(ctlDemographic, "txtPrefix" & intPhone).Text & " " & Member(Of TextBox)(ctlDemographic, "txtSuffix" & intPhone).Text)
@@ -133,30 +129,23 @@ Public Class ClinicalTests
         Next
     End Sub
 
-    ''' <summary>A chart tab's grid, its tab selected as a user clicks it.</summary>
-    Private Shared Function Tab(ByVal frmPatient As Form, ByVal strTab As String) As Grid
-        Member(Of TabControl)(frmPatient, "tabControl").SelectedTab = Member(Of TabPage)(frmPatient, "tab" & strTab)
-        Application.DoEvents()
-        Return Member(Of Grid)(Member(Of Object)(frmPatient, strTab), "ctlGrid")
-    End Function
-
     <Fact>
     Public Sub ProfileShowsTheChartsProblemsRisksAndAllergies()
         Dim strLastName As String = "Cpp" & mstrRun
-        Dim frmPatient As Form = TypeNewPatient(mfrmMain, strLastName)
-        Dim ctlGrid As Grid = Tab(frmPatient, "Problem")
+        Dim frmPatient As Patient = CType(TypeNewPatient(mfrmMain, strLastName), Patient)
+        Dim ctlGrid As Grid = PatientsTests.Tab(frmPatient, "Problem")
         ctlGrid.Col = 0 : ctlGrid.Row = 0
         ctlGrid.Item(0, 0) = Today.AddYears(-1)
         ctlGrid.Item(0, 4) = "250"
         ctlGrid.Item(0, 5) = "Diabetes"
-        ctlGrid = Tab(frmPatient, "Risk")
+        ctlGrid = PatientsTests.Tab(frmPatient, "Risk")
         ctlGrid.Col = 0 : ctlGrid.Row = 0
         ctlGrid.Item(0, 0) = "SMOKER"
         ctlGrid.Item(0, 1) = "Smokes"
         ctlGrid.Item(0, 3) = Today.AddYears(-2)
         ' an allergen the look-up lacks, added with its New (a code of the table ALLERGY), then picked
         Dim strAllergen As String = "PEANUT" & mstrRun
-        ctlGrid = Tab(frmPatient, "Allergy")
+        ctlGrid = PatientsTests.Tab(frmPatient, "Allergy")
         ctlGrid.Col = 1 : ctlGrid.Row = 0
         mobjAnswer = Function(frmF)
                          If Not TypeOf frmF Is FindAllergy Then Return False
@@ -167,46 +156,29 @@ Public Class ClinicalTests
         Dim frmCode As Form = mfrmMain.ActiveMdiChild
         Member(Of TextBox)(frmCode, "txtCode").Text = strAllergen
         Member(Of TextBox)(frmCode, "txtDescription").Text = "Peanuts"
-        Assert.True(Save(frmCode), String.Join(" | ", mcolMessages))
+        Assert.True(Save(frmCode), String.Join(" | ", mobjAnswers.Messages))
         frmCode.Close()
         LookUp(Of FindAllergy)("txtAllergy", strAllergen)
         ctlGrid.LookUpCode()
         Assert.Equal("UDF", ctlGrid.Item(0, 2))
-        Assert.True(Save(frmPatient), String.Join(" | ", mcolMessages))
+        Assert.True(Save(frmPatient), String.Join(" | ", mobjAnswers.Messages))
         HeroApplication.SaveAndClose()
 
-        FindPatient(strLastName)
-        frmPatient = Menu("mnuFileOpenPatient")
+        ' reopened, the CPP tab shows the active problem, risk and allergy; the Risk tab its risk
+        frmPatient = OpenPatient(strLastName)
         Member(Of TabControl)(frmPatient, "tabControl").SelectedTab = Member(Of TabPage)(frmPatient, "tabProfile")
         Application.DoEvents()
-        Dim ctlProfile As Object = Member(Of Object)(frmPatient, "Profile")
         For Each strView As String In New String() {"Problem", "Risk", "Allergy"}
-            Dim ctlView As Grid = Member(Of Grid)(Member(Of Object)(ctlProfile, strView), "ctlGrid")
-            Assert.True(ctlView.RowCount = 1, strView & " " & ctlView.RowCount)
+            Assert.True(Member(Of Grid)(Member(Of Object)(Member(Of Object)(frmPatient, "Profile"), strView), "ctlGrid").RowCount = 1, strView)
         Next
-        Assert.Equal("SMOKER", Tab(frmPatient, "Risk").Item(0, 0))
-    End Sub
-
-    ''' <summary>A look-up dialog of type T answered with strText in its box strBox, Find and OK.</summary>
-    Private Sub LookUp(Of T As Form)(ByVal strBox As String, ByVal strText As String)
-        mobjAnswer = Function(frmF)
-                         If Not TypeOf frmF Is T Then Return False
-                         Member(Of TextBox)(frmF, strBox).Text = strText
-                         Member(Of Button)(frmF, "cmdFind").PerformClick()
-                         Member(Of Button)(frmF, "cmdOK").PerformClick()
-                         mobjAnswer = Function(frmG) False
-                         Return True
-                     End Function
+        Assert.Equal("SMOKER", PatientsTests.Tab(frmPatient, "Risk").Item(0, 0))
     End Sub
 
     ''' <summary>File›New›Rx for the patient, the drug picked with FindDrug by its generic, then Save; the DUR dialog's
     ''' warning (Nothing for none) answered with its button strButton.</summary>
     Private Function Prescribe(ByVal strLastName As String, ByVal strGeneric As String, ByVal strButton As String, ByRef blnSaved As Boolean) As String
-        Dim frmRx As Rx = Assert.IsType(Of Rx)(Menu("mnuFileNewRx"))
-        Dim ctlScript As Script = Member(Of Script)(frmRx, "Script")
-        FindPatient(strLastName)
-        Member(Of Button)(ctlScript, "cmdPatient").PerformClick()
-        Dim ctlGrid As Grid = Member(Of Grid)(ctlScript, "ctlGrid")
+        Dim frmRx As Rx = Assert.IsType(Of Rx)(NewDocument("mnuFileNewRx", strLastName, "Script"))
+        Dim ctlGrid As Grid = Member(Of Grid)(Member(Of Script)(frmRx, "Script"), "ctlGrid")
         ctlGrid.Col = 2 : ctlGrid.Row = 0
         LookUp(Of FindDrug)("txtGeneric", strGeneric)
         ctlGrid.LookUpCode()
@@ -234,9 +206,8 @@ Public Class ClinicalTests
         frmDrug.Close()
         ' the patient's allergy to it, its allergen found with FindAllergy
         Dim strLastName As String = NewPatient("Rx")
-        FindPatient(strLastName)
-        Dim frmPatient As Form = Menu("mnuFileOpenPatient")
-        Dim ctlAllergy As Grid = Tab(frmPatient, "Allergy")
+        Dim frmPatient As Patient = OpenPatient(strLastName)
+        Dim ctlAllergy As Grid = PatientsTests.Tab(frmPatient, "Allergy")
         ctlAllergy.Col = 1 : ctlAllergy.Row = 0
         LookUp(Of FindAllergy)("txtAllergy", strGeneric)
         ctlAllergy.LookUpCode()
@@ -254,53 +225,120 @@ Public Class ClinicalTests
         Assert.Contains("DUPLICATE: " & strGeneric & " - the patient has it on the Rx of " & Format(Today, "yyyy-MM-dd"), strWarning)
 
         ' File›List›Rx lists the working provider's prescription; opened from there, its DUR tab shows what was accepted
-        Dim frmList As Form = Menu("mnuFileListRx")
-        WaitFor(Function() Member(Of RxsDataSet)(frmList, "mobjDataSet") IsNot Nothing)
-        Dim objList As RxsDataSet = Member(Of RxsDataSet)(frmList, "mobjDataSet")
+        Dim objList As RxsDataSet = List(Of RxsDataSet)("mnuFileListRx")
         Dim objName As DataRow = Assert.Single(objList.PatientNames.Select("LastName = '" & strLastName & "'"))
-        Dim ctlList As Grid = Member(Of Grid)(frmList, "ctlGrid")
-        ctlList.Col = 0 : ctlList.Row = objList.Rxs.Count - objList.Rxs.Rows.IndexOf(objName.GetParentRow(objList.PatientNames.ParentRelations(0))) - 1
-        GetType(Grid).GetMethod("OpenExecute", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(ctlList, Nothing)
+        Open(Member(Of Grid)(mfrmMain.ActiveMdiChild, "ctlGrid"), objList.Rxs, objName.GetParentRow(objList.PatientNames.ParentRelations(0)))
         Dim frmRx As Rx = Assert.IsType(Of Rx)(mfrmMain.ActiveMdiChild)
         Member(Of TabControl)(frmRx, "tabControl").SelectedTab = Member(Of TabPage)(frmRx, "tabScriptDur")
         Assert.Equal("ALLERGY: " & strGeneric & " - the patient is allergic to " & strGeneric, Member(Of TextBox)(Member(Of Object)(frmRx, "ScriptDur"), "txtDur").Text)
+        frmRx.Close()
+
+        ' the chart's Rx tab and its CPP tab, among the active medications, show the prescription
+        frmPatient = OpenPatient(strLastName)
+        Assert.Equal(1, PatientsTests.Tab(frmPatient, "Rx").RowCount)
+        Member(Of TabControl)(frmPatient, "tabControl").SelectedTab = Member(Of TabPage)(frmPatient, "tabProfile")
+        Application.DoEvents()
+        Assert.Equal(1, Member(Of Grid)(Member(Of Object)(Member(Of Object)(frmPatient, "Profile"), "Rx"), "ctlGrid").RowCount)
     End Sub
 
-    ''' <summary>File›New›Encounter for the patient, its notes typed, then Save.</summary>
-    Private Sub NewEncounter(ByVal strLastName As String, ByVal strNotes As String)
-        Dim frmEncounter As Encounter = Assert.IsType(Of Encounter)(NewDocument("mnuFileNewEncounter", strLastName))
-        Member(Of TemplateEditor)(frmEncounter, "tpeNotes").Text = strNotes
-        Assert.True(Save(frmEncounter), String.Join(" | ", mcolMessages))
-        frmEncounter.Close()
-    End Sub
+    ''' <summary>File›New›Requisition for the patient to a lab, then Save; the window.</summary>
+    Private Function NewRequisition(ByVal strLastName As String) As Requisition
+        NewRequisition = Assert.IsType(Of Requisition)(NewDocument("mnuFileNewRequisition", strLastName))
+        Member(Of ComboBox)(NewRequisition, "cboLab").SelectedIndex = 2
+        Member(Of TemplateEditor)(NewRequisition, "tpeNotes").Text = "Fasting glucose"
+        Assert.True(Save(NewRequisition), String.Join(" | ", mobjAnswers.Messages))
+    End Function
 
     <Fact>
     Public Sub EncountersAreListedAndTheChartShowsItsPatientsRecords()
         Dim strLastName As String = NewPatient("Enc"), strOther As String = NewPatient("Other")
-        NewEncounter(strLastName, "Cough for three days")
-        NewEncounter(strOther, "Sore throat")
-        Dim frmRequisition As Requisition = Assert.IsType(Of Requisition)(NewDocument("mnuFileNewRequisition", strLastName))
-        Member(Of ComboBox)(frmRequisition, "cboLab").SelectedIndex = 2
-        Member(Of TemplateEditor)(frmRequisition, "tpeNotes").Text = "Fasting glucose"
-        Assert.True(Save(frmRequisition), String.Join(" | ", mcolMessages))
-        frmRequisition.Close()
+        For Each strPatient As String In New String() {strLastName, strOther}
+            Dim frmEncounter As Form = NewDocument("mnuFileNewEncounter", strPatient)
+            Member(Of TemplateEditor)(frmEncounter, "tpeNotes").Text = "Cough for three days"
+            Assert.True(Save(frmEncounter), String.Join(" | ", mobjAnswers.Messages))
+            frmEncounter.Close()
+        Next
+        NewRequisition(strLastName).Close()
 
         ' File›List›Encounter: the working provider's encounters
-        Dim frmList As Form = Menu("mnuFileListEncounter")
-        WaitFor(Function() Member(Of EncountersDataSet)(frmList, "mobjDataSet") IsNot Nothing)
-        Dim objList As EncountersDataSet = Member(Of EncountersDataSet)(frmList, "mobjDataSet")
+        Dim objList As EncountersDataSet = List(Of EncountersDataSet)("mnuFileListEncounter")
         Assert.Single(objList.PatientNames.Select("LastName = '" & strLastName & "'"))
         Assert.Single(objList.PatientNames.Select("LastName = '" & strOther & "'"))
-        frmList.Close()
+        mfrmMain.ActiveMdiChild.Close()
 
         ' the chart's Encounter and Requisition tabs and its Progress list its patient's records only
-        FindPatient(strLastName)
-        Dim frmPatient As Form = Menu("mnuFileOpenPatient")
-        Assert.Equal(1, Tab(frmPatient, "Encounter").RowCount)
-        Assert.Equal(1, Tab(frmPatient, "Requisition").RowCount)
-        Dim ctlProgress As Grid = Tab(frmPatient, "Progress")
+        Dim frmPatient As Patient = OpenPatient(strLastName)
+        Assert.Equal(1, PatientsTests.Tab(frmPatient, "Encounter").RowCount)
+        Assert.Equal(1, PatientsTests.Tab(frmPatient, "Requisition").RowCount)
+        Dim ctlProgress As Grid = PatientsTests.Tab(frmPatient, "Progress")
         Assert.Equal(2, ctlProgress.RowCount)
         Assert.Equal("Encounter Requisition", String.Join(" ", Enumerable.Range(0, 2).Select(Function(intRow) CStr(ctlProgress.Item(intRow, 1))).OrderBy(Function(strType) strType)))
+    End Sub
+
+    <Fact>
+    Public Sub LabResultComesFromTheFmsToTheInboxIsSetReadAndShowsOnTheChart()
+        ' the patient's requisition, whose number the lab's result quotes
+        Dim strLastName As String = NewPatient("Lab")
+        Dim frmRequisition As Requisition = NewRequisition(strLastName)
+        Dim strRequisitionNo As String = CType(CType(frmRequisition, _Interface.IData).DataSet, RequisitionDataSet).RequisitionNos(0).Identifier
+        frmRequisition.Close()
+        ' the result as the lab's feed leaves it at the FMS: the requisition's number, the working provider as the one who
+        ' referred, a health number the site does not know
+        Dim objLab As New LabDataSet With {.EnforceConstraints = False}
+        Dim objLabRow As LabDataSet.Lab = objLab.Labs.NewLab
+        objLab.Labs.AddLab(objLabRow)
+        objLabRow.LabDate = Today : objLabRow.RequistionNo = strRequisitionNo : objLabRow.Referring = mstrProviderNo
+        Dim objLabNo As LabDataSet.LabNo = objLab.LabNos.NewLabNo
+        objLabNo.SetParentRow(objLabRow) : objLab.LabNos.AddLabNo(objLabNo)
+        objLabNo.Identifier = Guid.NewGuid.ToString
+        Dim objPatient As LabDataSet.Patient = objLab.Patients.NewPatient
+        objPatient.SetParentRow(objLabRow) : objLab.Patients.AddPatient(objPatient)
+        Dim objPatientID As LabDataSet.PatientID = objLab.PatientIDs.NewPatientID
+        objPatientID.SetParentRow(objPatient) : objLab.PatientIDs.AddPatientID(objPatientID)
+        objPatientID.Identifier = "9" & mstrRun
+        Dim objItem As LabDataSet.LabItem = objLab.LabItems.NewLabItem
+        objItem.SetParentRow(objLabRow) : objLab.LabItems.AddLabItem(objItem)
+        objItem.ResultDate = Today : objItem.ResultValue = "5.2" : objItem.Units = "mmol/L" : objItem.ReferenceRange = "3.6-6.1"
+        Dim objMessage As New HeroMessage With {.User = Proxy.User, .InDataSet = 21, .Operation = Operation.Add, .DataBaseName = "herofms", _
+            .Data = New Xml.XmlDataDocument(New DataProcess().Compact(objLab))}
+        Call New Proxy().Execute(objMessage)
+
+        ' the site's FMS as Setup sets it, read by the main window at its start; File›Transmit, Yes to its questions
+        Dim intSite As Integer = CInt(RecallsAdminTests.Sql("herocms", "SELECT min(synchronizeid) FROM synchronize"))
+        Dim objRestoreSite As Action = RecallsAdminTests.Restore("herocms", intSite), objRestoreFms As Action = RecallsAdminTests.Restore("herofms", intSite)
+        Try
+            RecallsAdminTests.Sql("herocms", "UPDATE synchronize SET fmsurl = @p0, fmswebservice = 'HERO_WebService.asmx', fmsdatabasename = 'herofms' " & _
+                "WHERE synchronizeid = @p1", New Uri(mobjHost.Url).Authority, intSite)
+            RecallsAdminTests.Sql("herofms", "UPDATE synchronize SET fmsurl = '-1', fmswebservice = '-1', fmsdatabasename = '-1', fmsisssl = -1, " & _
+                "maxoperator = -1, maxmachine = -1 WHERE synchronizeid = @p0", intSite)
+            mfrmMain.Dispose()
+            Start()
+            Dim mnuTransmit As MenuItem = Member(Of MenuItem)(mfrmMain, "mnuFileTransmit")
+            mnuTransmit.PerformClick()
+            WaitFor(Function() Not mnuTransmit.Checked)
+            Assert.Matches("^Transmit: \d+ sent, [1-9]\d* received$", Member(Of StatusBarPanel)(mfrmMain, "pnlMessage").Text)
+        Finally
+            objRestoreSite()
+            objRestoreFms()
+        End Try
+
+        ' File›List›Lab: the result, unread, for the working provider; Set Read moves it to the read ones
+        Dim objList As LabsDataSet = List(Of LabsDataSet)("mnuFileListLab")
+        Dim frmLabs As Labs = Assert.IsType(Of Labs)(mfrmMain.ActiveMdiChild)
+        Dim objRow As DataRow = Assert.Single(objList.Labs.Select("RequistionNo = '" & strRequisitionNo & "'"))
+        Member(Of Grid)(frmLabs, "ctlGrid").Row = objList.Labs.Count - objList.Labs.Rows.IndexOf(objRow) - 1
+        Member(Of Button)(frmLabs, "cmdSetRead").PerformClick()
+        WaitFor(Function() Member(Of LabsDataSet)(frmLabs, "mobjDataSet") IsNot objList)
+        Assert.Empty(Member(Of LabsDataSet)(frmLabs, "mobjDataSet").Labs.Select("RequistionNo = '" & strRequisitionNo & "'"))
+        objList = Member(Of LabsDataSet)(frmLabs, "mobjDataSet")
+        Member(Of ComboBox)(frmLabs, "cboStatus").Text = "Read"
+        WaitFor(Function() Member(Of LabsDataSet)(frmLabs, "mobjDataSet") IsNot objList)
+        Assert.Single(Member(Of LabsDataSet)(frmLabs, "mobjDataSet").Labs.Select("RequistionNo = '" & strRequisitionNo & "'"))
+
+        ' the chart of the requisition's patient shows the result on its Lab tab
+        Dim ctlLab As Grid = PatientsTests.Tab(OpenPatient(strLastName), "Lab")
+        WaitFor(Function() ctlLab.RowCount > 0)
+        Assert.Equal("5.2 mmol/L", ctlLab.Item(0, 13) & " " & ctlLab.Item(0, 14))
     End Sub
 
 End Class

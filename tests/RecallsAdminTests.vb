@@ -110,7 +110,7 @@ Public Class RecallsAdminTests
     End Sub
 
     ''' <summary>SQL on the site's database (herocms) or the FMS's (herofms), as their administrators set them up; the first value back.</summary>
-    Private Shared Function Sql(ByVal strDataBase As String, ByVal strSql As String, ParamArray objValues() As Object) As Object
+    Friend Shared Function Sql(ByVal strDataBase As String, ByVal strSql As String, ParamArray objValues() As Object) As Object
         Using objConnection As New Npgsql.NpgsqlConnection("Host=localhost;Username=hero;Password=hero;Database=" & strDataBase), _
               objCommand As New Npgsql.NpgsqlCommand(strSql, objConnection)
             objConnection.Open()
@@ -122,7 +122,7 @@ Public Class RecallsAdminTests
     End Function
 
     ''' <summary>A database's synchronize row as it is now, and the SQL that puts it back so.</summary>
-    Private Shared Function Restore(ByVal strDataBase As String, ByVal intSynchronizeId As Integer) As Action
+    Friend Shared Function Restore(ByVal strDataBase As String, ByVal intSynchronizeId As Integer) As Action
         Dim strRow As String = CStr(Sql(strDataBase, "SELECT CAST(row_to_json(s) AS text) FROM synchronize s WHERE synchronizeid = @p0", intSynchronizeId))
         Dim strColumns As String = CStr(Sql(strDataBase, "SELECT string_agg(quote_ident(column_name), ',') FROM information_schema.columns " & _
             "WHERE table_name = 'synchronize' AND is_generated = 'NEVER' AND column_name <> 'synchronizeid'"))

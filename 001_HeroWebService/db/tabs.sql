@@ -100,3 +100,16 @@ CREATE OR REPLACE FUNCTION patientsrxread(p_in xml, p_filter text, p_siteno text
 $$ LANGUAGE sql;
 CREATE OR REPLACE FUNCTION patientsprofileread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS
   'SELECT * FROM patientsrxread(p_in, p_filter, p_siteno)' LANGUAGE sql;
+
+-- Lab results come to a site from its FMS at a transmission (LabDataSet 21, HeroApplication.ProxyReplicateCallBack),
+-- each once: the FMS hands on what it has from the labs (not Replicated). A result's patient is the one whose identifier
+-- its patient holds, or else the patient of the requisition whose number it quotes.
+ALTER TABLE "lab" ADD IF NOT EXISTS "replicated" boolean;
+CREATE OR REPLACE FUNCTION labrequisition() RETURNS trigger AS $$
+BEGIN
+  UPDATE lab SET patientid = (SELECT min(r.patientid) FROM requisition r JOIN requisitionno n ON n.requisitionid = r.requisitionid
+    WHERE n.identifier = NEW.requistionno) WHERE labid = NEW.labid AND patientid IS NULL;
+  RETURN NULL;
+END $$ LANGUAGE plpgsql;
+CREATE OR REPLACE TRIGGER labrequisition AFTER INSERT OR UPDATE OF requistionno ON lab FOR EACH ROW
+  WHEN (NEW.requisitionid IS NULL AND NEW.requistionno <> '') EXECUTE FUNCTION labrequisition();
