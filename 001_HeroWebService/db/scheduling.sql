@@ -144,18 +144,9 @@ WHERE NOT EXISTS (SELECT 1 FROM report WHERE code = 'Appointments' AND context =
 
 -- The patient chart's Appointment tab (CdsDataSet 14, ModifyRead Appointment) reads the patient's appointments under the
 -- patient, with their status, type, roles ... as Appointment<Table>: an appointment carries the patient whose copy the
--- Appointment window writes under it (the record with the copy's identifier), and the tab's tables are the window's.
+-- Appointment window writes under it (the record with the copy's identifier, tabs.sql), and the tab's tables are the
+-- window's.
 ALTER TABLE "appointment" ADD IF NOT EXISTS "patientid" integer;
-CREATE OR REPLACE FUNCTION appointmentpatientid() RETURNS trigger AS $$
-BEGIN
-  UPDATE appointment SET patientid = p.patientid FROM (SELECT min(patient.patientid) AS patientid FROM patient JOIN patientid USING (patientid)
-    WHERE patientid.identifier = NEW.identifier AND patient.appointmentid IS NULL) p
-  WHERE appointment.appointmentid = NEW.appointmentid AND p.patientid IS NOT NULL;
-  RETURN NULL;
-END $$ LANGUAGE plpgsql;
-CREATE OR REPLACE TRIGGER appointmentpatientid AFTER INSERT OR UPDATE OF identifier ON patientid FOR EACH ROW
-  WHEN (NEW.appointmentid IS NOT NULL AND NEW.identifier <> '') EXECUTE FUNCTION appointmentpatientid();
-UPDATE patientid SET identifier = identifier WHERE appointmentid IN (SELECT appointmentid FROM appointment WHERE patientid IS NULL);
 DO $$ DECLARE v_table text;
 BEGIN
   FOREACH v_table IN ARRAY ARRAY['appointmentrolename', 'appointmentroletype', 'appointmentrole', 'appointmenttype', 'appointmentstatus',

@@ -1,19 +1,16 @@
--- The patient chart's clinical tabs (CdsDataSet 14, ModifyRead Encounter, Rx, Requisition, Lab ... and Progress) read the
--- patient's records under the patient, with their names, statuses, users and domains as <Record><Table>: a record
--- carries the patient whose copy its window writes under it (the record with the copy's identifier), and the tab's
--- tables are views over the window's.
+-- The patient chart's record tabs (CdsDataSet 14, ModifyRead Appointment, Encounter, Rx, Requisition, Lab ... and
+-- Progress) read the patient's records under the patient, with their names, statuses, users and domains as
+-- <Record><Table>: a record carries the patient whose copy its window writes under it (the record with the copy's
+-- identifier), and the tab's tables are views over the window's.
 DO $$ DECLARE v_table text;
 BEGIN
   FOREACH v_table IN ARRAY ARRAY['encounter', 'rx', 'requisition', 'lab', 'task', 'referral', 'attachment'] LOOP
     EXECUTE format('ALTER TABLE %I ADD IF NOT EXISTS patientid integer', v_table);
   END LOOP;
-  FOREACH v_table IN ARRAY ARRAY['encounterrolename', 'encounterstatus', 'encounteruser', 'encounterdomain', 'rxrolename', 'rxuser',
-      'rxdomain', 'requisitionrolename', 'requisitionstatus', 'requisitionuser', 'requisitiondomain', 'labstatus', 'progressrolename',
-      'progressuser', 'progressdomain', 'progress'] LOOP
-    IF EXISTS (SELECT 1 FROM pg_tables WHERE schemaname = 'public' AND tablename = v_table) THEN
-      EXECUTE format('DROP TABLE %I CASCADE', v_table);
-    END IF;
-  END LOOP;
+  EXECUTE COALESCE((SELECT 'DROP TABLE ' || string_agg(quote_ident(tablename), ', ') || ' CASCADE' FROM pg_tables WHERE schemaname = 'public'
+    AND tablename IN ('encounterrolename', 'encounterstatus', 'encounteruser', 'encounterdomain', 'rxrolename', 'rxuser', 'rxdomain',
+      'requisitionrolename', 'requisitionstatus', 'requisitionuser', 'requisitiondomain', 'labstatus', 'progressrolename', 'progressuser',
+      'progressdomain', 'progress')), 'SELECT 1');
 END $$;
 -- the patient record (not a copy under another record) with an identifier
 CREATE OR REPLACE FUNCTION patientrecord(p_identifier text) RETURNS integer AS $$
@@ -21,13 +18,16 @@ CREATE OR REPLACE FUNCTION patientrecord(p_identifier text) RETURNS integer AS $
     AND num_nonnulls(p.appointmentid, p.attachmentid, p.encounterid, p.invoiceid, p.labid, p.paymentid, p.referralid,
       p.requisitionid, p.rxid, p.taskid) = 0
 $$ LANGUAGE sql STABLE;
+-- a prescription's item is active while it runs: long term, or to its end date (12/30/1899: none).
+CREATE OR REPLACE FUNCTION rxitemactive(p_longterm boolean, p_enddate timestamp) RETURNS boolean AS
+  'SELECT COALESCE(p_longterm, FALSE) OR p_enddate IS NULL OR p_enddate < ''1900-01-01'' OR p_enddate >= current_date' LANGUAGE sql STABLE;
 CREATE OR REPLACE FUNCTION recordpatientid() RETURNS trigger AS $$
 DECLARE
   v_copy jsonb := (SELECT to_jsonb(patient) FROM patient WHERE patientid = NEW.patientid);
   v_patientid integer := patientrecord(NEW.identifier);
   v_table text;
 BEGIN
-  FOREACH v_table IN ARRAY ARRAY['encounter', 'rx', 'requisition', 'lab', 'task', 'referral', 'attachment'] LOOP
+  FOREACH v_table IN ARRAY ARRAY['appointment', 'encounter', 'rx', 'requisition', 'lab', 'task', 'referral', 'attachment'] LOOP
     IF v_patientid IS NOT NULL AND v_copy ->> (v_table || 'id') IS NOT NULL THEN
       EXECUTE format('UPDATE %I SET patientid = $1 WHERE %I = $2', v_table, v_table || 'id')
         USING v_patientid, CAST(v_copy ->> (v_table || 'id') AS integer);
@@ -38,7 +38,7 @@ END $$ LANGUAGE plpgsql;
 CREATE OR REPLACE TRIGGER recordpatientid AFTER INSERT OR UPDATE OF identifier ON patientid FOR EACH ROW
   WHEN (NEW.identifier <> '') EXECUTE FUNCTION recordpatientid();
 UPDATE patientid SET identifier = identifier WHERE patientid IN (SELECT patientid FROM patient
-  WHERE num_nonnulls(attachmentid, encounterid, labid, referralid, requisitionid, rxid, taskid) > 0);
+  WHERE num_nonnulls(appointmentid, attachmentid, encounterid, labid, referralid, requisitionid, rxid, taskid) > 0);
 
 -- an encounter is active until it is archived, a requisition while it is pending (their windows' Status)
 CREATE OR REPLACE FUNCTION recordactive() RETURNS trigger AS $$

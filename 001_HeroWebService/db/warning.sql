@@ -27,10 +27,6 @@ BEGIN
   ORDER BY 1;
 END $$ LANGUAGE plpgsql;
 
--- A prescription's item is active while it runs: long term, or to its end date (12/30/1899: none).
-CREATE OR REPLACE FUNCTION rxitemactive(p_longterm boolean, p_enddate timestamp) RETURNS boolean AS
-  'SELECT COALESCE(p_longterm, FALSE) OR p_enddate IS NULL OR p_enddate < ''1900-01-01'' OR p_enddate >= current_date' LANGUAGE sql STABLE;
-
 -- The DUR of a prescription that the Rx window writes (RxDataSet 20): for each of its drugs (DrugGeneric.Seq, the drug
 -- master's), an allergy of the patient to it (its generic or brand, or an ALLERGY code its name holds) and an active
 -- item of another prescription of the patient with the same drug or generic. DataProcess.Write returns the lines as
