@@ -38,11 +38,8 @@ Public Class ClinicalTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each frmF As Form In mfrmMain.MdiChildren
-            frmF.Dispose()
-        Next
-        mfrmMain.Dispose()
         mobjAnswers.Dispose()
+        mfrmMain.Dispose()
         ClientStartTests.Seat("DELETE FROM licence WHERE licenceid = @licenceid", mintSeat)
         mobjClientSite.Dispose()
     End Sub

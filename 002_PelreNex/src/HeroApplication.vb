@@ -965,8 +965,8 @@ Partial Public Class HeroApplication
     ''' <summary>
     ''' One step of a transmission per answer: the site is synchronized with the FMS, the bills (when
     ''' asked for) and the eligibility checks (at an OBEC site) are sent, then the database updates,
-    ''' the files and the lab results come back, each data set in batches of mintReplicateCntToDo rows until a batch
-    ''' comes back short. Releasing Transmit stops it.
+    ''' the files and the lab results come back, each data set in batches of mintReplicateCntToDo rows
+    ''' until a batch comes back short. Releasing Transmit stops it.
     ''' </summary>
     Private Sub ProxyReplicateCallBack(ByVal objAsyncResult As System.IAsyncResult)
         Dim intDataSets() As Integer = {2001, 101, 2008, 2005, 28, 21}
