@@ -368,6 +368,26 @@ Public Class PatientsTests
     End Sub
 
     <Fact>
+    Public Sub ACardSwipedOverAnOpenChartWithoutAHealthNumberFillsIt()
+        Dim strHealthNo As String = CStr(1000000000L + New Random().Next(1, 99999999))
+        Dim strLastName As String = "Swipe" & Guid.NewGuid.ToString("N").Substring(0, 6)
+        Dim frmPatient As Patient = CType(TypeNewPatient(mfrmMain, strLastName), Patient)
+        Assert.True(Save(frmPatient))
+        Dim dtmEnd As Date = Now.AddSeconds(10)
+        Do Until mfrmMain.ActiveMdiChild Is frmPatient Or Now > dtmEnd
+            Application.DoEvents()
+        Loop
+        Swipe(strHealthNo, UCase(strLastName) & "/ANN", "AB")
+        Assert.Same(frmPatient, Assert.Single(mfrmMain.MdiChildren))
+        Dim ctlDemographic As PatientDemographic = Member(Of PatientDemographic)(frmPatient, "Demographic")
+        Assert.Equal(strHealthNo, Member(Of TextBox)(ctlDemographic, "txtHealthNo").Text)
+        Assert.Equal("AB", Member(Of TextBox)(ctlDemographic, "txtVersion").Text)
+        Assert.True(Save(frmPatient))
+        frmPatient.Close()
+        Assert.Equal(1, OpenPatient("txtHealthNo", strHealthNo))
+    End Sub
+
+    <Fact>
     Public Sub CardSwipeCreatesThenFindsAndUpdatesThePatient()
         Dim strHealthNo As String = CStr(1000000000L + New Random().Next(1, 99999999))
         Dim strLastName As String = "Card" & Guid.NewGuid.ToString("N").Substring(0, 6)

@@ -745,6 +745,15 @@ Partial Public Class HeroApplication
         End Get
     End Property
 
+    ''' <summary>
+    ''' The active window of the application (the card reader fills an open chart), Nothing when none is open.
+    ''' </summary>
+    Public Shared Shadows ReadOnly Property ActiveForm() As Form
+        Get
+            Return mobjHeroApplication.ActiveMdiChild
+        End Get
+    End Property
+
     Public Shared ReadOnly Property Twain() As PegasusImaging.WinForms.TwainPro4.PICTwainPro
         Get
             Return mobjHeroApplication.objTwain
