@@ -403,6 +403,7 @@ Public Class SchedulingTests
         Assert.Equal(2, intStep)
         Assert.Equal("Please specify a non-zero duration.", Assert.Single(mcolMessages))
         Assert.Equal(dtmDay.AddHours(9), frmAppointment._Date)
+        Assert.Equal(15, frmAppointment.Duration)
         Assert.StartsWith("Slot" & mstrRun & ", Dr", Member(Of Label)(frmAppointment, "lblProvider").Text)
         mcolMessages.Clear()
         Assert.True(Save(frmAppointment), String.Join(" | ", mcolMessages))

@@ -215,8 +215,9 @@ Public Class FindSchedule
 
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
         ' With no results yet, OK searches first. The button's DialogResult still closes the form
-        ' with OK.
+        ' with OK; the appointment takes the duration searched for.
         If mobjDataSet Is Nothing Then cmdFind_Click(Me, Nothing)
+        mobjAppointment.Duration = CInt("0" & txtDuration.Text)
     End Sub
 
     Private Sub cmdProvider_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdProvider.Click
