@@ -44,10 +44,13 @@ Partial Public Class HeroApplication
     End Sub
 
     ''' <summary>
-    ''' A new document is for the patient of the active window, when it shows one.
+    ''' A new document is for the patient of the active window, when it shows one: loaded with no data, then given the
+    ''' patient, as the chart's New items do.
     ''' </summary>
     Private Sub NewDocument(ByVal frmF As Form)
-        LoadForm(frmF, PatientsDataSet)
+        Dim objPatient As HeroClass.PatientsDataSet = PatientsDataSet
+        LoadForm(frmF, Nothing)
+        If Not objPatient Is Nothing Then CType(frmF, HeroClass._Interface.IData).DataSet = objPatient
     End Sub
 
     Private Sub mnuFileNewSetupProvider_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuFileNewSetupProvider.Click
