@@ -57,13 +57,13 @@ Public Class DocumentsTests
         Next
     End Sub
 
-    ''' <summary>Lets the windows work (timers, dialogs, replies) until the condition holds (at most 30 seconds).</summary>
+    ''' <summary>Lets the windows work (timers, dialogs, replies) a while and until the condition holds (at most 30 seconds).</summary>
     Private Shared Sub WaitFor(ByVal objCondition As Func(Of Boolean))
         Dim dtmEnd As Date = Now.AddSeconds(30)
-        Do Until objCondition() Or Now > dtmEnd
-            Application.DoEvents()
+        Do
             Threading.Thread.Sleep(20)
-        Loop
+            Application.DoEvents()
+        Loop Until objCondition() Or Now > dtmEnd
     End Sub
 
     ''' <summary>The main window behind the gate, its working provider chosen, and a patient's chart typed and saved.</summary>
@@ -140,6 +140,114 @@ Public Class DocumentsTests
         frmRx.Close()
         Assert.Equal(New Form() {frmPatient}, mfrmMain.MdiChildren)
         Assert.Empty(mcolMessages)
+    End Sub
+
+    ''' <summary>A setup window from its File›New item, its boxes typed (name, text, ...), saved and closed.</summary>
+    Private Sub Setup(ByVal strMenu As String, ByVal ParamArray strBoxAndText() As String)
+        Dim frmSetup As Form = Menu(strMenu)
+        For intBox As Integer = 0 To strBoxAndText.Length - 1 Step 2
+            Find(Of TextBox)(frmSetup, strBoxAndText(intBox)).Text = strBoxAndText(intBox + 1)
+        Next
+        Assert.True(Save(frmSetup), String.Join(" | ", mcolMessages))
+        frmSetup.Close()
+    End Sub
+
+    ''' <summary>
+    ''' A document made with the chart active (File›New strNew, then subType fills it) and saved: its grid's row 0, from
+    ''' column intFrom to intTo, as shown before Save and as shown once closed and opened again by strOpen (File›Open, or
+    ''' File›List and the list's row opened). A find window picks the first that it finds.
+    ''' </summary>
+    Private Function Reopened(ByVal frmPatient As Form, ByVal strNew As String, ByVal subType As Func(Of Form, Grid), _
+            ByVal strOpen As String, ByVal intFrom As Integer, ByVal intTo As Integer) As String()()
+        Activate(frmPatient)
+        Dim frmNew As Form = Menu(strNew)
+        Dim strMade() As String = Shown(subType(frmNew), 0, intFrom, intTo)
+        Assert.True(Save(frmNew), String.Join(" | ", mcolMessages))
+        frmNew.Close()
+        Dim frmOpen As Form = Menu(strOpen)
+        If TypeOf frmOpen Is Rxs Then
+            WaitFor(Function() Not Member(Of Timer)(frmOpen, "objTimer").Enabled)
+            Dim ctlList As Grid = Member(Of Grid)(frmOpen, "ctlGrid")
+            ctlList.Row = 0 : ctlList.Col = 0
+            GetType(Grid).GetMethod("OpenExecute", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(ctlList, Nothing)
+            WaitFor(Function() TypeOf mfrmMain.ActiveMdiChild Is Rx)
+            frmOpen = mfrmMain.ActiveMdiChild
+        End If
+        Dim ctlOpen As Control = If(TypeOf frmOpen Is Bill, Member(Of Control)(frmOpen, "Invoice"), If(TypeOf frmOpen Is Rx, Member(Of Control)(frmOpen, "Script"), frmOpen))
+        Return New String()() {strMade, Shown(Member(Of Grid)(ctlOpen, "ctlGrid"), 0, intFrom, intTo)}
+    End Function
+
+    <Fact>
+    Public Sub AReopenedBillPaymentAndRxShowWhatTheyShowedWhenMade()
+        Dim frmPatient As Form = Start("Doctwo", "mnuFileNewRx", "mnuFileListRx", "mnuFileNewSetupCodeDrug")
+        ' a procedure, a diagnosis and a drug typed into their setup windows
+        Setup("mnuFileNewSetupCodeProcedure", "txtCode", "P" & mstrRun, "txtDescription", "Visit " & mstrRun)
+        Setup("mnuFileNewSetupCodeDiagnosis", "txtCode", "D" & mstrRun, "txtDescription", "Cough " & mstrRun)
+        Setup("mnuFileNewSetupCodeDrug", "txtGeneric", "Amox" & mstrRun, "txtStrength", "250 mg", "txtForm", "Capsule", "txtRoute", "Oral")
+        ' and a SIG with its period, in the code editor that the SIG look up's New opens
+        HeroApplication.NewCode(New HeroControl.LookUpInfo With {.Name = "SIG", .CodeTable = "SIG", .DataSet = 23})
+        Dim frmSig As Form = mfrmMain.ActiveMdiChild
+        For Each strBoxAndText() As String In {New String() {"txtCode", "S" & mstrRun}, New String() {"txtDescription", "Three times a day"}, New String() {"txtData1", "8"}}
+            Find(Of TextBox)(frmSig, strBoxAndText(0)).Text = strBoxAndText(1)
+        Next
+        Assert.True(Save(frmSig), String.Join(" | ", mcolMessages))
+        frmSig.Close()
+        ' a find window, once it has searched: the drug looked for by its generic name, and the first row picked
+        mobjAnswer = Function(frmFind)
+                         If Member(Of Timer)(frmFind, "objTimer").Enabled Then Return False
+                         If TypeOf frmFind Is FindDrug Then
+                             Member(Of TextBox)(frmFind, "txtGeneric").Text = "Amox" & mstrRun
+                             Member(Of Button)(frmFind, "cmdFind").PerformClick()
+                         End If
+                         Member(Of Button)(frmFind, "cmdOK").PerformClick()
+                         Return True
+                     End Function
+
+        ' the bill: its procedure and diagnosis typed and looked up in the grid
+        Dim strBill()() As String = Reopened(frmPatient, "mnuFileNewBill",
+            Function(frmBill)
+                Dim ctlInvoice As Invoice = Member(Of Invoice)(frmBill, "Invoice")
+                Member(Of ComboBox)(ctlInvoice, "cboType").SelectedIndex = 2
+                Dim ctlGrid As Grid = Member(Of Grid)(ctlInvoice, "ctlGrid")
+                ctlGrid.RowCount = 1
+                ctlGrid(0, 0) = Today : ctlGrid(0, 3) = "A" : ctlGrid(0, 4) = "General" : ctlGrid(0, 7) = 1
+                Type(ctlGrid, 0, 1, "P" & mstrRun)
+                Type(ctlGrid, 0, 5, "D" & mstrRun)
+                WaitFor(Function() Len(ctlGrid(0, 2)) <> 0 And Len(ctlGrid(0, 6)) <> 0)
+                ctlGrid(0, 10) = 30D
+                Return ctlGrid
+            End Function, "mnuFileOpenBill", 1, 6)
+        Assert.Equal(New String() {"P" & mstrRun, "Visit " & mstrRun, "A", "General", "D" & mstrRun, "Cough " & mstrRun}, strBill(0))
+        Assert.Equal(strBill(0), strBill(1))
+
+        ' a payment applied by hand to the bill's item, picked in FindBillItem
+        Dim strPayment()() As String = Reopened(frmPatient, "mnuFileNewPayment",
+            Function(frmPayment)
+                Dim ctlGrid As Grid = Member(Of Grid)(frmPayment, "ctlGrid")
+                Member(Of CheckBox)(frmPayment, "chkManual").Checked = True
+                Member(Of HeroControl.AmtEditor)(frmPayment, "amtPaid").Value = 30D
+                ctlGrid.RowCount = 1
+                ctlGrid.Row = 0 : ctlGrid.Col = 0
+                ctlGrid.LookUpCode()
+                Return ctlGrid
+            End Function, "mnuFileOpenPayment", 2, 11)
+        Assert.Equal(New String() {"P" & mstrRun, "Visit " & mstrRun, "30.00", "0.00", "0.00", "0.00", "30.00", "30.00", "Doctwo" & mstrRun, "Ann"}, strPayment(0))
+        Assert.Equal(strPayment(0), strPayment(1))
+
+        ' a prescription of the drug, picked in FindDrug
+        Dim strRx()() As String = Reopened(frmPatient, "mnuFileNewRx",
+            Function(frmRx)
+                Dim ctlGrid As Grid = Member(Of Grid)(Member(Of Script)(frmRx, "Script"), "ctlGrid")
+                ctlGrid.RowCount = 1
+                ctlGrid(0, 0, False) = Today
+                ctlGrid.Row = 0 : ctlGrid.Col = 1
+                ctlGrid.LookUpCode()
+                Type(ctlGrid, 0, 9, "S" & mstrRun)
+                WaitFor(Function() Len(ctlGrid(0, 10)) <> 0)
+                Return ctlGrid
+            End Function, "mnuFileListRx", 2, 11)
+        Assert.Equal(New String() {"Amox" & mstrRun, "Amox" & mstrRun, "", "250 mg", "Capsule", "Oral", "0", "S" & mstrRun, "Three times a day", "8"}, strRx(0))
+        Assert.Equal(strRx(0), strRx(1))
     End Sub
 
 End Class

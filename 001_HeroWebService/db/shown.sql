@@ -1,0 +1,66 @@
+-- What a reopened bill, payment and prescription read back (issue 27), re-runnable: the rows the windows write hold
+-- codes and keys only (a bill item's fee and diagnosis code, a payment line's bill no., date and fee code, an Rx line's
+-- drug Seq and SIG code); what the window showed beside them when the record was made is kept with them as it is
+-- written, so the reads of InvoiceDataSet, PaymentDataSet and RxDataSet return it.
+
+-- a bill item's procedure and diagnosis (and a payment line's procedure): the description of its code
+CREATE OR REPLACE FUNCTION shownitemcode() RETURNS trigger AS $$
+BEGIN
+  NEW.description := COALESCE((SELECT description FROM code WHERE code.codetable = COALESCE(NEW.codetable, 'ONMOHMRI')
+    AND lower(code.code) = lower(NEW.code) AND NOT COALESCE(code.deleted, FALSE) LIMIT 1), NEW.description);
+  RETURN NEW;
+END
+$$ LANGUAGE plpgsql;
+CREATE OR REPLACE TRIGGER shownitemcode BEFORE INSERT OR UPDATE ON "itemfee" FOR EACH ROW
+  WHEN (NEW.invoiceitemid IS NOT NULL OR NEW.invoiceitemresultid IS NOT NULL) EXECUTE FUNCTION shownitemcode();
+CREATE OR REPLACE TRIGGER shownitemcode BEFORE INSERT OR UPDATE ON "itemdiagnosis" FOR EACH ROW WHEN (NEW.invoiceitemid IS NOT NULL)
+  EXECUTE FUNCTION shownitemcode();
+
+-- a payment line, once joined to the bill item it pays (invoiceitemresultlink): that item's amounts and its payor's name
+CREATE OR REPLACE FUNCTION shownpaymentline() RETURNS trigger AS $$
+DECLARE
+  v_itemid integer := (SELECT invoiceitemid FROM invoiceitemresult WHERE invoiceitemresultid = NEW.invoiceitemresultid);
+BEGIN
+  UPDATE invoiceitem c SET itembillamt = item.billamt, itempstamt = item.pstamt, itemgstamt = item.gstamt, itemadjustamt = item.adjustamt
+    FROM invoiceitem item WHERE item.invoiceitemid = v_itemid AND c.invoiceitemresultid = NEW.invoiceitemresultid;
+  DELETE FROM name WHERE invoiceitemresultid = NEW.invoiceitemresultid;
+  INSERT INTO name (invoiceitemresultid, firstname, lastname)
+    SELECT NEW.invoiceitemresultid, firstname, lastname FROM patientname WHERE invoiceitemid = v_itemid LIMIT 1;
+  RETURN NULL;
+END
+$$ LANGUAGE plpgsql;
+CREATE OR REPLACE TRIGGER shownpaymentline AFTER INSERT OR UPDATE ON "itemfee" FOR EACH ROW WHEN (NEW.invoiceitemresultid IS NOT NULL)
+  EXECUTE FUNCTION shownpaymentline();
+
+-- an Rx line's drug: the generic (its ingredients), strength, form and route of the drug of its Seq
+CREATE OR REPLACE FUNCTION shownrxdrug() RETURNS trigger AS $$
+DECLARE
+  v_drug record;
+BEGIN
+  SELECT (SELECT description FROM drugingredientlist i WHERE i.druggenericid = g.druggenericid ORDER BY i.drugingredientlistid DESC LIMIT 1) AS generic,
+      g.strength, (SELECT description FROM form f WHERE f.druggenericid = g.druggenericid LIMIT 1) AS form,
+      (SELECT description FROM route r WHERE r.druggenericid = g.druggenericid LIMIT 1) AS route
+    INTO v_drug FROM druggeneric g WHERE g.seq = NEW.seq AND g.rxitemid IS NULL AND NOT COALESCE(g.deleted, FALSE) LIMIT 1;
+  IF FOUND THEN
+    SELECT v_drug.generic, v_drug.strength, v_drug.form, v_drug.route INTO NEW.description, NEW.strength, NEW.form, NEW.route;
+  END IF;
+  RETURN NEW;
+END
+$$ LANGUAGE plpgsql;
+CREATE OR REPLACE TRIGGER shownrxdrug BEFORE INSERT OR UPDATE ON "druggeneric" FOR EACH ROW WHEN (NEW.rxitemid IS NOT NULL)
+  EXECUTE FUNCTION shownrxdrug();
+
+-- an Rx line's SIG: its description and period (Data1, hundredths of an hour)
+CREATE OR REPLACE FUNCTION shownrxsig() RETURNS trigger AS $$
+DECLARE
+  v_sig record;
+BEGIN
+  SELECT code.description, codecomplex.data1 INTO v_sig FROM code JOIN codecomplex ON codecomplex.codecomplexid = code.codecomplexid
+    WHERE code.codetable = NEW.codetable AND lower(code.code) = lower(NEW.code) AND NOT COALESCE(code.deleted, FALSE) LIMIT 1;
+  IF FOUND THEN
+    SELECT v_sig.description, v_sig.data1 INTO NEW.description, NEW.data1;
+  END IF;
+  RETURN NEW;
+END
+$$ LANGUAGE plpgsql;
+CREATE OR REPLACE TRIGGER shownrxsig BEFORE INSERT OR UPDATE ON "sig" FOR EACH ROW EXECUTE FUNCTION shownrxsig();
