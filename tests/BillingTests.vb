@@ -280,10 +280,15 @@ Public Class BillingTests
     Private Sub Pay(ByVal objPatient As PatientsDataSet, ByVal decAmt As Decimal, ByVal ParamArray decPaid() As Decimal)
         Dim objItems As InvoiceItemsDataSet = BillItems(objPatient.PatientIDs(0).Identifier)
         Dim frmPayment As Form = HeroApplication.LoadForm(New Payment, Nothing)
+        Dim ctlGrid As Grid = Member(Of Grid)(frmPayment, "ctlGrid")
+        ' shown as a user sees it before typing: the grid's first look up, which Manual off declines, has run
+        Dim dtmEnd As Date = Now.AddSeconds(5)
+        Do While Member(Of Timer)(ctlGrid, "objLookUpTimer").Enabled And Now < dtmEnd
+            Application.DoEvents()
+        Loop
         CType(frmPayment, HeroClass._Interface.IData).DataSet = objPatient
         Member(Of CheckBox)(frmPayment, "chkManual").Checked = True
         Member(Of HeroControl.AmtEditor)(frmPayment, "amtPaid").Value = decAmt
-        Dim ctlGrid As Grid = Member(Of Grid)(frmPayment, "ctlGrid")
         For Each objItem As InvoiceItemsDataSet.InvoiceItem In objItems.InvoiceItems
             ctlGrid.RowCount += 1
             ctlGrid(ctlGrid.RowCount - 1, 0, False) = objItem.GetInvoiceNos()(0).SiteInvoiceNo
