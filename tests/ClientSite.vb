@@ -44,6 +44,30 @@ Public Module ClientMembers
     End Function
 
     ''' <summary>
+    ''' Lets the windows work (timers, dialogs, replies) a while and until the condition holds (at most 30 seconds). Mono
+    ''' hands the paint of a window that is gone (an earlier test's) on and fails marking it; that is let go, as
+    ''' ClientStartTests.Pump does.
+    ''' </summary>
+    Public Sub WaitFor(ByVal objCondition As Func(Of Boolean))
+        Dim dtmEnd As Date = Now.AddSeconds(30)
+        Do
+            Threading.Thread.Sleep(20)
+            Try
+                System.Windows.Forms.Application.DoEvents()
+            Catch objException As ArgumentException When objException.Message = "Form must be MdiChild"
+            End Try
+        Loop Until objCondition() Or Now > dtmEnd
+    End Sub
+
+    ''' <summary>A main window command, and the window it opens once Mono has made it active.</summary>
+    Public Function Menu(ByVal frmMain As PelreNex.HeroApplication, ByVal strName As String) As System.Windows.Forms.Form
+        Dim frmActive As System.Windows.Forms.Form = frmMain.ActiveMdiChild
+        Member(Of System.Windows.Forms.MenuItem)(frmMain, strName).PerformClick()
+        WaitFor(Function() frmMain.ActiveMdiChild IsNot Nothing AndAlso frmMain.ActiveMdiChild IsNot frmActive)
+        Return frmMain.ActiveMdiChild
+    End Function
+
+    ''' <summary>
     ''' As Sub Main: the main window made and shown (Load reads the site from the server), its messages handled until the
     ''' licence check had the server's answer and timed the next one (at most a minute), so none comes to a closed window.
     ''' </summary>

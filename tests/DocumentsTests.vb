@@ -15,11 +15,11 @@ Public Class DocumentsTests
     Private ReadOnly mobjClientSite As ClientSite
     Private ReadOnly mstrRun As String = Guid.NewGuid.ToString("N").Substring(0, 8)
     Private ReadOnly mintSeat As Integer
-    Private ReadOnly mcolMessages As New List(Of String)
     Private mfrmMain As HeroApplication
-    ''' <summary>What a modal window other than a message box is given (see Watch); True when it was answered.</summary>
+    ''' <summary>What a modal window other than a message box is given; True when it was answered.</summary>
     Private mobjAnswer As Func(Of Form, Boolean) = Function(frmF) False
-    Private WithEvents mobjWatch As New Timer With {.Interval = 200}
+    Private ReadOnly mobjAnswers As New DialogAnswers(Function(frmF) mobjAnswer(frmF))
+    Private ReadOnly mcolMessages As List(Of String) = mobjAnswers.Messages
 
     ''' <summary>The seat an administrator grants (README); the windows at their default sizes.</summary>
     Public Sub New(ByVal objHost As ServerHost)
@@ -28,7 +28,6 @@ Public Class DocumentsTests
             Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Soldevo\HEROCMS\FormLayout\" & Proxy.User & "\" & strForm, False)
         Next
         mintSeat = ClientStartTests.Seat("INSERT INTO licence (""user"", machine) VALUES (@user, @machine) RETURNING licenceid")
-        mobjWatch.Start()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -38,32 +37,9 @@ Public Class DocumentsTests
             Next
             mfrmMain.Dispose()
         End If
-        mobjWatch.Dispose()
+        mobjAnswers.Dispose()
         ClientStartTests.Seat("DELETE FROM licence WHERE licenceid = @licenceid", mintSeat)
         mobjClientSite.Dispose()
-    End Sub
-
-    ''' <summary>A message box is read into mcolMessages and answered Yes (or OK); another modal window goes to mobjAnswer.</summary>
-    Private Sub mobjWatch_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles mobjWatch.Tick
-        For Each frmF As Form In Application.OpenForms.Cast(Of Form).ToArray
-            If frmF.GetType.Name = "MessageBoxForm" Then
-                mcolMessages.Add(CStr(frmF.GetType.GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(frmF)))
-                Dim btnYes As Button = frmF.Controls.OfType(Of Button).FirstOrDefault(Function(btnB) btnB.Text.Replace("&", "") = "Yes")
-                If btnYes Is Nothing Then btnYes = frmF.Controls.OfType(Of Button).FirstOrDefault(Function(btnB) btnB.Text.Replace("&", "") = "OK")
-                btnYes.PerformClick()
-            ElseIf frmF.Modal AndAlso mobjAnswer(frmF) Then
-                Exit For
-            End If
-        Next
-    End Sub
-
-    ''' <summary>Lets the windows work (timers, dialogs, replies) a while and until the condition holds (at most 30 seconds).</summary>
-    Private Shared Sub WaitFor(ByVal objCondition As Func(Of Boolean))
-        Dim dtmEnd As Date = Now.AddSeconds(30)
-        Do
-            Threading.Thread.Sleep(20)
-            Application.DoEvents()
-        Loop Until objCondition() Or Now > dtmEnd
     End Sub
 
     ''' <summary>The main window behind the gate, its working provider chosen, and a patient's chart typed and saved.</summary>
@@ -80,24 +56,11 @@ Public Class DocumentsTests
         WaitFor(Function() mfrmMain.ActiveMdiChild Is frmF)
     End Sub
 
-    ''' <summary>A main window command, and the window it opens once Mono has made it active.</summary>
-    Private Function Menu(ByVal strName As String) As Form
-        Dim frmActive As Form = mfrmMain.ActiveMdiChild
-        Member(Of MenuItem)(mfrmMain, strName).PerformClick()
-        WaitFor(Function() mfrmMain.ActiveMdiChild IsNot Nothing AndAlso mfrmMain.ActiveMdiChild IsNot frmActive)
-        Return mfrmMain.ActiveMdiChild
-    End Function
-
     ''' <summary>File›Save on a window: its changes written, and no message shown.</summary>
     Private Function Save(ByVal frmF As Form) As Boolean
         Dim intMessages As Integer = mcolMessages.Count
         Activate(frmF)
         Return HeroApplication.Save() And mcolMessages.Count = intMessages
-    End Function
-
-    ''' <summary>A control of a window by its name, in whichever of its panels it is.</summary>
-    Private Shared Function Find(Of T As Control)(ByVal ctlOwner As Control, ByVal strName As String) As T
-        Return CType(ctlOwner.Controls.Find(strName, True).Single, T)
     End Function
 
     ''' <summary>Text typed into a grid's cell, as its editor takes it (a code is then looked up, its description shown).</summary>
@@ -121,7 +84,7 @@ Public Class DocumentsTests
         Dim strPatient As String = "Docone" & mstrRun & ", Ann"
 
         ' File›New›Bill with the chart the active window: the bill is the patient's, and it is saved and closed
-        Dim frmBill As Bill = Assert.IsType(Of Bill)(Menu("mnuFileNewBill"))
+        Dim frmBill As Bill = Assert.IsType(Of Bill)(Menu(mfrmMain, "mnuFileNewBill"))
         Dim ctlInvoice As Invoice = Member(Of Invoice)(frmBill, "Invoice")
         Assert.StartsWith(strPatient, Member(Of Label)(ctlInvoice, "lblPatient").Text)
         Member(Of ComboBox)(ctlInvoice, "cboType").SelectedIndex = 2
@@ -134,7 +97,7 @@ Public Class DocumentsTests
 
         ' File›New›Rx, which the licence opens, with the chart active again
         Activate(frmPatient)
-        Dim frmRx As Rx = Assert.IsType(Of Rx)(Menu("mnuFileNewRx"))
+        Dim frmRx As Rx = Assert.IsType(Of Rx)(Menu(mfrmMain, "mnuFileNewRx"))
         Assert.StartsWith(strPatient, Member(Of Label)(Member(Of Script)(frmRx, "Script"), "lblPatient").Text)
         Assert.True(Save(frmRx), String.Join(" | ", mcolMessages))
         frmRx.Close()
@@ -142,29 +105,28 @@ Public Class DocumentsTests
         Assert.Empty(mcolMessages)
     End Sub
 
-    ''' <summary>A setup window from its File›New item, its boxes typed (name, text, ...), saved and closed.</summary>
-    Private Sub Setup(ByVal strMenu As String, ByVal ParamArray strBoxAndText() As String)
-        Dim frmSetup As Form = Menu(strMenu)
+    ''' <summary>A setup window as File›New opens it, its boxes typed (name, text, ...), saved and closed.</summary>
+    Private Sub Setup(ByVal frmSetup As Form, ByVal ParamArray strBoxAndText() As String)
         For intBox As Integer = 0 To strBoxAndText.Length - 1 Step 2
-            Find(Of TextBox)(frmSetup, strBoxAndText(intBox)).Text = strBoxAndText(intBox + 1)
+            DialogAnswers.Find(Of TextBox)(frmSetup, strBoxAndText(intBox)).Text = strBoxAndText(intBox + 1)
         Next
         Assert.True(Save(frmSetup), String.Join(" | ", mcolMessages))
         frmSetup.Close()
     End Sub
 
     ''' <summary>
-    ''' A document made with the chart active (File›New strNew, then subType fills it) and saved: its grid's row 0, from
+    ''' A document made with the chart active (File›New strNew, then objFill fills it) and saved: its grid's row 0, from
     ''' column intFrom to intTo, as shown before Save and as shown once closed and opened again by strOpen (File›Open, or
     ''' File›List and the list's row opened). A find window picks the first that it finds.
     ''' </summary>
-    Private Function Reopened(ByVal frmPatient As Form, ByVal strNew As String, ByVal subType As Func(Of Form, Grid), _
+    Private Function Reopened(ByVal frmPatient As Form, ByVal strNew As String, ByVal objFill As Func(Of Form, Grid), _
             ByVal strOpen As String, ByVal intFrom As Integer, ByVal intTo As Integer) As String()()
         Activate(frmPatient)
-        Dim frmNew As Form = Menu(strNew)
-        Dim strMade() As String = Shown(subType(frmNew), 0, intFrom, intTo)
+        Dim frmNew As Form = Menu(mfrmMain, strNew)
+        Dim strMade() As String = Shown(objFill(frmNew), 0, intFrom, intTo)
         Assert.True(Save(frmNew), String.Join(" | ", mcolMessages))
         frmNew.Close()
-        Dim frmOpen As Form = Menu(strOpen)
+        Dim frmOpen As Form = Menu(mfrmMain, strOpen)
         If TypeOf frmOpen Is Rxs Then
             WaitFor(Function() Not Member(Of Timer)(frmOpen, "objTimer").Enabled)
             Dim ctlList As Grid = Member(Of Grid)(frmOpen, "ctlGrid")
@@ -181,17 +143,12 @@ Public Class DocumentsTests
     Public Sub AReopenedBillPaymentAndRxShowWhatTheyShowedWhenMade()
         Dim frmPatient As Form = Start("Doctwo", "mnuFileNewRx", "mnuFileListRx", "mnuFileNewSetupCodeDrug")
         ' a procedure, a diagnosis and a drug typed into their setup windows
-        Setup("mnuFileNewSetupCodeProcedure", "txtCode", "P" & mstrRun, "txtDescription", "Visit " & mstrRun)
-        Setup("mnuFileNewSetupCodeDiagnosis", "txtCode", "D" & mstrRun, "txtDescription", "Cough " & mstrRun)
-        Setup("mnuFileNewSetupCodeDrug", "txtGeneric", "Amox" & mstrRun, "txtStrength", "250 mg", "txtForm", "Capsule", "txtRoute", "Oral")
+        Setup(Menu(mfrmMain, "mnuFileNewSetupCodeProcedure"), "txtCode", "P" & mstrRun, "txtDescription", "Visit " & mstrRun)
+        Setup(Menu(mfrmMain, "mnuFileNewSetupCodeDiagnosis"), "txtCode", "D" & mstrRun, "txtDescription", "Cough " & mstrRun)
+        Setup(Menu(mfrmMain, "mnuFileNewSetupCodeDrug"), "txtGeneric", "Amox" & mstrRun, "txtStrength", "250 mg", "txtForm", "Capsule", "txtRoute", "Oral")
         ' and a SIG with its period, in the code editor that the SIG look up's New opens
         HeroApplication.NewCode(New HeroControl.LookUpInfo With {.Name = "SIG", .CodeTable = "SIG", .DataSet = 23})
-        Dim frmSig As Form = mfrmMain.ActiveMdiChild
-        For Each strBoxAndText() As String In {New String() {"txtCode", "S" & mstrRun}, New String() {"txtDescription", "Three times a day"}, New String() {"txtData1", "8"}}
-            Find(Of TextBox)(frmSig, strBoxAndText(0)).Text = strBoxAndText(1)
-        Next
-        Assert.True(Save(frmSig), String.Join(" | ", mcolMessages))
-        frmSig.Close()
+        Setup(mfrmMain.ActiveMdiChild, "txtCode", "S" & mstrRun, "txtDescription", "Three times a day", "txtData1", "8")
         ' a find window, once it has searched: the drug looked for by its generic name, and the first row picked
         mobjAnswer = Function(frmFind)
                          If Member(Of Timer)(frmFind, "objTimer").Enabled Then Return False

@@ -58,27 +58,9 @@ Public Class SchedulingTests
     End Sub
 
     ''' <summary>A control or member of a window by its name (the designer's Friend WithEvents, a private field).</summary>
-    ''' <summary>
-    ''' Lets the windows work (timers, dialogs, replies) until the condition holds. Mono hands the paint of a window that
-    ''' is gone (an earlier test's) on and fails marking it; that is let go, as ClientStartTests.Pump does.
-    ''' </summary>
-    Private Shared Sub WaitFor(ByVal objCondition As Func(Of Boolean))
-        Dim dtmEnd As Date = Now.AddSeconds(30)
-        Do Until objCondition() Or Now > dtmEnd
-            Try
-                Application.DoEvents()
-            Catch objException As ArgumentException When objException.Message = "Form must be MdiChild"
-            End Try
-            Threading.Thread.Sleep(20)
-        Loop
-    End Sub
-
     ''' <summary>A main window command, and the window it opens once Mono has made it active.</summary>
     Private Function Menu(ByVal strName As String) As Form
-        Dim frmActive As Form = mfrmMain.ActiveMdiChild
-        Member(Of MenuItem)(mfrmMain, strName).PerformClick()
-        WaitFor(Function() mfrmMain.ActiveMdiChild IsNot Nothing AndAlso mfrmMain.ActiveMdiChild IsNot frmActive)
-        Return mfrmMain.ActiveMdiChild
+        Return ClientMembers.Menu(mfrmMain, strName)
     End Function
 
     ''' <summary>The record command Save on a window: its changes written, and no message shown.</summary>

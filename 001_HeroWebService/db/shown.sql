@@ -3,11 +3,18 @@
 -- drug Seq and SIG code); what the window showed beside them when the record was made is kept with them as it is
 -- written, so the reads of InvoiceDataSet, PaymentDataSet and RxDataSet return it.
 
--- a bill item's procedure and diagnosis (and a payment line's procedure): the description of its code
+-- a bill item's procedure and diagnosis (a payment line's procedure, an Rx line's SIG): the description of its code, and
+-- a SIG's period (Data1, hundredths of an hour) too
 CREATE OR REPLACE FUNCTION shownitemcode() RETURNS trigger AS $$
+DECLARE
+  v_code code%ROWTYPE;
 BEGIN
-  NEW.description := COALESCE((SELECT description FROM code WHERE code.codetable = COALESCE(NEW.codetable, 'ONMOHMRI')
-    AND lower(code.code) = lower(NEW.code) AND NOT COALESCE(code.deleted, FALSE) LIMIT 1), NEW.description);
+  SELECT * INTO v_code FROM code WHERE code.codetable = COALESCE(NEW.codetable, 'ONMOHMRI') AND lower(code.code) = lower(NEW.code)
+    AND NOT COALESCE(code.deleted, FALSE) LIMIT 1;
+  IF FOUND THEN
+    NEW.description := v_code.description;
+    IF TG_TABLE_NAME = 'sig' THEN NEW.data1 := (SELECT data1 FROM codecomplex WHERE codecomplexid = v_code.codecomplexid); END IF;
+  END IF;
   RETURN NEW;
 END
 $$ LANGUAGE plpgsql;
@@ -15,6 +22,7 @@ CREATE OR REPLACE TRIGGER shownitemcode BEFORE INSERT OR UPDATE ON "itemfee" FOR
   WHEN (NEW.invoiceitemid IS NOT NULL OR NEW.invoiceitemresultid IS NOT NULL) EXECUTE FUNCTION shownitemcode();
 CREATE OR REPLACE TRIGGER shownitemcode BEFORE INSERT OR UPDATE ON "itemdiagnosis" FOR EACH ROW WHEN (NEW.invoiceitemid IS NOT NULL)
   EXECUTE FUNCTION shownitemcode();
+CREATE OR REPLACE TRIGGER shownitemcode BEFORE INSERT OR UPDATE ON "sig" FOR EACH ROW EXECUTE FUNCTION shownitemcode();
 
 -- a payment line, once joined to the bill item it pays (invoiceitemresultlink): that item's amounts and its payor's name
 CREATE OR REPLACE FUNCTION shownpaymentline() RETURNS trigger AS $$
@@ -50,17 +58,3 @@ $$ LANGUAGE plpgsql;
 CREATE OR REPLACE TRIGGER shownrxdrug BEFORE INSERT OR UPDATE ON "druggeneric" FOR EACH ROW WHEN (NEW.rxitemid IS NOT NULL)
   EXECUTE FUNCTION shownrxdrug();
 
--- an Rx line's SIG: its description and period (Data1, hundredths of an hour)
-CREATE OR REPLACE FUNCTION shownrxsig() RETURNS trigger AS $$
-DECLARE
-  v_sig record;
-BEGIN
-  SELECT code.description, codecomplex.data1 INTO v_sig FROM code JOIN codecomplex ON codecomplex.codecomplexid = code.codecomplexid
-    WHERE code.codetable = NEW.codetable AND lower(code.code) = lower(NEW.code) AND NOT COALESCE(code.deleted, FALSE) LIMIT 1;
-  IF FOUND THEN
-    SELECT v_sig.description, v_sig.data1 INTO NEW.description, NEW.data1;
-  END IF;
-  RETURN NEW;
-END
-$$ LANGUAGE plpgsql;
-CREATE OR REPLACE TRIGGER shownrxsig BEFORE INSERT OR UPDATE ON "sig" FOR EACH ROW EXECUTE FUNCTION shownrxsig();
