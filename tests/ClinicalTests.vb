@@ -45,7 +45,7 @@ Public Class ClinicalTests
     End Sub
 
     Private Function Menu(ByVal strName As String) As Form
-        Return MenuWindow(mfrmMain, strName)
+        Return ClientMembers.Menu(mfrmMain, strName)
     End Function
 
     ''' <summary>File›Save on a window: its changes written, and no message shown.</summary>

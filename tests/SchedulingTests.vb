@@ -60,7 +60,7 @@ Public Class SchedulingTests
     ''' <summary>A control or member of a window by its name (the designer's Friend WithEvents, a private field).</summary>
     ''' <summary>A main window command, and the window it opens once Mono has made it active.</summary>
     Private Function Menu(ByVal strName As String) As Form
-        Return MenuWindow(mfrmMain, strName)
+        Return ClientMembers.Menu(mfrmMain, strName)
     End Function
 
     ''' <summary>The record command Save on a window: its changes written, and no message shown.</summary>
@@ -385,6 +385,7 @@ Public Class SchedulingTests
         Assert.Equal(2, intStep)
         Assert.Equal("Please specify a non-zero duration.", Assert.Single(mcolMessages))
         Assert.Equal(dtmDay.AddHours(9), frmAppointment._Date)
+        Assert.Equal(15, frmAppointment.Duration)
         Assert.StartsWith("Slot" & mstrRun & ", Dr", Member(Of Label)(frmAppointment, "lblProvider").Text)
         mcolMessages.Clear()
         Assert.True(Save(frmAppointment), String.Join(" | ", mcolMessages))
