@@ -148,8 +148,9 @@ Public Class BillingTests
     Public Sub ASavedBillGetsItsNumberAndOpensWithItsItemsAndTotal()
         Run(Sub(frmMain)
                 Dim objPatient As PatientsDataSet = Patient("Billone")
+                ' a Private bill, its second item without a suffix
                 Dim frmBill As Bill = NewBill(objPatient, 2, New Object() {1, "A001", 3, "A", 5, "250", 7, 1, 10, 30D}, _
-                                              New Object() {1, "A007", 3, "A", 7, 2, 10, 40D})
+                                              New Object() {1, "A007", 3, "", 7, 2, 10, 40D})
                 Dim strInvoiceNo As String = Text(Member(Of Invoice)(frmBill, "Invoice"), "lblInvoiceNo")
                 Assert.True(Val(strInvoiceNo) > 0, "no bill number: " & strInvoiceNo)
                 ' the open bill changed and saved again is the same bill
@@ -157,6 +158,9 @@ Public Class BillingTests
                 frmBill.Activate()
                 Assert.True(HeroApplication.Save(), "the bill was not saved again: " & String.Join(" | ", mcolMessages))
                 Assert.Equal(2, BillItems(objPatient.PatientIDs(0).Identifier).InvoiceItems.Count)
+                ' neither save nor the close asks to save the changes
+                frmBill.Close()
+                Assert.Empty(mcolMessages)
 
                 Dim ctlInvoice As Invoice = OpenBill(strInvoiceNo)
                 Assert.Equal(strInvoiceNo, Text(ctlInvoice, "lblInvoiceNo"))

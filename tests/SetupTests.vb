@@ -22,9 +22,10 @@ Public Class SetupTests
     Private ReadOnly mqueDialogs As New Queue(Of Action(Of Form))
     Private mfrmMain As HeroApplication
 
-    ''' <summary>The client's settings point at the test host.</summary>
+    ''' <summary>The client's settings point at the test host, the site's number set (README).</summary>
     Public Sub New(ByVal objHost As AdminHost)
         mobjClientSite = New ClientSite(objHost.Url)
+        mobjClientSite.SetValue("SiteNo", "1")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -160,10 +161,28 @@ Public Class SetupTests
                     ctlSecurity(0, 0) = "Reception" ' role type
                     ctlSecurity(0, 2) = "user" & strName & mstrRun
                     Assert.True(Save(frmProvider), String.Join(vbLf, mlstMessages))
-                    ' saved again from the same window: the same record
+                    ' saved again from the same window: the same record; closed, it asks nothing
                     SetText(frmProvider, "txtFirstName", "Anne")
                     Assert.True(Save(frmProvider), String.Join(vbLf, mlstMessages))
+                    frmProvider.Close()
+                    Assert.Empty(mlstMessages)
                 Next
+
+                ' File›Provider: the first search ("*") lists the site's providers; one found by name becomes the working one
+                Dim intAll As Integer
+                mqueDialogs.Enqueue(Sub(frmFind)
+                                        Dim dtmEnd As Date = Now.AddSeconds(10)
+                                        Do While Member(Of Timer)(frmFind, "objTimer").Enabled And Now < dtmEnd
+                                            Pump()
+                                        Loop
+                                        intAll = Find(Of Grid)(frmFind, "ctlGrid").RowCount
+                                        SetText(frmFind, "txtLastName", "Setup" & mstrRun & "B")
+                                        Find(Of Button)(frmFind, "cmdFind").PerformClick()
+                                        Find(Of Button)(frmFind, "cmdOK").PerformClick()
+                                    End Sub)
+                Member(Of MenuItem)(mfrmMain, "mnuFileProvider").PerformClick()
+                Assert.True(intAll >= 2, intAll & " providers")
+                Assert.Equal(strProviderNo & Asc("B"), HeroApplication.Provider.RoleIDs.Cast(Of ProviderDataSet.RoleID).Single.Identifier)
 
                 ' Open›Setup›Provider: found by name, opened with its tabs
                 Dim lstFound As New List(Of Integer)
@@ -237,7 +256,13 @@ Public Class SetupTests
                 frmSuperCode = Application.OpenForms.OfType(Of SuperCode).Last
                 SetText(frmSuperCode, "txtCode", "S" & mstrRun)
                 SetText(frmSuperCode, "txtDescription", "Setup super code")
+                ' an item without a suffix: saved, the window asks nothing at its close
+                Dim ctlItems As Grid = Find(Of Grid)(frmSuperCode, "ctlGrid")
+                ctlItems.RowCount = 1
+                ctlItems(0, 0) = "P" & mstrRun
+                ctlItems(0, 6) = 1
                 Assert.True(Save(frmSuperCode), String.Join(vbLf, mlstMessages))
+                frmSuperCode.Close()
                 Assert.Empty(mlstMessages)
             End Sub)
     End Sub

@@ -658,10 +658,11 @@ Partial Public Class HeroApplication
     End Sub
 
     ''' <summary>
-    ''' True when the text holds the searched text, in any case; an empty search matches all.
+    ''' True when the text holds the searched text, in any case, with "*" and "?" as wild cards as the find dialogs
+    ''' send them (the first search "*"); an empty search matches all.
     ''' </summary>
     Public Shared Function Match(ByVal strText As String, ByVal strSearch As String) As Boolean
-        Return Len(strSearch) = 0 OrElse InStr(1, strText, strSearch, CompareMethod.Text) > 0
+        Return LCase(strText) Like "*" & LCase(strSearch) & "*"
     End Function
 
     ''' <summary>

@@ -405,10 +405,10 @@ Partial Public Class Invoice
                     If objItemDataRow.ItemDate = CDate(Me.ctlGrid(intRow, 0)) Then
                         For Each objItemFeeDataRow In objItemDataRow.GetChildRows(objItemFeeRelation)
                             If objItemFeeDataRow.Code = CStr(Me.ctlGrid(intRow, 1)) Then
+                                ' An item with no suffix rows matches a row without a suffix.
+                                blnFind = Len(CStr(Me.ctlGrid(intRow, 3))) = 0
                                 For Each objItemSuffixDataRow In objItemDataRow.GetChildRows(objItemSuffixRelation)
-                                    ' blnFind takes the result for the last suffix row. An item
-                                    ' with no suffix rows never matches and is re-added as a new
-                                    ' item.
+                                    ' blnFind takes the result for the last suffix row.
                                     blnFind = objItemSuffixDataRow.Code = CStr(Me.ctlGrid(intRow, 3))
                                 Next
                             End If

@@ -359,7 +359,7 @@ Public Class Provider
             End If
 
             ' Only after every write succeeds do the edited rows become the current record.
-            objDataProcess.UnClean(mobjLoadDataSet, False)
+            objDataProcess.UnClean(mobjLoadDataSet)
             mobjDataSet = mobjLoadDataSet
             Notify(2, objDataSet, mobjDataSet)
             DisplayLabel()

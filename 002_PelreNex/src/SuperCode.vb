@@ -190,11 +190,11 @@ Public Class SuperCode
             If ValidRow(intRow) Then
                 blnFound = False
                 ' An existing item matches when its fee code and its suffix code both equal the
-                ' row's. An item with no suffix row never matches, so it stays Deleted and a new
-                ' item is added instead.
+                ' row's. An item with no suffix row matches a row without a suffix.
                 For Each objSuperCodeItem In objSuperCode.SuperCodeItems
                     For Each objItemFee In objSuperCodeItem.GetChildRows(drFees)
                         If objItemFee.Code = CStr(ctlGrid.Item(intRow, ColumnIndex.Fee)) Then
+                            blnFound = Len(CStr(ctlGrid.Item(intRow, ColumnIndex.Suffix))) = 0
                             For Each objItemSuffix In objSuperCodeItem.GetChildRows(drSuffix)
                                 ' Each suffix child overwrites the flag, so the last one decides
                                 ' the match.
