@@ -34,12 +34,12 @@ Public Class SetupTests
 
     ''' <summary>
     ''' As Sub Main: the main window is shown (its seat granted for the run) and the test runs once the licence check
-    ''' passed. A dialog that shows is handed to the next action queued for it; a message box is closed and its text kept.
+    ''' passed, behind the licence gate when strLicence names the flag and its menu items (ShowMainLicensed). A dialog that
+    ''' shows is handed to the next action queued for it; a message box is closed and its text kept.
     ''' </summary>
-    Private Sub Run(ByVal subTest As Action)
+    Private Sub Run(ByVal subTest As Action, ByVal ParamArray strLicence() As String)
         Dim objWatch As New Timer With {.Interval = 100}
         Dim blnBusy As Boolean
-        Dim dtmEnd As Date = Now.AddSeconds(60)
         AddHandler objWatch.Tick, Sub()
                                       For Each frmF As Form In Application.OpenForms.Cast(Of Form).ToArray
                                           If Not frmF.Modal Then Continue For
@@ -65,12 +65,7 @@ Public Class SetupTests
         Next
         Dim intLicenceId As Integer = ClientStartTests.Seat("INSERT INTO licence (""user"", machine) VALUES (@user, @machine) RETURNING licenceid")
         Try
-            mfrmMain = New HeroApplication
-            mfrmMain.Show()
-            Dim objLicenceTimer As Timer = Member(Of Timer)(mfrmMain, "objLicenceTimer")
-            Do Until objLicenceTimer.Enabled And objLicenceTimer.Interval = 30000 Or Now > dtmEnd
-                Pump()
-            Loop
+            mfrmMain = If(strLicence.Length, ShowMainLicensed(strLicence(0), strLicence.Skip(1).ToArray), ShowMain())
             subTest()
         Finally
             mfrmMain.Dispose()
@@ -222,6 +217,61 @@ Public Class SetupTests
                 Assert.Equal("Toronto", Find(Of Control)(frmOpen, "txtCity").Text)
                 Assert.Empty(mlstMessages)
             End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Drug favourites (licensed by IsCms): a drug of the master found in an Rx's drug look-up is inserted as a favourite of
+    ''' the Rx's provider, picked by name with its Provider button; the favourites list it.
+    ''' </summary>
+    <Fact>
+    Public Sub ADrugIsInsertedAsAFavouriteOfTheProviderPickedByName()
+        Run(Sub()
+                Dim frmProvider As Form = Menu("mnuFileNewSetupProvider")
+                SetText(frmProvider, "txtLastName", "Drug" & mstrRun)
+                SetText(frmProvider, "txtProviderNo", CStr(New Random().Next(100000, 999990)))
+                Dim ctlRoles As Grid = Find(Of Grid)(Find(Of Control)(frmProvider, "Demographic"), "ctlGrid")
+                ctlRoles.RowCount = 1
+                ctlRoles(0, 0) = "0000" ' group number
+                ctlRoles(0, 1) = "Provider" ' role type
+                Assert.True(Save(frmProvider), String.Join(vbLf, mlstMessages))
+                Dim frmDrug As Form = Menu("mnuFileNewSetupCodeDrug")
+                SetText(frmDrug, "txtGeneric", "Generic" & mstrRun)
+                SetText(frmDrug, "txtStrength", "5 mg")
+                Assert.True(Save(frmDrug), String.Join(vbLf, mlstMessages))
+
+                Dim frmRx As Form = Menu("mnuFileNewRx")
+                Dim lstFound As New List(Of Integer)
+                Pick("txtLastName", "Drug" & mstrRun, lstFound)
+                Find(Of Button)(frmRx, "cmdProvider").PerformClick()
+                Assert.Equal(1, lstFound.Single)
+                ' the drug look-up of the Rx's first item, its search run by its timer after each step: favourites off; the drug
+                ' found and inserted, favourites on; the favourites listed
+                Dim intFavourites As Integer = -1
+                mqueDialogs.Enqueue(Sub(frmFind)
+                                        If Find(Of CheckBox)(frmFind, "chkFavourite").Checked Then InvokeClick(Find(Of CheckBox)(frmFind, "chkFavourite"))
+                                    End Sub)
+                mqueDialogs.Enqueue(Sub(frmFind)
+                                        SetText(frmFind, "txtGeneric", "Generic" & mstrRun)
+                                        Find(Of Button)(frmFind, "cmdFind").PerformClick()
+                                        Find(Of Grid)(frmFind, "ctlGrid").Row = 0
+                                        Assert.True(Find(Of Button)(frmFind, "cmdInsert").Enabled)
+                                        Find(Of Button)(frmFind, "cmdInsert").PerformClick()
+                                        InvokeClick(Find(Of CheckBox)(frmFind, "chkFavourite"))
+                                    End Sub)
+                mqueDialogs.Enqueue(Sub(frmFind)
+                                        intFavourites = Find(Of Grid)(frmFind, "ctlGrid").RowCount
+                                        Find(Of Button)(frmFind, "cmdCancel").PerformClick()
+                                    End Sub)
+                Dim ctlScript As Script = Member(Of Script)(frmRx, "Script")
+                GetType(Script).GetMethod("ctlGrid_LookUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(ctlScript, New Object() {0, 1, False})
+                Assert.Equal(1, intFavourites)
+                Assert.Empty(mlstMessages)
+            End Sub, "mblnIsCms", "mnuFileNewSetupCodeDrug", "mnuFileNewRx")
+    End Sub
+
+    ''' <summary>A click on a control as the user gives it (a check box's Checked toggled, then its Click).</summary>
+    Private Shared Sub InvokeClick(ByVal ctlControl As Control)
+        GetType(Control).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(ctlControl, New Object() {EventArgs.Empty})
     End Sub
 
     ''' <summary>A code typed into the code editor that the menu item opened.</summary>

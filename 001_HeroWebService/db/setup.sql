@@ -63,6 +63,13 @@ CREATE TABLE IF NOT EXISTS "route" (
 ALTER TABLE "drugingredientlist" ADD IF NOT EXISTS "druggenericid" integer;
 ALTER TABLE "role" ADD IF NOT EXISTS "druggenericid" integer;
 ALTER TABLE "role" ADD IF NOT EXISTS "brandname" text;
+-- a provider's favourites (FindDrug reads its ProviderDataSet as DrugDataSet): the master drugs with a role of the
+-- provider's number, which the favourites Insert adds
+CREATE OR REPLACE FUNCTION providerdrugread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT DISTINCT role.druggenericid FROM role JOIN roleid ON roleid.roleid = role.roleid
+  WHERE role.druggenericid IS NOT NULL AND NOT COALESCE(role.deleted, FALSE)
+    AND roleid.identifier = ANY (CAST(xpath('//RoleID/Identifier/text()', p_in) AS text[]))
+$$ LANGUAGE sql STABLE;
 
 -- procedure fees (Fee, FeeDataSet 11), colour codes (CodeComplex, CodeComplexDataSet 23) and super codes
 -- (SuperCode, SuperCodeDataSet 29): each holds its own Code row

@@ -148,11 +148,12 @@ Partial Public Class DataProcess
                 objParents.Add(Tuple.Create(objRow, objRelation, objParent))
                 SqlAdd(objCommand, strNames, strValues, strParentKey, "integer", objKeys(objParent))
                 ' an Insert adds to a record found by its identifiers, but an identifier it has already is the same row
+                Dim strIdentifier As String = SqlIdentifier(objTable)
                 If objMatched.Contains(objParent) And mintOperation = HeroClass.Operation.Insert And intKey = 0 And _
-                    objTable.Columns.Contains("Identifier") AndAlso Not objRow.IsNull("Identifier") Then
+                    strIdentifier IsNot Nothing AndAlso Not objRow.IsNull(strIdentifier) Then
                   Dim objSame As New NpgsqlCommand("SELECT " & strTable & "id FROM " & SqlName(strTable) & " WHERE " & strParentKey & " = " & _
-                    objKeys(objParent) & " AND identifier = @identifier LIMIT 1", objConnection, objTransaction)
-                  objSame.Parameters.AddWithValue("identifier", CStr(objRow("Identifier")))
+                    objKeys(objParent) & " AND " & SqlName(strIdentifier) & " = @identifier LIMIT 1", objConnection, objTransaction)
+                  objSame.Parameters.AddWithValue("identifier", CStr(objRow(strIdentifier)))
                   intKey = CInt(If(objSame.ExecuteScalar(), 0))
                 End If
                 ' rows without a key of their own are written anew under a parent that is updated, as are the new rows
@@ -223,7 +224,8 @@ Partial Public Class DataProcess
 
   ''' <summary>
   ''' The key of the record that a root row without its key stands for: the one (not a copy under another record) whose
-  ''' &lt;Root&gt;ID or &lt;Root&gt;No rows (a provider's Role/RoleID rows) hold one of the row's identifiers; 0 for none.
+  ''' &lt;Root&gt;ID or &lt;Root&gt;No rows (a provider's Role/RoleID rows, a master drug's DINs) hold one of the row's
+  ''' identifiers; 0 for none.
   ''' </summary>
   Private Function SqlIdentity(ByVal objCommand As NpgsqlCommand, ByVal objRow As DataRow) As Integer
     Dim strRoot As String = LCase(objRow.Table.TableName)
@@ -239,11 +241,11 @@ Partial Public Class DataProcess
             If objRoleRelation.ChildTable.TableName = "RoleID" Then objIdentifiers.AddRange(objRole.GetChildRows(objRoleRelation))
           Next
         Next
-      ElseIf strTable = strRoot & "id" Or strTable = strRoot & "no" Then
+      ElseIf strTable = strRoot & "id" Or strTable = strRoot & "no" Or strRoot = "druggeneric" And strTable = "drugdin" Then
         objIdentifiers.AddRange(objRow.GetChildRows(objRelation))
       End If
       For Each objIdentifier As DataRow In objIdentifiers
-        Dim strColumn As String = IIf(objIdentifier.Table.Columns.Contains("Identifier"), "Identifier", "Site" & objRow.Table.TableName & "No")
+        Dim strColumn As String = If(SqlIdentifier(objIdentifier.Table), "Site" & objRow.Table.TableName & "No")
         If Not objIdentifier.Table.Columns.Contains(strColumn) OrElse objIdentifier.IsNull(strColumn) OrElse _
             Not CStr(objIdentifier(strColumn)) Like "*[A-Za-z0-9]*" Then Continue For
         Dim objFind As New NpgsqlCommand("SELECT t." & strRoot & "id FROM " & SqlName(strRoot) & " t JOIN " & strJoin & _
@@ -254,6 +256,13 @@ Partial Public Class DataProcess
       Next
     Next
     Return 0
+  End Function
+
+  ''' <summary>The column of an identifier row that holds the identifier (a drug's DIN its Din); Nothing for none.</summary>
+  Private Shared Function SqlIdentifier(ByVal objTable As DataTable) As String
+    If objTable.Columns.Contains("Identifier") Then Return "Identifier"
+    If objTable.Columns.Contains("Din") Then Return "Din"
+    Return Nothing
   End Function
 
   ''' <summary>The condition that a row of a table is a record of its own, not a copy that hangs under another record.</summary>
@@ -330,6 +339,11 @@ Partial Public Class DataProcess
         objStatus.Columns.Contains("Code") AndAlso SqlColumns(objConnection, strFunction & objStatus.Rows(0)("Code").ToString & "read()") IsNot Nothing Then
       strFunction &= LCase(objStatus.Rows(0)("Code").ToString)
     End If
+    ' the rows of another DataSet, without such a function, by one named for that DataSet: <DataSet><ModifyRead><RetDataSet>Read
+    ' (a provider's favourite drugs)
+    Dim strRetFunction As String = strFunction & LCase(Replace(objRetRoot.DataSet.DataSetName, "DataSet", ""))
+    If objInDS.DataSetName <> objRetRoot.DataSet.DataSetName AndAlso SqlColumns(objConnection, strFunction & "read()") Is Nothing AndAlso _
+        SqlColumns(objConnection, strRetFunction & "read()") IsNot Nothing Then strFunction = strRetFunction
     Dim objFunction As Dictionary(Of String, String) = SqlColumns(objConnection, strFunction & "read()")
     If objInDS.Tables(0).Rows.Count AndAlso objFunction IsNot Nothing Then
       Return SqlIds(SqlFunction(objConnection, objInDS, "SELECT * FROM " & strFunction & "read(CAST(@in AS xml), @filter, @siteno)" & _
