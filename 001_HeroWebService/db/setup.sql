@@ -112,6 +112,45 @@ CREATE TABLE IF NOT EXISTS "codecomplex" (
   "deleted" boolean
 );
 ALTER TABLE "code" ADD IF NOT EXISTS "codecomplexid" integer;
+-- the colours of the lists (Setup›Colour): a COLOR code for each colour that the program's Color(...) calls name, white
+-- (as a code that is missing gives) until the site sets it
+DO $$
+DECLARE v_code text[];
+BEGIN
+  FOREACH v_code SLICE 1 IN ARRAY ARRAY[
+    ['ALERT-ACT', 'Alert'], ['ALERT-INACT', 'Alert, inactive'], ['ALLERGY-MILD', 'Allergy, mild'],
+    ['ALLERGY-MOD', 'Allergy, moderate'], ['ALLERGY-SEVERE', 'Allergy, severe'], ['APPT-ACT', 'Appointment'],
+    ['APPT-INACT', 'Appointment, inactive'], ['APPT-HIGH', 'Appointment, high priority'],
+    ['APPTS-ARRIVED', 'Appointment, Arrived'], ['APPTS-CANCELLED', 'Appointment, Cancelled'],
+    ['APPTS-CLOSED', 'Appointment, Closed'], ['APPTS-CLOSED/N.', 'Appointment, Closed/N.S.'],
+    ['APPTS-COMPLETED', 'Appointment, Completed'], ['APPTS-CONFIRMED', 'Appointment, Confirmed'],
+    ['APPTS-EXAMINING', 'Appointment, Examining'], ['APPTS-NO SHOW', 'Appointment, No Show'],
+    ['APPTS-RESCHEDUL', 'Appointment, Reschedule'], ['APPTS-TO CONFIR', 'Appointment, To Confirm'],
+    ['ATT-LOW-ACT', 'Attachment, low'], ['ATT-LOW-INACT', 'Attachment, low, inactive'],
+    ['ATT-NORM-ACT', 'Attachment, normal'], ['ATT-NORM-INACT', 'Attachment, normal, inactive'],
+    ['ATT-HIGH-ACT', 'Attachment, high'], ['ATT-HIGH-INACT', 'Attachment, high, inactive'],
+    ['ATT-ABNOR-ACT', 'Attachment, abnormal'], ['ATT-ABNOR-INACT', 'Attachment, abnormal, inactive'],
+    ['BILL-HCP', 'Bill, HCP'], ['BILL-WSIB', 'Bill, WSIB'], ['BILL-PRIVATE', 'Bill, Private'],
+    ['BILL-INSURER', 'Bill, Insurer'], ['Encounter_ACT_', 'Encounter'], ['Encounter_INACT_', 'Encounter, inactive'],
+    ['LAB-ABNOR-ACT', 'Lab, abnormal'], ['LAB-ABNOR-INACT', 'Lab, abnormal, inactive'],
+    ['LAB-NORM-ACT', 'Lab, normal'], ['LAB-NORM-INACT', 'Lab, normal, inactive'], ['PROB-ACT', 'Problem'],
+    ['PROB-INACT', 'Problem, inactive'], ['PROB-MOH-ACT', 'Problem, fee code'],
+    ['PROB-MOH-INACT', 'Problem, fee code, inactive'], ['PROB-ICD9-ACT', 'Problem, ICD-9'],
+    ['PROB-ICD9-INACT', 'Problem, ICD-9, inactive'], ['PROB-UDF-ACT', 'Problem, user defined'],
+    ['PROB-UDF-INACT', 'Problem, user defined, inactive'], ['PROGRESS-ACT', 'Progress'],
+    ['PROGRESS-INACT', 'Progress, inactive'], ['RECALL-ACT', 'Recall'], ['RECALL-INACT', 'Recall, inactive'],
+    ['RECALL-OVER', 'Recall, overdue'], ['REFERRAL-ACT', 'Referral'], ['REFERRAL-INACT', 'Referral, inactive'],
+    ['REQ-ACT', 'Requisition'], ['REQ-INACT', 'Requisition, inactive'], ['RISK-ACT', 'Risk'],
+    ['RISK-INACT', 'Risk, inactive'], ['RX-ACT', 'Rx'], ['RX-INACT', 'Rx, inactive'], ['TASK-LOW-ACT', 'Task, low'],
+    ['TASK-LOW-INACT', 'Task, low, inactive'], ['TASK-NORM-ACT', 'Task, normal'],
+    ['TASK-NORM-INACT', 'Task, normal, inactive'], ['TASK-HIGH-ACT', 'Task, high'],
+    ['TASK-HIGH-INACT', 'Task, high, inactive']] LOOP
+    IF NOT EXISTS (SELECT 1 FROM code WHERE codetable = 'COLOR' AND code = v_code[1]) THEN
+      WITH c AS (INSERT INTO codecomplex (data1, data2, deleted) VALUES (0, -1, FALSE) RETURNING codecomplexid)
+      INSERT INTO code (code, codetable, description, deleted, codecomplexid) SELECT v_code[1], 'COLOR', v_code[2], FALSE, codecomplexid FROM c;
+    END IF;
+  END LOOP;
+END $$;
 CREATE TABLE IF NOT EXISTS "supercode" (
   supercodeid serial PRIMARY KEY,
   "deleted" boolean
