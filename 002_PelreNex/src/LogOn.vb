@@ -20,7 +20,10 @@ Public Class LogOn
             mblnUnlockSession = Value
             lblUserName.Enabled = Not Value
             txtUserName.Enabled = lblUserName.Enabled
+            ' the caption that the text brings takes no room from the controls
+            Dim objClientSize As Size = ClientSize
             Text = "HERO" & CStr(IIf(Value, " Unlock Session", " Log On"))
+            ClientSize = objClientSize
         End Set
     End Property
 #End Region
