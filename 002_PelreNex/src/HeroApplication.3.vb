@@ -29,7 +29,6 @@ Partial Public Class HeroApplication
 	<STAThread()> Public Shared Sub Main()
 		Dim frmMain As New HeroApplication
 		AddHandler Application.ThreadException, AddressOf frmMain.UnHandledException
-		Application.AddMessageFilter(New CaptionFit)
 		frmMain.mblnArgumentCrossLink = InStr(1, Command(), "CrossLink", CompareMethod.Text) > 0
 		Application.Run(frmMain)
 	End Sub

@@ -515,24 +515,6 @@ Partial Public Class HeroApplication
     End Function
 
     ''' <summary>
-    ''' The windows are laid out for a font of 13-pixel lines (AutoScaleBaseSize 5, 13): a label 13 pixels high (17 with a
-    ''' border), a command button 21, its caption inside a 4-pixel margin. A caption with no room for a whole line is not drawn at all (Mono,
-    ''' whose font needs taller lines), so a label or command button gets its caption's height before it first paints.
-    ''' </summary>
-    Friend Class CaptionFit
-        Implements IMessageFilter
-
-        Public Function PreFilterMessage(ByRef m As Message) As Boolean Implements IMessageFilter.PreFilterMessage
-            Dim ctlC As Control = If(m.Msg = &HF, Control.FromHandle(m.HWnd), Nothing) ' WM_PAINT
-            If (TypeOf ctlC Is Label Or TypeOf ctlC Is Button) AndAlso Len(ctlC.Text) <> 0 AndAlso Not ctlC.AutoSize AndAlso _
-                    ctlC.Dock = DockStyle.None Then
-                ctlC.Height = Math.Max(ctlC.Height, TextRenderer.MeasureText(ctlC.Text, ctlC.Font).Height + ctlC.Height - ctlC.ClientSize.Height + _
-                    If(TypeOf ctlC Is Button, 8, 0))
-            End If
-        End Function
-    End Class
-
-    ''' <summary>
     ''' True cancels: the user kept the window open, or its changes could not be saved.
     ''' </summary>
     Public Shared Function ClosingForm(ByVal frmF As Form) As Boolean
