@@ -260,6 +260,8 @@ Public Class SetupTests
                                     End Sub)
                 mqueDialogs.Enqueue(Sub(frmFind)
                                         intFavourites = Find(Of Grid)(frmFind, "ctlGrid").RowCount
+                                        ' off again: the look-up keeps the choice for the user's next search
+                                        InvokeClick(Find(Of CheckBox)(frmFind, "chkFavourite"))
                                         Find(Of Button)(frmFind, "cmdCancel").PerformClick()
                                     End Sub)
                 Dim ctlScript As Script = Member(Of Script)(frmRx, "Script")
