@@ -94,9 +94,14 @@ Public Class RecallsAdminTests
         Threading.Thread.Sleep(300)
         Dim objAudit As New AuditDataSet
         objAudit.ReadXml(strPathNFile)
+        Dim objFile As New Xml.XmlDocument
+        objFile.Load(strPathNFile)
         IO.File.Delete(strPathNFile)
-        ' the save's edit of its Demographic tab, with the record as it was written
-        Assert.Contains("""birthdate"":""1970-03-04", Assert.Single(objAudit.Audits).Message)
+        ' the save's edit of its Demographic tab: the patient as the save sent it (the CdsDataSet XML that Past EMR reads),
+        ' which the file holds as markup
+        Assert.Single(objAudit.Audits)
+        Assert.Equal(strLastName, objFile.SelectSingleNode("//Audit/Message/Patient/Name/LastName").InnerText)
+        Assert.StartsWith("1970-03-04", objFile.SelectSingleNode("//Audit/Message/Patient/BirthDate").InnerText)
         Assert.Equal(strGuid, Assert.Single(objAudit.Criterias).Identifier)
         Assert.Equal("Demographic", objAudit.Criterias(0).Tag)
         Assert.Empty(mobjAnswers.Messages)
@@ -110,7 +115,7 @@ Public Class RecallsAdminTests
     End Sub
 
     ''' <summary>SQL on the site's database (herocms) or the FMS's (herofms), as their administrators set them up; the first value back.</summary>
-    Private Shared Function Sql(ByVal strDataBase As String, ByVal strSql As String, ParamArray objValues() As Object) As Object
+    Friend Shared Function Sql(ByVal strDataBase As String, ByVal strSql As String, ParamArray objValues() As Object) As Object
         Using objConnection As New Npgsql.NpgsqlConnection("Host=localhost;Username=hero;Password=hero;Database=" & strDataBase), _
               objCommand As New Npgsql.NpgsqlCommand(strSql, objConnection)
             objConnection.Open()

@@ -44,30 +44,13 @@ CREATE OR REPLACE FUNCTION providerdemographicread(p_in xml, p_filter text, p_si
 $$ LANGUAGE sql STABLE;
 
 -- File›Audit›Edit (AuditDataSet 2007, ModifyRead Patient<Edit|Access><module>, Criteria Identifier the LocalGuid, Tag
--- the tab): each write of a patient leaves an edit audit of its Demographic tab, unless Setup's NoAuditPatient is set
+-- the tab) and File›Audit›Past EMR: the server (Process.AuditPatient) keeps each patient save as an edit audit of its
+-- Demographic tab, the message's CdsDataSet XML, unless Setup's NoAuditPatient is set
 ALTER TABLE "audit" ADD COLUMN IF NOT EXISTS "modifyread" text;
 ALTER TABLE "audit" ADD COLUMN IF NOT EXISTS "message" text;
-CREATE OR REPLACE FUNCTION patientaudit() RETURNS trigger AS $$
-DECLARE v_patientid integer; v_guid text; v_auditid integer;
-BEGIN
-  IF TG_TABLE_NAME = 'patient' THEN v_patientid := NEW.patientid;
-  ELSE
-    IF NEW.code IS DISTINCT FROM 'LocalGuid' THEN RETURN NULL; END IF;
-    SELECT patientid INTO v_patientid FROM patientid WHERE patientidid = NEW.patientidid;
-  END IF;
-  SELECT i.identifier INTO v_guid FROM patientid i JOIN patientidtype t ON t.patientidid = i.patientidid
-    WHERE i.patientid = v_patientid AND t.code = 'LocalGuid' LIMIT 1;
-  IF v_guid IS NULL OR EXISTS (SELECT 1 FROM config WHERE COALESCE(noauditpatient, FALSE)) THEN RETURN NULL; END IF;
-  INSERT INTO audit (datetime, modifyread, message) VALUES (localtimestamp, 'PatientEdit',
-    (SELECT row_to_json(p)::text FROM patient p WHERE p.patientid = v_patientid)) RETURNING auditid INTO v_auditid;
-  INSERT INTO criteria (auditid, identifier, tag) VALUES (v_auditid, v_guid, 'Demographic');
-  RETURN NULL;
-END
-$$ LANGUAGE plpgsql;
 DROP TRIGGER IF EXISTS patientaudit ON patient;
-CREATE TRIGGER patientaudit AFTER UPDATE ON patient FOR EACH ROW EXECUTE FUNCTION patientaudit();
 DROP TRIGGER IF EXISTS patientaudit ON patientidtype;
-CREATE TRIGGER patientaudit AFTER INSERT ON patientidtype FOR EACH ROW EXECUTE FUNCTION patientaudit();
+DROP FUNCTION IF EXISTS patientaudit();
 -- the audits of one kind (ModifyRead) of a record (Criteria Identifier) and tab (Tag) that File›Audit›Edit / Access ask for
 CREATE OR REPLACE FUNCTION auditread(p_in xml) RETURNS SETOF integer AS $$
   SELECT a.auditid FROM audit a JOIN criteria c ON c.auditid = a.auditid

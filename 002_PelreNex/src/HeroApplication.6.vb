@@ -493,6 +493,10 @@ Partial Public Class HeroApplication
                                         objRowRiskDomain = objCdsDataSet.RiskDomains.NewRiskDomain
                                         objRowRiskDomain.SetParentRow(objRowRisk)
                                         objCdsDataSet.RiskDomains.AddRiskDomain(objRowRiskDomain)
+                                    Else
+                                        ' A matched risk takes the audited user and domain into its own rows.
+                                        objRowRiskUser = objRowRisk.GetChildRows(objCdsDataSet.Risks.ChildRelations(1))(0)
+                                        objRowRiskDomain = objRowRisk.GetChildRows(objCdsDataSet.Risks.ChildRelations(2))(0)
                                     End If
                                     ' The edit date becomes the audit time, so a replayed row
                                     ' shows when the change was recorded, not when it was read.
@@ -547,6 +551,9 @@ Partial Public Class HeroApplication
                                         objRowAlertDomain = objCdsDataSet.AlertDomains.NewAlertDomain
                                         objRowAlertDomain.SetParentRow(objRowAlert)
                                         objCdsDataSet.AlertDomains.AddAlertDomain(objRowAlertDomain)
+                                    Else
+                                        objRowAlertUser = objRowAlert.GetChildRows(objCdsDataSet.Alerts.ChildRelations(1))(0)
+                                        objRowAlertDomain = objRowAlert.GetChildRows(objCdsDataSet.Alerts.ChildRelations(2))(0)
                                     End If
                                     objRowAlert.EditDate = objRowAudit.DateTime
                                     objRowAlert.BegDate = objRowAlertWk.BegDate

@@ -5,6 +5,7 @@ Namespace Global.HeroClass
   ''' </summary>
   Friend Enum DataSet
     Null = 0
+    Patient = 14
     Appointment = 16
     File = 28
     ConfigSite = 32

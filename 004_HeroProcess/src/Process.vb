@@ -186,6 +186,7 @@ Public Class Process
                 objDP.RetWarningNo = objInMessage.RetWarningNo
                 AuditWrite(objInMessage, objInDS)
                 objDP.Write(objInDS)
+                AuditPatient(objInMessage, objInDS)
                 objRetMessage.RetValue = objDP.RetValue
                 objRetMessage.RetWarning = objDP.RetWarning
                 objRetMessage.RetWarningNo = objDP.RetWarningNo
@@ -590,6 +591,21 @@ Public Class Process
       End Select
     End If
   End Sub
+  ''' <summary>
+  ''' A patient's save is an edit audit of its Demographic tab, unless Setup's NoAuditPatient is set: the message's
+  ''' CdsDataSet XML under the patient's LocalGuid, which File›Audit›Edit exports and Past EMR reads back.
+  ''' </summary>
+  Private Sub AuditPatient(ByVal objMessage As HeroClass.HeroMessage, ByVal objDS As DataSet)
+    If objMessage.InDataSet <> HeroClass.DataSet.Patient OrElse CBool(Me("NoAuditPatient")) Then Exit Sub
+    Dim objAuditDS As New HeroClass.AuditDataSet
+    For Each objPatientIDType As DataRow In objDS.Tables("PatientIDType").Select("Code = 'LocalGuid'")
+      Dim objAudit As HeroClass.AuditDataSet.Audit = objAuditDS.Audits.AddAudit(Now, "PatientEdit", objMessage.Data.InnerXml, False)
+      objAuditDS.Criterias.AddCriteria(objAudit, CStr(objPatientIDType.GetParentRow(objPatientIDType.Table.ParentRelations(0))("Identifier")), "Demographic")
+    Next
+    Dim objDP As New HeroClass.DataProcess
+    objDP.DataBaseName = mstrDataBaseName
+    objDP.Write(objAuditDS)
+  End Sub
   Private Sub AuditSub(ByVal objMessage As HeroClass.HeroMessage, ByVal objDS As DataSet, ByVal objDT As DataTable, ByVal objAudit As DataRow)
     objDT.Rows.Add(objAudit)
     objAudit.Item("DataSetText") = Mid(objDS.DataSetName, 1, InStr(objDS.DataSetName, "DataSet") - 1)
@@ -695,6 +711,7 @@ Public Class Process
           'cache configuration record
           Me("NoRasDisconnect") = objConfig.NoRasDisconnect
           Me("NoAuditRead") = objConfig.NoAuditRead
+          Me("NoAuditPatient") = objConfig.NoAuditPatient
         Next
 
         'get database synchronize record
