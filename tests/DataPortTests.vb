@@ -80,4 +80,19 @@ Public Class DataPortTests
         Assert.Equal("Before", Tab(frmPatient, "Alert").Item(0, 5))
     End Sub
 
+    <Fact>
+    Public Sub ReportLayoutSavedUnderACodeThatExistsUpdatesIt()
+        mfrmMain = ShowMainLicensed("mblnIsReport", "mnuFileNewSetupReport")
+        ' File›New›Setup›Report twice, the same name and context
+        For Each strDescription As String In {"First", "Second"}
+            Menu("mnuFileNewSetupReport")
+            Dim frmDesigner As Form = mfrmMain.ActiveMdiChild
+            Member(Of TextBox)(frmDesigner, "txtName").Text = mstrLastName
+            Member(Of TextBox)(frmDesigner, "txtDescription").Text = strDescription
+            Menu("mnuFileSaveAndClose")
+        Next
+        Assert.Empty(mobjAnswers.Messages)
+        Assert.Equal("Second", RecallsAdminTests.Sql("herocms", "SELECT string_agg(description, ',') FROM report WHERE code = @p0", mstrLastName))
+    End Sub
+
 End Class

@@ -417,6 +417,24 @@ Public Class OutputTests
     End Function
 
     <Fact>
+    Public Sub PrintBeforeAPrinterIsChosenGoesToTheDefaultPrinter()
+        Dim strPrinter() As String = FilePrinter()
+        Dim objKey As RegistryKey = PelreNex.HeroApplication.RegistryKey(mfrmMain)
+        Dim objOld() As Object = {objKey.GetValue("PrinterName"), objKey.GetValue("PrintCopies")}
+        objKey.DeleteValue("PrinterName", False) : objKey.DeleteValue("PrintCopies", False)
+        Try
+            Dim objRecord As Tuple(Of Form, String()) = PatientRecord()
+            IO.File.Delete(strPrinter(1))
+            Output(objRecord.Item1, "mnuFilePrint")
+            Assert.Contains(mstrLastName, PostScriptText(WaitForFile(strPrinter(1))))
+        Finally
+            If objOld(0) IsNot Nothing Then objKey.SetValue("PrinterName", objOld(0))
+            If objOld(1) IsNot Nothing Then objKey.SetValue("PrintCopies", objOld(1))
+        End Try
+        Assert.Empty(mobjAnswers.Messages)
+    End Sub
+
+    <Fact>
     Public Sub PrintSendsTheRecordsToThePrinterAndCopiesChosenInPrinterSetup()
         Dim strPrinter() As String = FilePrinter()
         Dim objKey As RegistryKey = PelreNex.HeroApplication.RegistryKey(mfrmMain)

@@ -55,3 +55,19 @@ FROM (VALUES
    '</Section></Sections></Report>')
 ) AS v (code, context, datasettype, daterange, description, xmltext)
 WHERE NOT EXISTS (SELECT 1 FROM report WHERE report.code = v.code AND report.context = v.context);
+
+-- a layout saved under the code and context of one that exists (Setup›Report, a new Designer) is that layout again: it
+-- takes the place and key of the one there, so the report runner finds one layout of a code and context
+CREATE OR REPLACE FUNCTION reportsame() RETURNS trigger AS $$
+DECLARE v_reportid integer;
+BEGIN
+  SELECT min(reportid) INTO v_reportid FROM report WHERE lower(code) = lower(NEW.code) AND lower(context) = lower(NEW.context);
+  IF v_reportid IS NOT NULL THEN
+    DELETE FROM report WHERE lower(code) = lower(NEW.code) AND lower(context) = lower(NEW.context);
+    NEW.reportid := v_reportid;
+  END IF;
+  RETURN NEW;
+END
+$$ LANGUAGE plpgsql;
+DROP TRIGGER IF EXISTS reportsame ON report;
+CREATE TRIGGER reportsame BEFORE INSERT ON report FOR EACH ROW EXECUTE FUNCTION reportsame();

@@ -282,7 +282,7 @@ Partial Class Designer
         Me.tlbARToolbox.Appearance = System.Windows.Forms.ToolBarAppearance.Flat
         Me.tlbARToolbox.Buttons.AddRange(New System.Windows.Forms.ToolBarButton() {Me.tbbPointer, Me.tbbLabel, Me.tbbTextBox, Me.tbbCheckBox, Me.tbbPicture, Me.tbbShape, Me.tbbLine, Me.tbbRichTextBox, Me.tbbSubreport, Me.tbbPageBreak, Me.tbbChartControl})
         Me.tlbARToolbox.Divider = False
-        Me.tlbARToolbox.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.tlbARToolbox.Dock = System.Windows.Forms.DockStyle.Top
         Me.tlbARToolbox.DropDownArrows = True
         Me.tlbARToolbox.ImageList = Me.Imgtoolbox
         Me.tlbARToolbox.Location = New System.Drawing.Point(0, 16)
@@ -940,7 +940,7 @@ Partial Class Designer
         '
         Me.tlbReport.Appearance = System.Windows.Forms.ToolBarAppearance.Flat
         Me.tlbReport.Buttons.AddRange(New System.Windows.Forms.ToolBarButton() {Me.tbbViewGrid, Me.tbbReorderGroups, Me.tbbLine8, Me.tbbEditScript, Me.tbbLine9, Me.tbbBold, Me.tbbItalic, Me.tbbUnderline, Me.tbbLine10, Me.tbbAlignLeft, Me.tbbCenter, Me.tbbAlignRight, Me.tbbJustify, Me.tbbLine11, Me.tbbBullets, Me.tbbDecreaseIndent, Me.tbbIncreaseIndent, Me.btnSeparator0, Me.btnReportSettings})
-        Me.tlbReport.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.tlbReport.Dock = System.Windows.Forms.DockStyle.Top
         Me.tlbReport.DropDownArrows = True
         Me.tlbReport.ImageList = Me.ImgReport
         Me.tlbReport.Location = New System.Drawing.Point(363, 0)

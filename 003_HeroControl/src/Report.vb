@@ -368,9 +368,10 @@ Public Class Report
             ' Output happens only after Run, once the document has its pages.
             Select Case intPrintType
                 Case 2
-                    CType(objActiveReport.Document.Printer, System.Drawing.Printing.PrintDocument).PrinterSettings.PrinterName = strPrinterName
+                    ' No printer chosen yet (File›Printer Setup) leaves the default printer and its one copy.
+                    If Len(strPrinterName) Then CType(objActiveReport.Document.Printer, System.Drawing.Printing.PrintDocument).PrinterSettings.PrinterName = strPrinterName
                     ' A copy count above 32767 overflows Int16 and ends in the error message box.
-                    CType(objActiveReport.Document.Printer, System.Drawing.Printing.PrintDocument).PrinterSettings.Copies = CType(intPrintCopies, System.Int16)
+                    If intPrintCopies > 0 Then CType(objActiveReport.Document.Printer, System.Drawing.Printing.PrintDocument).PrinterSettings.Copies = CType(intPrintCopies, System.Int16)
                     objActiveReport.Document.Print(False, False, True)
                 Case 0, 4, 9
                     objPdfExport = New DataDynamics.ActiveReports.Export.Pdf.PdfExport
