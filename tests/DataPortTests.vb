@@ -54,6 +54,84 @@ Public Class DataPortTests
         End With
     End Sub
 
+    ''' <summary>Mono's folder dialog given the folder, then OK.</summary>
+    Private Shared Function Folder(ByVal frmForm As Form, ByVal strFolder As String) As Boolean
+        Dim objTree As Control = DialogAnswers.Descendants(frmForm).FirstOrDefault(Function(c) c.GetType.Name = "FolderBrowserTreeView")
+        If objTree Is Nothing Then Return False
+        Dim objDialog As Object = objTree.GetType.GetField("parentDialog", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(objTree)
+        GetType(FolderBrowserDialog).GetField("selectedPath", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(objDialog, strFolder)
+        frmForm.DialogResult = DialogResult.OK
+        Return True
+    End Function
+
+    <Fact>
+    Public Sub ExportedPatientImportsAgainFromTheOntarioMdForm()
+        mfrmMain = ShowMainLicensed("mblnIsCms", "mnuFileDataPort")
+        ' the FMS's answer for a site with the FHN licence too, which offers the OntarioMD form
+        GetType(PelreNex.HeroApplication).GetField("mblnIsFhn", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(mfrmMain, True)
+        SetWorkingProvider(mfrmMain, mstrRun)
+        Dim frmPatient As Form = TypeNewPatient(mfrmMain, mstrLastName)
+        Dim ctlDemographic As Object = Member(Of Object)(frmPatient, "Demographic")
+        Member(Of TextBox)(ctlDemographic, "txtAddress1").Text = "1 Main St"
+        Member(Of TextBox)(ctlDemographic, "txtCity").Text = "Toronto"
+        Member(Of TextBox)(ctlDemographic, "txtArea1").Text = "416"
+        Member(Of TextBox)(ctlDemographic, "txtPrefix1").Text = "555"
+        Member(Of TextBox)(ctlDemographic, "txtSuffix1").Text = "0199"
+        Dim ctlRisk As PelreNex.Grid = Tab(frmPatient, "Risk")
+        ctlRisk.Col = 0 : ctlRisk.Row = 0
+        ctlRisk.Item(0, 0) = "SMOKER" : ctlRisk.Item(0, 1) = "Smoker" : ctlRisk.Item(0, 3) = #1/2/2000# : ctlRisk.Item(0, 6) = "A pack a day"
+        Save(frmPatient)
+
+        ' File›Data Port›Export: Yes to the OntarioMD form, the query of the patient's last name, a new folder
+        Dim strFolder As String = IO.Path.Combine(IO.Path.GetTempPath(), mstrLastName)
+        IO.Directory.CreateDirectory(strFolder)
+        mobjAnswer = Function(frmForm)
+                         If TypeOf frmForm Is PelreNex.Query Then
+                             Member(Of Button)(frmForm, "cmdClear").PerformClick()
+                             Dim trvMain As TreeView = Member(Of TreeView)(frmForm, "trvMain")
+                             trvMain.SelectedNode = trvMain.Nodes(0).Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "Name").Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "LastName")
+                             Member(Of TextBox)(frmForm, "txtString").Text = mstrLastName
+                             Member(Of Button)(frmForm, "cmdInclude").PerformClick()
+                             Member(Of Button)(frmForm, "cmdOK").PerformClick()
+                             Return True
+                         End If
+                         Return Folder(frmForm, strFolder)
+                     End Function
+        ' the stylesheets beside the program that runs, as beside PelreNex.exe (here the test runner's folder)
+        Dim strCopies As String() = (From strName In {"HEROToOmdCds.xslt", "OmdCdsToHEROCds.xslt"}
+                                     Let strCopy = IO.Path.Combine(Application.StartupPath, strName)
+                                     Where Not IO.File.Exists(strCopy) Select strCopy).ToArray()
+        For Each strCopy As String In strCopies
+            IO.File.Copy(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, IO.Path.GetFileName(strCopy)), strCopy)
+        Next
+        Try
+            Menu("mnuFileDataPortExport")
+            Dim strFile As String = Assert.Single(IO.Directory.GetFiles(strFolder, "*.xml"))
+            Dim objExport As New Xml.XmlDocument
+            objExport.Load(strFile)
+            Dim objNames As New Xml.XmlNamespaceManager(objExport.NameTable)
+            objNames.AddNamespace("cds", "cds") : objNames.AddNamespace("cdsd", "cds_dt")
+            Assert.Equal(mstrLastName, objExport.SelectSingleNode("//cds:Demographics/cds:Names/cdsd:LegalName/cdsd:LastName/cdsd:Part", objNames).InnerText)
+            Assert.Equal("1970-03-04", objExport.SelectSingleNode("//cds:DateOfBirth", objNames).InnerText)
+            Assert.Equal("4165550199", objExport.SelectSingleNode("//cds:PhoneNumber/cdsd:phoneNumber", objNames).InnerText)
+            Assert.Equal("Smoker", objExport.SelectSingleNode("//cds:RiskFactors/cds:RiskFactor", objNames).InnerText)
+            Assert.Contains("Total patients files extracted: 1", IO.File.ReadAllText(IO.Path.Combine(strFolder, "ReadMe.txt")))
+
+            ' File›Data Port›Import of that folder: a second patient of the name, address, phone and risk factor, with the file
+            Menu("mnuFileDataPortImport")
+            Assert.Empty(mobjAnswers.Messages.Where(Function(strMessage) Not strMessage.EndsWith("?")))
+            Assert.Equal(2L, RecallsAdminTests.Sql("herocms", "SELECT count(*) FROM name n JOIN patient p ON p.patientid = n.patientid " & _
+                "JOIN address a ON a.patientid = p.patientid JOIN phoneno t ON t.patientid = p.patientid JOIN risk r ON r.patientid = p.patientid " & _
+                "JOIN risktype y ON y.riskid = r.riskid WHERE n.lastname = @p0 AND a.city = 'Toronto' AND t.areacode = 416 AND t.phoneno = 5550199 " & _
+                "AND p.birthdate = '1970-03-04' AND y.code = 'SMOKER' AND r.notes = 'A pack a day'", mstrLastName))
+            Assert.Equal(1L, RecallsAdminTests.Sql("herocms", "SELECT count(*) FROM omdcds o JOIN name n ON n.patientid = o.patientid " & _
+                "WHERE n.lastname = @p0 AND o.xmltext LIKE '%' || @p0 || '%'", mstrLastName))
+        Finally
+            IO.Directory.Delete(strFolder, True)
+            Array.ForEach(strCopies, AddressOf IO.File.Delete)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub PastEmrShowsTheAlertsAsTheyWereSavedAtTheTimeChosen()
         mfrmMain = ShowMainLicensed("mblnIsCms", "mnuFileAuditPastEmr")
