@@ -69,6 +69,14 @@ Public Module ClientMembers
         Next
     End Function
 
+    ''' <summary>A menu command of the main window, which Load (by the licence or the user's role) has enabled.</summary>
+    Public Sub ClickMenu(ByVal frmMain As PelreNex.HeroApplication, ByVal strName As String)
+        Dim mnuItem As System.Windows.Forms.MenuItem = Member(Of System.Windows.Forms.MenuItem)(frmMain, strName)
+        Assert.True(mnuItem.Enabled, strName & " is not enabled")
+        mnuItem.PerformClick()
+        System.Windows.Forms.Application.DoEvents()
+    End Sub
+
     ''' <summary>File›New›Patient of the main window, with the names, sex F and birth date 1970-03-04 typed.</summary>
     Public Function TypeNewPatient(ByVal frmMain As PelreNex.HeroApplication, ByVal strLastName As String, _
             Optional ByVal strFirstName As String = "Ann") As System.Windows.Forms.Form

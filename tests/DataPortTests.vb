@@ -33,14 +33,6 @@ Public Class DataPortTests
         mobjClientSite.Dispose()
     End Sub
 
-    ''' <summary>A File menu command, which the licence (or the administrator's role) has enabled.</summary>
-    Private Sub Menu(ByVal strName As String)
-        Dim mnuItem As MenuItem = Member(Of MenuItem)(mfrmMain, strName)
-        Assert.True(mnuItem.Enabled, strName & " is not enabled")
-        mnuItem.PerformClick()
-        Application.DoEvents()
-    End Sub
-
     ''' <summary>The grid of a chart tab (Alert, Risk ...), the tab chosen.</summary>
     Private Shared Function Tab(ByVal frmPatient As Form, ByVal strTab As String) As PelreNex.Grid
         Member(Of TabControl)(frmPatient, "tabControl").SelectedTab = Member(Of TabPage)(frmPatient, "tab" & strTab)
@@ -82,7 +74,7 @@ Public Class DataPortTests
         ctlRisk.Item(0, 0) = "SMOKER" : ctlRisk.Item(0, 1) = "Smoker" : ctlRisk.Item(0, 3) = #1/2/2000# : ctlRisk.Item(0, 6) = "A pack a day"
         Save(frmPatient)
 
-        ' File›Data Port›Export: Yes to the OntarioMD form, the query of the patient's last name, a new folder
+        ' File›Data Port›Export: Yes to the OntarioMD form, the query of the patient's last name, a folder made for it
         Dim strFolder As String = IO.Path.Combine(IO.Path.GetTempPath(), mstrLastName)
         IO.Directory.CreateDirectory(strFolder)
         mobjAnswer = Function(frmForm)
@@ -105,7 +97,7 @@ Public Class DataPortTests
             IO.File.Copy(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, IO.Path.GetFileName(strCopy)), strCopy)
         Next
         Try
-            Menu("mnuFileDataPortExport")
+            ClickMenu(mfrmMain, "mnuFileDataPortExport")
             Dim strFile As String = Assert.Single(IO.Directory.GetFiles(strFolder, "*.xml"))
             Dim objExport As New Xml.XmlDocument
             objExport.Load(strFile)
@@ -118,7 +110,7 @@ Public Class DataPortTests
             Assert.Contains("Total patients files extracted: 1", IO.File.ReadAllText(IO.Path.Combine(strFolder, "ReadMe.txt")))
 
             ' File›Data Port›Import of that folder: a second patient of the name, address, phone and risk factor, with the file
-            Menu("mnuFileDataPortImport")
+            ClickMenu(mfrmMain, "mnuFileDataPortImport")
             Assert.Empty(mobjAnswers.Messages.Where(Function(strMessage) Not strMessage.EndsWith("?")))
             Assert.Equal(2L, RecallsAdminTests.Sql("herocms", "SELECT count(*) FROM name n JOIN patient p ON p.patientid = n.patientid " & _
                 "JOIN address a ON a.patientid = p.patientid JOIN phoneno t ON t.patientid = p.patientid JOIN risk r ON r.patientid = p.patientid " & _
@@ -153,7 +145,7 @@ Public Class DataPortTests
                          Member(Of Button)(frmForm, "cmdOK").PerformClick()
                          Return True
                      End Function
-        Menu("mnuFileAuditPastEmr")
+        ClickMenu(mfrmMain, "mnuFileAuditPastEmr")
         Assert.Empty(mobjAnswers.Messages)
         Assert.Equal("Before", Tab(frmPatient, "Alert").Item(0, 5))
     End Sub
@@ -163,11 +155,11 @@ Public Class DataPortTests
         mfrmMain = ShowMainLicensed("mblnIsReport", "mnuFileNewSetupReport")
         ' File›New›Setup›Report twice, the same name and context
         For Each strDescription As String In {"First", "Second"}
-            Menu("mnuFileNewSetupReport")
+            ClickMenu(mfrmMain, "mnuFileNewSetupReport")
             Dim frmDesigner As Form = mfrmMain.ActiveMdiChild
             Member(Of TextBox)(frmDesigner, "txtName").Text = mstrLastName
             Member(Of TextBox)(frmDesigner, "txtDescription").Text = strDescription
-            Menu("mnuFileSaveAndClose")
+            ClickMenu(mfrmMain, "mnuFileSaveAndClose")
         Next
         Assert.Empty(mobjAnswers.Messages)
         Assert.Equal("Second", RecallsAdminTests.Sql("herocms", "SELECT string_agg(description, ',') FROM report WHERE code = @p0", mstrLastName))

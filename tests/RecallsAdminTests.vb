@@ -63,10 +63,7 @@ Public Class RecallsAdminTests
 
     ''' <summary>A File menu command, which the administrator's main window has enabled.</summary>
     Private Sub Menu(ByVal strName As String)
-        Dim mnuItem As MenuItem = Member(Of MenuItem)(mfrmMain, strName)
-        Assert.True(mnuItem.Enabled, strName & " is not enabled")
-        mnuItem.PerformClick()
-        Application.DoEvents()
+        ClickMenu(mfrmMain, strName)
     End Sub
 
     <Fact>
