@@ -63,10 +63,7 @@ Public Class RecallsAdminTests
 
     ''' <summary>A File menu command, which the administrator's main window has enabled.</summary>
     Private Sub Menu(ByVal strName As String)
-        Dim mnuItem As MenuItem = Member(Of MenuItem)(mfrmMain, strName)
-        Assert.True(mnuItem.Enabled, strName & " is not enabled")
-        mnuItem.PerformClick()
-        Application.DoEvents()
+        ClickMenu(mfrmMain, strName)
     End Sub
 
     <Fact>
@@ -94,9 +91,14 @@ Public Class RecallsAdminTests
         Threading.Thread.Sleep(300)
         Dim objAudit As New AuditDataSet
         objAudit.ReadXml(strPathNFile)
+        Dim objFile As New Xml.XmlDocument
+        objFile.Load(strPathNFile)
         IO.File.Delete(strPathNFile)
-        ' the save's edit of its Demographic tab, with the record as it was written
-        Assert.Contains("""birthdate"":""1970-03-04", Assert.Single(objAudit.Audits).Message)
+        ' the save's edit of its Demographic tab: the patient as the save sent it (the CdsDataSet XML that Past EMR reads),
+        ' which the file holds as markup
+        Assert.Single(objAudit.Audits)
+        Assert.Equal(strLastName, objFile.SelectSingleNode("//Audit/Message/Patient/Name/LastName").InnerText)
+        Assert.StartsWith("1970-03-04", objFile.SelectSingleNode("//Audit/Message/Patient/BirthDate").InnerText)
         Assert.Equal(strGuid, Assert.Single(objAudit.Criterias).Identifier)
         Assert.Equal("Demographic", objAudit.Criterias(0).Tag)
         Assert.Empty(mobjAnswers.Messages)
