@@ -235,6 +235,9 @@ Public Class Process
             Else
               objRetMessage.Data = objDP.Read(objInDS, objRetDS, , 0 - mintUtcOffSet)
             End If
+            If objInMessage.RetDataSet = HeroClass.DataSetType.Code AndAlso Users.Read(objInDS, objRetDS) Then
+              objRetMessage.Data = New Xml.XmlDataDocument(objRetDS.Copy)
+            End If
             If objInMessage.RetDataSet = HeroClass.DataSet.Synchronize Then
               'return server version and date to client
               For Each objSynchronize As HeroClass.SynchronizeDataSet.Synchronize In CType(objRetDS, HeroClass.SynchronizeDataSet).Synchronizes

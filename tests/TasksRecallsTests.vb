@@ -1,0 +1,103 @@
+Imports System.Windows.Forms
+Imports HeroClass
+Imports PelreNex
+
+''' <summary>
+''' The licensed jobs of tasks, recalls and the query builder, each from a main window behind its licence (ShowMainLicensed)
+''' on a site whose group HERO Administrators holds the test's user (AdminHost): a task assigned to a user of the site,
+''' the recalls of a provider's rostered patients, and a query of the provider's patients.
+''' </summary>
+Public Class TasksRecallsTests
+    Implements IClassFixture(Of AdminHost), IDisposable
+
+    Private ReadOnly mobjClientSite As ClientSite
+    Private ReadOnly mintSeat As Integer
+    Private ReadOnly mobjAnswers As DialogAnswers
+    Private mobjAnswer As Func(Of Form, Boolean)
+    Private mfrmMain As HeroApplication
+    ' a provider's billing number and a last name of this run alone
+    Private ReadOnly mstrNo As String = CStr(New Random().Next(100000, 999999))
+    Private ReadOnly mstrName As String = "Roster" & Guid.NewGuid.ToString("N").Substring(0, 10)
+
+    Public Sub New(ByVal objHost As AdminHost)
+        mobjClientSite = New ClientSite(objHost.Url)
+        mintSeat = ClientStartTests.Seat("INSERT INTO licence (""user"", machine) VALUES (@user, @machine) RETURNING licenceid")
+        mobjAnswers = New DialogAnswers(Function(frmForm) mobjAnswer IsNot Nothing AndAlso mobjAnswer(frmForm))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If mfrmMain IsNot Nothing Then mfrmMain.Dispose()
+        mobjAnswers.Dispose()
+        ClientStartTests.Seat("DELETE FROM licence WHERE licenceid = @licenceid", mintSeat)
+        mobjClientSite.Dispose()
+    End Sub
+
+    ''' <summary>A File menu command of the main window, enabled; the window it opens.</summary>
+    Private Function Menu(ByVal strName As String) As Form
+        Dim mnuItem As MenuItem = Member(Of MenuItem)(mfrmMain, strName)
+        Assert.True(mnuItem.Enabled, strName & " is not enabled")
+        mnuItem.PerformClick()
+        Application.DoEvents()
+        Return mfrmMain.ActiveMdiChild
+    End Function
+
+    ''' <summary>SQL on the site's database; the first value back.</summary>
+    Private Shared Function Sql(ByVal strSql As String, ParamArray objValues() As Object) As Object
+        Using objConnection As New Npgsql.NpgsqlConnection("Host=localhost;Username=hero;Password=hero;Database=herocms"), _
+              objCommand As New Npgsql.NpgsqlCommand(strSql, objConnection)
+            objConnection.Open()
+            For intValue As Integer = 0 To objValues.Length - 1
+                objCommand.Parameters.AddWithValue("p" & intValue, objValues(intValue))
+            Next
+            Return objCommand.ExecuteScalar
+        End Using
+    End Function
+
+    ''' <summary>Handles the window's messages until the condition holds (at most a minute).</summary>
+    Private Shared Function WaitFor(ByVal objCondition As Func(Of Boolean)) As Boolean
+        Dim dtmEnd As Date = Now.AddSeconds(60)
+        Do Until objCondition() Or Now > dtmEnd
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        Loop
+        Return objCondition()
+    End Function
+
+    ''' <summary>A click or double click of the user on a control (its OnClick or OnDoubleClick).</summary>
+    Private Shared Sub Click(ByVal ctlControl As Control, Optional ByVal strEvent As String = "OnClick")
+        GetType(Control).GetMethod(strEvent, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(ctlControl, New Object() {EventArgs.Empty})
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>The code strCode picked in a LookUp's list, and every code it offered.</summary>
+    Private Function PickLookUp(ByVal strCode As String) As List(Of String)
+        Dim lstCodes As New List(Of String)
+        mobjAnswer = Function(frmF)
+                         If Not TypeOf frmF Is LookUp Then Return False
+                         Dim ctlLookUp As Grid = Member(Of Grid)(frmF, "ctlGrid")
+                         For intIndex As Integer = 0 To ctlLookUp.RowCount - 1
+                             lstCodes.Add(CStr(ctlLookUp.Item(intIndex, 0, False)))
+                             If lstCodes.Last = strCode Then ctlLookUp.Row = intIndex
+                         Next
+                         Member(Of Button)(frmF, "cmdOK").PerformClick()
+                         Return True
+                     End Function
+        Return lstCodes
+    End Function
+
+    <Fact>
+    Public Sub TaskIsAssignedToAUserOfTheSiteFromItsUserRoleLookUp()
+        mfrmMain = ShowMainLicensed("mblnIsCms", "mnuFileNewTask")
+        Dim frmTask As Form = Menu("mnuFileNewTask")
+        Member(Of TextBox)(frmTask, "txtDescription").Text = mstrName
+        Dim lstOffered As List(Of String) = PickLookUp(Proxy.User)
+        Member(Of Button)(frmTask, "cmdAssignee").PerformClick()
+        ' the site's users and its roles (the groups of Web.config)
+        Assert.Contains("HERO Nurses", lstOffered)
+        Assert.Equal(Proxy.User, Member(Of Label)(frmTask, "lblAssignee").Text)
+        With CType(frmTask, _Interface.IRecord)
+            Assert.True(.Compare() AndAlso .Save(), "the task was not saved")
+        End With
+        Assert.Equal(Proxy.User, Sql("SELECT a.code FROM task t JOIN assigneeuser a ON a.taskid = t.taskid WHERE t.description = @p0", mstrName))
+    End Sub
+End Class
