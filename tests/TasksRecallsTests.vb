@@ -100,4 +100,63 @@ Public Class TasksRecallsTests
         End With
         Assert.Equal(Proxy.User, Sql("SELECT a.code FROM task t JOIN assigneeuser a ON a.taskid = t.taskid WHERE t.description = @p0", mstrName))
     End Sub
+
+    ''' <summary>A new patient (F, born 1970-03-04) rostered (FHN) to the working provider, saved from the chart.</summary>
+    Private Function RosteredPatient() As Form
+        SetWorkingProvider(mfrmMain, mstrNo)
+        RosteredPatient = TypeNewPatient(mfrmMain, mstrName)
+        Dim ctlDemographic As Object = Member(Of Object)(RosteredPatient, "Demographic")
+        Click(Member(Of CheckBox)(ctlDemographic, "chkFhn"))
+        Assert.Equal(Today, Member(Of HeroControl.DatePicker)(ctlDemographic, "dtpRosterDate").Value)
+        With CType(RosteredPatient, _Interface.IRecord)
+            Assert.True(.Compare() AndAlso .Save(), "the patient was not saved")
+        End With
+    End Function
+
+    <Fact>
+    Public Sub RecallsOfTheRosteredPatientsAreGeneratedLetteredAndBilled()
+        mfrmMain = ShowMainLicensed("mblnIsFhn", "mnuFileListRecall")
+        RosteredPatient()
+        Sql("INSERT INTO code (code, codetable, description) SELECT 'PAP', 'RECALL', 'Pap smear' " & _
+            "WHERE NOT EXISTS (SELECT 1 FROM code WHERE codetable = 'RECALL' AND code = 'PAP')")
+        Dim frmRecalls As Form = Menu("mnuFileListRecall")
+        Dim ReadRecalls = Function() Member(Of RecallsDataSet)(frmRecalls, "mobjDataSet")
+        Dim Status = Sub(strStatus As String) Member(Of ComboBox)(frmRecalls, "cboStatus").Text = strStatus
+        Dim cmdAutoGenerate As Button = Member(Of Button)(frmRecalls, "cmdAutoGenerate")
+        mobjAnswer = Function(frmF)
+                         If Not TypeOf frmF Is LookUpCode Then Return False
+                         Member(Of TextBox)(frmF, "txtCode").Text = "PAP"
+                         Member(Of Button)(frmF, "cmdFind").PerformClick()
+                         WaitFor(Function() Member(Of Grid)(frmF, "ctlGrid").RowCount > 0)
+                         Member(Of Button)(frmF, "cmdOK").PerformClick()
+                         Return True
+                     End Function
+        Click(Member(Of TextBox)(frmRecalls, "txtType"), "OnDoubleClick")
+        Assert.True(WaitFor(Function() cmdAutoGenerate.Enabled), "no recall type")
+
+        ' the eligible patient (a woman of 56) gets a Pap recall due today, to be sent letter 1
+        cmdAutoGenerate.PerformClick()
+        Assert.True(WaitFor(Function() ReadRecalls() IsNot Nothing AndAlso ReadRecalls().Recalls.Count = 1), "no recall was generated")
+        Assert.Equal(mstrName, ReadRecalls().PatientNames(0).LastName)
+        Assert.Equal(Today, ReadRecalls().Recalls(0).DueDate)
+        cmdAutoGenerate.PerformClick()
+        Member(Of Button)(frmRecalls, "cmdLetter1Sent").PerformClick()
+        Assert.True(WaitFor(Function() ReadRecalls() IsNot Nothing AndAlso ReadRecalls().Recalls.Count = 0), "letter 1 was not sent")
+        Status("Letter1 Sent")
+        Assert.True(WaitFor(Function() ReadRecalls() IsNot Nothing AndAlso ReadRecalls().Recalls.Count = 1), "generated twice or not sent")
+        Assert.Equal(Today, ReadRecalls().Recalls(0).Letter1Date)
+
+        ' done, as the chart's Recall tab records it: billed for the patient by the provider, then archived
+        Sql("UPDATE recall SET completeddate = current_date WHERE patientid IN (SELECT patientid FROM name WHERE lastname = @p0)", mstrName)
+        Status("Billable")
+        Assert.True(WaitFor(Function() Member(Of Button)(frmRecalls, "cmdAutoBill").Enabled AndAlso ReadRecalls() IsNot Nothing AndAlso _
+            ReadRecalls().Recalls.Count = 1), "the recall is not billable")
+        Member(Of Button)(frmRecalls, "cmdAutoBill").PerformClick()
+        Assert.True(WaitFor(Function() ReadRecalls() IsNot Nothing AndAlso ReadRecalls().Recalls.Count = 0), "the recall was not billed")
+        Assert.Equal(1L, Sql("SELECT count(*) FROM invoice i JOIN patientname n ON n.invoiceid = i.invoiceid " & _
+            "JOIN role r ON r.invoiceid = i.invoiceid JOIN roleid d ON d.roleid = r.roleid WHERE n.lastname = @p0 AND d.identifier = @p1", mstrName, mstrNo))
+        Status("Archive")
+        Assert.True(WaitFor(Function() ReadRecalls() IsNot Nothing AndAlso ReadRecalls().Recalls.Count = 1), "the billed recall is not archived")
+        Assert.Empty(mobjAnswers.Messages.Where(Function(strMessage) Not strMessage.Contains("WARNING")))
+    End Sub
 End Class

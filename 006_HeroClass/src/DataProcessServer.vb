@@ -453,8 +453,15 @@ Partial Public Class DataProcess
       For Each objRelation As DataRelation In objTable.ChildRelations
         Dim objChild As DataTable = objRelation.ChildTable
         Dim objColumns As Dictionary(Of String, String) = SqlColumns(objConnection, objChild.TableName)
-        If objLoaded.ContainsKey(objChild.TableName) OrElse objColumns Is Nothing OrElse Not objColumns.ContainsKey(strKey) Then Continue For
-        Dim strSql As String = "SELECT * FROM " & SqlName(objChild.TableName) & " WHERE " & strKey & " = ANY(@ids)"
+        If objLoaded.ContainsKey(objChild.TableName) OrElse objColumns Is Nothing Then Continue For
+        Dim strFrom As String = SqlName(objChild.TableName)
+        If Not objColumns.ContainsKey(strKey) Then
+          ' a child whose key its parent holds (a recall's patient), under each parent row that holds it
+          If Not SqlColumns(objConnection, objTable.TableName).ContainsKey(LCase(objChild.TableName) & "id") Then Continue For
+          strFrom = "(SELECT c.*, p." & strKey & " FROM " & strFrom & " c JOIN " & SqlName(objTable.TableName) & " p USING (" & _
+            LCase(objChild.TableName) & "id)) c"
+        End If
+        Dim strSql As String = "SELECT * FROM " & strFrom & " WHERE " & strKey & " = ANY(@ids)"
         Dim strFunction As String = If(objInDS Is Nothing OrElse objInDS.Tables.Count = 0, "", SqlReadFunction(objInDS) & LCase(objChild.TableName) & "read")
         If Len(strFunction) AndAlso objInDS.Tables(0).Rows.Count AndAlso SqlColumns(objConnection, strFunction & "()") IsNot Nothing Then
           objCommand = SqlFunction(objConnection, objInDS, strSql & " AND " & LCase(objChild.TableName) & "id IN (SELECT * FROM " & _
