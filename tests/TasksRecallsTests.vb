@@ -159,4 +159,70 @@ Public Class TasksRecallsTests
         Assert.True(WaitFor(Function() ReadRecalls() IsNot Nothing AndAlso ReadRecalls().Recalls.Count = 1), "the billed recall is not archived")
         Assert.Empty(mobjAnswers.Messages.Where(Function(strMessage) Not strMessage.Contains("WARNING")))
     End Sub
+    <Fact>
+    Public Sub QueryFromFindReportPicksTheProvidersPatientsByNameAndAddsTheirFields()
+        mfrmMain = ShowMainLicensed("mblnIsQuery")
+        Dim frmProvider As Form = Menu("mnuFileNewSetupProvider")
+        Member(Of TextBox)(Member(Of Control)(frmProvider, "Demographic"), "txtLastName").Text = "Doctor" & mstrNo
+        Member(Of TextBox)(Member(Of Control)(frmProvider, "Demographic"), "txtFirstName").Text = "Dr"
+        Member(Of TextBox)(Member(Of Control)(frmProvider, "Demographic"), "txtProviderNo").Text = mstrNo
+        Dim ctlRoles As Grid = Member(Of Grid)(Member(Of Control)(frmProvider, "Demographic"), "ctlGrid")
+        ctlRoles.RowCount = 1
+        ctlRoles(0, 0) = "0000"
+        ctlRoles(0, 1) = "PH1"
+        With CType(frmProvider, _Interface.IRecord)
+            Assert.True(.Compare() AndAlso .Save(), "the provider was not saved")
+        End With
+        frmProvider.Close()
+        mobjAnswer = Function(frmF)
+                         If Not TypeOf frmF Is FindProvider Then Return False
+                         Member(Of TextBox)(frmF, "txtProviderNo").Text = mstrNo
+                         Member(Of Button)(frmF, "cmdFind").PerformClick()
+                         Member(Of Button)(frmF, "cmdOK").PerformClick()
+                         Return True
+                     End Function
+        frmProvider = Menu("mnuFileOpenSetupProvider")
+        Assert.IsType(Of Provider)(frmProvider)
+        RosteredPatient()
+
+        ' File›Export›Text of the provider with its Query layout, the query's field and name condition added
+        Dim strPathNFile As String = IO.Path.Combine(IO.Path.GetTempPath(), mstrName & ".txt")
+        Dim blnAsked, blnQuery As Boolean, intFields As Integer, frmFindReport As Form = Nothing
+        mobjAnswer = Function(frmF)
+                         If TypeOf frmF Is FindReport And Not blnAsked Then
+                             ' the provider's layouts, once found, the Query layout's row chosen
+                             Dim objLayouts As ReportsDataSet = Member(Of ReportsDataSet)(frmF, "mobjDataSet")
+                             If objLayouts Is Nothing OrElse objLayouts.Reports.Count < 2 Then Return False
+                             blnAsked = True
+                             Member(Of Grid)(frmF, "ctlGrid").Row = objLayouts.Reports.Cast(Of ReportsDataSet.Report).ToList().FindIndex(Function(objReport) objReport.Code = "Query")
+                             blnQuery = Member(Of Button)(frmF, "cmdQuery").Enabled
+                             If Not blnQuery Then Member(Of Button)(frmF, "cmdCancel").PerformClick() : Return True
+                             ' the query dialog, then OK, each once the dialog before is done with
+                             frmFindReport = frmF
+                             frmF.BeginInvoke(New Action(AddressOf Member(Of Button)(frmF, "cmdQuery").PerformClick))
+                         ElseIf TypeOf frmF Is Query Then
+                             Dim trvMain As TreeView = Member(Of TreeView)(frmF, "trvMain")
+                             trvMain.SelectedNode = trvMain.Nodes(0).Nodes.Cast(Of TreeNode).First(Function(objNode) objNode.Text = "Name") _
+                                 .Nodes.Cast(Of TreeNode).First(Function(objNode) objNode.Text = "LastName")
+                             Member(Of TextBox)(frmF, "txtString").Text = mstrName
+                             Member(Of Button)(frmF, "cmdInclude").PerformClick()
+                             Member(Of Button)(frmF, "cmdAdd").PerformClick()
+                             intFields = Member(Of ListBox)(frmF, "lstFields").Items.Count
+                             Member(Of Button)(frmF, "cmdOK").PerformClick()
+                             frmFindReport.BeginInvoke(New Action(AddressOf Member(Of Button)(frmFindReport, "cmdOK").PerformClick))
+                         Else
+                             Return DialogAnswers.SaveAs(frmF, strPathNFile)
+                         End If
+                         Return True
+                     End Function
+        frmProvider.Activate()
+        WaitFor(Function() mfrmMain.ActiveMdiChild Is frmProvider)
+        Menu("mnuFileExportText")
+        Assert.True(blnQuery, "no query for the layout")
+        Assert.Equal(1, intFields)
+        Assert.True(WaitFor(Function() IO.File.Exists(strPathNFile) AndAlso New IO.FileInfo(strPathNFile).Length > 0), "nothing was exported")
+        Threading.Thread.Sleep(500)
+        Assert.Contains(mstrName, IO.File.ReadAllText(strPathNFile))
+        IO.File.Delete(strPathNFile)
+    End Sub
 End Class
