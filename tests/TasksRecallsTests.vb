@@ -225,4 +225,36 @@ Public Class TasksRecallsTests
         Assert.Contains(mstrName, IO.File.ReadAllText(strPathNFile))
         IO.File.Delete(strPathNFile)
     End Sub
+    <Fact>
+    Public Sub CmsExportWritesAFolderForEachRosteredPatientTheQueryFinds()
+        mfrmMain = ShowMainLicensed("mblnIsCms", "mnuFileDataPort")
+        RosteredPatient()
+        Dim strFolder As String = IO.Path.Combine(IO.Path.GetTempPath(), mstrName)
+        IO.Directory.CreateDirectory(strFolder)
+        mobjAnswer = Function(frmF)
+                         If TypeOf frmF Is Query Then
+                             Dim trvMain As TreeView = Member(Of TreeView)(frmF, "trvMain")
+                             trvMain.SelectedNode = trvMain.Nodes(0).Nodes.Cast(Of TreeNode).First(Function(objNode) objNode.Text = "Name") _
+                                 .Nodes.Cast(Of TreeNode).First(Function(objNode) objNode.Text = "LastName")
+                             Member(Of TextBox)(frmF, "txtString").Text = mstrName
+                             Member(Of Button)(frmF, "cmdInclude").PerformClick()
+                             Member(Of Button)(frmF, "cmdOK").PerformClick()
+                         Else
+                             ' the folder chosen in the folder dialog (its CommonDialog), then OK
+                             Dim objOwner As Object = frmF.GetType.GetField("owner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(frmF)
+                             If Not TypeOf objOwner Is FolderBrowserDialog Then Return False
+                             CType(objOwner, FolderBrowserDialog).SelectedPath = strFolder
+                             Application.DoEvents()
+                             DialogAnswers.Descendants(frmF).OfType(Of Button).First(Function(btnOK) btnOK.Text.Replace("&", "") = "OK").PerformClick()
+                         End If
+                         Return True
+                     End Function
+        Menu("mnuFileDataPortExport")
+        Assert.True(WaitFor(Function() IO.Directory.GetDirectories(strFolder).Length > 0), "nothing was exported")
+        ' the patient's folder: its chart as PDF and as XML
+        Dim strPatient As String = Assert.Single(IO.Directory.GetDirectories(strFolder))
+        Assert.True(WaitFor(Function() IO.File.Exists(IO.Path.Combine(strPatient, "Cds.Pdf"))), String.Join(" | ", mobjAnswers.Messages))
+        Assert.Contains(mstrName, IO.File.ReadAllText(IO.Path.Combine(strPatient, "Cds.Xml")))
+        IO.Directory.Delete(strFolder, True)
+    End Sub
 End Class

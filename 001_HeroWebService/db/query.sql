@@ -1,5 +1,7 @@
 -- The query builder (Query.vb, licensed by IsQuery) from FindReport: the layouts of a provider's patients that a query
--- selects (Query TRUE, so FindReport's Query button is offered), and the Generic read of the fields it adds. Re-runnable.
+-- selects (Query TRUE, so FindReport's Query button is offered), and the Generic read of the fields it adds; the chart
+-- that the CMS-folder export (File›Data Port›Export, its patients by a query) writes as each patient's Cds.Pdf.
+-- Re-runnable.
 
 -- the fields a Generic query selects (its field list, "<field> AS [Generic!1!FieldNN!Element], ..."), one row a patient
 -- found; each read replaces the rows of the one before
@@ -38,3 +40,12 @@ FROM (VALUES
    '</Section></Sections></Report>')
 ) AS v (code, datasettype, description, xmltext)
 WHERE NOT EXISTS (SELECT 1 FROM report WHERE report.code = v.code AND report.context = 'Provider');
+INSERT INTO report (alldata, code, context, datasettype, daterange, description, override, query, xmltext, deleted)
+SELECT FALSE, 'CDS', 'Patient', 14, FALSE, 'Patient chart (CMS-folder export)', '', FALSE,
+  '<Report><DataSource RecordsetPattern="/Root/CdsDataSet/Patient" /><Sections>'
+  '<Section Type="PageHeader" Name="PageHeader"><Control Type="Label" Name="lblTitle" Text="Patient chart" /></Section>'
+  '<Section Type="Detail" Name="Detail"><Control Type="TextBox" Name="txtLastName" DataField="Name/LastName" />'
+  '<Control Type="TextBox" Name="txtFirstName" DataField="Name/FirstName" /><Control Type="TextBox" Name="txtSex" DataField="Sex" />'
+  '<Control Type="TextBox" Name="txtBirthDate" DataField="BirthDate" /><Control Type="TextBox" Name="txtID" DataField="PatientID/Identifier" />'
+  '</Section></Sections></Report>', FALSE
+WHERE NOT EXISTS (SELECT 1 FROM report WHERE code = 'CDS' AND context = 'Patient');
