@@ -110,7 +110,7 @@ Public Class RecallsAdminTests
     End Sub
 
     ''' <summary>SQL on the site's database (herocms) or the FMS's (herofms), as their administrators set them up; the first value back.</summary>
-    Private Shared Function Sql(ByVal strDataBase As String, ByVal strSql As String, ParamArray objValues() As Object) As Object
+    Friend Shared Function Sql(ByVal strDataBase As String, ByVal strSql As String, ParamArray objValues() As Object) As Object
         Using objConnection As New Npgsql.NpgsqlConnection("Host=localhost;Username=hero;Password=hero;Database=" & strDataBase), _
               objCommand As New Npgsql.NpgsqlCommand(strSql, objConnection)
             objConnection.Open()

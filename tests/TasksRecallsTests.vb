@@ -41,18 +41,6 @@ Public Class TasksRecallsTests
         Return mfrmMain.ActiveMdiChild
     End Function
 
-    ''' <summary>SQL on the site's database; the first value back.</summary>
-    Private Shared Function Sql(ByVal strSql As String, ParamArray objValues() As Object) As Object
-        Using objConnection As New Npgsql.NpgsqlConnection("Host=localhost;Username=hero;Password=hero;Database=herocms"), _
-              objCommand As New Npgsql.NpgsqlCommand(strSql, objConnection)
-            objConnection.Open()
-            For intValue As Integer = 0 To objValues.Length - 1
-                objCommand.Parameters.AddWithValue("p" & intValue, objValues(intValue))
-            Next
-            Return objCommand.ExecuteScalar
-        End Using
-    End Function
-
     ''' <summary>Handles the window's messages until the condition holds (at most a minute).</summary>
     Private Shared Function WaitFor(ByVal objCondition As Func(Of Boolean)) As Boolean
         Dim dtmEnd As Date = Now.AddSeconds(60)
@@ -85,6 +73,15 @@ Public Class TasksRecallsTests
         Return lstCodes
     End Function
 
+    ''' <summary>The query dialog's condition that the patient's last name is this run's.</summary>
+    Private Sub QueryByName(ByVal frmQuery As Form)
+        Dim trvMain As TreeView = Member(Of TreeView)(frmQuery, "trvMain")
+        trvMain.SelectedNode = trvMain.Nodes(0).Nodes.Cast(Of TreeNode).First(Function(objNode) objNode.Text = "Name") _
+            .Nodes.Cast(Of TreeNode).First(Function(objNode) objNode.Text = "LastName")
+        Member(Of TextBox)(frmQuery, "txtString").Text = mstrName
+        Member(Of Button)(frmQuery, "cmdInclude").PerformClick()
+    End Sub
+
     <Fact>
     Public Sub TaskIsAssignedToAUserOfTheSiteFromItsUserRoleLookUp()
         mfrmMain = ShowMainLicensed("mblnIsCms", "mnuFileNewTask")
@@ -98,7 +95,7 @@ Public Class TasksRecallsTests
         With CType(frmTask, _Interface.IRecord)
             Assert.True(.Compare() AndAlso .Save(), "the task was not saved")
         End With
-        Assert.Equal(Proxy.User, Sql("SELECT a.code FROM task t JOIN assigneeuser a ON a.taskid = t.taskid WHERE t.description = @p0", mstrName))
+        Assert.Equal(Proxy.User, RecallsAdminTests.Sql("herocms", "SELECT a.code FROM task t JOIN assigneeuser a ON a.taskid = t.taskid WHERE t.description = @p0", mstrName))
     End Sub
 
     ''' <summary>A new patient (F, born 1970-03-04) rostered (FHN) to the working provider, saved from the chart.</summary>
@@ -117,7 +114,7 @@ Public Class TasksRecallsTests
     Public Sub RecallsOfTheRosteredPatientsAreGeneratedLetteredAndBilled()
         mfrmMain = ShowMainLicensed("mblnIsFhn", "mnuFileListRecall")
         RosteredPatient()
-        Sql("INSERT INTO code (code, codetable, description) SELECT 'PAP', 'RECALL', 'Pap smear' " & _
+        RecallsAdminTests.Sql("herocms", "INSERT INTO code (code, codetable, description) SELECT 'PAP', 'RECALL', 'Pap smear' " & _
             "WHERE NOT EXISTS (SELECT 1 FROM code WHERE codetable = 'RECALL' AND code = 'PAP')")
         Dim frmRecalls As Form = Menu("mnuFileListRecall")
         Dim ReadRecalls = Function() Member(Of RecallsDataSet)(frmRecalls, "mobjDataSet")
@@ -147,13 +144,13 @@ Public Class TasksRecallsTests
         Assert.Equal(Today, ReadRecalls().Recalls(0).Letter1Date)
 
         ' done, as the chart's Recall tab records it: billed for the patient by the provider, then archived
-        Sql("UPDATE recall SET completeddate = current_date WHERE patientid IN (SELECT patientid FROM name WHERE lastname = @p0)", mstrName)
+        RecallsAdminTests.Sql("herocms", "UPDATE recall SET completeddate = current_date WHERE patientid IN (SELECT patientid FROM name WHERE lastname = @p0)", mstrName)
         Status("Billable")
         Assert.True(WaitFor(Function() Member(Of Button)(frmRecalls, "cmdAutoBill").Enabled AndAlso ReadRecalls() IsNot Nothing AndAlso _
             ReadRecalls().Recalls.Count = 1), "the recall is not billable")
         Member(Of Button)(frmRecalls, "cmdAutoBill").PerformClick()
         Assert.True(WaitFor(Function() ReadRecalls() IsNot Nothing AndAlso ReadRecalls().Recalls.Count = 0), "the recall was not billed")
-        Assert.Equal(1L, Sql("SELECT count(*) FROM invoice i JOIN patientname n ON n.invoiceid = i.invoiceid " & _
+        Assert.Equal(1L, RecallsAdminTests.Sql("herocms", "SELECT count(*) FROM invoice i JOIN patientname n ON n.invoiceid = i.invoiceid " & _
             "JOIN role r ON r.invoiceid = i.invoiceid JOIN roleid d ON d.roleid = r.roleid WHERE n.lastname = @p0 AND d.identifier = @p1", mstrName, mstrNo))
         Status("Archive")
         Assert.True(WaitFor(Function() ReadRecalls() IsNot Nothing AndAlso ReadRecalls().Recalls.Count = 1), "the billed recall is not archived")
@@ -201,11 +198,7 @@ Public Class TasksRecallsTests
                              frmFindReport = frmF
                              frmF.BeginInvoke(New Action(AddressOf Member(Of Button)(frmF, "cmdQuery").PerformClick))
                          ElseIf TypeOf frmF Is Query Then
-                             Dim trvMain As TreeView = Member(Of TreeView)(frmF, "trvMain")
-                             trvMain.SelectedNode = trvMain.Nodes(0).Nodes.Cast(Of TreeNode).First(Function(objNode) objNode.Text = "Name") _
-                                 .Nodes.Cast(Of TreeNode).First(Function(objNode) objNode.Text = "LastName")
-                             Member(Of TextBox)(frmF, "txtString").Text = mstrName
-                             Member(Of Button)(frmF, "cmdInclude").PerformClick()
+                             QueryByName(frmF)
                              Member(Of Button)(frmF, "cmdAdd").PerformClick()
                              intFields = Member(Of ListBox)(frmF, "lstFields").Items.Count
                              Member(Of Button)(frmF, "cmdOK").PerformClick()
@@ -233,11 +226,7 @@ Public Class TasksRecallsTests
         IO.Directory.CreateDirectory(strFolder)
         mobjAnswer = Function(frmF)
                          If TypeOf frmF Is Query Then
-                             Dim trvMain As TreeView = Member(Of TreeView)(frmF, "trvMain")
-                             trvMain.SelectedNode = trvMain.Nodes(0).Nodes.Cast(Of TreeNode).First(Function(objNode) objNode.Text = "Name") _
-                                 .Nodes.Cast(Of TreeNode).First(Function(objNode) objNode.Text = "LastName")
-                             Member(Of TextBox)(frmF, "txtString").Text = mstrName
-                             Member(Of Button)(frmF, "cmdInclude").PerformClick()
+                             QueryByName(frmF)
                              Member(Of Button)(frmF, "cmdOK").PerformClick()
                          Else
                              ' the folder chosen in the folder dialog (its CommonDialog), then OK

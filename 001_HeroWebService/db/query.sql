@@ -23,29 +23,27 @@ END
 $$ LANGUAGE plpgsql;
 
 INSERT INTO report (alldata, code, context, datasettype, daterange, description, override, query, xmltext, deleted)
-SELECT FALSE, v.code, 'Provider', v.datasettype, FALSE, v.description, '', TRUE, v.xmltext, FALSE
+SELECT FALSE, v.code, v.context, v.datasettype, FALSE, v.description, '', v.query, v.xmltext, FALSE
 FROM (VALUES
-  ('Patients', 14, 'The provider''s patients that a query selects',
+  ('Patients', 'Provider', 14, TRUE, 'The provider''s patients that a query selects',
    '<Report><DataSource RecordsetPattern="/Root/CdsDataSet/Patient" /><Sections>'
    '<Section Type="ReportHeader" Name="ReportHeader"><Control Type="Label" Name="lblTitle" Text="Patients" /></Section>'
    '<Section Type="Detail" Name="Detail"><Control Type="TextBox" Name="txtLastName" DataField="Name/LastName" />'
    '<Control Type="TextBox" Name="txtFirstName" DataField="Name/FirstName" /><Control Type="TextBox" Name="txtBirthDate" DataField="BirthDate" />'
    '</Section></Sections></Report>'),
-  ('Query', 20000, 'The fields a query adds, of the provider''s patients it selects',
+  ('Query', 'Provider', 20000, TRUE, 'The fields a query adds, of the provider''s patients it selects',
    '<Report><DataSource RecordsetPattern="/Root/GenericDataSet/Generic" /><Sections>'
    '<Section Type="ReportHeader" Name="ReportHeader"><Control Type="Label" Name="lblTitle" Text="Query" /></Section>'
    '<Section Type="Detail" Name="Detail"><Control Type="TextBox" Name="txtField00" DataField="Field00" />'
    '<Control Type="TextBox" Name="txtField01" DataField="Field01" /><Control Type="TextBox" Name="txtField02" DataField="Field02" />'
    '<Control Type="TextBox" Name="txtField03" DataField="Field03" /><Control Type="TextBox" Name="txtField04" DataField="Field04" />'
+   '</Section></Sections></Report>'),
+  ('CDS', 'Patient', 14, FALSE, 'Patient chart (CMS-folder export)',
+   '<Report><DataSource RecordsetPattern="/Root/CdsDataSet/Patient" /><Sections>'
+   '<Section Type="PageHeader" Name="PageHeader"><Control Type="Label" Name="lblTitle" Text="Patient chart" /></Section>'
+   '<Section Type="Detail" Name="Detail"><Control Type="TextBox" Name="txtLastName" DataField="Name/LastName" />'
+   '<Control Type="TextBox" Name="txtFirstName" DataField="Name/FirstName" /><Control Type="TextBox" Name="txtSex" DataField="Sex" />'
+   '<Control Type="TextBox" Name="txtBirthDate" DataField="BirthDate" /><Control Type="TextBox" Name="txtID" DataField="PatientID/Identifier" />'
    '</Section></Sections></Report>')
-) AS v (code, datasettype, description, xmltext)
-WHERE NOT EXISTS (SELECT 1 FROM report WHERE report.code = v.code AND report.context = 'Provider');
-INSERT INTO report (alldata, code, context, datasettype, daterange, description, override, query, xmltext, deleted)
-SELECT FALSE, 'CDS', 'Patient', 14, FALSE, 'Patient chart (CMS-folder export)', '', FALSE,
-  '<Report><DataSource RecordsetPattern="/Root/CdsDataSet/Patient" /><Sections>'
-  '<Section Type="PageHeader" Name="PageHeader"><Control Type="Label" Name="lblTitle" Text="Patient chart" /></Section>'
-  '<Section Type="Detail" Name="Detail"><Control Type="TextBox" Name="txtLastName" DataField="Name/LastName" />'
-  '<Control Type="TextBox" Name="txtFirstName" DataField="Name/FirstName" /><Control Type="TextBox" Name="txtSex" DataField="Sex" />'
-  '<Control Type="TextBox" Name="txtBirthDate" DataField="BirthDate" /><Control Type="TextBox" Name="txtID" DataField="PatientID/Identifier" />'
-  '</Section></Sections></Report>', FALSE
-WHERE NOT EXISTS (SELECT 1 FROM report WHERE code = 'CDS' AND context = 'Patient');
+) AS v (code, context, datasettype, query, description, xmltext)
+WHERE NOT EXISTS (SELECT 1 FROM report WHERE report.code = v.code AND report.context = v.context);
