@@ -154,6 +154,18 @@ Public Class TasksRecallsTests
             "JOIN role r ON r.invoiceid = i.invoiceid JOIN roleid d ON d.roleid = r.roleid WHERE n.lastname = @p0 AND d.identifier = @p1", mstrName, mstrNo))
         Status("Archive")
         Assert.True(WaitFor(Function() ReadRecalls() IsNot Nothing AndAlso ReadRecalls().Recalls.Count = 1), "the billed recall is not archived")
+        ' the bill, found by its number, opens for the user to fill in
+        Dim strInvoiceNo As String = CStr(RecallsAdminTests.Sql("herocms", "SELECT n.siteinvoiceno FROM invoiceno n JOIN role r ON r.invoiceid = n.invoiceid " & _
+            "JOIN roleid d ON d.roleid = r.roleid WHERE d.identifier = @p0", mstrNo))
+        mobjAnswer = Function(frmF)
+                         If Not TypeOf frmF Is FindBill Then Return False
+                         Member(Of TextBox)(frmF, "txtInvoiceNo").Text = strInvoiceNo
+                         Member(Of Button)(frmF, "cmdFind").PerformClick()
+                         Member(Of Button)(frmF, "cmdOK").PerformClick()
+                         Return True
+                     End Function
+        Member(Of MenuItem)(mfrmMain, "mnuFileOpenBill").PerformClick()
+        Assert.Equal(strInvoiceNo, Member(Of Label)(Member(Of Object)(mfrmMain.MdiChildren.OfType(Of Bill).Single, "Invoice"), "lblInvoiceNo").Text)
         Assert.Empty(mobjAnswers.Messages.Where(Function(strMessage) Not strMessage.Contains("WARNING")))
     End Sub
     <Fact>
@@ -182,21 +194,20 @@ Public Class TasksRecallsTests
         Assert.IsType(Of Provider)(frmProvider)
         RosteredPatient()
 
-        ' File›Export›Text of the provider with its Query layout, the query's field and name condition added
-        Dim strPathNFile As String = IO.Path.Combine(IO.Path.GetTempPath(), mstrName & ".txt")
-        Dim blnAsked, blnQuery As Boolean, intFields As Integer, frmFindReport As Form = Nothing
+        ' File›Print Preview of the provider with its Query layout, the query's name condition and field added
+        Dim blnAsked As Boolean, intFields As Integer = -1, frmFindReport As Form = Nothing
         mobjAnswer = Function(frmF)
                          If TypeOf frmF Is FindReport And Not blnAsked Then
-                             ' the provider's layouts, once found, the Query layout's row chosen
+                             ' the provider's layouts, once found: the Query layout's row chosen, its query, then OK
                              Dim objLayouts As ReportsDataSet = Member(Of ReportsDataSet)(frmF, "mobjDataSet")
-                             If objLayouts Is Nothing OrElse objLayouts.Reports.Count < 2 Then Return False
+                             If objLayouts Is Nothing OrElse objLayouts.Reports.Count < 2 OrElse Member(Of Timer)(frmF, "objTimer").Enabled Then Return False
                              blnAsked = True
-                             Member(Of Grid)(frmF, "ctlGrid").Row = objLayouts.Reports.Cast(Of ReportsDataSet.Report).ToList().FindIndex(Function(objReport) objReport.Code = "Query")
-                             blnQuery = Member(Of Button)(frmF, "cmdQuery").Enabled
-                             If Not blnQuery Then Member(Of Button)(frmF, "cmdCancel").PerformClick() : Return True
-                             ' the query dialog, then OK, each once the dialog before is done with
                              frmFindReport = frmF
-                             frmF.BeginInvoke(New Action(AddressOf Member(Of Button)(frmF, "cmdQuery").PerformClick))
+                             frmF.BeginInvoke(New Action(Sub()
+                                                             Dim ctlGrid As Grid = Member(Of Grid)(frmF, "ctlGrid")
+                                                             ctlGrid.Row = Enumerable.Range(0, ctlGrid.RowCount).First(Function(intRow) objLayouts.Reports(ctlGrid.RowOrg(intRow)).Code = "Query")
+                                                             Member(Of Button)(frmF, If(Member(Of Button)(frmF, "cmdQuery").Enabled, "cmdQuery", "cmdCancel")).PerformClick()
+                                                         End Sub))
                          ElseIf TypeOf frmF Is Query Then
                              QueryByName(frmF)
                              Member(Of Button)(frmF, "cmdAdd").PerformClick()
@@ -204,20 +215,22 @@ Public Class TasksRecallsTests
                              Member(Of Button)(frmF, "cmdOK").PerformClick()
                              frmFindReport.BeginInvoke(New Action(AddressOf Member(Of Button)(frmFindReport, "cmdOK").PerformClick))
                          Else
-                             Return DialogAnswers.SaveAs(frmF, strPathNFile)
+                             Return False
                          End If
                          Return True
                      End Function
         frmProvider.Activate()
         WaitFor(Function() mfrmMain.ActiveMdiChild Is frmProvider)
-        Menu("mnuFileExportText")
-        Assert.True(blnQuery, "no query for the layout")
+        Menu("mnuFilePrintPreview")
         Assert.Equal(1, intFields)
-        Assert.True(WaitFor(Function() IO.File.Exists(strPathNFile) AndAlso New IO.FileInfo(strPathNFile).Length > 0), "nothing was exported")
-        Threading.Thread.Sleep(500)
+        ' the pages the preview shows, as text
+        Dim strPathNFile As String = IO.Path.Combine(IO.Path.GetTempPath(), mstrName & ".preview")
+        Call New DataDynamics.ActiveReports.Export.Text.TextExport().Export(DialogAnswers.Find(Of DataDynamics.ActiveReports.Viewer.Viewer)( _
+            mfrmMain.MdiChildren.OfType(Of PrintPreview).Single, "objViewer").Document, strPathNFile)
         Assert.Contains(mstrName, IO.File.ReadAllText(strPathNFile))
         IO.File.Delete(strPathNFile)
     End Sub
+
     <Fact>
     Public Sub CmsExportWritesAFolderForEachRosteredPatientTheQueryFinds()
         mfrmMain = ShowMainLicensed("mblnIsCms", "mnuFileDataPort")

@@ -9,9 +9,10 @@ CREATE OR REPLACE VIEW "recalllist" AS SELECT 1 AS recalllistid;
 ALTER TABLE "recall" ADD IF NOT EXISTS "recalllistid" integer GENERATED ALWAYS AS (1) STORED;
 -- the day Auto-bill made the recall's bill
 ALTER TABLE "recall" ADD IF NOT EXISTS "billdate" timestamp;
--- the list shows the patient's name (PatientName) as the chart keeps it (Name)
+-- the list shows the patient's name (PatientName) as the chart (its FHN box) keeps it (Name)
 CREATE OR REPLACE FUNCTION patientnamechart() RETURNS trigger AS $$
 BEGIN
+  IF NOT EXISTS (SELECT 1 FROM patient WHERE patientid = NEW.patientid AND fhn IS NOT NULL) THEN RETURN NULL; END IF;
   DELETE FROM patientname WHERE patientid = NEW.patientid;
   INSERT INTO patientname (patientid, firstname, lastname) SELECT patientid, firstname, lastname FROM name
     WHERE patientid = NEW.patientid AND NOT COALESCE(deleted, FALSE) ORDER BY nameid DESC LIMIT 1;
@@ -21,7 +22,8 @@ $$ LANGUAGE plpgsql;
 CREATE OR REPLACE TRIGGER patientnamechart AFTER INSERT OR UPDATE ON "name" FOR EACH ROW WHEN (NEW.patientid IS NOT NULL)
   EXECUTE FUNCTION patientnamechart();
 INSERT INTO patientname (patientid, firstname, lastname) SELECT DISTINCT ON (patientid) patientid, firstname, lastname FROM name n
-  WHERE patientid IS NOT NULL AND NOT COALESCE(deleted, FALSE) AND NOT EXISTS (SELECT 1 FROM patientname p WHERE p.patientid = n.patientid)
+  WHERE NOT COALESCE(deleted, FALSE) AND patientid IN (SELECT patientid FROM patient WHERE fhn IS NOT NULL)
+    AND NOT EXISTS (SELECT 1 FROM patientname p WHERE p.patientid = n.patientid)
   ORDER BY patientid, nameid DESC;
 
 -- the patients rostered to the provider of this billing number

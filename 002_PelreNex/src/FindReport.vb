@@ -377,7 +377,7 @@ Partial Public Class FindReport
 
 		If mblnOnContext And (intRow >= 0) Then
 
-			With mobjDataSet.Reports(intRow)
+			With mobjDataSet.Reports(ctlGrid.Row)
 
 				' Times are editable only when begin and end were set equal and the report has no
 				' date range. By default they differ (12/30/1899 and Today).
