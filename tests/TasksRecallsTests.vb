@@ -57,6 +57,17 @@ Public Class TasksRecallsTests
         Application.DoEvents()
     End Sub
 
+    ''' <summary>The next find dialog of type T finds by the text in its box strBox, and OK takes what it found.</summary>
+    Private Sub FindBy(Of T As Form)(ByVal strBox As String, ByVal strText As String)
+        mobjAnswer = Function(frmF)
+                         If Not TypeOf frmF Is T Then Return False
+                         Member(Of TextBox)(frmF, strBox).Text = strText
+                         Member(Of Button)(frmF, "cmdFind").PerformClick()
+                         Member(Of Button)(frmF, "cmdOK").PerformClick()
+                         Return True
+                     End Function
+    End Sub
+
     ''' <summary>The code strCode picked in a LookUp's list, and every code it offered.</summary>
     Private Function PickLookUp(ByVal strCode As String) As List(Of String)
         Dim lstCodes As New List(Of String)
@@ -157,17 +168,12 @@ Public Class TasksRecallsTests
         ' the bill, found by its number, opens for the user to fill in
         Dim strInvoiceNo As String = CStr(RecallsAdminTests.Sql("herocms", "SELECT n.siteinvoiceno FROM invoiceno n JOIN role r ON r.invoiceid = n.invoiceid " & _
             "JOIN roleid d ON d.roleid = r.roleid WHERE d.identifier = @p0", mstrNo))
-        mobjAnswer = Function(frmF)
-                         If Not TypeOf frmF Is FindBill Then Return False
-                         Member(Of TextBox)(frmF, "txtInvoiceNo").Text = strInvoiceNo
-                         Member(Of Button)(frmF, "cmdFind").PerformClick()
-                         Member(Of Button)(frmF, "cmdOK").PerformClick()
-                         Return True
-                     End Function
+        FindBy(Of FindBill)("txtInvoiceNo", strInvoiceNo)
         Member(Of MenuItem)(mfrmMain, "mnuFileOpenBill").PerformClick()
         Assert.Equal(strInvoiceNo, Member(Of Label)(Member(Of Object)(mfrmMain.MdiChildren.OfType(Of Bill).Single, "Invoice"), "lblInvoiceNo").Text)
         Assert.Empty(mobjAnswers.Messages.Where(Function(strMessage) Not strMessage.Contains("WARNING")))
     End Sub
+
     <Fact>
     Public Sub QueryFromFindReportPicksTheProvidersPatientsByNameAndAddsTheirFields()
         mfrmMain = ShowMainLicensed("mblnIsQuery")
@@ -183,13 +189,7 @@ Public Class TasksRecallsTests
             Assert.True(.Compare() AndAlso .Save(), "the provider was not saved")
         End With
         frmProvider.Close()
-        mobjAnswer = Function(frmF)
-                         If Not TypeOf frmF Is FindProvider Then Return False
-                         Member(Of TextBox)(frmF, "txtProviderNo").Text = mstrNo
-                         Member(Of Button)(frmF, "cmdFind").PerformClick()
-                         Member(Of Button)(frmF, "cmdOK").PerformClick()
-                         Return True
-                     End Function
+        FindBy(Of FindProvider)("txtProviderNo", mstrNo)
         frmProvider = Menu("mnuFileOpenSetupProvider")
         Assert.IsType(Of Provider)(frmProvider)
         RosteredPatient()
