@@ -294,6 +294,9 @@ Public Class BillingTests
         Next
         frmPayment.Activate()
         Assert.True(HeroApplication.Save(), "the payment was not saved: " & String.Join(" | ", mcolMessages))
+        ' closed once saved, as a user does: its grid's item lookup (the active cell's, when its timer fires) would show
+        ' over the find window of the next File›Open
+        frmPayment.Close()
     End Sub
 
     <Fact>
