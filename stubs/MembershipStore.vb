@@ -14,9 +14,11 @@ Public Class MembershipStore
         MyBase.Initialize(name, config)
     End Sub
 
-    ''' <summary>The command on the connection string as Web.config holds it now, with the values as parameters @p0, @p1 ...</summary>
+    ''' <summary>The command on the connection string as the Web.config file holds it now (not ASP.NET's copy of it), with
+    ''' the values as parameters @p0, @p1 ...</summary>
     Private Function Command(ByVal strSql As String, ByVal ParamArray objValues() As Object) As Npgsql.NpgsqlCommand
-        Dim objConfig As System.Configuration.Configuration = System.Web.Configuration.WebConfigurationManager.OpenWebConfiguration(System.Web.HttpRuntime.AppDomainAppVirtualPath)
+        Dim objConfig As System.Configuration.Configuration = System.Configuration.ConfigurationManager.OpenMappedExeConfiguration(New System.Configuration.ExeConfigurationFileMap With { _
+            .ExeConfigFilename = IO.Path.Combine(System.Web.HttpRuntime.AppDomainAppPath, "Web.config")}, System.Configuration.ConfigurationUserLevel.None)
         Dim objConnection As New Npgsql.NpgsqlConnection(objConfig.ConnectionStrings.ConnectionStrings(mstrConnectionStringName).ConnectionString)
         objConnection.Open()
         Dim objCommand As New Npgsql.NpgsqlCommand(strSql, objConnection)

@@ -24,10 +24,10 @@ Public Class AdminHost
         For Each strFile As String In IO.Directory.GetFiles(strFrom).Concat(IO.Directory.GetFiles(IO.Path.Combine(strFrom, "bin")))
             IO.File.Copy(strFile, strFolder & strFile.Substring(strFrom.Length))
         Next
-        Dim objConfig As New Xml.XmlDocument
-        objConfig.Load(IO.Path.Combine(strFolder, "Web.config"))
-        CType(objConfig.SelectSingleNode("//appSettings/add[@key='Group HERO Administrators']"), Xml.XmlElement).SetAttribute("value", Proxy.User & "," & SetupTests.LogOnUser)
-        objConfig.Save(IO.Path.Combine(strFolder, "Web.config"))
+        ' set in the file's text, which stays as the configuration API writes it
+        Dim strConfig As String = IO.Path.Combine(strFolder, "Web.config")
+        IO.File.WriteAllText(strConfig, IO.File.ReadAllText(strConfig).Replace("key=""Group HERO Administrators"" value=""""", _
+            "key=""Group HERO Administrators"" value=""" & Proxy.User & "," & SetupTests.LogOnUser & """"))
         Return strFolder
     End Function
 End Class
@@ -39,6 +39,7 @@ End Class
 Public Class RecallsAdminTests
     Implements IClassFixture(Of AdminHost), IDisposable
 
+    Private ReadOnly mobjHost As AdminHost
     Private ReadOnly mobjClientSite As ClientSite
     Private ReadOnly mfrmMain As PelreNex.HeroApplication
     Private ReadOnly mintSeat As Integer
@@ -46,6 +47,7 @@ Public Class RecallsAdminTests
     Private mobjAnswer As Func(Of Form, Boolean)
 
     Public Sub New(ByVal objHost As AdminHost)
+        mobjHost = objHost
         mobjClientSite = New ClientSite(objHost.Url)
         Proxy.NetworkCredential = New Net.NetworkCredential(Proxy.User, "")
         mintSeat = ClientStartTests.Seat("INSERT INTO licence (""user"", machine) VALUES (@user, @machine) RETURNING licenceid")
@@ -196,8 +198,12 @@ Public Class RecallsAdminTests
                      End Function
         Dim cmdMembership As Action = Sub() GetType(ToolBar).GetMethod("OnButtonClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke( _
             Member(Of ToolBar)(ctlDemographic, "tlbMain"), New Object() {New ToolBarButtonClickEventArgs(Member(Of ToolBarButton)(ctlDemographic, "btnMembership"))})
+        Dim strConfig As String = IO.Path.Combine(mobjHost.Folder, "Web.config")
+        Dim bytConfig() As Byte = IO.File.ReadAllBytes(strConfig)
         cmdMembership()
         Assert.Equal("Password must be at least 4 characters long.  Please try again.", Assert.Single(mobjAnswers.Messages))
+        ' the server's Web.config, its connection string filled for the account and emptied again, is as it was
+        Assert.Equal(bytConfig, IO.File.ReadAllBytes(strConfig))
         ' the patient's portal account, by health number, with the e-mail, and the password kept as a hash
         Assert.Equal("ann@example.com", Sql("herocms", "SELECT email FROM membership WHERE username = @p0", strHealthNo))
         Dim strHash As String = CStr(Sql("herocms", "SELECT password FROM membership WHERE username = @p0", strHealthNo))

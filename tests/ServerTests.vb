@@ -480,6 +480,26 @@ Public Class ServerTests
         End Using
     End Sub
 
+    ''' <summary>Web.config written anew, as Process.vb saves it: ASP.NET takes it up in a new application, and the calls
+    ''' that come meanwhile are answered as the web service answers them.</summary>
+    <Fact>
+    Public Sub CallsThatComeWhileTheServerTakesUpAChangedWebConfigAreAnswered()
+        Dim objFirst As ServerHost = mobjHost
+        Using objHost As ServerHost = NewHost()
+            mobjHost = objHost
+            Try
+                Dim strConfig As String = IO.Path.Combine(objHost.Folder, "Web.config")
+                IO.File.WriteAllText(strConfig, IO.File.ReadAllText(strConfig))
+                Dim dtmEnd As Date = Now.AddSeconds(5)
+                Do
+                    Assert.Equal(-1, Execute(0, Nothing, 2000, Operation.Query).RoleNos)
+                Loop Until Now > dtmEnd
+            Finally
+                mobjHost = objFirst
+            End Try
+        End Using
+    End Sub
+
     <Fact>
     Public Sub SiteAnswerHasTheRolesOfTheUsersGroups()
         Dim objFirst As ServerHost = mobjHost

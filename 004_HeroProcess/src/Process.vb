@@ -26,6 +26,16 @@ Public Class Process
     Setting = IO.Path.Combine(If(System.Web.HttpRuntime.AppDomainAppPath, ""), ConfigurationManager.AppSettings(strKey))
     IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(Setting & "x"))
   End Function
+  ''' <summary>
+  ''' The application's Web.config as its file holds it now, whose Save changes only what was set. (Mono's
+  ''' WebConfigurationManager.OpenWebConfiguration hands out ASP.NET's own copy, and its Save writes each section that
+  ''' ASP.NET has read only as far as it was changed there, dropping the rest of the file.)
+  ''' </summary>
+  Private Shared Function OpenWebConfiguration(ByVal strApplicationPath As String) As System.Configuration.Configuration
+    Dim objMap As New WebConfigurationFileMap
+    objMap.VirtualDirectories.Add(strApplicationPath, New VirtualDirectoryMapping(System.Web.HttpRuntime.AppDomainAppPath, True))
+    Return WebConfigurationManager.OpenMappedWebConfiguration(objMap, strApplicationPath)
+  End Function
   Public Shared Sub Init(ByVal decVersionClient As Decimal, _
     ByVal decVersionServer As Decimal, _
     ByVal decVersionClientToSite As Decimal, _
@@ -151,7 +161,7 @@ Public Class Process
                 'update security
                 Try
                   'determine if ASPNETDB connection string name exists
-                  Dim objWebConfig As System.Configuration.Configuration = WebConfigurationManager.OpenWebConfiguration(strApplicationPath)
+                  Dim objWebConfig As System.Configuration.Configuration = OpenWebConfiguration(strApplicationPath)
                   Dim strSql = objWebConfig.ConnectionStrings.ConnectionStrings("HEROCMS").ConnectionString
                   If Len(strSql) Then
                     'yes ASPNETDB connection string name exists
@@ -384,7 +394,7 @@ Public Class Process
         If objInMessage.RetDataSet = HeroClass.DataSet.Site Then
           'refresh user roles
           Try
-            Dim objWebConfig As System.Configuration.Configuration = WebConfigurationManager.OpenWebConfiguration(strApplicationPath)
+            Dim objWebConfig As System.Configuration.Configuration = OpenWebConfiguration(strApplicationPath)
             If Len(objWebConfig.ConnectionStrings.ConnectionStrings("HEROCMS").ConnectionString) Then
               objWebConfig.ConnectionStrings.ConnectionStrings("HEROCMS").ConnectionString = ""
               objWebConfig.Save()
