@@ -176,6 +176,51 @@ Public Class RecallsAdminTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' File›Change Password of a user of this machine who logged on (the LogOn setting): the server checks the old
+    ''' password and gives the new one, which the next log on takes; that log on changes it back the same way.
+    ''' </summary>
+    <Fact>
+    Public Sub ChangePasswordFromTheMenuIsTakenByTheNextLogOn()
+        Const strUser As String = "herochange" ' made by .ci/run, password herochange
+        Dim strTestUser As String = Proxy.User
+        mobjClientSite.SetValue("LogOn", True)
+        Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\" & strUser).SetValue("SiteWebService", _
+            Registry.CurrentUser.OpenSubKey("Software\Soldevo\HEROCMS\" & strTestUser).GetValue("SiteWebService"))
+        Proxy.User = strUser
+        Dim intSeat As Integer = ClientStartTests.Seat("INSERT INTO licence (""user"", machine) VALUES (@user, @machine) RETURNING licenceid")
+        Try
+            For Each strPasswords() As String In {New String() {strUser, "new" & strUser}, New String() {"new" & strUser, strUser}}
+                Dim lstAnswered As New List(Of String)
+                mobjAnswer = Function(frmForm)
+                                 Dim blnLogOn As Boolean = TypeOf frmForm Is PelreNex.LogOn
+                                 If Application.OpenForms.Cast(Of Form).Any(Function(frmOpen) frmOpen.GetType.Name = "MessageBoxForm") Then Return False
+                                 ' asked again (refused): closed
+                                 If lstAnswered.Contains(frmForm.Name) Then frmForm.Close() : Return True
+                                 lstAnswered.Add(frmForm.Name)
+                                 Dim strBoxes() As String = If(blnLogOn, {"txtUserName", "txtPassword"}, {"txtOldPassword", "txtNewPassword", "txtConfirmPassword"})
+                                 Dim strTexts() As String = If(blnLogOn, {strUser, strPasswords(0)}, {strPasswords(0), strPasswords(1), strPasswords(1)})
+                                 For intBox As Integer = 0 To strBoxes.Length - 1
+                                     DialogAnswers.Find(Of TextBox)(frmForm, strBoxes(intBox)).Text = strTexts(intBox)
+                                 Next
+                                 frmForm.BeginInvoke(New Action(AddressOf DialogAnswers.Find(Of Button)(frmForm, If(blnLogOn, "cmdOk", "cmdOK")).PerformClick))
+                                 Return True
+                             End Function
+                mobjAnswers.Messages.Clear()
+                Using frmMain As PelreNex.HeroApplication = ShowMain()
+                    Assert.Empty(mobjAnswers.Messages)
+                    Member(Of MenuItem)(frmMain, "mnuFileChangePassword").PerformClick()
+                End Using
+                Assert.Equal("NOTE:  The application will now be immediately exited.", Assert.Single(mobjAnswers.Messages))
+            Next
+        Finally
+            Proxy.User = strTestUser
+            Proxy.NetworkCredential = New Net.NetworkCredential(Proxy.User, "")
+            ClientStartTests.Seat("DELETE FROM licence WHERE licenceid = @licenceid", intSeat)
+            Registry.CurrentUser.DeleteSubKeyTree("Software\Soldevo\HEROCMS\" & strUser, False)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub MembershipOfASavedPatientIsKeptInThePortalStoreAndAShortPasswordIsRefused()
         Dim strHealthNo As String = CStr(1000000000L + New Random().Next(1, 99999999))
