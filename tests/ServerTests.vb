@@ -216,7 +216,9 @@ Public Class ServerTests
         objProxy.Url = mobjHost.Url
         Dim objMessage As New HeroMessage
         objMessage.Operation = Operation.TransmizeSql
-        objMessage.Command = "INSERT INTO ""update"" (notes, versionno) VALUES ('CREATE TABLE " & strTable & " (a integer)', 1016)"
+        ' a script of two batches, its line breaks written $/r$/n
+        objMessage.Command = "INSERT INTO ""update"" (notes, versionno) VALUES ('CREATE TABLE " & strTable & " (a integer)$/r$/nGO$/r$/n" & _
+            "INSERT INTO " & strTable & " VALUES (1)', 1016)"
         objProxy.Execute(objMessage)
 
         Dim objSite As New HeroMessage

@@ -268,10 +268,11 @@ Partial Public Class DataProcess
     Next
   End Function
 
-  ''' <summary>Runs SQL a batch at a time, batches being split on GO lines; blnOnMaster runs it on the server's own database.</summary>
+  ''' <summary>Runs SQL a batch at a time, batches being split on GO lines (a line break may be written as the text /r/n, as
+  ''' the update scripts carry it); blnOnMaster runs it on the server's own database.</summary>
   Public Sub ExecuteSql(ByVal strSql As String, Optional ByVal blnOnMaster As Boolean = False)
     Using objConnection As NpgsqlConnection = SqlConnection(blnOnMaster)
-      For Each strBatch As String In Text.RegularExpressions.Regex.Split(strSql, "^\s*GO\s*$", _
+      For Each strBatch As String In Text.RegularExpressions.Regex.Split(Replace(strSql, "/r/n", vbCrLf), "^\s*GO\s*$", _
           Text.RegularExpressions.RegexOptions.Multiline Or Text.RegularExpressions.RegexOptions.IgnoreCase)
         If Len(Trim(Replace(Replace(strBatch, vbCr, ""), vbLf, ""))) Then
           Call New NpgsqlCommand(strBatch, objConnection).ExecuteNonQuery()
