@@ -142,6 +142,17 @@ Public Class RecallsAdminTests
             ' a database update at the FMS, as its administrator adds one
             Dim strScript As String = "SELECT 'Transmit" & Guid.NewGuid.ToString("N") & "'"
             Sql("herofms", "INSERT INTO ""update"" (notes, versionno) VALUES (@p0, 1016)", strScript)
+            ' the site's billing at the FMS: a provider of the site whose claims it prepares, an Open bill of the provider and
+            ' the ministry's remittance advice paying it; and a billing file that the site sends with its bills
+            Dim strSiteNo As String = Guid.NewGuid.ToString("N"), strBillingNo As String = CStr(New Random().Next(100000, 999999))
+            Dim strInvoiceNo As String = Left(Guid.NewGuid.ToString("N"), 8)
+            Dim objBilling As New ServerTests(objFms) With {.DataBaseName = "herofms"}
+            mobjClientSite.SetValue("SiteNo", strSiteNo)
+            objBilling.NewProvider(strSiteNo, strBillingNo)
+            objBilling.NewInvoice(strBillingNo, strInvoiceNo, "Open")
+            objBilling.NewFile(strSiteNo, strBillingNo, "PA" & strBillingNo, "HR4" & "00000000001" & "1" & strBillingNo & "00" & strInvoiceNo & vbCrLf & _
+                "HR5" & "00000000001" & "1" & "20261201" & "01" & "A007A" & " " & "003370" & "003370" & " " & vbCrLf)
+            Call New ServerTests(mobjHost).NewFile(strSiteNo, strBillingNo, "C" & strBillingNo, "")
             Try
                 Sql("herocms", "UPDATE synchronize SET fmsurl = @p0, fmswebservice = 'HERO_WebService.asmx', fmsdatabasename = 'herofms' " & _
                     "WHERE synchronizeid = @p1", New Uri(objFms.Url).Authority, intSite)
@@ -167,6 +178,12 @@ Public Class RecallsAdminTests
                 Assert.Equal(New Uri(objFms.Url).Authority, Sql("herocms", "SELECT fmsurl FROM synchronize WHERE fmsversionserver > 0 AND synchronizeid = @p0", intSite))
                 Assert.Equal(1L, Sql("herofms", "SELECT count(*) FROM synchronize WHERE siteversionserver > 0 AND synchronizeid = @p0", intSite))
                 Assert.Equal(0L, Sql("herocms", "SELECT count(*) FROM synchronize WHERE COALESCE(iscms, 0) + COALESCE(isfhn, 0) + COALESCE(isquery, 0) + COALESCE(isreport, 0) <> 0"))
+                ' the FMS prepared the site's claim file when the bills came, and applied the remittance advice it handed the site
+                Assert.Single(IO.Directory.GetFiles(IO.Path.Combine(objFms.Folder, "App_Data/Mri"), "H" & Chr(64 + Today.Month) & strBillingNo & ".*"))
+                Assert.Equal("Paid", Assert.Single(objBilling.NewInvoice(strBillingNo, strInvoiceNo, Nothing).Statuses).Code)
+                Dim strLog As String = IO.File.ReadAllText(IO.Path.Combine(objFms.Folder, "App_Data/Log/Log.txt"))
+                Assert.Contains("Mri  - Site # = " & strSiteNo & " Post Execute", strLog)
+                Assert.Contains("File - Site # = " & strSiteNo & " Post Execute", strLog)
             Finally
                 objRestoreSite()
                 objRestoreFms()

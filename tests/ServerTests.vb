@@ -55,6 +55,8 @@ Public Class ServerTests
     Implements IClassFixture(Of ServerHost)
 
     Private mobjHost As ServerHost
+    ''' <summary>The database the messages name (the server's own when Nothing), as a site names its FMS's.</summary>
+    Friend DataBaseName As String
 
     Public Sub New(ByVal objHost As ServerHost)
         mobjHost = objHost
@@ -64,6 +66,7 @@ Public Class ServerTests
             ByVal intOperation As Integer, Optional ByVal decVersion As Decimal = 0) As HeroMessage
         Dim objMessage As New HeroMessage
         objMessage.User = "test"
+        objMessage.DataBaseName = DataBaseName
         objMessage.InDataSet = intInDataSet
         objMessage.RetDataSet = intRetDataSet
         objMessage.Operation = intOperation
@@ -295,7 +298,7 @@ Public Class ServerTests
     ' == the billing-file plug-ins (Process.2.vb) as a transmission runs them on a site: a provider with a billing number
     ' at the site, one of its bills, the files the ministry answers with
 
-    Private Function NewProvider(ByVal strSiteNo As String, ByVal strBillingNo As String) As Integer
+    Friend Function NewProvider(ByVal strSiteNo As String, ByVal strBillingNo As String) As Integer
         Dim objDataSet As New ProviderDataSet
         objDataSet.EnforceConstraints = False
         objDataSet.Providers.AddProvider(objDataSet.Providers.NewProvider)
@@ -316,7 +319,7 @@ Public Class ServerTests
     End Function
 
     ''' <summary>A bill of one item (A007A, 33.70 on 12/1/2026) for the health number 1234567890 AB; Nothing as the status reads it.</summary>
-    Private Function NewInvoice(ByVal strBillingNo As String, ByVal strInvoiceNo As String, ByVal strStatus As String) As InvoiceDataSet
+    Friend Function NewInvoice(ByVal strBillingNo As String, ByVal strInvoiceNo As String, ByVal strStatus As String) As InvoiceDataSet
         Dim objDataSet As New InvoiceDataSet
         objDataSet.EnforceConstraints = False
         objDataSet.Invoices.AddInvoice(objDataSet.Invoices.NewInvoice)
@@ -356,7 +359,7 @@ Public Class ServerTests
     End Function
 
     ''' <summary>A file as Files.vb adds it: its text, the site, the provider's billing number.</summary>
-    Private Sub NewFile(ByVal strSiteNo As String, ByVal strBillingNo As String, ByVal strFileName As String, ByVal strNotes As String)
+    Friend Sub NewFile(ByVal strSiteNo As String, ByVal strBillingNo As String, ByVal strFileName As String, ByVal strNotes As String)
         Dim objDataSet As New FileDataSet
         objDataSet.EnforceConstraints = False
         objDataSet.Files.AddFile(objDataSet.Files.NewFile)

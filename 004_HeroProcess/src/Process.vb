@@ -293,6 +293,7 @@ Public Class Process
             If Not CBool(Me("VersionDataBaseInvalid")) Then
               Dim objOutProcessMessage As New HeroClass.HeroMessage
               objOutProcessMessage.SiteNo = objInMessage.SiteNo
+              objOutProcessMessage.ProcessID = objInMessage.ProcessID
               objOutProcessMessage.InDataSet = objInMessage.InDataSet
               objOutProcessMessage.Operation = HeroClass.Operation.TransmizeWrite
               While objRetMessage.ReplicateCnt < objInMessage.ReplicateCnt
@@ -354,6 +355,8 @@ Public Class Process
             objDP.SiteNo = objInMessage.SiteNo
             objDP.RetWarningNo = objInMessage.RetWarningNo
             objDP.Write(objInDS)
+            ' what a site sends for its billing files (its bills, its health card checks): their plug-in prepares them
+            Call Me.Execute(objInMessage.ProcessID, objInMessage.InDataSet, HeroClass.Operation.TransmizeUpDateSite, objInDS, objInMessage.SiteNo)
             objRetMessage.RetValue = objDP.RetValue
             objRetMessage.RetWarning = objDP.RetWarning
             objRetMessage.RetWarningNo = objDP.RetWarningNo
@@ -789,12 +792,16 @@ Public Class Process
   Private Function Execute(ByVal strProcessID As String, ByVal intDataSet As Integer, ByVal intOperation As Integer, ByVal objDS As DataSet, ByVal strSiteNo As String) As Boolean
     Dim blnExecute As Boolean = True
     Dim objInterface As HeroClass._Interface.IProcess
-    Select Case intDataSet
-      Case HeroClass.DataSet.File : objInterface = New ProcessFileProcess
-      Case HeroClass.DataSet.Mri : objInterface = New ProcessMriPrepare
-      Case HeroClass.DataSet.ObecIn : objInterface = New ProcessObecInPrepare
-    End Select
     Dim strOperation As String
+    ' the data set's plug-in, and its name in the log
+    Select Case intDataSet
+      Case HeroClass.DataSet.File : objInterface = New ProcessFileProcess : strOperation = "File"
+      Case HeroClass.DataSet.Mri : objInterface = New ProcessMriPrepare : strOperation = "Mri"
+      Case HeroClass.DataSet.ObecIn : objInterface = New ProcessObecInPrepare : strOperation = "Obec"
+    End Select
+    ' the call that ends a step (TransmizeUpDateSiteDate) only ends one whose plug-in ran
+    If intOperation = HeroClass.Operation.TransmizeUpDateSiteDate AndAlso objInterface IsNot Nothing AndAlso _
+      Not CType(Me("ProcessIDs"), SortedList).Contains(strProcessID) Then objInterface = Nothing
     If objInterface IsNot Nothing Then
       '*** site and fms
       If objDS.Tables(0).Rows.Count = 0 Then
