@@ -24,10 +24,10 @@ Public Class AdminHost
         For Each strFile As String In IO.Directory.GetFiles(strFrom).Concat(IO.Directory.GetFiles(IO.Path.Combine(strFrom, "bin")))
             IO.File.Copy(strFile, strFolder & strFile.Substring(strFrom.Length))
         Next
-        Dim objConfig As New Xml.XmlDocument
-        objConfig.Load(IO.Path.Combine(strFolder, "Web.config"))
-        CType(objConfig.SelectSingleNode("//appSettings/add[@key='Group HERO Administrators']"), Xml.XmlElement).SetAttribute("value", Proxy.User & "," & SetupTests.LogOnUser)
-        objConfig.Save(IO.Path.Combine(strFolder, "Web.config"))
+        ' set in the file's text, which stays as the configuration API writes it
+        Dim strConfig As String = IO.Path.Combine(strFolder, "Web.config")
+        IO.File.WriteAllText(strConfig, IO.File.ReadAllText(strConfig).Replace("key=""Group HERO Administrators"" value=""""", _
+            "key=""Group HERO Administrators"" value=""" & Proxy.User & "," & SetupTests.LogOnUser & """"))
         Return strFolder
     End Function
 End Class
@@ -39,6 +39,7 @@ End Class
 Public Class RecallsAdminTests
     Implements IClassFixture(Of AdminHost), IDisposable
 
+    Private ReadOnly mobjHost As AdminHost
     Private ReadOnly mobjClientSite As ClientSite
     Private ReadOnly mfrmMain As PelreNex.HeroApplication
     Private ReadOnly mintSeat As Integer
@@ -46,6 +47,7 @@ Public Class RecallsAdminTests
     Private mobjAnswer As Func(Of Form, Boolean)
 
     Public Sub New(ByVal objHost As AdminHost)
+        mobjHost = objHost
         mobjClientSite = New ClientSite(objHost.Url)
         Proxy.NetworkCredential = New Net.NetworkCredential(Proxy.User, "")
         mintSeat = ClientStartTests.Seat("INSERT INTO licence (""user"", machine) VALUES (@user, @machine) RETURNING licenceid")
@@ -142,6 +144,17 @@ Public Class RecallsAdminTests
             ' a database update at the FMS, as its administrator adds one
             Dim strScript As String = "SELECT 'Transmit" & Guid.NewGuid.ToString("N") & "'"
             Sql("herofms", "INSERT INTO ""update"" (notes, versionno) VALUES (@p0, 1016)", strScript)
+            ' the site's billing at the FMS: a provider of the site whose claims it prepares, an Open bill of the provider and
+            ' the ministry's remittance advice paying it; and a billing file that the site sends with its bills
+            Dim strSiteNo As String = Guid.NewGuid.ToString("N"), strBillingNo As String = CStr(New Random().Next(100000, 999999))
+            Dim strInvoiceNo As String = Left(Guid.NewGuid.ToString("N"), 8)
+            Dim objBilling As New ServerTests(objFms) With {.DataBaseName = "herofms"}
+            mobjClientSite.SetValue("SiteNo", strSiteNo)
+            objBilling.NewProvider(strSiteNo, strBillingNo)
+            objBilling.NewInvoice(strBillingNo, strInvoiceNo, "Open")
+            objBilling.NewFile(strSiteNo, strBillingNo, "PA" & strBillingNo, "HR4" & "00000000001" & "1" & strBillingNo & "00" & strInvoiceNo & vbCrLf & _
+                "HR5" & "00000000001" & "1" & "20261201" & "01" & "A007A" & " " & "003370" & "003370" & " " & vbCrLf)
+            Call New ServerTests(mobjHost).NewFile(strSiteNo, strBillingNo, "C" & strBillingNo, "")
             Try
                 Sql("herocms", "UPDATE synchronize SET fmsurl = @p0, fmswebservice = 'HERO_WebService.asmx', fmsdatabasename = 'herofms' " & _
                     "WHERE synchronizeid = @p1", New Uri(objFms.Url).Authority, intSite)
@@ -167,6 +180,12 @@ Public Class RecallsAdminTests
                 Assert.Equal(New Uri(objFms.Url).Authority, Sql("herocms", "SELECT fmsurl FROM synchronize WHERE fmsversionserver > 0 AND synchronizeid = @p0", intSite))
                 Assert.Equal(1L, Sql("herofms", "SELECT count(*) FROM synchronize WHERE siteversionserver > 0 AND synchronizeid = @p0", intSite))
                 Assert.Equal(0L, Sql("herocms", "SELECT count(*) FROM synchronize WHERE COALESCE(iscms, 0) + COALESCE(isfhn, 0) + COALESCE(isquery, 0) + COALESCE(isreport, 0) <> 0"))
+                ' the FMS prepared the site's claim file when the bills came, and applied the remittance advice it handed the site
+                Assert.Single(IO.Directory.GetFiles(IO.Path.Combine(objFms.Folder, "App_Data/Mri"), "H" & Chr(64 + Today.Month) & strBillingNo & ".*"))
+                Assert.Equal("Paid", Assert.Single(objBilling.NewInvoice(strBillingNo, strInvoiceNo, Nothing).Statuses).Code)
+                Dim strLog As String = IO.File.ReadAllText(IO.Path.Combine(objFms.Folder, "App_Data/Log/Log.txt"))
+                Assert.Contains("Mri  - Site # = " & strSiteNo & " Post Execute", strLog)
+                Assert.Contains("File - Site # = " & strSiteNo & " Post Execute", strLog)
             Finally
                 objRestoreSite()
                 objRestoreFms()
@@ -174,6 +193,51 @@ Public Class RecallsAdminTests
                 Sql("herofms", "DELETE FROM ""update"" WHERE notes = @p0", strScript)
             End Try
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' File›Change Password of a user of this machine who logged on (the LogOn setting): the server checks the old
+    ''' password and gives the new one, which the next log on takes; that log on changes it back the same way.
+    ''' </summary>
+    <Fact>
+    Public Sub ChangePasswordFromTheMenuIsTakenByTheNextLogOn()
+        Const strUser As String = "herochange" ' made by .ci/run, password herochange
+        Dim strTestUser As String = Proxy.User
+        mobjClientSite.SetValue("LogOn", True)
+        Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\" & strUser).SetValue("SiteWebService", _
+            Registry.CurrentUser.OpenSubKey("Software\Soldevo\HEROCMS\" & strTestUser).GetValue("SiteWebService"))
+        Proxy.User = strUser
+        Dim intSeat As Integer = ClientStartTests.Seat("INSERT INTO licence (""user"", machine) VALUES (@user, @machine) RETURNING licenceid")
+        Try
+            For Each strPasswords() As String In {New String() {strUser, "new" & strUser}, New String() {"new" & strUser, strUser}}
+                Dim lstAnswered As New List(Of String)
+                mobjAnswer = Function(frmForm)
+                                 Dim blnLogOn As Boolean = TypeOf frmForm Is PelreNex.LogOn
+                                 If Application.OpenForms.Cast(Of Form).Any(Function(frmOpen) frmOpen.GetType.Name = "MessageBoxForm") Then Return False
+                                 ' asked again (refused): closed
+                                 If lstAnswered.Contains(frmForm.Name) Then frmForm.Close() : Return True
+                                 lstAnswered.Add(frmForm.Name)
+                                 Dim strBoxes() As String = If(blnLogOn, {"txtUserName", "txtPassword"}, {"txtOldPassword", "txtNewPassword", "txtConfirmPassword"})
+                                 Dim strTexts() As String = If(blnLogOn, {strUser, strPasswords(0)}, {strPasswords(0), strPasswords(1), strPasswords(1)})
+                                 For intBox As Integer = 0 To strBoxes.Length - 1
+                                     DialogAnswers.Find(Of TextBox)(frmForm, strBoxes(intBox)).Text = strTexts(intBox)
+                                 Next
+                                 frmForm.BeginInvoke(New Action(AddressOf DialogAnswers.Find(Of Button)(frmForm, If(blnLogOn, "cmdOk", "cmdOK")).PerformClick))
+                                 Return True
+                             End Function
+                mobjAnswers.Messages.Clear()
+                Using frmMain As PelreNex.HeroApplication = ShowMain()
+                    Assert.Empty(mobjAnswers.Messages)
+                    Member(Of MenuItem)(frmMain, "mnuFileChangePassword").PerformClick()
+                End Using
+                Assert.Equal("NOTE:  The application will now be immediately exited.", Assert.Single(mobjAnswers.Messages))
+            Next
+        Finally
+            Proxy.User = strTestUser
+            Proxy.NetworkCredential = New Net.NetworkCredential(Proxy.User, "")
+            ClientStartTests.Seat("DELETE FROM licence WHERE licenceid = @licenceid", intSeat)
+            Registry.CurrentUser.DeleteSubKeyTree("Software\Soldevo\HEROCMS\" & strUser, False)
+        End Try
     End Sub
 
     <Fact>
@@ -198,8 +262,12 @@ Public Class RecallsAdminTests
                      End Function
         Dim cmdMembership As Action = Sub() GetType(ToolBar).GetMethod("OnButtonClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke( _
             Member(Of ToolBar)(ctlDemographic, "tlbMain"), New Object() {New ToolBarButtonClickEventArgs(Member(Of ToolBarButton)(ctlDemographic, "btnMembership"))})
+        Dim strConfig As String = IO.Path.Combine(mobjHost.Folder, "Web.config")
+        Dim bytConfig() As Byte = IO.File.ReadAllBytes(strConfig)
         cmdMembership()
         Assert.Equal("Password must be at least 4 characters long.  Please try again.", Assert.Single(mobjAnswers.Messages))
+        ' the server's Web.config, its connection string filled for the account and emptied again, is as it was
+        Assert.Equal(bytConfig, IO.File.ReadAllBytes(strConfig))
         ' the patient's portal account, by health number, with the e-mail, and the password kept as a hash
         Assert.Equal("ann@example.com", Sql("herocms", "SELECT email FROM membership WHERE username = @p0", strHealthNo))
         Dim strHash As String = CStr(Sql("herocms", "SELECT password FROM membership WHERE username = @p0", strHealthNo))

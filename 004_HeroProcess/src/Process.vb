@@ -26,6 +26,16 @@ Public Class Process
     Setting = IO.Path.Combine(If(System.Web.HttpRuntime.AppDomainAppPath, ""), ConfigurationManager.AppSettings(strKey))
     IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(Setting & "x"))
   End Function
+  ''' <summary>
+  ''' The application's Web.config as its file holds it now, whose Save changes only what was set. (Mono's
+  ''' WebConfigurationManager.OpenWebConfiguration hands out ASP.NET's own copy, and its Save writes each section that
+  ''' ASP.NET has read only as far as it was changed there, dropping the rest of the file.)
+  ''' </summary>
+  Private Shared Function OpenWebConfiguration(ByVal strApplicationPath As String) As System.Configuration.Configuration
+    Dim objMap As New WebConfigurationFileMap
+    objMap.VirtualDirectories.Add(strApplicationPath, New VirtualDirectoryMapping(System.Web.HttpRuntime.AppDomainAppPath, True))
+    Return WebConfigurationManager.OpenMappedWebConfiguration(objMap, strApplicationPath)
+  End Function
   Public Shared Sub Init(ByVal decVersionClient As Decimal, _
     ByVal decVersionServer As Decimal, _
     ByVal decVersionClientToSite As Decimal, _
@@ -151,7 +161,7 @@ Public Class Process
                 'update security
                 Try
                   'determine if ASPNETDB connection string name exists
-                  Dim objWebConfig As System.Configuration.Configuration = WebConfigurationManager.OpenWebConfiguration(strApplicationPath)
+                  Dim objWebConfig As System.Configuration.Configuration = OpenWebConfiguration(strApplicationPath)
                   Dim strSql = objWebConfig.ConnectionStrings.ConnectionStrings("HEROCMS").ConnectionString
                   If Len(strSql) Then
                     'yes ASPNETDB connection string name exists
@@ -287,6 +297,7 @@ Public Class Process
             If Not CBool(Me("VersionDataBaseInvalid")) Then
               Dim objOutProcessMessage As New HeroClass.HeroMessage
               objOutProcessMessage.SiteNo = objInMessage.SiteNo
+              objOutProcessMessage.ProcessID = objInMessage.ProcessID
               objOutProcessMessage.InDataSet = objInMessage.InDataSet
               objOutProcessMessage.Operation = HeroClass.Operation.TransmizeWrite
               While objRetMessage.ReplicateCnt < objInMessage.ReplicateCnt
@@ -348,6 +359,8 @@ Public Class Process
             objDP.SiteNo = objInMessage.SiteNo
             objDP.RetWarningNo = objInMessage.RetWarningNo
             objDP.Write(objInDS)
+            ' what a site sends for its billing files (its bills, its health card checks): their plug-in prepares them
+            Call Me.Execute(objInMessage.ProcessID, objInMessage.InDataSet, HeroClass.Operation.TransmizeUpDateSite, objInDS, objInMessage.SiteNo)
             objRetMessage.RetValue = objDP.RetValue
             objRetMessage.RetWarning = objDP.RetWarning
             objRetMessage.RetWarningNo = objDP.RetWarningNo
@@ -388,7 +401,7 @@ Public Class Process
         If objInMessage.RetDataSet = HeroClass.DataSet.Site Then
           'refresh user roles
           Try
-            Dim objWebConfig As System.Configuration.Configuration = WebConfigurationManager.OpenWebConfiguration(strApplicationPath)
+            Dim objWebConfig As System.Configuration.Configuration = OpenWebConfiguration(strApplicationPath)
             If Len(objWebConfig.ConnectionStrings.ConnectionStrings("HEROCMS").ConnectionString) Then
               objWebConfig.ConnectionStrings.ConnectionStrings("HEROCMS").ConnectionString = ""
               objWebConfig.Save()
@@ -799,12 +812,16 @@ Public Class Process
   Private Function Execute(ByVal strProcessID As String, ByVal intDataSet As Integer, ByVal intOperation As Integer, ByVal objDS As DataSet, ByVal strSiteNo As String) As Boolean
     Dim blnExecute As Boolean = True
     Dim objInterface As HeroClass._Interface.IProcess
-    Select Case intDataSet
-      Case HeroClass.DataSet.File : objInterface = New ProcessFileProcess
-      Case HeroClass.DataSet.Mri : objInterface = New ProcessMriPrepare
-      Case HeroClass.DataSet.ObecIn : objInterface = New ProcessObecInPrepare
-    End Select
     Dim strOperation As String
+    ' the data set's plug-in, and its name in the log
+    Select Case intDataSet
+      Case HeroClass.DataSet.File : objInterface = New ProcessFileProcess : strOperation = "File"
+      Case HeroClass.DataSet.Mri : objInterface = New ProcessMriPrepare : strOperation = "Mri"
+      Case HeroClass.DataSet.ObecIn : objInterface = New ProcessObecInPrepare : strOperation = "Obec"
+    End Select
+    ' the call that ends a step (TransmizeUpDateSiteDate) only ends one whose plug-in ran
+    If intOperation = HeroClass.Operation.TransmizeUpDateSiteDate AndAlso objInterface IsNot Nothing AndAlso _
+      Not CType(Me("ProcessIDs"), SortedList).Contains(strProcessID) Then objInterface = Nothing
     If objInterface IsNot Nothing Then
       '*** site and fms
       If objDS.Tables(0).Rows.Count = 0 Then
