@@ -44,12 +44,12 @@ Public Module ClientMembers
     End Function
 
     ''' <summary>
-    ''' Lets the windows work (timers, dialogs, replies) a while and until the condition holds (at most 30 seconds). Mono
-    ''' hands the paint of a window that is gone (an earlier test's) on and fails marking it; that is let go, as
+    ''' Lets the windows work (timers, dialogs, replies) a while and until the condition holds (at most a minute); whether it
+    ''' holds. Mono hands the paint of a window that is gone (an earlier test's) on and fails marking it; that is let go, as
     ''' ClientStartTests.Pump does.
     ''' </summary>
-    Public Sub WaitFor(ByVal objCondition As Func(Of Boolean))
-        Dim dtmEnd As Date = Now.AddSeconds(30)
+    Public Function WaitFor(ByVal objCondition As Func(Of Boolean)) As Boolean
+        Dim dtmEnd As Date = Now.AddSeconds(60)
         Do
             Threading.Thread.Sleep(20)
             Try
@@ -57,7 +57,18 @@ Public Module ClientMembers
             Catch objException As ArgumentException When objException.Message = "Form must be MdiChild"
             End Try
         Loop Until objCondition() Or Now > dtmEnd
-    End Sub
+        Return objCondition()
+    End Function
+
+    ''' <summary>A find dialog of type T answered: strText in its box strBox, Find, then OK takes what it found; False for
+    ''' another window.</summary>
+    Public Function AnswerFind(Of T As System.Windows.Forms.Form)(ByVal frmF As System.Windows.Forms.Form, ByVal strBox As String, ByVal strText As String) As Boolean
+        If Not TypeOf frmF Is T Then Return False
+        Member(Of System.Windows.Forms.TextBox)(frmF, strBox).Text = strText
+        Member(Of System.Windows.Forms.Button)(frmF, "cmdFind").PerformClick()
+        Member(Of System.Windows.Forms.Button)(frmF, "cmdOK").PerformClick()
+        Return True
+    End Function
 
     ''' <summary>A main window command, and the window it opens once Mono has made it active.</summary>
     Public Function Menu(ByVal frmMain As PelreNex.HeroApplication, ByVal strName As String) As System.Windows.Forms.Form

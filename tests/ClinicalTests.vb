@@ -65,10 +65,7 @@ Public Class ClinicalTests
     ''' <summary>The next look-up dialog of type T answered with strText in its box strBox, Find and OK.</summary>
     Private Sub LookUp(Of T As Form)(ByVal strBox As String, ByVal strText As String)
         mobjAnswer = Function(frmF)
-                         If Not TypeOf frmF Is T Then Return False
-                         Member(Of TextBox)(frmF, strBox).Text = strText
-                         Member(Of Button)(frmF, "cmdFind").PerformClick()
-                         Member(Of Button)(frmF, "cmdOK").PerformClick()
+                         If Not AnswerFind(Of T)(frmF, strBox, strText) Then Return False
                          mobjAnswer = Function(frmG) False
                          Return True
                      End Function

@@ -33,13 +33,6 @@ Public Class DataPortTests
         mobjClientSite.Dispose()
     End Sub
 
-    ''' <summary>The grid of a chart tab (Alert, Risk ...), the tab chosen.</summary>
-    Private Shared Function Tab(ByVal frmPatient As Form, ByVal strTab As String) As PelreNex.Grid
-        Member(Of TabControl)(frmPatient, "tabControl").SelectedTab = Member(Of TabPage)(frmPatient, "tab" & strTab)
-        Application.DoEvents()
-        Return Member(Of PelreNex.Grid)(Member(Of Object)(frmPatient, strTab), "ctlGrid")
-    End Function
-
     Private Shared Sub Save(ByVal frmRecord As Form)
         With CType(frmRecord, _Interface.IRecord)
             Assert.True(.Compare() AndAlso .Save(), "the record was not saved")
@@ -69,7 +62,7 @@ Public Class DataPortTests
         Member(Of TextBox)(ctlDemographic, "txtArea1").Text = "416"
         Member(Of TextBox)(ctlDemographic, "txtPrefix1").Text = "555"
         Member(Of TextBox)(ctlDemographic, "txtSuffix1").Text = "0199"
-        Dim ctlRisk As PelreNex.Grid = Tab(frmPatient, "Risk")
+        Dim ctlRisk As PelreNex.Grid = PatientsTests.Tab(frmPatient, "Risk")
         ctlRisk.Col = 0 : ctlRisk.Row = 0
         ctlRisk.Item(0, 0) = "SMOKER" : ctlRisk.Item(0, 1) = "Smoker" : ctlRisk.Item(0, 3) = #1/2/2000# : ctlRisk.Item(0, 6) = "A pack a day"
         Save(frmPatient)
@@ -128,7 +121,7 @@ Public Class DataPortTests
     Public Sub PastEmrShowsTheAlertsAsTheyWereSavedAtTheTimeChosen()
         mfrmMain = ShowMainLicensed("mblnIsCms", "mnuFileAuditPastEmr")
         Dim frmPatient As Form = TypeNewPatient(mfrmMain, mstrLastName)
-        Dim ctlAlert As PelreNex.Grid = Tab(frmPatient, "Alert")
+        Dim ctlAlert As PelreNex.Grid = PatientsTests.Tab(frmPatient, "Alert")
         ctlAlert.Col = 0 : ctlAlert.Row = 0
         ctlAlert.Item(0, 0) = "LATEX" : ctlAlert.Item(0, 2) = Today : ctlAlert.Item(0, 5) = "Before"
         Save(frmPatient)
@@ -147,7 +140,7 @@ Public Class DataPortTests
                      End Function
         ClickMenu(mfrmMain, "mnuFileAuditPastEmr")
         Assert.Empty(mobjAnswers.Messages)
-        Assert.Equal("Before", Tab(frmPatient, "Alert").Item(0, 5))
+        Assert.Equal("Before", PatientsTests.Tab(frmPatient, "Alert").Item(0, 5))
     End Sub
 
     <Fact>

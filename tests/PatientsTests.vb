@@ -180,7 +180,7 @@ Public Class PatientsTests
     End Sub
 
     ''' <summary>Selects a chart tab as a user clicks it; its view reads through Patient.FetchData.</summary>
-    Friend Shared Function Tab(ByVal frmPatient As Patient, ByVal strTab As String) As Grid
+    Friend Shared Function Tab(ByVal frmPatient As Form, ByVal strTab As String) As Grid
         Member(Of TabControl)(frmPatient, "tabControl").SelectedTab = Member(Of TabPage)(frmPatient, "tab" & strTab)
         Application.DoEvents()
         Return Member(Of Grid)(Member(Of Object)(frmPatient, strTab), "ctlGrid")

@@ -34,21 +34,8 @@ Public Class TasksRecallsTests
 
     ''' <summary>A File menu command of the main window, enabled; the window it opens.</summary>
     Private Function Menu(ByVal strName As String) As Form
-        Dim mnuItem As MenuItem = Member(Of MenuItem)(mfrmMain, strName)
-        Assert.True(mnuItem.Enabled, strName & " is not enabled")
-        mnuItem.PerformClick()
-        Application.DoEvents()
+        ClickMenu(mfrmMain, strName)
         Return mfrmMain.ActiveMdiChild
-    End Function
-
-    ''' <summary>Handles the window's messages until the condition holds (at most a minute).</summary>
-    Private Shared Function WaitFor(ByVal objCondition As Func(Of Boolean)) As Boolean
-        Dim dtmEnd As Date = Now.AddSeconds(60)
-        Do Until objCondition() Or Now > dtmEnd
-            Application.DoEvents()
-            Threading.Thread.Sleep(50)
-        Loop
-        Return objCondition()
     End Function
 
     ''' <summary>A click or double click of the user on a control (its OnClick or OnDoubleClick).</summary>
@@ -59,13 +46,7 @@ Public Class TasksRecallsTests
 
     ''' <summary>The next find dialog of type T finds by the text in its box strBox, and OK takes what it found.</summary>
     Private Sub FindBy(Of T As Form)(ByVal strBox As String, ByVal strText As String)
-        mobjAnswer = Function(frmF)
-                         If Not TypeOf frmF Is T Then Return False
-                         Member(Of TextBox)(frmF, strBox).Text = strText
-                         Member(Of Button)(frmF, "cmdFind").PerformClick()
-                         Member(Of Button)(frmF, "cmdOK").PerformClick()
-                         Return True
-                     End Function
+        mobjAnswer = Function(frmF) AnswerFind(Of T)(frmF, strBox, strText)
     End Sub
 
     ''' <summary>The code strCode picked in a LookUp's list, and every code it offered.</summary>

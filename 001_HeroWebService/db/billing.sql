@@ -62,14 +62,22 @@ CREATE OR REPLACE TRIGGER patientnameinvoice BEFORE INSERT ON "patientname" FOR 
 
 -- A payment's result row names the bill item it pays (bill no., item date and fee code): it is joined to that item, so
 -- the bill shows it as paid. The rows are the payment's: a bill's save, which writes them anew, leaves them as they are.
+-- The payment line then shows that item's amounts and its payor's name, as the payment showed them when it was made.
 CREATE OR REPLACE FUNCTION invoiceitemresultlink() RETURNS trigger AS $$
+DECLARE
+  v_itemid integer;
 BEGIN
   UPDATE invoiceitemresult r SET invoiceitemid = (SELECT item.invoiceitemid FROM invoiceitem item
       JOIN invoiceno ON invoiceno.invoiceid = item.invoiceid JOIN itemfee ON itemfee.invoiceitemid = item.invoiceitemid
     WHERE invoiceno.siteinvoiceno = (SELECT siteinvoiceno FROM invoiceno WHERE invoiceitemresultid = r.invoiceitemresultid LIMIT 1)
       AND item.itemdate = (SELECT itemdate FROM invoiceitem WHERE invoiceitemresultid = r.invoiceitemresultid LIMIT 1)
       AND itemfee.code = NEW.code AND NOT COALESCE(item.deleted, FALSE) LIMIT 1)
-  WHERE r.invoiceitemresultid = NEW.invoiceitemresultid;
+  WHERE r.invoiceitemresultid = NEW.invoiceitemresultid RETURNING invoiceitemid INTO v_itemid;
+  UPDATE invoiceitem c SET itembillamt = item.billamt, itempstamt = item.pstamt, itemgstamt = item.gstamt, itemadjustamt = item.adjustamt
+    FROM invoiceitem item WHERE item.invoiceitemid = v_itemid AND c.invoiceitemresultid = NEW.invoiceitemresultid;
+  DELETE FROM name WHERE invoiceitemresultid = NEW.invoiceitemresultid;
+  INSERT INTO name (invoiceitemresultid, firstname, lastname)
+    SELECT NEW.invoiceitemresultid, firstname, lastname FROM patientname WHERE invoiceitemid = v_itemid LIMIT 1;
   RETURN NEW;
 END
 $$ LANGUAGE plpgsql;

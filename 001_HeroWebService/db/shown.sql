@@ -24,21 +24,9 @@ CREATE OR REPLACE TRIGGER shownitemcode BEFORE INSERT OR UPDATE ON "itemdiagnosi
   EXECUTE FUNCTION shownitemcode();
 CREATE OR REPLACE TRIGGER shownitemcode BEFORE INSERT OR UPDATE ON "sig" FOR EACH ROW EXECUTE FUNCTION shownitemcode();
 
--- a payment line, once joined to the bill item it pays (invoiceitemresultlink): that item's amounts and its payor's name
-CREATE OR REPLACE FUNCTION shownpaymentline() RETURNS trigger AS $$
-DECLARE
-  v_itemid integer := (SELECT invoiceitemid FROM invoiceitemresult WHERE invoiceitemresultid = NEW.invoiceitemresultid);
-BEGIN
-  UPDATE invoiceitem c SET itembillamt = item.billamt, itempstamt = item.pstamt, itemgstamt = item.gstamt, itemadjustamt = item.adjustamt
-    FROM invoiceitem item WHERE item.invoiceitemid = v_itemid AND c.invoiceitemresultid = NEW.invoiceitemresultid;
-  DELETE FROM name WHERE invoiceitemresultid = NEW.invoiceitemresultid;
-  INSERT INTO name (invoiceitemresultid, firstname, lastname)
-    SELECT NEW.invoiceitemresultid, firstname, lastname FROM patientname WHERE invoiceitemid = v_itemid LIMIT 1;
-  RETURN NULL;
-END
-$$ LANGUAGE plpgsql;
-CREATE OR REPLACE TRIGGER shownpaymentline AFTER INSERT OR UPDATE ON "itemfee" FOR EACH ROW WHEN (NEW.invoiceitemresultid IS NOT NULL)
-  EXECUTE FUNCTION shownpaymentline();
+-- a payment line's amounts and name: billing.sql's invoiceitemresultlink, once the line is joined to the bill item it pays
+DROP TRIGGER IF EXISTS shownpaymentline ON "itemfee";
+DROP FUNCTION IF EXISTS shownpaymentline();
 
 -- an Rx line's drug: the generic (its ingredients), strength, form and route of the drug of its Seq
 CREATE OR REPLACE FUNCTION shownrxdrug() RETURNS trigger AS $$
