@@ -42,11 +42,14 @@ Public Class DocumentsTests
         mobjClientSite.Dispose()
     End Sub
 
-    ''' <summary>The main window behind the gate, its working provider chosen, and a patient's chart typed and saved.</summary>
+    ''' <summary>The main window behind the gate, its working provider chosen, and a patient's chart typed (with a health
+    ''' number, version AB) and saved.</summary>
     Private Function Start(ByVal strLastName As String, ByVal ParamArray strMenus() As String) As Form
         mfrmMain = ShowMainLicensed("mblnIsCms", strMenus)
         SetWorkingProvider(mfrmMain, mstrRun)
         Start = TypeNewPatient(mfrmMain, strLastName & mstrRun)
+        Member(Of TextBox)(Member(Of Control)(Start, "Demographic"), "txtHealthNo").Text = CStr(1000000000L + New Random().Next(1, 99999999))
+        Member(Of TextBox)(Member(Of Control)(Start, "Demographic"), "txtVersion").Text = "AB"
         Assert.True(Save(Start), String.Join(" | ", mcolMessages))
     End Function
 
@@ -116,16 +119,20 @@ Public Class DocumentsTests
 
     ''' <summary>
     ''' A document made with the chart active (File›New strNew, then objFill fills it) and saved: its grid's row 0, from
-    ''' column intFrom to intTo, as shown before Save and as shown once closed and opened again by strOpen (File›Open, or
-    ''' File›List and the list's row opened). A find window picks the first that it finds.
+    ''' column intFrom to intTo, as shown before Save, after it, and once closed (asking nothing) and opened again by
+    ''' strOpen (File›Open, or File›List and the list's row opened), the window left open. A find window picks the first
+    ''' that it finds.
     ''' </summary>
     Private Function Reopened(ByVal frmPatient As Form, ByVal strNew As String, ByVal objFill As Func(Of Form, Grid), _
             ByVal strOpen As String, ByVal intFrom As Integer, ByVal intTo As Integer) As String()()
         Activate(frmPatient)
         Dim frmNew As Form = Menu(mfrmMain, strNew)
-        Dim strMade() As String = Shown(objFill(frmNew), 0, intFrom, intTo)
+        Dim ctlMade As Grid = objFill(frmNew)
+        Dim strMade() As String = Shown(ctlMade, 0, intFrom, intTo)
         Assert.True(Save(frmNew), String.Join(" | ", mcolMessages))
+        Dim strSaved() As String = Shown(ctlMade, 0, intFrom, intTo)
         frmNew.Close()
+        Assert.Empty(mcolMessages)
         Dim frmOpen As Form = Menu(mfrmMain, strOpen)
         If TypeOf frmOpen Is Rxs Then
             WaitFor(Function() Not Member(Of Timer)(frmOpen, "objTimer").Enabled)
@@ -136,7 +143,7 @@ Public Class DocumentsTests
             frmOpen = mfrmMain.ActiveMdiChild
         End If
         Dim ctlOpen As Control = If(TypeOf frmOpen Is Bill, Member(Of Control)(frmOpen, "Invoice"), If(TypeOf frmOpen Is Rx, Member(Of Control)(frmOpen, "Script"), frmOpen))
-        Return New String()() {strMade, Shown(Member(Of Grid)(ctlOpen, "ctlGrid"), 0, intFrom, intTo)}
+        Return New String()() {strMade, strSaved, Shown(Member(Of Grid)(ctlOpen, "ctlGrid"), 0, intFrom, intTo)}
     End Function
 
     <Fact>
@@ -160,10 +167,13 @@ Public Class DocumentsTests
                          Return True
                      End Function
 
-        ' the bill: its procedure and diagnosis typed and looked up in the grid
+        ' the bill: its procedure and diagnosis typed and looked up in the grid; its patient shown with the birth date
+        ' and health number
+        Dim strPatient As String = Nothing
         Dim strBill()() As String = Reopened(frmPatient, "mnuFileNewBill",
             Function(frmBill)
                 Dim ctlInvoice As Invoice = Member(Of Invoice)(frmBill, "Invoice")
+                strPatient = Member(Of Label)(ctlInvoice, "lblPatient").Text
                 Member(Of ComboBox)(ctlInvoice, "cboType").SelectedIndex = 2
                 Dim ctlGrid As Grid = Member(Of Grid)(ctlInvoice, "ctlGrid")
                 ctlGrid.RowCount = 1
@@ -176,6 +186,14 @@ Public Class DocumentsTests
             End Function, "mnuFileOpenBill", 1, 6)
         Assert.Equal(New String() {"P" & mstrRun, "Visit " & mstrRun, "A", "General", "D" & mstrRun, "Cough " & mstrRun}, strBill(0))
         Assert.Equal(strBill(0), strBill(1))
+        Assert.Equal(strBill(0), strBill(2))
+        ' the reopened bill shows its patient as the new one did, with the version, and closes asking nothing
+        Dim ctlReopened As Invoice = Member(Of Invoice)(mfrmMain.ActiveMdiChild, "Invoice")
+        Assert.Matches("^Doctwo" & mstrRun & ", Ann - .*1970.* - 1\d{9}$", strPatient)
+        Assert.Equal(strPatient, Member(Of Label)(ctlReopened, "lblPatient").Text)
+        Assert.Equal("AB", Member(Of TextBox)(ctlReopened, "txtVersion").Text)
+        mfrmMain.ActiveMdiChild.Close()
+        Assert.Empty(mcolMessages)
 
         ' a payment applied by hand to the bill's item, picked in FindBillItem
         Dim strPayment()() As String = Reopened(frmPatient, "mnuFileNewPayment",
@@ -190,6 +208,7 @@ Public Class DocumentsTests
             End Function, "mnuFileOpenPayment", 2, 11)
         Assert.Equal(New String() {"P" & mstrRun, "Visit " & mstrRun, "30.00", "0.00", "0.00", "0.00", "30.00", "30.00", "Doctwo" & mstrRun, "Ann"}, strPayment(0))
         Assert.Equal(strPayment(0), strPayment(1))
+        Assert.Equal(strPayment(0), strPayment(2))
 
         ' a prescription of the drug, picked in FindDrug
         Dim strRx()() As String = Reopened(frmPatient, "mnuFileNewRx",
@@ -205,6 +224,7 @@ Public Class DocumentsTests
             End Function, "mnuFileListRx", 2, 11)
         Assert.Equal(New String() {"Amox" & mstrRun, "Amox" & mstrRun, "", "250 mg", "Capsule", "Oral", "0", "S" & mstrRun, "Three times a day", "8"}, strRx(0))
         Assert.Equal(strRx(0), strRx(1))
+        Assert.Equal(strRx(0), strRx(2))
     End Sub
 
 End Class

@@ -41,6 +41,8 @@ Partial Public Class Invoice
         Dim objItemDataRow As HeroClass.InvoiceDataSet.InvoiceItem
         Dim strLastGUID As String
         Dim strLastSiteNo As String
+        Dim strHealthNo As String
+        Dim dtmBirthDate As Date = #12/30/1899#
         Dim strSiteStatus As String
         Dim mblnChanged As Boolean
 
@@ -96,8 +98,10 @@ Partial Public Class Invoice
             objPatientIDLocalGuidChildRelation = mobjPatientDataSet.PatientIDs.ChildRelations(1)
             ' If several LocalGuid IDs or sites exist, the last one read wins.
             For Each objPatientDataRow In mobjPatientDataSet.Patients
+                dtmBirthDate = objPatientDataRow.BirthDate
                 For Each objPatientIDDataRow In objPatientDataRow.GetChildRows(objPatientLocalGuidChildRelation)
                     For Each objPatientIDLocalGuidDataRow In objPatientIDDataRow.GetChildRows(objPatientIDChildRelation)
+                        If objPatientIDLocalGuidDataRow.Code = "HealthNo" Then strHealthNo = objPatientIDDataRow.Identifier
                         If objPatientIDLocalGuidDataRow.Code = "LocalGuid" Then
                             strLastGUID = objPatientIDDataRow.Identifier
                             For Each objPatientIDSiteDataRow In objPatientIDDataRow.GetChildRows(objPatientIDLocalGuidChildRelation)
@@ -151,6 +155,19 @@ Partial Public Class Invoice
             objInvoicePatientDataRow.SetParentRow(objInvoiceDataRow)
             objInvoiceDataSet.Patients.AddPatient(objInvoicePatientDataRow)
             objInvoicePatientDataRow.Deleted = False
+            objInvoicePatientDataRow.BirthDate = dtmBirthDate
+            ' the health number the bill shows, read back with the bill's Version
+            If Len(strHealthNo) Then
+                objInvoicePatientIDDataRow = objInvoiceDataSet.PatientIDs.NewPatientID
+                objInvoicePatientIDDataRow.SetParentRow(objInvoicePatientDataRow)
+                objInvoiceDataSet.PatientIDs.AddPatientID(objInvoicePatientIDDataRow)
+                objInvoicePatientIDDataRow.Identifier = strHealthNo
+                objInvoicePatientIDTypeDataRow = objInvoiceDataSet.PatientIDTypes.NewPatientIDType
+                objInvoicePatientIDTypeDataRow.SetParentRow(objInvoicePatientIDDataRow)
+                objInvoiceDataSet.PatientIDTypes.AddPatientIDType(objInvoicePatientIDTypeDataRow)
+                objInvoicePatientIDTypeDataRow.Code = "HealthNo"
+                objInvoicePatientIDTypeDataRow.CodeTable = "PATIENTIDTYPE"
+            End If
             objInvoicePatientIDDataRow = objInvoiceDataSet.PatientIDs.NewPatientID
             objInvoicePatientIDDataRow.SetParentRow(objInvoicePatientDataRow)
             objInvoiceDataSet.PatientIDs.AddPatientID(objInvoicePatientIDDataRow)
