@@ -233,6 +233,9 @@ Public Class BillingTests
                 Assert.Equal(2, strBills.Distinct.Count)
                 Assert.Contains(strInvoiceNo, strBills)
                 Assert.Equal(New String() {"Billseven", "Billseven"}, Column(Listed(frmBills), 2))
+                ' the bills made are not put on the list, so the next auto-bill bills its bill once again
+                Member(Of ComboBox)(frmBills, "cboStatus").Text = "List"
+                Assert.Equal(New String() {strInvoiceNo}, Column(Listed(frmBills), 1))
             End Sub)
     End Sub
 
@@ -361,7 +364,8 @@ Public Class BillingTests
                 frmPayment.Activate()
                 Assert.True(HeroApplication.Save(), "the payment was not saved: " & String.Join(" | ", mcolMessages))
 
-                ' 30.00 pays the first item, 10.00 goes to the second
+                ' 30.00 pays the first item, 10.00 goes to the second, as the saved payment shows
+                Assert.Equal(New Decimal() {30D, 10D}, Column(Member(Of Grid)(frmPayment, "ctlGrid"), 9).Select(Function(strAmt) CDec(strAmt)).ToArray)
                 Assert.Equal("40.00", Text(OpenBill(strInvoiceNo), "lblPaidAmt"))
                 Dim objItems As InvoiceItemsDataSet = BillItems(objPatient.PatientIDs(0).Identifier)
                 Assert.Equal("10.00", Format(Assert.Single(objItems.InvoiceItems).PaidAmt, "0.00"))

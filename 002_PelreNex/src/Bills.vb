@@ -462,6 +462,9 @@ Public Class Bills
           objSiteStatus.CodeTable = "SITESTATUS"
         End If
       Next
+      ' the bills made are not put on the list that their templates are on
+      objInvoicesDataSet.ListCodes.Clear()
+      objInvoicesDataSet.Lists.Clear()
       For Each objInvoiceItem As InvoiceDataSet.InvoiceItem In objInvoicesDataSet.InvoiceItems
         objInvoiceItem.Join_Invoice_InvoiceId_InvoiceItem_InvoiceId = True
         objInvoiceItem.ItemDate = dtpEndDate.Value

@@ -1233,15 +1233,15 @@ Public Class Payment
         End If
 
         objNewDataSet = mobjDataSet
-        ' On success the written result replaces mobjDataSet and the form is rebuilt from it. When
-        ' the write fails, the function falls through and returns False.
+        ' On success the payment is read anew, with the lines and amounts the write applied, and the
+        ' form rebuilt from it as when it is reopened. When the write fails, the function falls
+        ' through and returns False.
         If WriteExecute(HeroClass.ViewIndex.Payment, mobjLoadDataSet, Me, Nothing, objNewDataSet, mblnOverRide, Nothing, 0, False, 0, Nothing, False) Then
             HeroApplication.Notify(HeroClass.NotifyType.ReportType, objNewDataSet, mobjDataSet)
             HeroApplication.Notify(HeroClass.NotifyType.PrintType, objNewDataSet, mobjDataSet)
             HeroApplication.Notify(HeroClass.NotifyType.RecordType, objNewDataSet, mobjDataSet)
             mobjDataSet = CType(objNewDataSet, HeroClass.PaymentDataSet)
-            HeroApplication.RefreshTree(Me)
-            DataSet = mobjDataSet
+            IData_DataSet = IDatas_DataSet
             Return True
         End If
     End Function
