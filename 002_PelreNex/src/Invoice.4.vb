@@ -26,6 +26,7 @@ Partial Public Class Invoice
         Dim objPatientIDType2 As InvoiceDataSet.PatientIDType
         Dim objPatientSite As InvoiceDataSet.PatientSite
         Dim strVersion As String
+        Dim strHealthNo As String
         Dim objInvoiceItem As InvoiceDataSet.InvoiceItem
         Dim objDataProcess As DataProcess
         Dim objPatientDataSet2 As PatientsDataSet
@@ -75,10 +76,11 @@ Partial Public Class Invoice
                         ' Version is reset for every patient, so a patient with no HealthNo
                         ' identifier gets an empty version rather than the previous patient's.
                         strVersion = ""
+                        strHealthNo = ""
                         For Each objPatientID In objPatient.GetChildRows(objPatientDataRelation)
                             For Each objPatientIDType In objPatientID.GetChildRows(objPatientIDDataRelation)
                                 If objPatientIDType.Code = "LocalGuid" Then strPatientIdentifier = objPatientID.Identifier
-                                If objPatientIDType.Code = "HealthNo" Then strVersion = objPatientID.Version
+                                If objPatientIDType.Code = "HealthNo" Then strVersion = objPatientID.Version : strHealthNo = objPatientID.Identifier
                             Next
                         Next
                         objDataSet.Invoices(0).Version = strVersion
@@ -98,6 +100,7 @@ Partial Public Class Invoice
                         objPatientInvoice = objDataSet.Patients.NewPatient
                         objPatientInvoice.SetParentRow(objDataSet.Invoices(0))
                         objDataSet.Patients.AddPatient(objPatientInvoice)
+                        objPatientInvoice.BirthDate = objPatient.BirthDate
                         objPatientIdentification = objDataSet.PatientIDs.NewPatientID
                         objPatientIdentification.SetParentRow(objPatientInvoice)
                         objDataSet.PatientIDs.AddPatientID(objPatientIdentification)
@@ -117,6 +120,7 @@ Partial Public Class Invoice
                         objDataSet.PatientSites.AddPatientSite(objPatientSite)
                         objPatientSite._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
                         objPatientSite.Universe = "SITENO"
+                        AddHealthNo(objDataSet, objPatientInvoice, strHealthNo)
                         ' Per-patient defaults go into a copy, so facilities, roles and diagnoses
                         ' added for one patient never carry over into the template used for the
                         ' next patient.

@@ -23,6 +23,23 @@ Partial Public Class Invoice
 #End Region
 
     ''' <summary>
+    ''' The patient's health number on a bill's patient, which the reopened bill shows with the bill's Version. None with
+    ''' an empty number.
+    ''' </summary>
+    Private Sub AddHealthNo(ByVal objInvoiceDataSet As HeroClass.InvoiceDataSet, ByVal objPatient As HeroClass.InvoiceDataSet.Patient, ByVal strHealthNo As String)
+        If Len(strHealthNo) = 0 Then Exit Sub
+        Dim objPatientID As HeroClass.InvoiceDataSet.PatientID = objInvoiceDataSet.PatientIDs.NewPatientID
+        objPatientID.SetParentRow(objPatient)
+        objInvoiceDataSet.PatientIDs.AddPatientID(objPatientID)
+        objPatientID.Identifier = strHealthNo
+        Dim objPatientIDType As HeroClass.InvoiceDataSet.PatientIDType = objInvoiceDataSet.PatientIDTypes.NewPatientIDType
+        objPatientIDType.SetParentRow(objPatientID)
+        objInvoiceDataSet.PatientIDTypes.AddPatientIDType(objPatientIDType)
+        objPatientIDType.Code = "HealthNo"
+        objPatientIDType.CodeTable = "PATIENTIDTYPE"
+    End Sub
+
+    ''' <summary>
     ''' Copies the form into the invoice data set. Child rows are never removed here: each is
     ''' flagged through its Deleted column and cleared again when the form still holds it. The whole
     ''' edit is rolled back at the end if nothing counted as a change.
@@ -156,18 +173,6 @@ Partial Public Class Invoice
             objInvoiceDataSet.Patients.AddPatient(objInvoicePatientDataRow)
             objInvoicePatientDataRow.Deleted = False
             objInvoicePatientDataRow.BirthDate = dtmBirthDate
-            ' the health number the bill shows, read back with the bill's Version
-            If Len(strHealthNo) Then
-                objInvoicePatientIDDataRow = objInvoiceDataSet.PatientIDs.NewPatientID
-                objInvoicePatientIDDataRow.SetParentRow(objInvoicePatientDataRow)
-                objInvoiceDataSet.PatientIDs.AddPatientID(objInvoicePatientIDDataRow)
-                objInvoicePatientIDDataRow.Identifier = strHealthNo
-                objInvoicePatientIDTypeDataRow = objInvoiceDataSet.PatientIDTypes.NewPatientIDType
-                objInvoicePatientIDTypeDataRow.SetParentRow(objInvoicePatientIDDataRow)
-                objInvoiceDataSet.PatientIDTypes.AddPatientIDType(objInvoicePatientIDTypeDataRow)
-                objInvoicePatientIDTypeDataRow.Code = "HealthNo"
-                objInvoicePatientIDTypeDataRow.CodeTable = "PATIENTIDTYPE"
-            End If
             objInvoicePatientIDDataRow = objInvoiceDataSet.PatientIDs.NewPatientID
             objInvoicePatientIDDataRow.SetParentRow(objInvoicePatientDataRow)
             objInvoiceDataSet.PatientIDs.AddPatientID(objInvoicePatientIDDataRow)
@@ -186,6 +191,7 @@ Partial Public Class Invoice
             objInvoiceDataSet.PatientSites.AddPatientSite(objPatientSiteDataRow)
             objPatientSiteDataRow._NameSpace = strLastSiteNo
             objPatientSiteDataRow.Universe = "SITENO"
+            AddHealthNo(objInvoiceDataSet, objInvoicePatientDataRow, strHealthNo)
             objPatientNameDataRow = objInvoiceDataSet.PatientNames.NewPatientName
             objPatientNameDataRow.SetParentRow(objInvoicePatientDataRow)
             objInvoiceDataSet.PatientNames.AddPatientName(objPatientNameDataRow)
