@@ -145,7 +145,7 @@ Public Class RecallsAdminTests
             Dim strScript As String = "SELECT 'Transmit" & Guid.NewGuid.ToString("N") & "'"
             Sql("herofms", "INSERT INTO ""update"" (notes, versionno) VALUES (@p0, 1016)", strScript)
             ' the site's billing at the FMS: a provider of the site whose claims it prepares, an Open bill of the provider and
-            ' the ministry's remittance advice paying it; and a billing file that the site sends with its bills
+            ' the ministry's remittance advice paying it
             Dim strSiteNo As String = Guid.NewGuid.ToString("N"), strBillingNo As String = CStr(New Random().Next(100000, 999999))
             Dim strInvoiceNo As String = Left(Guid.NewGuid.ToString("N"), 8)
             Dim objBilling As New ServerTests(objFms) With {.DataBaseName = "herofms"}
@@ -154,14 +154,24 @@ Public Class RecallsAdminTests
             objBilling.NewInvoice(strBillingNo, strInvoiceNo, "Open")
             objBilling.NewFile(strSiteNo, strBillingNo, "PA" & strBillingNo, "HR4" & "00000000001" & "1" & strBillingNo & "00" & strInvoiceNo & vbCrLf & _
                 "HR5" & "00000000001" & "1" & "20261201" & "01" & "A007A" & " " & "003370" & "003370" & " " & vbCrLf)
-            Call New ServerTests(mobjHost).NewFile(strSiteNo, strBillingNo, "C" & strBillingNo, "")
+            Dim strSiteInvoiceNo As String = Nothing
             Try
                 Sql("herocms", "UPDATE synchronize SET fmsurl = @p0, fmswebservice = 'HERO_WebService.asmx', fmsdatabasename = 'herofms' " & _
                     "WHERE synchronizeid = @p1", New Uri(objFms.Url).Authority, intSite)
                 Sql("herofms", "UPDATE synchronize SET fmsurl = '-1', fmswebservice = '-1', fmsdatabasename = '-1', fmsisssl = -1, " & _
                     "maxoperator = -1, maxmachine = -1 WHERE synchronizeid = @p0", intSite)
                 Using frmMain As PelreNex.HeroApplication = ShowMain()
-                    ' File›Transmit, Yes to its questions, until it releases its button with what it counted
+                    ' a bill of the provider saved at the site: File›New›Patient saved, File›New›Bill for it with one item
+                    SetWorkingProvider(frmMain, strBillingNo)
+                    TypeNewPatient(frmMain, "Transmit" & strInvoiceNo)
+                    Assert.True(PelreNex.HeroApplication.Save(), "the patient was not saved")
+                    Dim ctlInvoice As Object = Member(Of Object)(ClientMembers.Menu(frmMain, "mnuFileNewBill"), "Invoice")
+                    Dim ctlGrid As PelreNex.Grid = Member(Of PelreNex.Grid)(ctlInvoice, "ctlGrid")
+                    ctlGrid.RowCount = 1
+                    ctlGrid(0, 0) = Today : ctlGrid(0, 1) = "A007" : ctlGrid(0, 3) = "A" : ctlGrid(0, 7) = 1 : ctlGrid(0, 10) = 33.7D
+                    Assert.True(PelreNex.HeroApplication.Save(), "the bill was not saved")
+                    strSiteInvoiceNo = Member(Of Label)(ctlInvoice, "lblInvoiceNo").Text
+                    ' File›Transmit, Yes to its questions (Bills too), until it releases its button with what it counted
                     Dim mnuTransmit As MenuItem = Member(Of MenuItem)(frmMain, "mnuFileTransmit")
                     Assert.True(mnuTransmit.Enabled, "Transmit is not enabled for a site with an FMS")
                     mnuTransmit.PerformClick()
@@ -170,7 +180,7 @@ Public Class RecallsAdminTests
                         Application.DoEvents()
                     Loop
                     Assert.False(mnuTransmit.Checked, "the transmission did not end")
-                    Assert.Matches("^Transmit: \d+ sent, [1-9]\d* received$", Member(Of StatusBarPanel)(frmMain, "pnlMessage").Text)
+                    Assert.Matches("^Transmit: [1-9]\d* sent, [1-9]\d* received$", Member(Of StatusBarPanel)(frmMain, "pnlMessage").Text)
                     Assert.All(mobjAnswers.Messages, Sub(strMessage) Assert.EndsWith("?", strMessage))
                 End Using
                 ' the site has the update once, and what it sent back added none at the FMS
@@ -180,8 +190,13 @@ Public Class RecallsAdminTests
                 Assert.Equal(New Uri(objFms.Url).Authority, Sql("herocms", "SELECT fmsurl FROM synchronize WHERE fmsversionserver > 0 AND synchronizeid = @p0", intSite))
                 Assert.Equal(1L, Sql("herofms", "SELECT count(*) FROM synchronize WHERE siteversionserver > 0 AND synchronizeid = @p0", intSite))
                 Assert.Equal(0L, Sql("herocms", "SELECT count(*) FROM synchronize WHERE COALESCE(iscms, 0) + COALESCE(isfhn, 0) + COALESCE(isquery, 0) + COALESCE(isreport, 0) <> 0"))
-                ' the FMS prepared the site's claim file when the bills came, and applied the remittance advice it handed the site
-                Assert.Single(IO.Directory.GetFiles(IO.Path.Combine(objFms.Folder, "App_Data/Mri"), "H" & Chr(64 + Today.Month) & strBillingNo & ".*"))
+                ' the FMS prepared the site's claim file when the bills came, its own Open bill and the site's (under the site's
+                ' number), and applied the remittance advice it handed the site
+                Dim strMri As String = Assert.Single(IO.Directory.GetFiles(IO.Path.Combine(objFms.Folder, "App_Data/Mri"), "H" & Chr(64 + Today.Month) & strBillingNo & ".*"))
+                Assert.Contains(strSiteInvoiceNo.PadRight(8) & "HCPP", IO.File.ReadAllText(strMri))
+                Assert.Contains(strInvoiceNo & "HCPP", IO.File.ReadAllText(strMri))
+                ' the site's bill is sent, so the next transmission does not send it again
+                Assert.Equal(True, Sql("herocms", "SELECT replicated FROM invoice JOIN invoiceno USING (invoiceid) WHERE siteinvoiceno = @p0", strSiteInvoiceNo))
                 Assert.Equal("Paid", Assert.Single(objBilling.NewInvoice(strBillingNo, strInvoiceNo, Nothing).Statuses).Code)
                 Dim strLog As String = IO.File.ReadAllText(IO.Path.Combine(objFms.Folder, "App_Data/Log/Log.txt"))
                 Assert.Contains("Mri  - Site # = " & strSiteNo & " Post Execute", strLog)

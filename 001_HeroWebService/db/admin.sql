@@ -74,7 +74,8 @@ CREATE TABLE IF NOT EXISTS "membership" (
   "passwordchangeddate" timestamp NOT NULL DEFAULT now()
 );
 
--- File›Transmit: the site sends its files (MRO reports, with Bills) that are not yet Replicated, and marks them so
+-- File›Transmit: the site sends its files (health card checks, at an OBEC site) that are not yet Replicated, and marks
+-- them so; a file it receives from its FMS is Replicated
 ALTER TABLE "file" ADD COLUMN IF NOT EXISTS "replicated" boolean;
 -- the FMS hands each site its database updates and files once (DataProcess.TransmitRead on TransmizeUpDateSiteDate
 -- keeps here what it handed which site); the site sends back what it received, and an update that a database holds
@@ -95,3 +96,27 @@ END
 $$ LANGUAGE plpgsql;
 DROP TRIGGER IF EXISTS updatesame ON "update";
 CREATE TRIGGER updatesame BEFORE INSERT ON "update" FOR EACH ROW EXECUTE FUNCTION updatesame();
+
+-- File›Transmit, Yes to Bills: the site sends its bills that are not yet Replicated, and marks them so; a new bill is not,
+-- nor one saved with Re-transmit/submit (ReReplicate), which is sent again
+ALTER TABLE "invoice" ADD IF NOT EXISTS "replicated" boolean;
+CREATE OR REPLACE FUNCTION invoicereplicated() RETURNS trigger AS $$
+BEGIN
+  IF TG_OP = 'INSERT' OR NEW.rereplicate THEN
+    NEW.replicated := FALSE;
+    NEW.rereplicate := FALSE;
+  END IF;
+  RETURN NEW;
+END
+$$ LANGUAGE plpgsql;
+CREATE OR REPLACE TRIGGER invoicereplicated BEFORE INSERT OR UPDATE ON "invoice" FOR EACH ROW EXECUTE FUNCTION invoicereplicated();
+-- the Open bills of a billing number that the FMS's billing-file modules prepare (OnMri.Invoices): Open at the FMS, or
+-- Open at their site (SiteStatus) with no FMS status but Correct, as the bill list shows Open
+SET check_function_bodies = false;
+CREATE OR REPLACE FUNCTION invoiceopenread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+  SELECT DISTINCT invoice.invoiceid FROM invoice JOIN role ON role.invoiceid = invoice.invoiceid JOIN roleid ON roleid.roleid = role.roleid
+  WHERE roleid.identifier = CAST((xpath('//RoleID/Identifier/text()', p_in))[1] AS text)
+    AND (EXISTS (SELECT 1 FROM status WHERE status.invoiceid = invoice.invoiceid AND status.code = 'Open')
+      OR NOT EXISTS (SELECT 1 FROM status WHERE status.invoiceid = invoice.invoiceid AND status.code <> 'Correct')
+        AND EXISTS (SELECT 1 FROM sitestatus WHERE sitestatus.invoiceid = invoice.invoiceid AND sitestatus.code = 'Open'))
+$$ LANGUAGE sql STABLE;

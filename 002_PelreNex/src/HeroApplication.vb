@@ -981,7 +981,7 @@ Partial Public Class HeroApplication
     ''' until a batch comes back short. Releasing Transmit stops it.
     ''' </summary>
     Private Sub ProxyReplicateCallBack(ByVal objAsyncResult As System.IAsyncResult)
-        Dim intDataSets() As Integer = {2001, 101, 2008, 2005, 28, 21}
+        Dim intDataSets() As Integer = {2001, 15, 2008, 2005, 28, 21}
         Dim objHeroMessage As HeroClass.HeroMessage
         Dim blnNext As Boolean = Len(mstrProcessID) = 0
 
@@ -1018,12 +1018,12 @@ Partial Public Class HeroApplication
             Do
                 mintReplicateCntDataSet += 1
             Loop While mintReplicateCntDataSet < intDataSets.Length AndAlso _
-                (intDataSets(mintReplicateCntDataSet) = 101 And Not mblnReplicateInvoice Or intDataSets(mintReplicateCntDataSet) = 2008 And Not mblnIsSiteObec)
+                (intDataSets(mintReplicateCntDataSet) = 15 And Not mblnReplicateInvoice Or intDataSets(mintReplicateCntDataSet) = 2008 And Not mblnIsSiteObec)
             mblnReplicateActive = mblnReplicateActive And mintReplicateCntDataSet < intDataSets.Length
             If mblnReplicateActive Then
                 mintReplicateDataSet = intDataSets(mintReplicateCntDataSet)
                 mblnReplicateSynchronize = mintReplicateCntDataSet = 0
-                mblnReplicateSend = mintReplicateDataSet = 101 Or mintReplicateDataSet = 2008
+                mblnReplicateSend = mintReplicateDataSet = 15 Or mintReplicateDataSet = 2008
             End If
         End If
         pnlMessage.Text = TransmitCaption & ": " & mintReplicateCntSend & " sent, " & mintReplicateCntReceive & " received"

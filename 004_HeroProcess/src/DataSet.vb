@@ -6,6 +6,7 @@ Namespace Global.HeroClass
   Friend Enum DataSet
     Null = 0
     Patient = 14
+    Invoice = 15
     Appointment = 16
     File = 28
     ConfigSite = 32

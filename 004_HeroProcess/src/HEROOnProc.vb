@@ -100,6 +100,8 @@ Namespace Global.HEROOnMriProc
               objFile.AppendLine(("HET" & Left(objItem.GetItemFees()(0).Code, 5).PadRight(5) & "  " & Format(objItem.BillAmt * 100, "000000") & _
                 Format(objItem.Quantity, "00") & Format(objItem.ItemDate, "yyyyMMdd")).PadRight(79))
             Next
+            ' a bill that its site sent Open has no status at the FMS before its claim
+            If objInvoice.GetStatuses().Length = 0 Then objInvoiceDS.Statuses.AddStatus(objInvoice, "")
             objInvoice.GetStatuses()(0).Code = "Submitted"
             objInvoice.GetInvoiceNos()(0).SubmitDate = Today
           Next

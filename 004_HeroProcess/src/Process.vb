@@ -816,7 +816,7 @@ Public Class Process
     ' the data set's plug-in, and its name in the log
     Select Case intDataSet
       Case HeroClass.DataSet.File : objInterface = New ProcessFileProcess : strOperation = "File"
-      Case HeroClass.DataSet.Mri : objInterface = New ProcessMriPrepare : strOperation = "Mri"
+      Case HeroClass.DataSet.Mri, HeroClass.DataSet.Invoice : objInterface = New ProcessMriPrepare : strOperation = "Mri"
       Case HeroClass.DataSet.ObecIn : objInterface = New ProcessObecInPrepare : strOperation = "Obec"
     End Select
     ' the call that ends a step (TransmizeUpDateSiteDate) only ends one whose plug-in ran

@@ -260,9 +260,15 @@ Partial Public Class DataProcess
         Dim strColumn As String = If(SqlIdentifier(objIdentifier.Table), "Site" & objRow.Table.TableName & "No")
         If Not objIdentifier.Table.Columns.Contains(strColumn) OrElse objIdentifier.IsNull(strColumn) OrElse _
             Not CStr(objIdentifier(strColumn)) Like "*[A-Za-z0-9]*" Then Continue For
+        ' what a site sends (TransmizeWrite) is that site's record of this number, not the FMS's own or another site's
+        Dim strSite As String = ""
+        If mintOperation = HeroClass.Operation.TransmizeWrite AndAlso SqlColumns(objCommand.Connection, "site").ContainsKey(strTable & "id") Then
+          strSite = " AND EXISTS (SELECT 1 FROM site s WHERE s." & strTable & "id = c." & strTable & "id AND s.namespace = @siteno)"
+        End If
         Dim objFind As New NpgsqlCommand("SELECT t." & strRoot & "id FROM " & SqlName(strRoot) & " t JOIN " & strJoin & _
-          " WHERE c." & SqlName(strColumn) & " = @identifier" & strCopy & " LIMIT 1", objCommand.Connection, objCommand.Transaction)
+          " WHERE c." & SqlName(strColumn) & " = @identifier" & strCopy & strSite & " LIMIT 1", objCommand.Connection, objCommand.Transaction)
         objFind.Parameters.AddWithValue("identifier", CStr(objIdentifier(strColumn)))
+        objFind.Parameters.AddWithValue("siteno", NpgsqlTypes.NpgsqlDbType.Text, IIf(mstrSiteNo Is Nothing, DBNull.Value, mstrSiteNo))
         Dim objKey As Object = objFind.ExecuteScalar()
         If objKey IsNot Nothing Then Return CInt(objKey)
       Next
