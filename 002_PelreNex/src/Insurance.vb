@@ -443,6 +443,7 @@ Public Class Insurance
                             '-----------------------------
                             With objInsurance
                                 .Identifier = CStr(ctlGrid.Item(intRow, ColumnIndex.Identifier))
+                                .Name = CStr(ctlGrid.Item(intRow, ColumnIndex.Name))
                                 .PolicyNo = CStr(ctlGrid.Item(intRow, ColumnIndex.PolicyNo))
                                 .ClaimNo = CStr(ctlGrid.Item(intRow, ColumnIndex.ClaimNo))
                                 ._Date = CDate(ctlGrid.Item(intRow, ColumnIndex._Date))
