@@ -235,11 +235,28 @@ Public Class ClinicalTests
         Assert.Equal(1, Member(Of Grid)(Member(Of Object)(Member(Of Object)(frmPatient, "Profile"), "Rx"), "ctlGrid").RowCount)
     End Sub
 
-    ''' <summary>File›New›Requisition for the patient to a lab, then Save; the window.</summary>
+    ''' <summary>File›New›Requisition for the patient to a lab: its first box ticked with a test found by the box's look-up
+    ''' (a code its New›Test adds), an other test typed in its grid, then Save; the window.</summary>
     Private Function NewRequisition(ByVal strLastName As String) As Requisition
         NewRequisition = Assert.IsType(Of Requisition)(NewDocument("mnuFileNewRequisition", strLastName))
         Member(Of ComboBox)(NewRequisition, "cboLab").SelectedIndex = 2
         Member(Of TemplateEditor)(NewRequisition, "tpeNotes").Text = "Fasting glucose"
+        Member(Of ToolBarButton)(NewRequisition, "btnNew").DropDownMenu.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "Test").PerformClick()
+        Dim frmCode As Form = mfrmMain.ActiveMdiChild
+        Member(Of TextBox)(frmCode, "txtCode").Text = "GLU" & mstrRun
+        Member(Of TextBox)(frmCode, "txtDescription").Text = "Glucose"
+        Assert.True(Save(frmCode), String.Join(" | ", mobjAnswers.Messages))
+        frmCode.Close()
+        NewRequisition.Activate()
+        Dim chkTest As CheckBox = Member(Of CheckBox)(NewRequisition, "chkTest01")
+        chkTest.Focus()
+        LookUp(Of LookUpCode)("txtCode", "GLU" & mstrRun)
+        GetType(CheckBox).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(chkTest, New Object() {EventArgs.Empty})
+        Assert.True(chkTest.Checked)
+        Dim ctlGrid As Grid = Member(Of Grid)(NewRequisition, "ctlGrid")
+        ctlGrid.Col = 0 : ctlGrid.Row = 0
+        ctlGrid.Item(0, 0) = "OTH" & mstrRun
+        ctlGrid.Item(0, 1) = "Ferritin"
         Assert.True(Save(NewRequisition), String.Join(" | ", mobjAnswers.Messages))
     End Function
 
@@ -263,10 +280,25 @@ Public Class ClinicalTests
         ' the chart's Encounter and Requisition tabs and its Progress list its patient's records only
         Dim frmPatient As Patient = OpenPatient(strLastName)
         Assert.Equal(1, PatientsTests.Tab(frmPatient, "Encounter").RowCount)
-        Assert.Equal(1, PatientsTests.Tab(frmPatient, "Requisition").RowCount)
+        Dim ctlRequisition As Grid = PatientsTests.Tab(frmPatient, "Requisition")
+        Assert.Equal(1, ctlRequisition.RowCount)
         Dim ctlProgress As Grid = PatientsTests.Tab(frmPatient, "Progress")
         Assert.Equal(2, ctlProgress.RowCount)
         Assert.Equal("Encounter Requisition", String.Join(" ", Enumerable.Range(0, 2).Select(Function(intRow) CStr(ctlProgress.Item(intRow, 1))).OrderBy(Function(strType) strType)))
+
+        ' the requisition opened from the chart's tab shows what was saved, and closes unedited without a question
+        ctlRequisition = PatientsTests.Tab(frmPatient, "Requisition")
+        ctlRequisition.Col = 0 : ctlRequisition.Row = 0
+        GetType(Grid).GetMethod("OpenExecute", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(ctlRequisition, Nothing)
+        Dim frmRequisition As Requisition = Assert.IsType(Of Requisition)(mfrmMain.ActiveMdiChild)
+        Assert.True(Member(Of CheckBox)(frmRequisition, "chkTest01").Checked)
+        Assert.StartsWith("GLU" & mstrRun & ": ", Member(Of CheckBox)(frmRequisition, "chkTest01").Text)
+        Dim ctlGrid As Grid = Member(Of Grid)(frmRequisition, "ctlGrid")
+        Assert.Equal("OTH" & mstrRun & " Ferritin", ctlGrid.Item(0, 0) & " " & ctlGrid.Item(0, 1))
+        Assert.Equal(strLastName & ", Ann - " & #3/4/1970#, Member(Of Label)(frmRequisition, "lblPatient").Text)
+        Dim intMessages As Integer = mobjAnswers.Messages.Count
+        frmRequisition.Close()
+        Assert.Equal(intMessages, mobjAnswers.Messages.Count)
     End Sub
 
     <Fact>

@@ -676,6 +676,9 @@ Public Class Requisition
             objPatient = objLoadDataSet.Patients.NewPatient()
             objPatient.SetParentRow(objRequisition)
             objLoadDataSet.Patients.AddPatient(objPatient)
+            For Each objFindPatient As PatientsDataSet.Patient In mobjPatientDataSet.Patients
+                objPatient.BirthDate = objFindPatient.BirthDate
+            Next
             objPatientID = objLoadDataSet.PatientIDs.NewPatientID()
             objPatientID.SetParentRow(objPatient)
             objLoadDataSet.PatientIDs.AddPatientID(objPatientID)
@@ -787,7 +790,7 @@ Public Class Requisition
         For i As Integer = 0 To ctlGrid.RowCount - 1
             If ValidRow(i) Then
                 blnChanges = True
-                LoadDataSetSub(intSequenceNo, CStr(ctlGrid.Item(i, 0)), objLoadDataSet, objRequisition)
+                LoadDataSetSub(intSequenceNo, CStr(ctlGrid.Item(i, 0)), objLoadDataSet, objRequisition, 0, CStr(ctlGrid.Item(i, 1)))
             End If
         Next
         For Each objControl As Control In pnlRequisition.Controls
@@ -796,8 +799,10 @@ Public Class Requisition
                     If InStr(.Text, LabCodeDelimit) > 0 Then
                         blnChanges = True
                         ' The code is the text before the delimiter, so "ABC: Glucose" gives
-                        ' "ABC".
-                        LoadDataSetSub(intSequenceNo, Mid(.Text, 1, InStr(.Text, LabCodeDelimit) - 1), objLoadDataSet, objRequisition)
+                        ' "ABC", the description the text after it. Data1 is the box's number as
+                        ' ctlGrid_DataLoad counts it back from the end of the panel's controls.
+                        LoadDataSetSub(intSequenceNo, Mid(.Text, 1, InStr(.Text, LabCodeDelimit) - 1), objLoadDataSet, objRequisition, _
+                            pnlRequisition.Controls.Count - pnlRequisition.Controls.GetChildIndex(objControl), Mid(.Text, InStr(.Text, LabCodeDelimit) + Len(LabCodeDelimit)))
                     End If
                 End With
             End If
@@ -810,7 +815,8 @@ Public Class Requisition
         ' its fresh GUID.
         If Not blnChanges Then objLoadDataSet.RejectChanges()
     End Sub
-    Private Sub LoadDataSetSub(ByRef intSequenceNo As Integer, ByVal strCode As String, ByVal objLoadDataSet As RequisitionDataSet, ByVal objRequisition As RequisitionDataSet.Requisition)
+    Private Sub LoadDataSetSub(ByRef intSequenceNo As Integer, ByVal strCode As String, ByVal objLoadDataSet As RequisitionDataSet, ByVal objRequisition As RequisitionDataSet.Requisition, _
+            ByVal intData1 As Integer, ByVal strDescription As String)
         Dim objRelation As DataRelation = objLoadDataSet.RequisitionItems.ChildRelations(ColumnIndex.Code)
         Dim blnAddTest As Boolean = False
         Dim objRequisitionItem As RequisitionDataSet.RequisitionItem
@@ -849,6 +855,8 @@ Public Class Requisition
             ' gets "TEST1". Reordering the items of cboLab changes which table stored codes belong
             ' to.
             objTest.CodeTable = "TEST" & cboLab.SelectedIndex
+            objTest.Data1 = intData1
+            objTest.Description = strDescription
         Next
     End Sub
 #End Region

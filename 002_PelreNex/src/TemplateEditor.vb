@@ -41,6 +41,11 @@ Partial Public Class TemplateEditor
     ''' The plain text last given to Data, returned unchanged until typing or formatting clears it.
     ''' </summary>
     Private mstrInData As String
+    ''' <summary>
+    ''' The RTF last given to Data and the RTF the control gave back for it: while the control still gives that, Data
+    ''' returns the RTF as given (Mono's RichTextBox adds a paragraph to what it reads back).
+    ''' </summary>
+    Private mstrInRtf, mstrOutRtf As String
 
 
     ''' <summary>
@@ -262,6 +267,7 @@ Partial Public Class TemplateEditor
                 strData = mstrInData
             ElseIf Len(Text) <> 0 Then
                 strData = Rtf
+                If strData = mstrOutRtf Then strData = mstrInRtf
                 ' After a plain-text load or a template paste, the RTF is reloaded once and read
                 ' back. The flag is then cleared so later reads skip this step.
                 If mblnInData Then
@@ -279,10 +285,13 @@ Partial Public Class TemplateEditor
 
             mblnInData = False
             mstrInData = Nothing
+            mstrOutRtf = Nothing
 
             If Len(Value) <> 0 Then
                 If InStr(Value, "{\rtf", CompareMethod.Binary) = 1 Then
                     Rtf = Value
+                    mstrInRtf = Value
+                    mstrOutRtf = Rtf
                 Else
                     mblnInData = True
                     mstrInData = Value
