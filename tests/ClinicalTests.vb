@@ -324,7 +324,10 @@ Public Class ClinicalTests
         objPatientID.Identifier = "9" & mstrRun
         Dim objItem As LabDataSet.LabItem = objLab.LabItems.NewLabItem
         objItem.SetParentRow(objLabRow) : objLab.LabItems.AddLabItem(objItem)
-        objItem.ResultDate = Today : objItem.ResultValue = "5.2" : objItem.Units = "mmol/L" : objItem.ReferenceRange = "3.6-6.1"
+        objItem.ResultDate = Today : objItem.ResultValue = "7.4" : objItem.Units = "mmol/L" : objItem.ReferenceRange = "3.6-6.1"
+        Dim objFlag As LabDataSet.AbnormalFlag = objLab.AbnormalFlags.NewAbnormalFlag
+        objFlag.SetParentRow(objItem) : objLab.AbnormalFlags.AddAbnormalFlag(objFlag)
+        objFlag.Code = "H"
         Dim objMessage As New HeroMessage With {.User = Proxy.User, .InDataSet = 21, .Operation = Operation.Add, .DataBaseName = "herofms", _
             .Data = New Xml.XmlDataDocument(New DataProcess().Compact(objLab))}
         Call New Proxy().Execute(objMessage)
@@ -348,11 +351,22 @@ Public Class ClinicalTests
             objRestoreFms()
         End Try
 
-        ' File›List›Lab: the result, unread, for the working provider; Set Read moves it to the read ones
+        ' File›List›Lab: the result, unread and abnormal, for the working provider, under its patient's name; not among the
+        ' normal ones, among all; Set Read moves it to the read ones
         Dim objList As LabsDataSet = List(Of LabsDataSet)("mnuFileListLab")
         Dim frmLabs As Labs = Assert.IsType(Of Labs)(mfrmMain.ActiveMdiChild)
         Dim objRow As DataRow = Assert.Single(objList.Labs.Select("RequistionNo = '" & strRequisitionNo & "'"))
-        Member(Of Grid)(frmLabs, "ctlGrid").Row = objList.Labs.Count - objList.Labs.Rows.IndexOf(objRow) - 1
+        Dim ctlGrid As Grid = Member(Of Grid)(frmLabs, "ctlGrid")
+        Dim intRow As Integer = objList.Labs.Count - objList.Labs.Rows.IndexOf(objRow) - 1
+        Assert.Equal("True " & strLastName & " Ann", ctlGrid.Item(intRow, 3) & " " & ctlGrid.Item(intRow, 6) & " " & ctlGrid.Item(intRow, 7))
+        For Each strType As String In {"Normal", "All"}
+            Member(Of ComboBox)(frmLabs, "cboType").Text = strType
+            WaitFor(Function() Member(Of LabsDataSet)(frmLabs, "mobjDataSet") IsNot objList)
+            objList = Member(Of LabsDataSet)(frmLabs, "mobjDataSet")
+            Assert.Equal(If(strType = "All", 1, 0), objList.Labs.Select("RequistionNo = '" & strRequisitionNo & "'").Length)
+        Next
+        objRow = objList.Labs.Select("RequistionNo = '" & strRequisitionNo & "'")(0)
+        ctlGrid.Row = objList.Labs.Count - objList.Labs.Rows.IndexOf(objRow) - 1
         Member(Of Button)(frmLabs, "cmdSetRead").PerformClick()
         WaitFor(Function() Member(Of LabsDataSet)(frmLabs, "mobjDataSet") IsNot objList)
         Assert.Empty(Member(Of LabsDataSet)(frmLabs, "mobjDataSet").Labs.Select("RequistionNo = '" & strRequisitionNo & "'"))
@@ -364,7 +378,7 @@ Public Class ClinicalTests
         ' the chart of the requisition's patient shows the result on its Lab tab
         Dim ctlLab As Grid = PatientsTests.Tab(OpenPatient(strLastName), "Lab")
         WaitFor(Function() ctlLab.RowCount > 0)
-        Assert.Equal("5.2 mmol/L", ctlLab.Item(0, 13) & " " & ctlLab.Item(0, 14))
+        Assert.Equal("7.4 mmol/L", ctlLab.Item(0, 13) & " " & ctlLab.Item(0, 14))
     End Sub
 
 End Class

@@ -23,7 +23,7 @@ ALTER TABLE "rxitem" ADD IF NOT EXISTS "sequenceno" integer, ADD IF NOT EXISTS "
 ALTER TABLE "sig" ADD IF NOT EXISTS "codetable" text, ADD IF NOT EXISTS "data1" integer, ADD IF NOT EXISTS "description" text;
 CREATE TABLE IF NOT EXISTS "dosetype" (dosetypeid serial PRIMARY KEY);
 ALTER TABLE "dosetype" ADD IF NOT EXISTS "rxitemid" integer, ADD IF NOT EXISTS "code" text, ADD IF NOT EXISTS "codetable" text, ADD IF NOT EXISTS "description" text;
-ALTER TABLE "lab" ADD IF NOT EXISTS "requisitionid" integer, ADD IF NOT EXISTS "code" text, ADD IF NOT EXISTS "codetable" text, ADD IF NOT EXISTS "consulting" text, ADD IF NOT EXISTS "referring" text, ADD IF NOT EXISTS "abnormal" boolean;
+ALTER TABLE "lab" ADD IF NOT EXISTS "requisitionid" integer, ADD IF NOT EXISTS "code" text, ADD IF NOT EXISTS "codetable" text, ADD IF NOT EXISTS "consulting" text, ADD IF NOT EXISTS "referring" text, ADD IF NOT EXISTS "abnormal" boolean, ADD IF NOT EXISTS "patientid" integer;
 CREATE TABLE IF NOT EXISTS "requisitionitem" (requisitionitemid serial PRIMARY KEY);
 ALTER TABLE "requisitionitem" ADD IF NOT EXISTS "requisitionid" integer, ADD IF NOT EXISTS "sequenceno" integer;
 CREATE TABLE IF NOT EXISTS "test" (testid serial PRIMARY KEY);
@@ -51,6 +51,7 @@ ALTER TABLE "type" ADD IF NOT EXISTS "attachmentid" integer, ADD IF NOT EXISTS "
 -- under the record's Patient or Role carries the record's key too.
 CREATE OR REPLACE FUNCTION clinicalpatient() RETURNS trigger AS $$
 BEGIN
+  IF NEW.patientid IS NULL THEN RETURN NEW; END IF;
   IF TG_TABLE_NAME = 'patientname' THEN
     SELECT encounterid, rxid, labid, taskid, referralid, attachmentid INTO NEW.encounterid, NEW.rxid, NEW.labid, NEW.taskid,
       NEW.referralid, NEW.attachmentid FROM patient WHERE patientid = NEW.patientid;
@@ -68,14 +69,34 @@ BEGIN
   RETURN NEW;
 END $$ LANGUAGE plpgsql;
 CREATE OR REPLACE TRIGGER roleid BEFORE INSERT ON roleid FOR EACH ROW EXECUTE FUNCTION clinicalrole();
+-- a lab result given its patient (its requisition's, or the one its patient's identifier names) is listed under that
+-- patient's name when it brought none
+CREATE OR REPLACE FUNCTION labpatientname() RETURNS trigger AS $$
+BEGIN
+  INSERT INTO patientname (labid, firstname, lastname) SELECT NEW.labid, n.firstname, n.lastname FROM name n
+  WHERE n.patientid = NEW.patientid AND NOT EXISTS (SELECT 1 FROM patientname p WHERE p.labid = NEW.labid) ORDER BY n.nameid LIMIT 1;
+  RETURN NULL;
+END $$ LANGUAGE plpgsql;
+CREATE OR REPLACE TRIGGER labpatientname AFTER INSERT OR UPDATE OF patientid ON lab FOR EACH ROW
+  WHEN (NEW.patientid IS NOT NULL) EXECUTE FUNCTION labpatientname();
+UPDATE lab SET patientid = patientid WHERE patientid IS NOT NULL;
+-- a lab result is abnormal when one of its items has an abnormal flag (H, L, A ...; N is normal)
+CREATE OR REPLACE FUNCTION lababnormal() RETURNS trigger AS $$
+BEGIN
+  UPDATE lab SET abnormal = EXISTS (SELECT 1 FROM labitem i JOIN abnormalflag f ON f.labitemid = i.labitemid
+    WHERE i.labid = lab.labid AND upper(trim(f.code)) NOT IN ('', 'N')) WHERE labid = (SELECT labid FROM labitem WHERE labitemid = NEW.labitemid);
+  RETURN NULL;
+END $$ LANGUAGE plpgsql;
+CREATE OR REPLACE TRIGGER lababnormal AFTER INSERT OR UPDATE OF code ON abnormalflag FOR EACH ROW EXECUTE FUNCTION lababnormal();
+UPDATE abnormalflag SET code = code;
 
 -- A value the list's request holds: the first <p_column> of a <p_table> row (NULL when absent, blank or "*"/"All").
 CREATE OR REPLACE FUNCTION clinicalvalue(p_in xml, p_table text, p_column text) RETURNS text AS $$
   SELECT NULLIF(NULLIF(NULLIF(trim((xpath(format('//*[local-name()="%s"]/*[local-name()="%s"]/text()', p_table, p_column), p_in))[1]::text), ''), '*'), 'All')
 $$ LANGUAGE sql IMMUTABLE;
 
--- The records of a list: those of the provider (RoleID; a lab's referring or consulting provider), user (AssigneeUser/AssignorUser), status, review, priority
--- and date range that the request names; p_date is the root's date column. "Unread" also takes records never read.
+-- The records of a list: those of the provider (RoleID; a lab's referring or consulting provider), user (AssigneeUser/AssignorUser), status, review, priority,
+-- a lab's type (Abnormal, Normal) and date range that the request names; p_date is the root's date column. "Unread" also takes records never read.
 CREATE OR REPLACE FUNCTION clinicallist(p_root text, p_date text, p_in xml) RETURNS SETOF integer AS $$
 DECLARE
   v_key text := p_root || 'id';
@@ -84,7 +105,10 @@ DECLARE
   v_tables text[] := ARRAY['AssigneeUser', 'AssignorUser', 'Status', 'Review', 'Priority'];
   v_no integer;
 BEGIN
-  IF p_root = 'lab' THEN v_sql := v_sql || ' AND r.requisitionid IS NULL'; END IF;
+  IF p_root = 'lab' THEN
+    v_sql := v_sql || ' AND r.requisitionid IS NULL' || CASE lower(clinicalvalue(p_in, 'Type', 'Code'))
+      WHEN 'abnormal' THEN ' AND COALESCE(r.abnormal, FALSE)' WHEN 'normal' THEN ' AND NOT COALESCE(r.abnormal, FALSE)' ELSE '' END;
+  END IF;
   IF clinicalvalue(p_in, 'RoleID', 'Identifier') IS NOT NULL THEN
     v_sql := v_sql || format(' AND (EXISTS (SELECT 1 FROM roleid i WHERE i.%I = r.%I AND i.identifier = $3)%s)', v_key, v_key,
       CASE p_root WHEN 'lab' THEN ' OR $3 IN (r.referring, r.consulting)' ELSE '' END);
