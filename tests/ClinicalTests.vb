@@ -127,11 +127,30 @@ Public Class ClinicalTests
     Public Sub ProfileShowsTheChartsProblemsRisksAndAllergies()
         Dim strLastName As String = "Cpp" & mstrRun
         Dim frmPatient As Patient = CType(TypeNewPatient(mfrmMain, strLastName), Patient)
+        ' the Problem look-up finds an ICD-9 code of the site (as the FMS's update leaves it), and a code its New adds
+        Dim strIcd9 As String = "250" & mstrRun, strProblem As String = "DM" & mstrRun, intFound As Integer
+        RecallsAdminTests.Sql("herocms", "INSERT INTO code (code, codetable, description) VALUES (@p0, 'ICD09', 'Diabetes mellitus')", strIcd9)
         Dim ctlGrid As Grid = PatientsTests.Tab(frmPatient, "Problem")
-        ctlGrid.Col = 0 : ctlGrid.Row = 0
+        ctlGrid.Col = 4 : ctlGrid.Row = 0
         ctlGrid.Item(0, 0) = Today.AddYears(-1)
-        ctlGrid.Item(0, 4) = "250"
-        ctlGrid.Item(0, 5) = "Diabetes"
+        mobjAnswer = Function(frmF)
+                         If Not TypeOf frmF Is FindProblem Then Return False
+                         Member(Of TextBox)(frmF, "txtCode").Text = strIcd9
+                         Member(Of Button)(frmF, "cmdFind").PerformClick()
+                         intFound = Member(Of Grid)(frmF, "ctlGrid").RowCount
+                         Member(Of Button)(frmF, "cmdNew").PerformClick()
+                         Return True
+                     End Function
+        ctlGrid.LookUpCode()
+        Assert.Equal(1, intFound)
+        Dim frmCode As Form = mfrmMain.ActiveMdiChild
+        Member(Of TextBox)(frmCode, "txtCode").Text = strProblem
+        Member(Of TextBox)(frmCode, "txtDescription").Text = "Diabetes"
+        Assert.True(Save(frmCode), String.Join(" | ", mobjAnswers.Messages))
+        frmCode.Close()
+        LookUp(Of FindProblem)("txtCode", strProblem)
+        ctlGrid.LookUpCode()
+        Assert.Equal("Diabetes UDF", ctlGrid.Item(0, 5) & " " & ctlGrid.Item(0, 6))
         ctlGrid = PatientsTests.Tab(frmPatient, "Risk")
         ctlGrid.Col = 0 : ctlGrid.Row = 0
         ctlGrid.Item(0, 0) = "SMOKER"
@@ -147,7 +166,7 @@ Public Class ClinicalTests
                          Return True
                      End Function
         ctlGrid.LookUpCode()
-        Dim frmCode As Form = mfrmMain.ActiveMdiChild
+        frmCode = mfrmMain.ActiveMdiChild
         Member(Of TextBox)(frmCode, "txtCode").Text = strAllergen
         Member(Of TextBox)(frmCode, "txtDescription").Text = "Peanuts"
         Assert.True(Save(frmCode), String.Join(" | ", mobjAnswers.Messages))

@@ -90,6 +90,24 @@ END $$ LANGUAGE plpgsql;
 CREATE OR REPLACE TRIGGER lababnormal AFTER INSERT OR UPDATE OF code ON abnormalflag FOR EACH ROW EXECUTE FUNCTION lababnormal();
 UPDATE abnormalflag SET code = code;
 
+-- The codes the Problem look-up finds (FindProblem, ProblemDataSet 2002, its search in Problem.Code and Description):
+-- the site's ICD-9, diagnostic, fee and PROBLEM codes (its New adds the last), each a problem of no patient with the
+-- code's code, table and description. The read makes those that are missing.
+ALTER TABLE "problem" ADD IF NOT EXISTS "code" text, ADD IF NOT EXISTS "codetable" text, ADD IF NOT EXISTS "description" text;
+CREATE OR REPLACE FUNCTION problemread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$
+BEGIN
+  INSERT INTO problem (code, codetable, description) SELECT c.code, c.codetable, c.description FROM code c
+  WHERE c.codetable IN ('ICD09', 'ONMOHICD09', 'ONMOHMRI', 'PROBLEM') AND NOT EXISTS (SELECT 1 FROM problem p
+    WHERE p.patientid IS NULL AND p.code = c.code AND p.codetable = c.codetable);
+  UPDATE problem p SET description = c.description FROM code c
+  WHERE p.patientid IS NULL AND p.code = c.code AND p.codetable = c.codetable AND p.description IS DISTINCT FROM c.description;
+  RETURN QUERY SELECT p.problemid FROM problem p JOIN code c ON c.code = p.code AND c.codetable = p.codetable
+  WHERE p.patientid IS NULL AND NOT COALESCE(c.deleted, FALSE)
+    AND lower(c.code) LIKE lower(replace(COALESCE(clinicalvalue(p_in, 'Problem', 'Code'), '%'), '*', '%'))
+    AND lower(c.description) LIKE lower(replace(COALESCE(clinicalvalue(p_in, 'Problem', 'Description'), '%'), '*', '%'))
+  ORDER BY c.code, c.codetable;
+END $$ LANGUAGE plpgsql;
+
 -- A value the list's request holds: the first <p_column> of a <p_table> row (NULL when absent, blank or "*"/"All").
 CREATE OR REPLACE FUNCTION clinicalvalue(p_in xml, p_table text, p_column text) RETURNS text AS $$
   SELECT NULLIF(NULLIF(NULLIF(trim((xpath(format('//*[local-name()="%s"]/*[local-name()="%s"]/text()', p_table, p_column), p_in))[1]::text), ''), '*'), 'All')
