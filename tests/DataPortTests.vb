@@ -65,6 +65,9 @@ Public Class DataPortTests
         Dim ctlRisk As PelreNex.Grid = PatientsTests.Tab(frmPatient, "Risk")
         ctlRisk.Col = 0 : ctlRisk.Row = 0
         ctlRisk.Item(0, 0) = "SMOKER" : ctlRisk.Item(0, 1) = "Smoker" : ctlRisk.Item(0, 3) = #1/2/2000# : ctlRisk.Item(0, 6) = "A pack a day"
+        Dim ctlAlert As PelreNex.Grid = PatientsTests.Tab(frmPatient, "Alert")
+        ctlAlert.Col = 0 : ctlAlert.Row = 0
+        ctlAlert.Item(0, 0) = "LATEX" : ctlAlert.Item(0, 2) = #3/4/2001# : ctlAlert.Item(0, 5) = "Latex gloves"
         Save(frmPatient)
 
         ' File›Data Port›Export: Yes to the OntarioMD form, the query of the patient's last name, a folder made for it
@@ -100,15 +103,19 @@ Public Class DataPortTests
             Assert.Equal("1970-03-04", objExport.SelectSingleNode("//cds:DateOfBirth", objNames).InnerText)
             Assert.Equal("4165550199", objExport.SelectSingleNode("//cds:PhoneNumber/cdsd:phoneNumber", objNames).InnerText)
             Assert.Equal("Smoker", objExport.SelectSingleNode("//cds:RiskFactors/cds:RiskFactor", objNames).InnerText)
+            Assert.Equal("LATEX 2001-03-04", objExport.SelectSingleNode("//cds:AlertsAndSpecialNeeds/cds:AlertDescription", objNames).InnerText & " " & _
+                objExport.SelectSingleNode("//cds:AlertsAndSpecialNeeds/cds:DateActive", objNames).InnerText)
             Assert.Contains("Total patients files extracted: 1", IO.File.ReadAllText(IO.Path.Combine(strFolder, "ReadMe.txt")))
 
-            ' File›Data Port›Import of that folder: a second patient of the name, address, phone and risk factor, with the file
+            ' File›Data Port›Import of that folder: a second patient of the name, address, phone, risk factor and alert, with the file
             ClickMenu(mfrmMain, "mnuFileDataPortImport")
             Assert.Empty(mobjAnswers.Messages.Where(Function(strMessage) Not strMessage.EndsWith("?")))
             Assert.Equal(2L, RecallsAdminTests.Sql("herocms", "SELECT count(*) FROM name n JOIN patient p ON p.patientid = n.patientid " & _
                 "JOIN address a ON a.patientid = p.patientid JOIN phoneno t ON t.patientid = p.patientid JOIN risk r ON r.patientid = p.patientid " & _
-                "JOIN risktype y ON y.riskid = r.riskid WHERE n.lastname = @p0 AND a.city = 'Toronto' AND t.areacode = 416 AND t.phoneno = 5550199 " & _
-                "AND p.birthdate = '1970-03-04' AND y.code = 'SMOKER' AND r.notes = 'A pack a day'", mstrLastName))
+                "JOIN risktype y ON y.riskid = r.riskid JOIN alert l ON l.patientid = p.patientid JOIN alerttype z ON z.alertid = l.alertid " & _
+                "WHERE n.lastname = @p0 AND a.city = 'Toronto' AND t.areacode = 416 AND t.phoneno = 5550199 AND p.birthdate = '1970-03-04' " & _
+                "AND y.code = 'SMOKER' AND r.notes = 'A pack a day' AND z.code = 'LATEX' AND z.codetable = 'ALERT' AND l.begdate = '2001-03-04' " & _
+                "AND l.notes = 'Latex gloves'", mstrLastName))
             Assert.Equal(1L, RecallsAdminTests.Sql("herocms", "SELECT count(*) FROM omdcds o JOIN name n ON n.patientid = o.patientid " & _
                 "WHERE n.lastname = @p0 AND o.xmltext LIKE '%' || @p0 || '%'", mstrLastName))
         Finally

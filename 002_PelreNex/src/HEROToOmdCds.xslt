@@ -2,7 +2,7 @@
 <!--
   File›Data Port›Export in the OntarioMD CDS form (Utility.DataPortExportOmd): a patient's CdsDataSet, as the OmdCds read
   brings it (Clean'd, notes as plain text), as one CDS patient record. Its demographics and its clinical records: problems,
-  risk factors, allergies, family history and immunizations. A coded item keeps the code, code table and description it
+  risk factors, allergies, family history, immunizations and alerts. A coded item keeps the code, code table and description it
   has here, so that OmdCdsToHEROCds.xslt makes the same rows of it again.
 -->
 <xsl:stylesheet version="1.0" xmlns:xsl="http://www.w3.org/1999/XSL/Transform" xmlns="cds" xmlns:cdsd="cds_dt">
@@ -149,6 +149,18 @@
               <RefusedFlag><xsl:value-of select="substring('NY', 1 + (Refused = 'true'), 1)" /></RefusedFlag>
               <xsl:call-template name="notes" />
             </Immunizations>
+          </xsl:for-each>
+          <xsl:for-each select="Alert">
+            <AlertsAndSpecialNeeds>
+              <AlertDescription>
+                <xsl:value-of select="AlertType/Description[string(.)]" />
+                <xsl:if test="not(string(AlertType/Description))"><xsl:value-of select="AlertType/Code" /></xsl:if>
+              </AlertDescription>
+              <xsl:call-template name="code"><xsl:with-param name="name" select="'AlertCode'" /><xsl:with-param name="row" select="AlertType" /></xsl:call-template>
+              <xsl:call-template name="notes" />
+              <xsl:call-template name="date"><xsl:with-param name="name" select="'DateActive'" /><xsl:with-param name="value" select="BegDate" /></xsl:call-template>
+              <xsl:call-template name="date"><xsl:with-param name="name" select="'EndDate'" /><xsl:with-param name="value" select="EndDate" /></xsl:call-template>
+            </AlertsAndSpecialNeeds>
           </xsl:for-each>
         </PatientRecord>
       </xsl:for-each>

@@ -2,8 +2,8 @@
 <!--
   File›Data Port›Import from the OntarioMD CDS form (Utility.DataPortImport): a CDS patient record as the CdsDataSet that
   the import writes as a new patient. Its demographics (with a LocalGuid identifier and a role, which the import gives
-  this site and the chosen provider) and its clinical records: problems, risk factors, allergies, family history and
-  immunizations. The reverse of HEROToOmdCds.xslt; a coded item without its code gets its description as the code.
+  this site and the chosen provider) and its clinical records: problems, risk factors, allergies, family history,
+  immunizations and alerts. The reverse of HEROToOmdCds.xslt; a coded item without its code gets its description as the code.
 -->
 <xsl:stylesheet version="1.0" xmlns:xsl="http://www.w3.org/1999/XSL/Transform" xmlns:cds="cds" xmlns:cdsd="cds_dt"
     exclude-result-prefixes="cds cdsd">
@@ -162,6 +162,16 @@
               <xsl:call-template name="code"><xsl:with-param name="name" select="'ImmunizationType'" /><xsl:with-param name="code" select="cds:ImmunizationCode" />
                 <xsl:with-param name="description" select="cds:ImmunizationName" /><xsl:with-param name="table" select="'IMMUNIZE'" /></xsl:call-template>
             </Immunization>
+          </xsl:for-each>
+          <xsl:for-each select="cds:AlertsAndSpecialNeeds">
+            <Alert>
+              <xsl:call-template name="date"><xsl:with-param name="name" select="'BegDate'" /><xsl:with-param name="value" select="cds:DateActive" /></xsl:call-template>
+              <xsl:call-template name="date"><xsl:with-param name="name" select="'EndDate'" /><xsl:with-param name="value" select="cds:EndDate" /></xsl:call-template>
+              <xsl:call-template name="notes" />
+              <xsl:call-template name="code"><xsl:with-param name="name" select="'AlertType'" /><xsl:with-param name="code" select="cds:AlertCode" />
+                <xsl:with-param name="description" select="cds:AlertCode/cdsd:StandardCodeDescription | cds:AlertDescription[not(../cds:AlertCode)]" />
+                <xsl:with-param name="table" select="'ALERT'" /></xsl:call-template>
+            </Alert>
           </xsl:for-each>
         </Patient>
       </xsl:for-each>
