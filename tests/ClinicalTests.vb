@@ -127,11 +127,30 @@ Public Class ClinicalTests
     Public Sub ProfileShowsTheChartsProblemsRisksAndAllergies()
         Dim strLastName As String = "Cpp" & mstrRun
         Dim frmPatient As Patient = CType(TypeNewPatient(mfrmMain, strLastName), Patient)
+        ' the Problem look-up finds an ICD-9 code of the site (as the FMS's update leaves it), and a code its New adds
+        Dim strIcd9 As String = "250" & mstrRun, strProblem As String = "DM" & mstrRun, intFound As Integer
+        RecallsAdminTests.Sql("herocms", "INSERT INTO code (code, codetable, description) VALUES (@p0, 'ICD09', 'Diabetes mellitus')", strIcd9)
         Dim ctlGrid As Grid = PatientsTests.Tab(frmPatient, "Problem")
-        ctlGrid.Col = 0 : ctlGrid.Row = 0
+        ctlGrid.Col = 4 : ctlGrid.Row = 0
         ctlGrid.Item(0, 0) = Today.AddYears(-1)
-        ctlGrid.Item(0, 4) = "250"
-        ctlGrid.Item(0, 5) = "Diabetes"
+        mobjAnswer = Function(frmF)
+                         If Not TypeOf frmF Is FindProblem Then Return False
+                         Member(Of TextBox)(frmF, "txtCode").Text = strIcd9
+                         Member(Of Button)(frmF, "cmdFind").PerformClick()
+                         intFound = Member(Of Grid)(frmF, "ctlGrid").RowCount
+                         Member(Of Button)(frmF, "cmdNew").PerformClick()
+                         Return True
+                     End Function
+        ctlGrid.LookUpCode()
+        Assert.Equal(1, intFound)
+        Dim frmCode As Form = mfrmMain.ActiveMdiChild
+        Member(Of TextBox)(frmCode, "txtCode").Text = strProblem
+        Member(Of TextBox)(frmCode, "txtDescription").Text = "Diabetes"
+        Assert.True(Save(frmCode), String.Join(" | ", mobjAnswers.Messages))
+        frmCode.Close()
+        LookUp(Of FindProblem)("txtCode", strProblem)
+        ctlGrid.LookUpCode()
+        Assert.Equal("Diabetes UDF", ctlGrid.Item(0, 5) & " " & ctlGrid.Item(0, 6))
         ctlGrid = PatientsTests.Tab(frmPatient, "Risk")
         ctlGrid.Col = 0 : ctlGrid.Row = 0
         ctlGrid.Item(0, 0) = "SMOKER"
@@ -147,7 +166,7 @@ Public Class ClinicalTests
                          Return True
                      End Function
         ctlGrid.LookUpCode()
-        Dim frmCode As Form = mfrmMain.ActiveMdiChild
+        frmCode = mfrmMain.ActiveMdiChild
         Member(Of TextBox)(frmCode, "txtCode").Text = strAllergen
         Member(Of TextBox)(frmCode, "txtDescription").Text = "Peanuts"
         Assert.True(Save(frmCode), String.Join(" | ", mobjAnswers.Messages))
@@ -235,11 +254,28 @@ Public Class ClinicalTests
         Assert.Equal(1, Member(Of Grid)(Member(Of Object)(Member(Of Object)(frmPatient, "Profile"), "Rx"), "ctlGrid").RowCount)
     End Sub
 
-    ''' <summary>File›New›Requisition for the patient to a lab, then Save; the window.</summary>
+    ''' <summary>File›New›Requisition for the patient to a lab: its first box ticked with a test found by the box's look-up
+    ''' (a code its New›Test adds), an other test typed in its grid, then Save; the window.</summary>
     Private Function NewRequisition(ByVal strLastName As String) As Requisition
         NewRequisition = Assert.IsType(Of Requisition)(NewDocument("mnuFileNewRequisition", strLastName))
         Member(Of ComboBox)(NewRequisition, "cboLab").SelectedIndex = 2
         Member(Of TemplateEditor)(NewRequisition, "tpeNotes").Text = "Fasting glucose"
+        Member(Of ToolBarButton)(NewRequisition, "btnNew").DropDownMenu.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "Test").PerformClick()
+        Dim frmCode As Form = mfrmMain.ActiveMdiChild
+        Member(Of TextBox)(frmCode, "txtCode").Text = "GLU" & mstrRun
+        Member(Of TextBox)(frmCode, "txtDescription").Text = "Glucose"
+        Assert.True(Save(frmCode), String.Join(" | ", mobjAnswers.Messages))
+        frmCode.Close()
+        NewRequisition.Activate()
+        Dim chkTest As CheckBox = Member(Of CheckBox)(NewRequisition, "chkTest01")
+        chkTest.Focus()
+        LookUp(Of LookUpCode)("txtCode", "GLU" & mstrRun)
+        GetType(CheckBox).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(chkTest, New Object() {EventArgs.Empty})
+        Assert.True(chkTest.Checked)
+        Dim ctlGrid As Grid = Member(Of Grid)(NewRequisition, "ctlGrid")
+        ctlGrid.Col = 0 : ctlGrid.Row = 0
+        ctlGrid.Item(0, 0) = "OTH" & mstrRun
+        ctlGrid.Item(0, 1) = "Ferritin"
         Assert.True(Save(NewRequisition), String.Join(" | ", mobjAnswers.Messages))
     End Function
 
@@ -263,10 +299,25 @@ Public Class ClinicalTests
         ' the chart's Encounter and Requisition tabs and its Progress list its patient's records only
         Dim frmPatient As Patient = OpenPatient(strLastName)
         Assert.Equal(1, PatientsTests.Tab(frmPatient, "Encounter").RowCount)
-        Assert.Equal(1, PatientsTests.Tab(frmPatient, "Requisition").RowCount)
+        Dim ctlRequisition As Grid = PatientsTests.Tab(frmPatient, "Requisition")
+        Assert.Equal(1, ctlRequisition.RowCount)
         Dim ctlProgress As Grid = PatientsTests.Tab(frmPatient, "Progress")
         Assert.Equal(2, ctlProgress.RowCount)
         Assert.Equal("Encounter Requisition", String.Join(" ", Enumerable.Range(0, 2).Select(Function(intRow) CStr(ctlProgress.Item(intRow, 1))).OrderBy(Function(strType) strType)))
+
+        ' the requisition opened from the chart's tab shows what was saved, and closes unedited without a question
+        ctlRequisition = PatientsTests.Tab(frmPatient, "Requisition")
+        ctlRequisition.Col = 0 : ctlRequisition.Row = 0
+        GetType(Grid).GetMethod("OpenExecute", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(ctlRequisition, Nothing)
+        Dim frmRequisition As Requisition = Assert.IsType(Of Requisition)(mfrmMain.ActiveMdiChild)
+        Assert.True(Member(Of CheckBox)(frmRequisition, "chkTest01").Checked)
+        Assert.StartsWith("GLU" & mstrRun & ": ", Member(Of CheckBox)(frmRequisition, "chkTest01").Text)
+        Dim ctlGrid As Grid = Member(Of Grid)(frmRequisition, "ctlGrid")
+        Assert.Equal("OTH" & mstrRun & " Ferritin", ctlGrid.Item(0, 0) & " " & ctlGrid.Item(0, 1))
+        Assert.Equal(strLastName & ", Ann - " & #3/4/1970#, Member(Of Label)(frmRequisition, "lblPatient").Text)
+        Dim intMessages As Integer = mobjAnswers.Messages.Count
+        frmRequisition.Close()
+        Assert.Equal(intMessages, mobjAnswers.Messages.Count)
     End Sub
 
     <Fact>
@@ -292,7 +343,10 @@ Public Class ClinicalTests
         objPatientID.Identifier = "9" & mstrRun
         Dim objItem As LabDataSet.LabItem = objLab.LabItems.NewLabItem
         objItem.SetParentRow(objLabRow) : objLab.LabItems.AddLabItem(objItem)
-        objItem.ResultDate = Today : objItem.ResultValue = "5.2" : objItem.Units = "mmol/L" : objItem.ReferenceRange = "3.6-6.1"
+        objItem.ResultDate = Today : objItem.ResultValue = "7.4" : objItem.Units = "mmol/L" : objItem.ReferenceRange = "3.6-6.1"
+        Dim objFlag As LabDataSet.AbnormalFlag = objLab.AbnormalFlags.NewAbnormalFlag
+        objFlag.SetParentRow(objItem) : objLab.AbnormalFlags.AddAbnormalFlag(objFlag)
+        objFlag.Code = "H"
         Dim objMessage As New HeroMessage With {.User = Proxy.User, .InDataSet = 21, .Operation = Operation.Add, .DataBaseName = "herofms", _
             .Data = New Xml.XmlDataDocument(New DataProcess().Compact(objLab))}
         Call New Proxy().Execute(objMessage)
@@ -316,11 +370,22 @@ Public Class ClinicalTests
             objRestoreFms()
         End Try
 
-        ' File›List›Lab: the result, unread, for the working provider; Set Read moves it to the read ones
+        ' File›List›Lab: the result, unread and abnormal, for the working provider, under its patient's name; not among the
+        ' normal ones, among all; Set Read moves it to the read ones
         Dim objList As LabsDataSet = List(Of LabsDataSet)("mnuFileListLab")
         Dim frmLabs As Labs = Assert.IsType(Of Labs)(mfrmMain.ActiveMdiChild)
         Dim objRow As DataRow = Assert.Single(objList.Labs.Select("RequistionNo = '" & strRequisitionNo & "'"))
-        Member(Of Grid)(frmLabs, "ctlGrid").Row = objList.Labs.Count - objList.Labs.Rows.IndexOf(objRow) - 1
+        Dim ctlGrid As Grid = Member(Of Grid)(frmLabs, "ctlGrid")
+        Dim intRow As Integer = objList.Labs.Count - objList.Labs.Rows.IndexOf(objRow) - 1
+        Assert.Equal("True " & strLastName & " Ann", ctlGrid.Item(intRow, 3) & " " & ctlGrid.Item(intRow, 6) & " " & ctlGrid.Item(intRow, 7))
+        For Each strType As String In {"Normal", "All"}
+            Member(Of ComboBox)(frmLabs, "cboType").Text = strType
+            WaitFor(Function() Member(Of LabsDataSet)(frmLabs, "mobjDataSet") IsNot objList)
+            objList = Member(Of LabsDataSet)(frmLabs, "mobjDataSet")
+            Assert.Equal(If(strType = "All", 1, 0), objList.Labs.Select("RequistionNo = '" & strRequisitionNo & "'").Length)
+        Next
+        objRow = objList.Labs.Select("RequistionNo = '" & strRequisitionNo & "'")(0)
+        ctlGrid.Row = objList.Labs.Count - objList.Labs.Rows.IndexOf(objRow) - 1
         Member(Of Button)(frmLabs, "cmdSetRead").PerformClick()
         WaitFor(Function() Member(Of LabsDataSet)(frmLabs, "mobjDataSet") IsNot objList)
         Assert.Empty(Member(Of LabsDataSet)(frmLabs, "mobjDataSet").Labs.Select("RequistionNo = '" & strRequisitionNo & "'"))
@@ -332,7 +397,7 @@ Public Class ClinicalTests
         ' the chart of the requisition's patient shows the result on its Lab tab
         Dim ctlLab As Grid = PatientsTests.Tab(OpenPatient(strLastName), "Lab")
         WaitFor(Function() ctlLab.RowCount > 0)
-        Assert.Equal("5.2 mmol/L", ctlLab.Item(0, 13) & " " & ctlLab.Item(0, 14))
+        Assert.Equal("7.4 mmol/L", ctlLab.Item(0, 13) & " " & ctlLab.Item(0, 14))
     End Sub
 
 End Class
