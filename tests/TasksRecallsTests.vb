@@ -90,6 +90,47 @@ Public Class TasksRecallsTests
         Assert.Equal(Proxy.User, RecallsAdminTests.Sql("herocms", "SELECT a.code FROM task t JOIN assigneeuser a ON a.taskid = t.taskid WHERE t.description = @p0", mstrName))
     End Sub
 
+    <Fact>
+    Public Sub TaskFromAnAttachmentKeepsTheAttachmentsNotesAndItsCopyIsATaskOfItsOwn()
+        mfrmMain = ShowMainLicensed("mblnIsCms", "mnuFileNewAttachment", "mnuFileListAttachment")
+        SetWorkingProvider(mfrmMain, mstrNo)
+        Dim frmAttachment As Form = Menu("mnuFileNewAttachment")
+        Member(Of TextBox)(frmAttachment, "txtDescription").Text = mstrName
+        Member(Of TemplateEditor)(frmAttachment, "tpeNotes").Data = "Seen " & mstrName
+        With CType(frmAttachment, _Interface.IRecord)
+            Assert.True(.Compare() AndAlso .Save(), "the attachment was not saved")
+        End With
+        Dim frmAttachments As Form = Menu("mnuFileListAttachment")
+        Assert.True(WaitFor(Function() Member(Of AttachmentsDataSet)(frmAttachments, "mobjDataSet") IsNot Nothing AndAlso _
+            Member(Of AttachmentsDataSet)(frmAttachments, "mobjDataSet").Attachments.Count = 1), "the attachment is not listed")
+        Dim TaskOfTheList = Function() As Form
+                                Member(Of Button)(frmAttachments, "cmdTask").PerformClick()
+                                Return mfrmMain.MdiChildren.OfType(Of Task).Single
+                            End Function
+        Dim Tasks = Function() RecallsAdminTests.Sql("herocms", "SELECT string_agg(t.description, '|' ORDER BY t.taskid) FROM task t " & _
+            "JOIN taskno n ON n.taskid = t.taskid JOIN attachmentno a ON a.identifier = n.identifier JOIN attachment r ON r.attachmentid = a.attachmentid " & _
+            "WHERE r.description = @p0", mstrName)
+
+        ' the attachment's task, saved: the attachment keeps its notes, the task's before them
+        Dim frmTask As Form = TaskOfTheList()
+        Member(Of TextBox)(frmTask, "txtDescription").Text = "First"
+        With CType(frmTask, _Interface.IRecord)
+            Assert.True(.Compare() AndAlso .Save(), "the task was not saved")
+        End With
+        Assert.EndsWith("Seen " & mstrName, CStr(RecallsAdminTests.Sql("herocms", "SELECT notes FROM attachment WHERE description = @p0", mstrName)))
+        frmTask.Close()
+        ' Task... again opens that task; its copy (File›Copy) saved is a second task
+        frmTask = TaskOfTheList()
+        Assert.Equal("First", Member(Of TextBox)(frmTask, "txtDescription").Text)
+        ClickMenu(mfrmMain, "mnuFileCopy")
+        Member(Of TextBox)(frmTask, "txtDescription").Text = "Second " & mstrName
+        With CType(frmTask, _Interface.IRecord)
+            Assert.True(.Compare() AndAlso .Save(), "the copy was not saved")
+        End With
+        Assert.Equal("First", Tasks())
+        Assert.Equal(1L, RecallsAdminTests.Sql("herocms", "SELECT count(*) FROM task WHERE description = @p0", "Second " & mstrName))
+    End Sub
+
     ''' <summary>A new patient (F, born 1970-03-04) rostered (FHN) to the working provider, saved from the chart.</summary>
     Private Function RosteredPatient() As Form
         SetWorkingProvider(mfrmMain, mstrNo)

@@ -647,10 +647,9 @@ Public Class Attachments
                    ' Reacts only to a task whose number matches the selected attachment's number.
                    If Not mobjDataSet Is Nothing AndAlso ctlGrid.Row(False) < mobjDataSet.Attachments.Count AndAlso DirectCast(objNewDataSet, TaskDataSet).TaskNos(0).Identifier = DirectCast(AttachmentsDataSet, AttachmentsDataSet).AttachmentNos(0).Identifier Then
                        Dim strNotes As String = DirectCast(objNewDataSet, TaskDataSet).Tasks(0).Notes
-                       If InStr(AttachmentView.Notes, strNotes) < 0 Then
+                       ' The task's notes go before the attachment's own, once.
+                       If InStr(AttachmentView.Notes, strNotes) = 0 Then
                            AttachmentView.Notes = strNotes & vbNewLine & AttachmentView.Notes
-                       Else
-                           AttachmentView.Notes = strNotes
                        End If
                        ' False keeps the status of the list being viewed while saving the merged
                        ' notes.

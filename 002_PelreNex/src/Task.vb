@@ -805,6 +805,8 @@ Public Class Task
     ''' Status goes back to Open and the assignee is cleared.
     ''' </summary>
     Private Sub IRecord_Copy() Implements HeroClass._Interface.IRecord.Copy
+        ' The copy is a task of its own, not the lab's or attachment's (as a new task).
+        mstrGuid = ""
         cboStatus.SelectedIndex = DefaultIndexStatus
         Me.lblAssignee.Text = ""
         mobjDataSet = New HeroClass.TaskDataSet
