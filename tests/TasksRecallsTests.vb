@@ -76,7 +76,7 @@ Public Class TasksRecallsTests
 
     <Fact>
     Public Sub TaskIsAssignedToAUserOfTheSiteFromItsUserRoleLookUp()
-        mfrmMain = ShowMainLicensed("mblnIsCms", "mnuFileNewTask")
+        mfrmMain = ShowMainLicensed("mblnIsCms", "mnuFileNewTask", "mnuFileListTask")
         Dim frmTask As Form = Menu("mnuFileNewTask")
         Member(Of TextBox)(frmTask, "txtDescription").Text = mstrName
         Dim lstOffered As List(Of String) = PickLookUp(Proxy.User)
@@ -88,6 +88,29 @@ Public Class TasksRecallsTests
             Assert.True(.Compare() AndAlso .Save(), "the task was not saved")
         End With
         Assert.Equal(Proxy.User, RecallsAdminTests.Sql("herocms", "SELECT a.code FROM task t JOIN assigneeuser a ON a.taskid = t.taskid WHERE t.description = @p0", mstrName))
+
+        ' one to the user's role (HERO Administrators), one to another role by another user
+        For Each strAssignee As String In {"HERO Administrators", "HERO Nurses"}
+            frmTask = Menu("mnuFileNewTask")
+            Member(Of TextBox)(frmTask, "txtDescription").Text = mstrName & " " & strAssignee
+            PickLookUp(strAssignee)
+            Member(Of Button)(frmTask, "cmdAssignee").PerformClick()
+            With CType(frmTask, _Interface.IRecord)
+                Assert.True(.Compare() AndAlso .Save(), "the task was not saved")
+            End With
+        Next
+        RecallsAdminTests.Sql("herocms", "UPDATE assignoruser SET code = 'Someone' WHERE taskid IN (SELECT taskid FROM task WHERE description = @p0)", mstrName & " HERO Nurses")
+        ' File›List›Task: the user's tasks, By Role its roles' tasks, By Assignor those the user assigned
+        Dim frmTasks As Form = Menu("mnuFileListTask")
+        Dim Listed = Function(strBox As String, blnChecked As Boolean) As String
+                         Member(Of CheckBox)(frmTasks, strBox).Checked = blnChecked
+                         WaitFor(Function() Not Member(Of Timer)(frmTasks, "objTimer").Enabled)
+                         Return String.Join("|", Member(Of TasksDataSet)(frmTasks, "mobjDataSet").Tasks.Cast(Of TasksDataSet.Task).Select(Function(objTask) objTask.Description) _
+                             .Where(Function(strDescription) strDescription.StartsWith(mstrName)).OrderBy(Function(strDescription) strDescription))
+                     End Function
+        Assert.Equal(mstrName & " HERO Administrators", Listed("chkByRole", True))
+        Assert.Equal(mstrName, Listed("chkByRole", False))
+        Assert.Equal(mstrName & "|" & mstrName & " HERO Administrators", Listed("chkByAssignor", True))
     End Sub
 
     <Fact>

@@ -112,9 +112,24 @@ CREATE OR REPLACE FUNCTION labsbyrolestatusandtyperead(p_in xml, p_filter text, 
   'SELECT clinicallist(''lab'', ''labdate'', p_in)' LANGUAGE sql;
 CREATE OR REPLACE FUNCTION attachmentsbyrolestatusandpriorityread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS
   'SELECT clinicallist(''attachment'', ''receivedate'', p_in)' LANGUAGE sql;
+
+-- The task lists of the message's user, whom the server (Users.Assign) names in the request: its AssignorUser the user,
+-- its AssigneeUser rows the user and then the user's roles. Of the tasks in the date range, status and priority sent
+-- (clinicallist), those with an assignee (or with p_assignor an assignor) among p_codes.
+CREATE OR REPLACE FUNCTION taskslist(p_in xml, p_assignor boolean, p_codes text[]) RETURNS SETOF integer AS $$
+  SELECT t FROM clinicallist('task', 'duedate', (SELECT xmlelement(name "Task", xmlagg(x)) FROM unnest(xpath(
+    '//*[local-name()="DateRange" or local-name()="Status" or local-name()="Priority"]', p_in)) x)) t
+  WHERE EXISTS (SELECT 1 FROM assigneeuser a WHERE NOT p_assignor AND a.taskid = t AND lower(a.code) = ANY(p_codes))
+    OR EXISTS (SELECT 1 FROM assignoruser a WHERE p_assignor AND a.taskid = t AND lower(a.code) = ANY(p_codes))
+$$ LANGUAGE sql;
+CREATE OR REPLACE FUNCTION taskscodes(p_in xml, p_table text) RETURNS text[] AS $$
+  SELECT ARRAY(SELECT lower(c::text) FROM unnest(xpath(format('//*[local-name()="%s"]/*[local-name()="Code"]/text()', p_table), p_in))
+    WITH ORDINALITY u (c, n) ORDER BY n)
+$$ LANGUAGE sql IMMUTABLE;
+-- assigned to the user, to the user's roles, by the user
 CREATE OR REPLACE FUNCTION tasksbystatusandpriorityread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS
-  'SELECT clinicallist(''task'', ''duedate'', p_in)' LANGUAGE sql;
+  'SELECT taskslist(p_in, FALSE, (taskscodes(p_in, ''AssigneeUser''))[1:1])' LANGUAGE sql;
 CREATE OR REPLACE FUNCTION tasksbyrolebystatusandpriorityread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS
-  'SELECT clinicallist(''task'', ''duedate'', p_in)' LANGUAGE sql;
+  'SELECT taskslist(p_in, FALSE, (taskscodes(p_in, ''AssigneeUser''))[2:])' LANGUAGE sql;
 CREATE OR REPLACE FUNCTION tasksbyassignorbystatusandpriorityread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS
-  'SELECT clinicallist(''task'', ''duedate'', p_in)' LANGUAGE sql;
+  'SELECT taskslist(p_in, TRUE, taskscodes(p_in, ''AssignorUser''))' LANGUAGE sql;

@@ -204,6 +204,7 @@ Public Class Process
 
           Case HeroClass.Operation.AuditRead, HeroClass.Operation.Query, HeroClass.Operation.TransmizeQuery
             objDP.Filter = objInMessage.Filter
+            Users.Assign(objInDS, objInMessage.User)
             Dim objRetDS As DataSet = HeroClass.Factory.DataSet(CType(objInMessage.RetDataSet, HeroClass.DataSet))
             objRetDS.EnforceConstraints = False
             Dim strProcessID As String = objInMessage.ProcessID

@@ -31,4 +31,30 @@ Friend Module Users
     Return True
   End Function
 
+  ''' <summary>
+  ''' A task list (a read option of TasksDataSet) is the list of the message's user: the request names the user as its
+  ''' assignor, and the user, then the user's roles (the groups whose setting lists the user), as its assignees.
+  ''' </summary>
+  Friend Sub Assign(ByVal objInDS As DataSet, ByVal strUser As String)
+    Dim objInTasks As HeroClass.TasksDataSet = TryCast(objInDS, HeroClass.TasksDataSet)
+    If objInTasks Is Nothing OrElse objInTasks.Tasks.Count = 0 OrElse objInTasks.Tasks(0).IsNull("ModifyRead") Then Exit Sub
+    Dim objAssignor As HeroClass.TasksDataSet.AssignorUser = objInTasks.AssignorUsers.NewAssignorUser
+    objAssignor.SetParentRow(objInTasks.Tasks(0))
+    objAssignor.Code = strUser
+    objInTasks.AssignorUsers.AddAssignorUser(objAssignor)
+    Dim objNames As New ArrayList
+    objNames.Add(strUser)
+    For Each strKey As String In ConfigurationManager.AppSettings.AllKeys
+      If Left(strKey, 6) = "Group " AndAlso Array.IndexOf(Split(LCase(Replace(ConfigurationManager.AppSettings(strKey), " ", "")), ","), LCase(strUser)) >= 0 Then
+        objNames.Add(Mid(strKey, 7))
+      End If
+    Next
+    For Each strName As String In objNames
+      Dim objAssignee As HeroClass.TasksDataSet.AssigneeUser = objInTasks.AssigneeUsers.NewAssigneeUser
+      objAssignee.SetParentRow(objInTasks.Tasks(0))
+      objAssignee.Code = strName
+      objInTasks.AssigneeUsers.AddAssigneeUser(objAssignee)
+    Next
+  End Sub
+
 End Module
