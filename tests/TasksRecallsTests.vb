@@ -199,8 +199,30 @@ Public Class TasksRecallsTests
         Assert.True(WaitFor(Function() ReadRecalls() IsNot Nothing AndAlso ReadRecalls().Recalls.Count = 1), "generated twice or not sent")
         Assert.Equal(Today, ReadRecalls().Recalls(0).Letter1Date)
 
+        ' the patient's answer (No response) typed in the chart's Recall tab: letter 2 is sent
+        Dim Chart = Sub(intColumn As Integer, objValue As Object)
+                        FindBy(Of FindPatient)("txtLastName", mstrName)
+                        Dim frmPatient As Form = Menu("mnuFileOpenPatient")
+                        Dim ctlRecall As Grid = PatientsTests.Tab(frmPatient, "Recall")
+                        Assert.True(WaitFor(Function() ctlRecall.RowCount > 0), "the chart shows no recall")
+                        ctlRecall.Item(0, intColumn) = objValue
+                        With CType(frmPatient, _Interface.IRecord)
+                            Assert.True(.Compare() AndAlso .Save(), "the chart was not saved")
+                        End With
+                        frmPatient.Close()
+                    End Sub
+        Chart(6, "N")
+        Status("Letter2 ToDo")
+        Assert.True(WaitFor(Function() Member(Of Button)(frmRecalls, "cmdLetter2Sent").Enabled AndAlso ReadRecalls() IsNot Nothing AndAlso _
+            ReadRecalls().Recalls.Count = 1), "the response was not kept")
+        Member(Of Button)(frmRecalls, "cmdLetter2Sent").PerformClick()
+        Assert.True(WaitFor(Function() ReadRecalls() IsNot Nothing AndAlso ReadRecalls().Recalls.Count = 0), "letter 2 was not sent")
+        Status("Letter2 Sent")
+        Assert.True(WaitFor(Function() ReadRecalls() IsNot Nothing AndAlso ReadRecalls().Recalls.Count = 1), "letter 2 is not listed sent")
         ' done, as the chart's Recall tab records it: billed for the patient by the provider, then archived
-        RecallsAdminTests.Sql("herocms", "UPDATE recall SET completeddate = current_date WHERE patientid IN (SELECT patientid FROM name WHERE lastname = @p0)", mstrName)
+        Chart(15, Today)
+        ' the list, told of the save, reads its status again: the recall has left it
+        Assert.True(WaitFor(Function() ReadRecalls() IsNot Nothing AndAlso ReadRecalls().Recalls.Count = 0), "the recall was not completed")
         Status("Billable")
         Assert.True(WaitFor(Function() Member(Of Button)(frmRecalls, "cmdAutoBill").Enabled AndAlso ReadRecalls() IsNot Nothing AndAlso _
             ReadRecalls().Recalls.Count = 1), "the recall is not billable")

@@ -75,13 +75,28 @@ CREATE OR REPLACE FUNCTION recallslist(p_in xml) RETURNS SETOF integer AS $$
   ORDER BY r.duedate, r.recallid
 $$ LANGUAGE sql STABLE;
 
--- a new recall of the type, due on the date, for the patient
+-- a new recall of the type, due on the date, for the patient, with the rows of a recall made in the chart's Recall tab
+-- (Recall.vb): its responses to letter 1, letter 2 and the phone call, user and domain, that the tab fills in
 CREATE OR REPLACE FUNCTION recallnew(p_patientid integer, p_type text, p_duedate date) RETURNS void AS $$
   WITH r AS (INSERT INTO recall (patientid, duedate, count, deleted, editdate) VALUES (p_patientid, p_duedate, 0, FALSE, localtimestamp)
-    RETURNING recallid)
+    RETURNING recallid),
+  l1 AS (INSERT INTO recallletter1code (recallid) SELECT recallid FROM r),
+  l2 AS (INSERT INTO recallletter2code (recallid) SELECT recallid FROM r),
+  p AS (INSERT INTO recallphonecode (recallid) SELECT recallid FROM r),
+  u AS (INSERT INTO recalluser (recallid) SELECT recallid FROM r),
+  d AS (INSERT INTO recalldomain (recallid) SELECT recallid FROM r)
   INSERT INTO recalltype (recallid, code, codetable, description) SELECT r.recallid, p_type, 'RECALL',
     (SELECT description FROM code WHERE codetable = 'RECALL' AND code = p_type AND NOT COALESCE(deleted, FALSE) LIMIT 1) FROM r
 $$ LANGUAGE sql;
+-- and so the recalls generated before
+DO $$
+DECLARE v_table text;
+BEGIN
+  FOREACH v_table IN ARRAY ARRAY['recallletter1code', 'recallletter2code', 'recallphonecode', 'recalluser', 'recalldomain'] LOOP
+    EXECUTE format('INSERT INTO %I (recallid) SELECT recallid FROM recall r WHERE NOT EXISTS (SELECT 1 FROM %I c WHERE c.recallid = r.recallid)',
+      v_table, v_table);
+  END LOOP;
+END $$;
 
 -- the patient has a recall of the type that is not done yet
 CREATE OR REPLACE FUNCTION recallopen(p_patientid integer, p_type text) RETURNS boolean AS $$
