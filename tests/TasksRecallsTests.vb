@@ -76,7 +76,7 @@ Public Class TasksRecallsTests
 
     <Fact>
     Public Sub TaskIsAssignedToAUserOfTheSiteFromItsUserRoleLookUp()
-        mfrmMain = ShowMainLicensed("mblnIsCms", "mnuFileNewTask")
+        mfrmMain = ShowMainLicensed("mblnIsCms", "mnuFileNewTask", "mnuFileListTask")
         Dim frmTask As Form = Menu("mnuFileNewTask")
         Member(Of TextBox)(frmTask, "txtDescription").Text = mstrName
         Dim lstOffered As List(Of String) = PickLookUp(Proxy.User)
@@ -88,6 +88,70 @@ Public Class TasksRecallsTests
             Assert.True(.Compare() AndAlso .Save(), "the task was not saved")
         End With
         Assert.Equal(Proxy.User, RecallsAdminTests.Sql("herocms", "SELECT a.code FROM task t JOIN assigneeuser a ON a.taskid = t.taskid WHERE t.description = @p0", mstrName))
+
+        ' one to the user's role (HERO Administrators), one to another role by another user
+        For Each strAssignee As String In {"HERO Administrators", "HERO Nurses"}
+            frmTask = Menu("mnuFileNewTask")
+            Member(Of TextBox)(frmTask, "txtDescription").Text = mstrName & " " & strAssignee
+            PickLookUp(strAssignee)
+            Member(Of Button)(frmTask, "cmdAssignee").PerformClick()
+            With CType(frmTask, _Interface.IRecord)
+                Assert.True(.Compare() AndAlso .Save(), "the task was not saved")
+            End With
+        Next
+        RecallsAdminTests.Sql("herocms", "UPDATE assignoruser SET code = 'Someone' WHERE taskid IN (SELECT taskid FROM task WHERE description = @p0)", mstrName & " HERO Nurses")
+        ' File›List›Task: the user's tasks, By Role its roles' tasks, By Assignor those the user assigned
+        Dim frmTasks As Form = Menu("mnuFileListTask")
+        Dim Listed = Function(strBox As String, blnChecked As Boolean) As String
+                         Member(Of CheckBox)(frmTasks, strBox).Checked = blnChecked
+                         WaitFor(Function() Not Member(Of Timer)(frmTasks, "objTimer").Enabled)
+                         Return String.Join("|", Member(Of TasksDataSet)(frmTasks, "mobjDataSet").Tasks.Cast(Of TasksDataSet.Task).Select(Function(objTask) objTask.Description) _
+                             .Where(Function(strDescription) strDescription.StartsWith(mstrName)).OrderBy(Function(strDescription) strDescription))
+                     End Function
+        Assert.Equal(mstrName & " HERO Administrators", Listed("chkByRole", True))
+        Assert.Equal(mstrName, Listed("chkByRole", False))
+        Assert.Equal(mstrName & "|" & mstrName & " HERO Administrators", Listed("chkByAssignor", True))
+    End Sub
+
+    <Fact>
+    Public Sub TaskFromAnAttachmentKeepsTheAttachmentsNotesAndItsCopyIsATaskOfItsOwn()
+        mfrmMain = ShowMainLicensed("mblnIsCms", "mnuFileNewAttachment", "mnuFileListAttachment")
+        SetWorkingProvider(mfrmMain, mstrNo)
+        Dim frmAttachment As Form = Menu("mnuFileNewAttachment")
+        Member(Of TextBox)(frmAttachment, "txtDescription").Text = mstrName
+        Member(Of TemplateEditor)(frmAttachment, "tpeNotes").Data = "Seen " & mstrName
+        With CType(frmAttachment, _Interface.IRecord)
+            Assert.True(.Compare() AndAlso .Save(), "the attachment was not saved")
+        End With
+        Dim frmAttachments As Form = Menu("mnuFileListAttachment")
+        Assert.True(WaitFor(Function() Member(Of AttachmentsDataSet)(frmAttachments, "mobjDataSet") IsNot Nothing AndAlso _
+            Member(Of AttachmentsDataSet)(frmAttachments, "mobjDataSet").Attachments.Count = 1), "the attachment is not listed")
+        Dim TaskOfTheList = Function() As Form
+                                Member(Of Button)(frmAttachments, "cmdTask").PerformClick()
+                                Return mfrmMain.MdiChildren.OfType(Of Task).Single
+                            End Function
+        Dim Tasks = Function() RecallsAdminTests.Sql("herocms", "SELECT string_agg(t.description, '|' ORDER BY t.taskid) FROM task t " & _
+            "JOIN taskno n ON n.taskid = t.taskid JOIN attachmentno a ON a.identifier = n.identifier JOIN attachment r ON r.attachmentid = a.attachmentid " & _
+            "WHERE r.description = @p0", mstrName)
+
+        ' the attachment's task, saved: the attachment keeps its notes, the task's before them
+        Dim frmTask As Form = TaskOfTheList()
+        Member(Of TextBox)(frmTask, "txtDescription").Text = "First"
+        With CType(frmTask, _Interface.IRecord)
+            Assert.True(.Compare() AndAlso .Save(), "the task was not saved")
+        End With
+        Assert.EndsWith("Seen " & mstrName, CStr(RecallsAdminTests.Sql("herocms", "SELECT notes FROM attachment WHERE description = @p0", mstrName)))
+        frmTask.Close()
+        ' Task... again opens that task; its copy (File›Copy) saved is a second task
+        frmTask = TaskOfTheList()
+        Assert.Equal("First", Member(Of TextBox)(frmTask, "txtDescription").Text)
+        ClickMenu(mfrmMain, "mnuFileCopy")
+        Member(Of TextBox)(frmTask, "txtDescription").Text = "Second " & mstrName
+        With CType(frmTask, _Interface.IRecord)
+            Assert.True(.Compare() AndAlso .Save(), "the copy was not saved")
+        End With
+        Assert.Equal("First", Tasks())
+        Assert.Equal(1L, RecallsAdminTests.Sql("herocms", "SELECT count(*) FROM task WHERE description = @p0", "Second " & mstrName))
     End Sub
 
     ''' <summary>A new patient (F, born 1970-03-04) rostered (FHN) to the working provider, saved from the chart.</summary>
@@ -135,8 +199,30 @@ Public Class TasksRecallsTests
         Assert.True(WaitFor(Function() ReadRecalls() IsNot Nothing AndAlso ReadRecalls().Recalls.Count = 1), "generated twice or not sent")
         Assert.Equal(Today, ReadRecalls().Recalls(0).Letter1Date)
 
+        ' the patient's answer (No response) typed in the chart's Recall tab: letter 2 is sent
+        Dim Chart = Sub(intColumn As Integer, objValue As Object)
+                        FindBy(Of FindPatient)("txtLastName", mstrName)
+                        Dim frmPatient As Form = Menu("mnuFileOpenPatient")
+                        Dim ctlRecall As Grid = PatientsTests.Tab(frmPatient, "Recall")
+                        Assert.True(WaitFor(Function() ctlRecall.RowCount > 0), "the chart shows no recall")
+                        ctlRecall.Item(0, intColumn) = objValue
+                        With CType(frmPatient, _Interface.IRecord)
+                            Assert.True(.Compare() AndAlso .Save(), "the chart was not saved")
+                        End With
+                        frmPatient.Close()
+                    End Sub
+        Chart(6, "N")
+        Status("Letter2 ToDo")
+        Assert.True(WaitFor(Function() Member(Of Button)(frmRecalls, "cmdLetter2Sent").Enabled AndAlso ReadRecalls() IsNot Nothing AndAlso _
+            ReadRecalls().Recalls.Count = 1), "the response was not kept")
+        Member(Of Button)(frmRecalls, "cmdLetter2Sent").PerformClick()
+        Assert.True(WaitFor(Function() ReadRecalls() IsNot Nothing AndAlso ReadRecalls().Recalls.Count = 0), "letter 2 was not sent")
+        Status("Letter2 Sent")
+        Assert.True(WaitFor(Function() ReadRecalls() IsNot Nothing AndAlso ReadRecalls().Recalls.Count = 1), "letter 2 is not listed sent")
         ' done, as the chart's Recall tab records it: billed for the patient by the provider, then archived
-        RecallsAdminTests.Sql("herocms", "UPDATE recall SET completeddate = current_date WHERE patientid IN (SELECT patientid FROM name WHERE lastname = @p0)", mstrName)
+        Chart(15, Today)
+        ' the list, told of the save, reads its status again: the recall has left it
+        Assert.True(WaitFor(Function() ReadRecalls() IsNot Nothing AndAlso ReadRecalls().Recalls.Count = 0), "the recall was not completed")
         Status("Billable")
         Assert.True(WaitFor(Function() Member(Of Button)(frmRecalls, "cmdAutoBill").Enabled AndAlso ReadRecalls() IsNot Nothing AndAlso _
             ReadRecalls().Recalls.Count = 1), "the recall is not billable")
