@@ -897,10 +897,9 @@ Public Class Labs
             DirectCast(objNewDataSet, TaskDataSet).TaskNos(0).Identifier = _
             DirectCast(LabsDataSet, LabsDataSet).LabNos(0).Identifier Then
             Dim strNotes As String = DirectCast(objNewDataSet, TaskDataSet).Tasks(0).Notes
-            If InStr(Notes, strNotes) < 0 Then
+            ' The task's notes go before the lab's own, once.
+            If InStr(Notes, strNotes) = 0 Then
                 Notes = strNotes & vbCrLf & Notes
-            Else
-                Notes = strNotes
             End If
             WriteLab(False)
         End If
