@@ -127,6 +127,20 @@ Public Class ClientStartTests
     End Sub
 
     <Fact>
+    Public Sub AWindowOpensInTheSizeItWasLastGiven()
+        Run(Sub(frmMain)
+            Dim frmFirst As Form = HeroApplication.LoadForm(New Configuration, Nothing)
+            frmFirst.Size = New Drawing.Size(720, 540)
+            frmFirst.Close()
+
+            Dim frmSecond As Form = HeroApplication.LoadForm(New Configuration, Nothing)
+            Assert.Equal(New Drawing.Size(720, 540), frmSecond.Size)
+            HeroApplication.RegistryKey(frmSecond).DeleteValue("FormWidth")
+            HeroApplication.RegistryKey(frmSecond).DeleteValue("FormHeight")
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub NewCodeOpensTheCodeEditorOfTheLookUp()
         Run(Sub(frmMain)
             Member(Of MenuItem)(frmMain, "mnuFileNewSetupCodeDiagnosis").PerformClick()

@@ -245,13 +245,23 @@ Public Class SchedulingTests
     End Sub
 
     ''' <summary>The bills in the site's database whose patient has this LocalGuid.</summary>
-    Private Shared Function Bills(ByVal strPatient As String) As Integer
+    Private Const Bills As String = "SELECT count(*) FROM invoice JOIN patient USING (invoiceid) JOIN patientid USING (patientid) " & _
+        "WHERE patientid.identifier = @value"
+    ''' <summary>The rows of the provider with this role id or last name: "names roles roletypes roleidtypes schedules".</summary>
+    Private Const ProviderRows As String = "SELECT concat_ws(' ', (SELECT count(*) FROM name WHERE providerid = p.providerid), " & _
+        "(SELECT count(*) FROM role WHERE providerid = p.providerid), (SELECT count(*) FROM role JOIN roletype USING (roleid) " & _
+        "WHERE providerid = p.providerid), (SELECT count(*) FROM role JOIN roleid USING (roleid) JOIN roleidtype USING (roleidid) " & _
+        "WHERE providerid = p.providerid), (SELECT count(*) FROM schedule WHERE providerid = p.providerid)) FROM provider p " & _
+        "WHERE providerid IN (SELECT providerid FROM role JOIN roleid USING (roleid) WHERE identifier = @value " & _
+        "UNION SELECT providerid FROM name WHERE lastname = @value)"
+
+    ''' <summary>What the site's database answers to strSql (Bills, ProviderRows) for the text @value.</summary>
+    Private Shared Function Database(ByVal strSql As String, ByVal strValue As String) As String
         Using objConnection As New Npgsql.NpgsqlConnection("Host=localhost;Username=hero;Password=hero;Database=herocms"), _
-              objCommand As New Npgsql.NpgsqlCommand("SELECT count(*) FROM invoice JOIN patient USING (invoiceid) " & _
-                "JOIN patientid USING (patientid) WHERE patientid.identifier = @patient", objConnection)
+              objCommand As New Npgsql.NpgsqlCommand(strSql, objConnection)
             objConnection.Open()
-            objCommand.Parameters.AddWithValue("patient", strPatient)
-            Return CInt(objCommand.ExecuteScalar)
+            objCommand.Parameters.AddWithValue("value", strValue)
+            Return CStr(objCommand.ExecuteScalar)
         End Using
     End Function
 
@@ -336,7 +346,7 @@ Public Class SchedulingTests
         Assert.Equal("Completed", CStr(ctlGrid.Item(1, 12)))
         Member(Of Button)(frmList, "cmdBill").PerformClick()
         Dim objLocalGuid As DataRow = objPatient.PatientIDTypes.Select("Code = 'LocalGuid'")(0).GetParentRow(objPatient.PatientIDs.ChildRelations(0))
-        Assert.Equal(1, Bills(CType(objLocalGuid, PatientsDataSet.PatientID).Identifier))
+        Assert.Equal("1", Database(Bills, CType(objLocalGuid, PatientsDataSet.PatientID).Identifier))
 
         ' File›Print Preview of the day view: the day sheet (db/scheduling.sql) with the day's appointment
         mobjAnswer = Function(frmF)
@@ -509,6 +519,8 @@ Public Class SchedulingTests
         Assert.Equal("", Slots(frmList, dtmDay.AddDays(2)))
         Assert.Equal("09:00 09:15 09:30 09:45 ", Slots(frmList, dtmDay.AddDays(7)))
         Assert.Equal("09:00 09:15 09:30 09:45 ", Slots(frmList, dtmDay.AddDays(8)))
+        ' each write wrote the provider's rows once: its name, its role with its type, the four schedules
+        Assert.Equal("1 1 1 0 4", Database(ProviderRows, objProvider.RoleIDs(0).Identifier))
         Assert.Empty(mcolMessages)
     End Sub
 
@@ -539,6 +551,35 @@ Public Class SchedulingTests
         Assert.True(Save(frmProvider), String.Join(" | ", mcolMessages))
 
         Assert.Equal("14:00 14:15 14:30 14:45 ", Slots(frmList, dtmDay.AddDays(7)))
+    End Sub
+
+    <Fact>
+    Public Sub ANewProviderSavedReadsAsSavedOnItsTabsAndIsSavedAgainOnce()
+        ' File›New›Setup›Provider: a name, and this week's schedule row typed on the Schedule tab
+        Dim frmProvider As Provider = Assert.IsType(Of Provider)(Menu("mnuFileNewSetupProvider"))
+        Dim ctlDemographic As ProviderDemographic = Member(Of ProviderDemographic)(frmProvider, "Demographic")
+        Member(Of TextBox)(ctlDemographic, "txtLastName").Text = "New" & mstrRun
+        Member(Of TextBox)(ctlDemographic, "txtFirstName").Text = "Dr"
+        Dim tabControl As TabControl = Member(Of TabControl)(frmProvider, "tabControl")
+        tabControl.SelectedIndex = 1
+        Dim ctlGrid As Grid = Member(Of Grid)(Member(Of Schedule)(frmProvider, "Schedule"), "ctlGrid")
+        ctlGrid.RowCount = 1
+        Dim objCells() As Object = {Today, Today, Today.AddHours(9), Today.AddHours(10), "", "", False, 15, 15, 100, ""}
+        For intCol As Integer = 0 To objCells.Length - 1
+            ctlGrid(0, intCol) = objCells(intCol)
+        Next
+        Assert.True(Save(frmProvider), String.Join(" | ", mcolMessages))
+
+        ' its tabs looked at, the window holds the record as saved, once; saved again, each row is there once
+        For Each intTab As Integer In {0, 1, 2}
+            tabControl.SelectedIndex = intTab
+            Assert.False(CType(frmProvider, _Interface.IRecord).Compare(), "tab " & intTab)
+        Next
+        Assert.Single(CType(CType(frmProvider, _Interface.IData).DataSet, ProviderDataSet).Providers)
+        Assert.Equal(1, ctlGrid.RowCount)
+        Member(Of TextBox)(ctlDemographic, "txtFirstName").Text = "Ann"
+        Assert.True(Save(frmProvider), String.Join(" | ", mcolMessages))
+        Assert.Equal("1 1 0 1 1", Database(ProviderRows, "New" & mstrRun))
     End Sub
 
     <Fact>

@@ -81,6 +81,21 @@ CREATE OR REPLACE FUNCTION providerschedulescheduleread(p_in xml, p_filter text,
     AND (c.enddate IS NULL OR c.enddate <= '1900-01-01' OR schedule.begdate < c.enddate)
 $$ LANGUAGE sql STABLE;
 
+-- The Provider window's Schedule and Security tabs merge their read into the record the window holds (and the month view
+-- its Schedule read into the record read again, which it writes): those reads leave out the provider's other rows, as
+-- the window's own read leaves these out (setup.sql), so that no row is merged in a second time beside its copy (the
+-- rows without a key of their own: role and name types ...) and written again.
+CREATE OR REPLACE FUNCTION providerscheduleroleread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$ SELECT NULL::integer WHERE FALSE $$ LANGUAGE sql;
+CREATE OR REPLACE FUNCTION providerschedulenameread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$ SELECT NULL::integer WHERE FALSE $$ LANGUAGE sql;
+CREATE OR REPLACE FUNCTION providerscheduleaddressread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$ SELECT NULL::integer WHERE FALSE $$ LANGUAGE sql;
+CREATE OR REPLACE FUNCTION providerschedulephonenoread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$ SELECT NULL::integer WHERE FALSE $$ LANGUAGE sql;
+CREATE OR REPLACE FUNCTION providerschedulesecurityread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$ SELECT NULL::integer WHERE FALSE $$ LANGUAGE sql;
+CREATE OR REPLACE FUNCTION providersecurityroleread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$ SELECT NULL::integer WHERE FALSE $$ LANGUAGE sql;
+CREATE OR REPLACE FUNCTION providersecuritynameread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$ SELECT NULL::integer WHERE FALSE $$ LANGUAGE sql;
+CREATE OR REPLACE FUNCTION providersecurityaddressread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$ SELECT NULL::integer WHERE FALSE $$ LANGUAGE sql;
+CREATE OR REPLACE FUNCTION providersecurityphonenoread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$ SELECT NULL::integer WHERE FALSE $$ LANGUAGE sql;
+CREATE OR REPLACE FUNCTION providersecurityscheduleread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$ SELECT NULL::integer WHERE FALSE $$ LANGUAGE sql;
+
 -- The free-slot search (FindSchedule, SchedulesDataSet 1005) and the month view's day fills: the schedules of the provider
 -- (ID, "*" any) and type ("*" any) in the DateRange, on the DayRange's weekday and in the TimeRange's hours when given,
 -- not blocked, with at least DurationRange's minutes (its EndDate past 12/30/1899) not taken by the provider's appointments.

@@ -3,6 +3,8 @@ Partial Class ChangePassword
 
     Public Sub New()
         InitializeComponent()
+        ' the caption that the text brings takes no room from the controls
+        ClientSize = ClientSize
     End Sub
 
     'Form overrides dispose to clean up the component list.

@@ -504,11 +504,11 @@ Partial Public Class HeroApplication
             Next
         End If
         frmF.MdiParent = mobjHeroApplication
+        ' the kept size is read before Show, whose Resize keeps the designer's size, and goes on after it, which scales
+        ' the designer's size to the screen's font
+        Dim objWidth As Object = RegistryKey(frmF).GetValue(FormWidth), objHeight As Object = RegistryKey(frmF).GetValue(FormHeight)
         frmF.Show()
-        ' the kept size goes on after Show, which scales the designer's size to the screen's font
-        With RegistryKey(frmF)
-            If Not .GetValue(FormWidth) Is Nothing Then frmF.Size = New Size(CInt(.GetValue(FormWidth)), CInt(.GetValue(FormHeight)))
-        End With
+        If Not objWidth Is Nothing Then frmF.Size = New Size(CInt(objWidth), CInt(objHeight))
         If TypeOf frmF Is HeroClass._Interface.IData Then CType(frmF, HeroClass._Interface.IData).DataSet = objDataSet
         RefreshTree(frmF)
         Return frmF

@@ -10,6 +10,8 @@ Public Class Membership
 
         'This call is required by the Windows Form Designer.
         InitializeComponent()
+        ' the caption that the text brings takes no room from the controls
+        ClientSize = ClientSize
 
     End Sub
 

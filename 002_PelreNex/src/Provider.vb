@@ -334,6 +334,7 @@ Public Class Provider
         ' first write omits Schedules and the second omits Securities.
         Dim objCompactDataSet As ProviderDataSet = objDataProcess.Compact(mobjLoadDataSet.Copy)
         Dim objOutDataSet As ProviderDataSet
+        Dim strProviderId As String = Nothing
 
         objCompactDataSet.AcceptChanges()
         objOutDataSet = objCompactDataSet.Copy
@@ -341,7 +342,7 @@ Public Class Provider
         objOutDataSet.AcceptChanges()
 
         objDataSet = mobjDataSet
-        If WriteExecute(13, objOutDataSet, Me, New FindProvider(), objDataSet, mblnOverRide, Nothing, 0, True, 0, Nothing, False) Then
+        If WriteExecute(13, objOutDataSet, Me, New FindProvider(), objDataSet, mblnOverRide, strProviderId, 0, True, 0, Nothing, False) Then
             objOutDataSet = objCompactDataSet.Copy
             objDataProcess.DeleteTable(objOutDataSet.Securities)
             objOutDataSet.AcceptChanges()
@@ -358,11 +359,14 @@ Public Class Provider
                 If WriteExecute(13, objOutDataSet, Me, New FindProvider(), objDataSet, mblnOverRide, Nothing, 12, True, 0, Nothing, False) = False Then Exit Function
             End If
 
-            ' Only after every write succeeds do the edited rows become the current record.
+            ' Only after every write succeeds is the record read back, by the key the first write's answer gives, so that
+            ' the window and its tabs hold the server's rows with their keys, not the edited rows with temporary ones.
             objDataProcess.UnClean(mobjLoadDataSet)
-            mobjDataSet = mobjLoadDataSet
-            Notify(2, objDataSet, mobjDataSet)
-            DisplayLabel()
+            Notify(2, objDataSet, mobjLoadDataSet)
+            Dim objReadDataSet As New ProviderDataSet
+            objReadDataSet.Providers.AddProvider(objReadDataSet.Providers.NewProvider)
+            objReadDataSet.Providers(0).ProviderId = CInt(strProviderId)
+            IData_DataSet = objReadDataSet
             IRecord_Save = True
         End If
     End Function
