@@ -192,12 +192,14 @@ Public Class SchedulingTests
         Return frmAppointment
     End Function
 
-    ''' <summary>File›Open›Appointment from the active window: FindAppointment searches its patient's appointments and opens the one found.</summary>
-    Private Function OpenAppointment(ByRef intFound As Integer) As Appointment
+    ''' <summary>File›Open›Appointment from the active window: FindAppointment searches its patient's appointments and opens the one found
+    ''' in row intRow.</summary>
+    Private Function OpenAppointment(ByRef intFound As Integer, Optional ByVal intRow As Integer = 0) As Appointment
         Dim intRows As Integer = -1
         mobjAnswer = Function(frmF)
                          If Not TypeOf frmF Is FindAppointment OrElse Member(Of AppointmentsDataSet)(frmF, "mobjDataSet") Is Nothing Then Return False
                          intRows = Member(Of Grid)(frmF, "ctlGrid").RowCount
+                         Member(Of Grid)(frmF, "ctlGrid").Row = intRow
                          Member(Of Button)(frmF, "cmdOK").PerformClick()
                          Return True
                      End Function
@@ -291,7 +293,8 @@ Public Class SchedulingTests
     <Fact>
     Public Sub AnAppointmentWithAReferringProviderRecursWeekly()
         Dim objReferring As ProviderDataSet = NewProvider("Referring")
-        Dim frmAppointment As Appointment = Book(NewPatient("Recur"), NewProvider("Recur"), Today.AddDays(1).AddHours(11), 15)
+        Dim dtmDate As Date = Today.AddDays(1).AddHours(11)
+        Dim frmAppointment As Appointment = Book(NewPatient("Recur"), NewProvider("Recur"), dtmDate, 15)
 
         ' Referring: FindProvider finds the referring provider by number
         PickProvider(objReferring)
@@ -308,9 +311,12 @@ Public Class SchedulingTests
         GetType(Appointment).GetMethod("tlbMain_ButtonClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(frmAppointment, _
             {Nothing, New ToolBarButtonClickEventArgs(Member(Of ToolBarButton)(frmAppointment, "btnRecurrent"))})
 
+        ' File›Open›Appointment: the copy a week on opens as an appointment of its own, with the referring provider
         Dim intFound As Integer
-        Dim frmOpen As Appointment = OpenAppointment(intFound)
+        Dim frmOpen As Appointment = OpenAppointment(intFound, 1)
         Assert.Equal(3, intFound)
+        Assert.Single(CType(CType(frmOpen, _Interface.IData).DataSet, AppointmentDataSet).Appointments)
+        Assert.Equal(dtmDate.AddDays(7), frmOpen._Date)
         Assert.StartsWith("Referring" & mstrRun & ", Dr", Member(Of Label)(frmOpen, "lblRefering").Text)
         Assert.Empty(mcolMessages)
     End Sub

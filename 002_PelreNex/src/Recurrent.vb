@@ -21,10 +21,11 @@ Public Class Recurrent
         HeroApplication.WaitCursor(True)
         For intTime As Integer = 1 To CInt(nudTimes.Value)
             objLoadDataSet = CType(mobjDataSet.Copy, AppointmentDataSet)
-            ' Without its number the copy is written as a new appointment.
+            ' The copy is written as a new appointment with a number of its own, as the Appointment window gives one.
             objLoadDataSet.EnforceConstraints = False
-            objLoadDataSet.Sites.Clear()
-            objLoadDataSet.AppointmentNos.Clear()
+            For Each objAppointmentNo As AppointmentDataSet.AppointmentNo In objLoadDataSet.AppointmentNos
+                objAppointmentNo.Identifier = Guid.NewGuid.ToString
+            Next
             For Each objAppointment As AppointmentDataSet.Appointment In objLoadDataSet.Appointments
                 objAppointment.BegDate = DateAdd(strInterval, intTime * nudEvery.Value, objAppointment.BegDate)
                 objAppointment.EndDate = DateAdd(strInterval, intTime * nudEvery.Value, objAppointment.EndDate)
