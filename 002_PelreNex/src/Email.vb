@@ -70,6 +70,8 @@ Public Class Email
 
     'This call is required by the Windows Form Designer.
     InitializeComponent()
+    ' the caption that the text brings takes no room from the controls
+    ClientSize = ClientSize
   End Sub
 
 #End Region

@@ -9,6 +9,8 @@ Public Class Fax
 
     'This call is required by the Windows Form Designer.
     InitializeComponent()
+    ' the caption that the text brings takes no room from the controls
+    ClientSize = ClientSize
 
     'Add any initialization after the InitializeComponent() call
   End Sub
