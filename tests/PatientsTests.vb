@@ -32,8 +32,9 @@ Public Class PatientsTests
 
     ''' <summary>A control or member of a form by its name (the designer's Friend WithEvents).</summary>
     ''' <summary>Runs objAction on the next modal window (a find dialog or a message box) once it shows.</summary>
-    Private Shared Sub OnDialog(ByVal objAction As Action(Of Form))
-        Dim objTimer As New Timer With {.Interval = 200}
+    Private Shared Function OnDialog(ByVal objAction As Action(Of Form)) As Timer
+        OnDialog = New Timer With {.Interval = 200}
+        Dim objTimer As Timer = OnDialog
         AddHandler objTimer.Tick, Sub()
                                       For Each frmF As Form In Application.OpenForms
                                           If frmF.Visible And frmF.MdiParent Is Nothing And Not TypeOf frmF Is HeroApplication Then
@@ -44,7 +45,7 @@ Public Class PatientsTests
                                       Next
                                   End Sub
         objTimer.Start()
-    End Sub
+    End Function
 
     Private Sub Menu(ByVal strName As String)
         Member(Of MenuItem)(mfrmMain, strName).PerformClick()
@@ -93,18 +94,44 @@ Public Class PatientsTests
     <Fact>
     Public Sub NewPatientIsSavedAndFoundByName()
         Dim strLastName As String = "Pat" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        ' the working provider becomes the new patient's (a role row)
+        SetWorkingProvider(mfrmMain, "0" & strLastName.Substring(3))
         Dim frmPatient As Patient = NewPatient(strLastName, "Ann", CStr(1000000000L + New Random().Next(1, 99999999)))
         Assert.True(Save(frmPatient))
-        ' a second Save of the open window updates the same record
+        ' a second Save of the open window, after a tab has read the chart, updates the same record
+        Tab(frmPatient, "Alert")
         Member(Of TextBox)(Member(Of PatientDemographic)(frmPatient, "Demographic"), "txtFirstName").Text = "Anna"
         Assert.True(Save(frmPatient))
+        ' an appointment of the patient, from its chart
+        Dim frmAppointment As Appointment = Assert.IsType(Of Appointment)(ClientMembers.Menu(mfrmMain, "mnuFileNewAppointment"))
+        frmAppointment._Date = Today.AddDays(3).AddHours(10)
+        frmAppointment.Duration = 15
+        Assert.True(Save(frmAppointment))
+        frmAppointment.Close()
         HeroApplication.SaveAndClose()
         Assert.Empty(mfrmMain.MdiChildren)
 
+        ' the chart of a patient with a record saves (a failed save's box is closed)
+        Assert.Equal(1, OpenPatient("txtLastName", strLastName))
+        frmPatient = Assert.IsType(Of Patient)(Assert.Single(mfrmMain.MdiChildren))
+        Tab(frmPatient, "Alert")
+        Member(Of TextBox)(Member(Of PatientDemographic)(frmPatient, "Demographic"), "txtFirstName").Text = "Annie"
+        Dim objBox As Timer = OnDialog(Sub(frmBox As Form) frmBox.Close())
+        Assert.True(Save(frmPatient))
+        objBox.Stop()
+        HeroApplication.SaveAndClose()
         Assert.Equal(1, OpenPatient("txtLastName", strLastName))
         frmPatient = Assert.IsType(Of Patient)(Assert.Single(mfrmMain.MdiChildren))
         Assert.Equal(strLastName, Member(Of TextBox)(Member(Of PatientDemographic)(frmPatient, "Demographic"), "txtLastName").Text)
-        Assert.Equal("Anna", Member(Of TextBox)(Member(Of PatientDemographic)(frmPatient, "Demographic"), "txtFirstName").Text)
+        Assert.Equal("Annie", Member(Of TextBox)(Member(Of PatientDemographic)(frmPatient, "Demographic"), "txtFirstName").Text)
+        ' saved three times, the patient has its one role with its one number
+        Using objConnection As New Npgsql.NpgsqlConnection("Host=localhost;Username=hero;Password=hero;Database=herocms"), _
+              objCommand As New Npgsql.NpgsqlCommand("SELECT count(*) FROM roleid JOIN role USING (roleid) JOIN patient USING (patientid) " & _
+                "JOIN name USING (patientid) WHERE name.lastname = @name AND patient.appointmentid IS NULL", objConnection)
+            objConnection.Open()
+            objCommand.Parameters.AddWithValue("name", strLastName)
+            Assert.Equal(1L, CLng(objCommand.ExecuteScalar))
+        End Using
     End Sub
 
     <Fact>

@@ -145,9 +145,28 @@ Public Class Patient
     ' Deletions are accepted before the merge. Otherwise the rows would be merged as deleted rows
     ' and could delete the destination's Names and PatientIDs.
     objCdsDataSet.AcceptChanges()
+    ' Rows without a key of their own (a role's IDs, a record's numbers) that the read brings again under their parent take
+    ' the place of the ones the destination has there, which Merge would keep beside them.
+    For Each objTable As DataTable In objDstDataSet.Tables
+      If objTable.PrimaryKey.Length = 0 AndAlso objTable.ParentRelations.Count AndAlso objTable.ParentRelations(0).ParentTable.PrimaryKey.Length Then
+        Dim objSrcParent As DataTable = objCdsDataSet.Tables(objTable.ParentRelations(0).ParentTable.TableName)
+        For Each objRow As DataRow In objTable.Select()
+          Dim objParent As DataRow = objRow.GetParentRow(objTable.ParentRelations(0))
+          If objParent IsNot Nothing AndAlso objSrcParent.Rows.Find(objParent(objSrcParent.PrimaryKey(0).ColumnName)) IsNot Nothing Then objTable.Rows.Remove(objRow)
+        Next
+      End If
+    Next
     objDstDataSet.Merge(objCdsDataSet)
     Merge = CType(objDstDataSet, CdsDataSet)
   End Function
+
+  ''' <summary>Empties a table and, first, the tables under it.</summary>
+  Private Shared Sub ClearTable(ByVal objTable As DataTable)
+    For Each objRelation As DataRelation In objTable.ChildRelations
+      ClearTable(objRelation.ChildTable)
+    Next
+    objTable.Clear()
+  End Sub
 
 #Region "IPatient"
 
@@ -1514,6 +1533,7 @@ Public Class Patient
     Dim objPatientID As CdsDataSet.PatientID
     Dim objPatientStatus As CdsDataSet.PatientStatus
     Dim objDataSet As DataSet
+    Dim objSaveDataSet As CdsDataSet
     Dim objRelation As System.Data.DataRelation
     Dim objPatientIDType As CdsDataSet.PatientIDType
     Dim blnIsFound As Boolean
@@ -1545,7 +1565,13 @@ Public Class Patient
         objDataSet = mobjDataSet
       End If
 
-      If Utility.WriteExecute(14, mobjLoadDataSet, Me, New FindPatient, objDataSet, mblnOverRide, strMessage, 0, False, 0, Nothing, False) Then
+      ' The record tabs list the records that their own windows save (the server reads them as views): the chart hands
+      ' the server its own rows only, and keeps the records it shows.
+      objSaveDataSet = DirectCast(CType(mobjLoadDataSet, DataSet).Copy, CdsDataSet)
+      For Each strTable As String In New String() {"Appointment", "Attachment", "Encounter", "Lab", "Progress", "Referral", "Requisition", "Rx", "StatementItem", "Task"}
+        ClearTable(objSaveDataSet.Tables(strTable))
+      Next
+      If Utility.WriteExecute(14, objSaveDataSet, Me, New FindPatient, objDataSet, mblnOverRide, strMessage, 0, False, 0, Nothing, False) Then
         ' Sent with objDataSet and the previous mobjDataSet before mobjDataSet is reassigned
         ' below.
         HeroApplication.Notify(NotifyIndex.Patient, objDataSet, mobjDataSet)
@@ -1553,7 +1579,8 @@ Public Class Patient
           HeroApplication.Notify(NotifyIndex.Recall, objDataSet, mobjDataSet)
         End If
 
-        mobjDataSet = DirectCast(objDataSet, CdsDataSet)
+        mobjDataSet = mobjLoadDataSet
+        Call New DataProcess().UnClean(mobjDataSet)
         ' A non-empty strMessage after the write is stored as the chart number.
         If Len(CType(strMessage, String)) Then
           blnIsFound = False
@@ -1601,6 +1628,9 @@ Public Class Patient
           mobjDataSet.AcceptChanges()
         End If
 
+        ' A new patient's rows are read back as the site keys them, as its chart opens, so that the tabs' reads and
+        ' the next save find them, not rows of the window's own beside them.
+        If mobjDataSet.Patients(0).PatientId < 0 Then Me.DataSet = DataSets
         'Patient save to all site
         mobjOrgDataSet = DirectCast(CType(mobjDataSet, DataSet).Copy, CdsDataSet)
         ' mobjOrgDataSet has just been replaced by a copy of the saved state, which is now the
