@@ -252,6 +252,8 @@ Public Class ClinicalTests
         Member(Of TabControl)(frmPatient, "tabControl").SelectedTab = Member(Of TabPage)(frmPatient, "tabProfile")
         Application.DoEvents()
         Assert.Equal(1, Member(Of Grid)(Member(Of Object)(Member(Of Object)(frmPatient, "Profile"), "Rx"), "ctlGrid").RowCount)
+        Member(Of TextBox)(Member(Of PatientDemographic)(frmPatient, "Demographic"), "txtFirstName").Text = "Rxa"
+        Assert.True(Save(frmPatient), String.Join(" | ", mobjAnswers.Messages))
     End Sub
 
     ''' <summary>File›New›Requisition for the patient to a lab: its first box ticked with a test found by the box's look-up

@@ -1566,9 +1566,10 @@ Public Class Patient
       End If
 
       ' The record tabs list the records that their own windows save (the server reads them as views): the chart hands
-      ' the server its own rows only, and keeps the records it shows.
+      ' the server its own rows only, and keeps the records it shows; of the Rx tab's, the prescriptions and their items
+      ' go, in the order the tab gives them (PatientRx.LoadDataSet), without the names, users and domains read with them.
       objSaveDataSet = DirectCast(CType(mobjLoadDataSet, DataSet).Copy, CdsDataSet)
-      For Each strTable As String In New String() {"Appointment", "Attachment", "Encounter", "Lab", "Progress", "Referral", "Requisition", "Rx", "StatementItem", "Task"}
+      For Each strTable As String In New String() {"Appointment", "Attachment", "Encounter", "Lab", "Progress", "Referral", "Requisition", "RxDomain", "RxRoleName", "RxUser", "StatementItem", "Task"}
         ClearTable(objSaveDataSet.Tables(strTable))
       Next
       If Utility.WriteExecute(14, objSaveDataSet, Me, New FindPatient, objDataSet, mblnOverRide, strMessage, 0, False, 0, Nothing, False) Then
