@@ -130,7 +130,12 @@ Public Class DataPortTests
         Dim frmPatient As Form = TypeNewPatient(mfrmMain, mstrLastName)
         Dim ctlAlert As PelreNex.Grid = PatientsTests.Tab(frmPatient, "Alert")
         ctlAlert.Col = 0 : ctlAlert.Row = 0
-        ctlAlert.Item(0, 0) = "LATEX" : ctlAlert.Item(0, 2) = Today : ctlAlert.Item(0, 5) = "Before"
+        ctlAlert.Item(0, 0) = "LATEX" : ctlAlert.Item(0, 2) = Today : ctlAlert.Item(0, 5) = "First"
+        Save(frmPatient)
+        ' the chart's second save, after its tabs have read it again, is audited as one patient too
+        PatientsTests.Tab(frmPatient, "Risk")
+        ctlAlert = PatientsTests.Tab(frmPatient, "Alert")
+        ctlAlert.Item(0, 5) = "Before"
         Save(frmPatient)
         Threading.Thread.Sleep(1100)
         Dim dtmThen As Date = Now
@@ -138,7 +143,7 @@ Public Class DataPortTests
         ctlAlert.Item(0, 5) = "After"
         Save(frmPatient)
 
-        ' File›Audit›Past EMR at the time between the two saves
+        ' File›Audit›Past EMR at the time between the last two saves
         mobjAnswer = Function(frmForm)
                          If Not TypeOf frmForm Is PelreNex.PastEmr Then Return False
                          Member(Of DateTimePicker)(frmForm, "dtpDateTime").Value = dtmThen
