@@ -412,7 +412,10 @@ Public Class OutputTests
     Private Shared Function PostScriptText(ByVal strPathNFile As String) As String
         Dim objInfo As New Diagnostics.ProcessStartInfo("ps2ascii", """" & strPathNFile & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}
         Using objProcess As Diagnostics.Process = Diagnostics.Process.Start(objInfo)
-            Return objProcess.StandardOutput.ReadToEnd
+            ' without the control and format characters that ps2ascii leaves between some letters (a culture's compare,
+            ' as Assert.Contains, passes over them; a regular expression does not)
+            Return New String(objProcess.StandardOutput.ReadToEnd.Where(Function(c) Char.IsWhiteSpace(c) OrElse _
+                Not Char.IsControl(c) And Char.GetUnicodeCategory(c) <> Globalization.UnicodeCategory.Format).ToArray)
         End Using
     End Function
 
