@@ -40,8 +40,9 @@ case "${1:-}" in
     else xvfb-run -a mono 002_PelreNex/src/bin/Debug/PelreNex.exe; fi
     ;;
   test)
-    # not shadow-copied, so that the stand-in libraries beside the tests (stubs/*.c) are found
-    timeout 1800 xvfb-run -a mono ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe tests/bin/Tests.dll -parallel none -noshadow
+    # not shadow-copied, so that the stand-in libraries beside the tests (stubs/*.c) are found; a native crash of Mono's
+    # libraries ends the run at once (no gdb backtrace, whose fork can hang on the crashed heap's lock)
+    MONO_DEBUG=no-gdb-backtrace timeout 900 xvfb-run -a mono ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe tests/bin/Tests.dll -parallel none -noshadow
     ;;
   *) echo "usage: $0 build|database|server|client|test" >&2; exit 2 ;;
 esac
