@@ -412,10 +412,7 @@ Public Class OutputTests
     Private Shared Function PostScriptText(ByVal strPathNFile As String) As String
         Dim objInfo As New Diagnostics.ProcessStartInfo("ps2ascii", """" & strPathNFile & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}
         Using objProcess As Diagnostics.Process = Diagnostics.Process.Start(objInfo)
-            ' without the control and format characters that ps2ascii leaves between some letters (a culture's compare,
-            ' as Assert.Contains, passes over them; a regular expression does not)
-            Return New String(objProcess.StandardOutput.ReadToEnd.Where(Function(c) Char.IsWhiteSpace(c) OrElse _
-                Not Char.IsControl(c) And Char.GetUnicodeCategory(c) <> Globalization.UnicodeCategory.Format).ToArray)
+            Return objProcess.StandardOutput.ReadToEnd
         End Using
     End Function
 
@@ -463,8 +460,9 @@ Public Class OutputTests
                 For Each strValue As String In objRecord.Item2
                     Assert.Contains(strValue, strText)
                 Next
-                ' the two copies
-                Assert.Equal(2, Text.RegularExpressions.Regex.Matches(strText, objRecord.Item2(0)).Count)
+                ' the two copies, in the letters and digits alone (ps2ascii sometimes leaves other characters between letters,
+                ' which Assert.Contains's culture compare passes over)
+                Assert.Equal(2, Text.RegularExpressions.Regex.Matches(Text.RegularExpressions.Regex.Replace(strText, "[^A-Za-z0-9]", ""), objRecord.Item2(0)).Count)
             Next
         Finally
             If objOld(0) Is Nothing Then objKey.DeleteValue("PrinterName", False) Else objKey.SetValue("PrinterName", objOld(0))

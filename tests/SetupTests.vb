@@ -40,19 +40,27 @@ Public Class SetupTests
     Private Sub Run(ByVal subTest As Action, ByVal ParamArray strLicence() As String)
         Dim objWatch As New Timer With {.Interval = 100}
         Dim blnBusy As Boolean
+        Dim subAgain As Action(Of Form) = Nothing
         AddHandler objWatch.Tick, Sub()
                                       For Each frmF As Form In Application.OpenForms.Cast(Of Form).ToArray
                                           If Not frmF.Modal Then Continue For
                                           Dim objText As FieldInfo = frmF.GetType.GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
-                                          If objText IsNot Nothing Or mqueDialogs.Count = 0 And Not blnBusy Then
+                                          If objText IsNot Nothing Or mqueDialogs.Count = 0 And subAgain Is Nothing And Not blnBusy Then
                                               mlstMessages.Add(frmF.Text & ": " & CStr(objText?.GetValue(frmF)))
                                               frmF.Close()
                                           ElseIf Not blnBusy Then
                                               ' run from the message loop, not in this tick, so that the message boxes it shows are closed
-                                              Dim subDialog As Action(Of Form) = mqueDialogs.Dequeue()
+                                              Dim subDialog As Action(Of Form) = If(subAgain, mqueDialogs.Dequeue())
+                                              subAgain = Nothing
                                               blnBusy = True
                                               frmF.BeginInvoke(New MethodInvoker(Sub()
-                                                                                     subDialog(frmF)
+                                                                                     ' not beneath a find dialog's search, which pumps
+                                                                                     ' messages (its timer's first one): at the next tick
+                                                                                     If New Diagnostics.StackTrace().GetFrames().Any(Function(f) f.GetMethod.Name = "cmdFind_Click") Then
+                                                                                         subAgain = subDialog
+                                                                                     Else
+                                                                                         subDialog(frmF)
+                                                                                     End If
                                                                                      blnBusy = False
                                                                                  End Sub))
                                           End If
