@@ -412,7 +412,9 @@ Public Class OutputTests
     Private Shared Function PostScriptText(ByVal strPathNFile As String) As String
         Dim objInfo As New Diagnostics.ProcessStartInfo("ps2ascii", """" & strPathNFile & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}
         Using objProcess As Diagnostics.Process = Diagnostics.Process.Start(objInfo)
-            Return objProcess.StandardOutput.ReadToEnd
+            ' with the letters of the ligatures that ps2ascii gives for "ff", "fi" ... (a name such as "Out3ff2a")
+            Return objProcess.StandardOutput.ReadToEnd.Replace(ChrW(&HFB00), "ff").Replace(ChrW(&HFB01), "fi").Replace(ChrW(&HFB02), "fl") _
+                .Replace(ChrW(&HFB03), "ffi").Replace(ChrW(&HFB04), "ffl")
         End Using
     End Function
 
@@ -460,9 +462,8 @@ Public Class OutputTests
                 For Each strValue As String In objRecord.Item2
                     Assert.Contains(strValue, strText)
                 Next
-                ' the two copies, in the letters and digits alone (ps2ascii sometimes leaves other characters between letters,
-                ' which Assert.Contains's culture compare passes over)
-                Assert.Equal(2, Text.RegularExpressions.Regex.Matches(Text.RegularExpressions.Regex.Replace(strText, "[^A-Za-z0-9]", ""), objRecord.Item2(0)).Count)
+                ' the two copies
+                Assert.Equal(2, Text.RegularExpressions.Regex.Matches(strText, objRecord.Item2(0)).Count)
             Next
         Finally
             If objOld(0) Is Nothing Then objKey.DeleteValue("PrinterName", False) Else objKey.SetValue("PrinterName", objOld(0))
