@@ -85,16 +85,14 @@ $$ LANGUAGE sql STABLE;
 -- its Schedule read into the record read again, which it writes): those reads leave out the provider's other rows, as
 -- the window's own read leaves these out (setup.sql), so that no row is merged in a second time beside its copy (the
 -- rows without a key of their own: role and name types ...) and written again.
-CREATE OR REPLACE FUNCTION providerscheduleroleread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$ SELECT NULL::integer WHERE FALSE $$ LANGUAGE sql;
-CREATE OR REPLACE FUNCTION providerschedulenameread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$ SELECT NULL::integer WHERE FALSE $$ LANGUAGE sql;
-CREATE OR REPLACE FUNCTION providerscheduleaddressread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$ SELECT NULL::integer WHERE FALSE $$ LANGUAGE sql;
-CREATE OR REPLACE FUNCTION providerschedulephonenoread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$ SELECT NULL::integer WHERE FALSE $$ LANGUAGE sql;
-CREATE OR REPLACE FUNCTION providerschedulesecurityread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$ SELECT NULL::integer WHERE FALSE $$ LANGUAGE sql;
-CREATE OR REPLACE FUNCTION providersecurityroleread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$ SELECT NULL::integer WHERE FALSE $$ LANGUAGE sql;
-CREATE OR REPLACE FUNCTION providersecuritynameread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$ SELECT NULL::integer WHERE FALSE $$ LANGUAGE sql;
-CREATE OR REPLACE FUNCTION providersecurityaddressread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$ SELECT NULL::integer WHERE FALSE $$ LANGUAGE sql;
-CREATE OR REPLACE FUNCTION providersecurityphonenoread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$ SELECT NULL::integer WHERE FALSE $$ LANGUAGE sql;
-CREATE OR REPLACE FUNCTION providersecurityscheduleread(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $$ SELECT NULL::integer WHERE FALSE $$ LANGUAGE sql;
+DO $$
+DECLARE strName text;
+BEGIN
+  FOREACH strName IN ARRAY ARRAY['providerscheduleroleread', 'providerschedulenameread', 'providerscheduleaddressread', 'providerschedulephonenoread', 'providerschedulesecurityread', 'providersecurityroleread', 'providersecuritynameread', 'providersecurityaddressread', 'providersecurityphonenoread', 'providersecurityscheduleread'] LOOP
+    EXECUTE format('CREATE OR REPLACE FUNCTION %I(p_in xml, p_filter text, p_siteno text) RETURNS SETOF integer AS $f$ SELECT NULL::integer WHERE FALSE $f$ LANGUAGE sql', strName);
+  END LOOP;
+END
+$$;
 
 -- The free-slot search (FindSchedule, SchedulesDataSet 1005) and the month view's day fills: the schedules of the provider
 -- (ID, "*" any) and type ("*" any) in the DateRange, on the DayRange's weekday and in the TimeRange's hours when given,
