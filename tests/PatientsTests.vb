@@ -114,9 +114,14 @@ Public Class PatientsTests
         ' the chart of a patient with a record saves (a failed save's box is closed)
         Assert.Equal(1, OpenPatient("txtLastName", strLastName))
         frmPatient = Assert.IsType(Of Patient)(Assert.Single(mfrmMain.MdiChildren))
-        Tab(frmPatient, "Alert")
+        Dim ctlAlert As Grid = Tab(frmPatient, "Alert")
+        ctlAlert.Col = 0 : ctlAlert.Row = 0
+        ctlAlert.Item(0, 0) = "LATEX" : ctlAlert.Item(0, 2) = Today
         Member(Of TextBox)(Member(Of PatientDemographic)(frmPatient, "Demographic"), "txtFirstName").Text = "Annie"
         Dim objBox As Timer = OnDialog(Sub(frmBox As Form) frmBox.Close())
+        Assert.True(Save(frmPatient))
+        ' saved again in the same window, the alert that the first save added is written once
+        Member(Of TextBox)(Member(Of PatientDemographic)(frmPatient, "Demographic"), "txtMiddleName").Text = "Jo"
         Assert.True(Save(frmPatient))
         objBox.Stop()
         HeroApplication.SaveAndClose()
@@ -124,6 +129,8 @@ Public Class PatientsTests
         frmPatient = Assert.IsType(Of Patient)(Assert.Single(mfrmMain.MdiChildren))
         Assert.Equal(strLastName, Member(Of TextBox)(Member(Of PatientDemographic)(frmPatient, "Demographic"), "txtLastName").Text)
         Assert.Equal("Annie", Member(Of TextBox)(Member(Of PatientDemographic)(frmPatient, "Demographic"), "txtFirstName").Text)
+        Assert.Equal(1, Tab(frmPatient, "Alert").RowCount)
+        Assert.False(CType(frmPatient, HeroClass._Interface.IRecord).Compare())
         ' saved three times, the patient has its one role with its one number
         Using objConnection As New Npgsql.NpgsqlConnection("Host=localhost;Username=hero;Password=hero;Database=herocms"), _
               objCommand As New Npgsql.NpgsqlCommand("SELECT count(*) FROM roleid JOIN role USING (roleid) JOIN patient USING (patientid) " & _

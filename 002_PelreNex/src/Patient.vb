@@ -1629,9 +1629,9 @@ Public Class Patient
           mobjDataSet.AcceptChanges()
         End If
 
-        ' A new patient's rows are read back as the site keys them, as its chart opens, so that the tabs' reads and
-        ' the next save find them, not rows of the window's own beside them.
-        If mobjDataSet.Patients(0).PatientId < 0 Then Me.DataSet = DataSets
+        ' The chart's rows are read back as the site keys them, as its chart opens, so that the tabs' reads and the
+        ' next save find them, not the rows that this save added beside them under their window's own keys.
+        Me.DataSet = DataSets
         'Patient save to all site
         mobjOrgDataSet = DirectCast(CType(mobjDataSet, DataSet).Copy, CdsDataSet)
         ' mobjOrgDataSet has just been replaced by a copy of the saved state, which is now the
