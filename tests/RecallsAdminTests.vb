@@ -154,7 +154,7 @@ Public Class RecallsAdminTests
             objBilling.NewInvoice(strBillingNo, strInvoiceNo, "Open")
             objBilling.NewFile(strSiteNo, strBillingNo, "PA" & strBillingNo, "HR4" & "00000000001" & "1" & strBillingNo & "00" & strInvoiceNo & vbCrLf & _
                 "HR5" & "00000000001" & "1" & "20261201" & "01" & "A007A" & " " & "003370" & "003370" & " " & vbCrLf)
-            Dim strSiteInvoiceNo As String = Nothing
+            Dim strSiteInvoiceNo As String = Nothing, strHealthNo As String = CStr(1000000000L + New Random().Next(1, 99999999))
             Try
                 Sql("herocms", "UPDATE synchronize SET fmsurl = @p0, fmswebservice = 'HERO_WebService.asmx', fmsdatabasename = 'herofms' " & _
                     "WHERE synchronizeid = @p1", New Uri(objFms.Url).Authority, intSite)
@@ -163,7 +163,9 @@ Public Class RecallsAdminTests
                 Using frmMain As PelreNex.HeroApplication = ShowMain()
                     ' a bill of the provider saved at the site: File›New›Patient saved, File›New›Bill for it with one item
                     SetWorkingProvider(frmMain, strBillingNo)
-                    TypeNewPatient(frmMain, "Transmit" & strInvoiceNo)
+                    Dim ctlDemographic As Object = Member(Of Object)(TypeNewPatient(frmMain, "Transmit" & strInvoiceNo), "Demographic")
+                    Member(Of TextBox)(ctlDemographic, "txtHealthNo").Text = strHealthNo
+                    Member(Of TextBox)(ctlDemographic, "txtVersion").Text = "CD"
                     Assert.True(PelreNex.HeroApplication.Save(), "the patient was not saved")
                     Dim ctlInvoice As Object = Member(Of Object)(ClientMembers.Menu(frmMain, "mnuFileNewBill"), "Invoice")
                     Dim ctlGrid As PelreNex.Grid = Member(Of PelreNex.Grid)(ctlInvoice, "ctlGrid")
@@ -182,6 +184,14 @@ Public Class RecallsAdminTests
                     Assert.False(mnuTransmit.Checked, "the transmission did not end")
                     Assert.Matches("^Transmit: [1-9]\d* sent, [1-9]\d* received$", Member(Of StatusBarPanel)(frmMain, "pnlMessage").Text)
                     Assert.All(mobjAnswers.Messages, Sub(strMessage) Assert.EndsWith("?", strMessage))
+                    ' the bill saved with Re-transmit/submit is sent again: the bills step of File›Transmit once more (the site's
+                    ' server refuses a new transmission within 90 seconds, so as part of the same one)
+                    Member(Of ToolBarButton)(ctlInvoice, "btnReReplicate").Pushed = True
+                    Assert.True(PelreNex.HeroApplication.Save(), "the bill was not saved")
+                    Dim objProxy As New Proxy With {.Url = mobjHost.Url}
+                    objProxy.Execute(New HeroMessage With {.User = Proxy.User, .SiteNo = strSiteNo, .ProcessID = Guid.NewGuid.ToString, _
+                        .ReplicateID = Member(Of String)(frmMain, "mstrReplicateID"), .ReplicateCnt = 10, .InDataSet = 15, _
+                        .Operation = Operation.TransmizeWriteUpDate})
                 End Using
                 ' the site has the update once, and what it sent back added none at the FMS
                 Assert.Equal(1L, Sql("herocms", "SELECT count(*) FROM ""update"" WHERE notes = @p0", strScript))
@@ -191,10 +201,18 @@ Public Class RecallsAdminTests
                 Assert.Equal(1L, Sql("herofms", "SELECT count(*) FROM synchronize WHERE siteversionserver > 0 AND synchronizeid = @p0", intSite))
                 Assert.Equal(0L, Sql("herocms", "SELECT count(*) FROM synchronize WHERE COALESCE(iscms, 0) + COALESCE(isfhn, 0) + COALESCE(isquery, 0) + COALESCE(isreport, 0) <> 0"))
                 ' the FMS prepared the site's claim file when the bills came, its own Open bill and the site's (under the site's
-                ' number), and applied the remittance advice it handed the site
-                Dim strMri As String = Assert.Single(IO.Directory.GetFiles(IO.Path.Combine(objFms.Folder, "App_Data/Mri"), "H" & Chr(64 + Today.Month) & strBillingNo & ".*"))
-                Assert.Contains(strSiteInvoiceNo.PadRight(8) & "HCPP", IO.File.ReadAllText(strMri))
-                Assert.Contains(strInvoiceNo & "HCPP", IO.File.ReadAllText(strMri))
+                ' number, one claim header by the health number and the bill's version), and applied the remittance advice it
+                ' handed the site; the bill sent again is in the next claim file, and the FMS keeps one copy of it
+                Dim strMris() As String = IO.Directory.GetFiles(IO.Path.Combine(objFms.Folder, "App_Data/Mri"), "H" & Chr(64 + Today.Month) & strBillingNo & ".*")
+                Array.Sort(strMris)
+                Assert.Equal(2, strMris.Length)
+                Assert.Contains(strInvoiceNo & "HCPP", IO.File.ReadAllText(strMris(0)))
+                For Each strMri As String In strMris
+                    Assert.Equal("HEH" & strHealthNo & "CD19700304" & strSiteInvoiceNo.PadRight(8) & "HCPP", Assert.Single(IO.File.ReadAllLines(strMri), _
+                        Function(strLine) strLine.StartsWith("HEH") And strLine.Contains(strSiteInvoiceNo.PadRight(8) & "HCPP")).TrimEnd)
+                Next
+                Assert.Equal(1L, Sql("herofms", "SELECT count(*) FROM invoiceno n JOIN site s USING (invoicenoid) JOIN status USING (invoiceid) " & _
+                    "WHERE n.siteinvoiceno = @p0 AND s.namespace = @p1 AND n.submitdate = CURRENT_DATE AND status.code = 'Submitted'", strSiteInvoiceNo, strSiteNo))
                 ' the site's bill is sent, so the next transmission does not send it again
                 Assert.Equal(True, Sql("herocms", "SELECT replicated FROM invoice JOIN invoiceno USING (invoiceid) WHERE siteinvoiceno = @p0", strSiteInvoiceNo))
                 Assert.Equal("Paid", Assert.Single(objBilling.NewInvoice(strBillingNo, strInvoiceNo, Nothing).Statuses).Code)

@@ -346,6 +346,10 @@ Public Class ServerTests
         objDataSet.PatientIDs(0).SetParentRow(objDataSet.Patients(0))
         objDataSet.PatientIDs(0).Identifier = "1234567890"
         objDataSet.PatientIDs(0).Version = "AB"
+        objDataSet.PatientIDTypes.AddPatientIDType(objDataSet.PatientIDTypes.NewPatientIDType)
+        objDataSet.PatientIDTypes(0).SetParentRow(objDataSet.PatientIDs(0))
+        objDataSet.PatientIDTypes(0).Code = "HealthNo"
+        objDataSet.Invoices(0).Version = "AB"
         objDataSet.InvoiceItems.AddInvoiceItem(objDataSet.InvoiceItems.NewInvoiceItem)
         objDataSet.InvoiceItems(0).SetParentRow(objDataSet.Invoices(0))
         objDataSet.InvoiceItems(0).ItemDate = #12/1/2026#

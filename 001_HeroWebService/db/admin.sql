@@ -110,6 +110,16 @@ BEGIN
 END
 $$ LANGUAGE plpgsql;
 CREATE OR REPLACE TRIGGER invoicereplicated BEFORE INSERT OR UPDATE ON "invoice" FOR EACH ROW EXECUTE FUNCTION invoicereplicated();
+-- the FMS's claim of a bill goes with the number row that its submit date is on: a bill that its site sends again has
+-- its number row anew, loses its FMS status and is Open at its site, so the next claim file holds it again
+CREATE OR REPLACE FUNCTION invoicenoresubmit() RETURNS trigger AS $$
+BEGIN
+  DELETE FROM status WHERE invoiceid = OLD.invoiceid;
+  RETURN NULL;
+END
+$$ LANGUAGE plpgsql;
+CREATE OR REPLACE TRIGGER invoicenoresubmit AFTER DELETE ON "invoiceno" FOR EACH ROW WHEN (OLD.submitdate > '1899-12-30')
+  EXECUTE FUNCTION invoicenoresubmit();
 -- the Open bills of a billing number that the FMS's billing-file modules prepare (OnMri.Invoices): Open at the FMS, or
 -- Open at their site (SiteStatus) with no FMS status but Correct, as the bill list shows Open
 SET check_function_bodies = false;

@@ -89,9 +89,11 @@ Namespace Global.HEROOnMriProc
           objFile.AppendLine(("HEBV03" & Left(objProvider.OfficeCode & " ", 1) & Format(Today, "yyyyMMdd") & "0001" & _
             Space(11) & "0000" & objRoleID.Identifier.PadLeft(6, "0"c) & "00").PadRight(79))
           For Each objInvoice As HeroClass.InvoiceDataSet.Invoice In objInvoiceDS.Invoices
+            ' one claim header, by the patient's health number (not its other identifiers) and the bill's version
             For Each objPatient As HeroClass.InvoiceDataSet.Patient In objInvoice.GetPatients()
               For Each objPatientID As HeroClass.InvoiceDataSet.PatientID In objPatient.GetPatientIDs()
-                objFile.AppendLine(("HEH" & Left(objPatientID.Identifier, 10).PadRight(10) & Left(objPatientID.Version & "", 2).PadRight(2) & _
+                If objPatientID.GetPatientIDTypes().Length = 0 OrElse objPatientID.GetPatientIDTypes()(0).Code <> "HealthNo" Then Continue For
+                objFile.AppendLine(("HEH" & Left(objPatientID.Identifier, 10).PadRight(10) & Left(objInvoice.Version & "", 2).PadRight(2) & _
                   Format(objPatient.BirthDate, "yyyyMMdd") & Left(objInvoice.GetInvoiceNos()(0).SiteInvoiceNo, 8).PadRight(8) & "HCPP").PadRight(79))
               Next
             Next
