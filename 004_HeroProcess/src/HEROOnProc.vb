@@ -182,6 +182,7 @@ Namespace Global.HEROOnObecInProc
         For Each objRoleID As HeroClass.ProviderDataSet.RoleID In HEROOnMriProc.OnMri.BillingNos(objProvider)
           Dim objFile As New Text.StringBuilder
           For Each objPatientID As HeroClass.InvoiceDataSet.PatientID In HEROOnMriProc.OnMri.Invoices(objDP, "Open", objRoleID.Identifier).PatientIDs
+            If objPatientID.GetPatientIDTypes().Length = 0 OrElse objPatientID.GetPatientIDTypes()(0).Code <> "HealthNo" Then Continue For
             objFile.AppendLine("OBEC01" & Left(objPatientID.Identifier, 10).PadRight(10) & Left(objPatientID.Version & "", 2).PadRight(2))
           Next
           If objFile.Length Then IO.File.WriteAllText(HEROOnMriProc.OnMri.FileName(strFolder, "O", objRoleID.Identifier), objFile.ToString)
