@@ -223,7 +223,15 @@ Public Class BillingTests
     <Fact>
     Public Sub AutoBillFromANamedListMakesEachBillAnew()
         Run(Sub(frmMain)
-                Dim strInvoiceNo As String = Text(Member(Of Invoice)(NewBill(Patient("Billseven"), 0, New Object() {1, "A001", 3, "A", 7, 1, 10, 30D}), "Invoice"), "lblInvoiceNo")
+                ' the template's patient has a health number of version AB
+                Dim objPatient As PatientsDataSet = Patient("Billseven")
+                Dim objHealthNo As PatientsDataSet.PatientID = objPatient.PatientIDs.NewPatientID
+                objHealthNo.SetParentRow(objPatient.Patients(0)) : objPatient.PatientIDs.AddPatientID(objHealthNo)
+                objHealthNo.Identifier = "1234567890" : objHealthNo.Version = "AB"
+                Dim objType As PatientsDataSet.PatientIDType = objPatient.PatientIDTypes.NewPatientIDType
+                objType.SetParentRow(objHealthNo) : objPatient.PatientIDTypes.AddPatientIDType(objType)
+                objType.Code = "HealthNo"
+                Dim strInvoiceNo As String = Text(Member(Of Invoice)(NewBill(objPatient, 0, New Object() {1, "A001", 3, "A", 7, 1, 10, 30D}), "Invoice"), "lblInvoiceNo")
                 Dim frmBills As Form = ListBill()
                 ' Auto-bill, answered Yes: each bill of the list made anew
                 mblnYes = True
@@ -236,6 +244,8 @@ Public Class BillingTests
                 ' the bills made are not put on the list, so the next auto-bill bills its bill once again
                 Member(Of ComboBox)(frmBills, "cboStatus").Text = "List"
                 Assert.Equal(New String() {strInvoiceNo}, Column(Listed(frmBills), 1))
+                ' the bill made has the version of its template
+                Assert.Equal("AB", Member(Of TextBox)(OpenBill(strBills.Single(Function(strBill) strBill <> strInvoiceNo)), "txtVersion").Text)
             End Sub)
     End Sub
 

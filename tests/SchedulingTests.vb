@@ -104,6 +104,12 @@ Public Class SchedulingTests
         objPatientIDType.SetParentRow(objPatientID)
         objDataSet.PatientIDTypes.AddPatientIDType(objPatientIDType)
         objPatientIDType.Code = "LocalGuid"
+        Dim objHealthNo As CdsDataSet.PatientID = objDataSet.PatientIDs.NewPatientID
+        objHealthNo.SetParentRow(objPatient) : objDataSet.PatientIDs.AddPatientID(objHealthNo)
+        objHealthNo.Identifier = CStr(1000000000L + New Random().Next(1, 99999999)) : objHealthNo.Version = "AB"
+        Dim objHealthNoType As CdsDataSet.PatientIDType = objDataSet.PatientIDTypes.NewPatientIDType
+        objHealthNoType.SetParentRow(objHealthNo) : objDataSet.PatientIDTypes.AddPatientIDType(objHealthNoType)
+        objHealthNoType.Code = "HealthNo"
         Dim objName As CdsDataSet.Name = objDataSet.Names.NewName
         objName.SetParentRow(objPatient)
         objDataSet.Names.AddName(objName)
@@ -353,6 +359,19 @@ Public Class SchedulingTests
         Member(Of Button)(frmList, "cmdBill").PerformClick()
         Dim objLocalGuid As DataRow = objPatient.PatientIDTypes.Select("Code = 'LocalGuid'")(0).GetParentRow(objPatient.PatientIDs.ChildRelations(0))
         Assert.Equal("1", Database(Bills, CType(objLocalGuid, PatientsDataSet.PatientID).Identifier))
+        ' the bill opened (File›Open›Bill) shows its patient with the birth date, health number and version, and its
+        ' provider by name; it closes asking nothing
+        Dim strInvoiceNo As String = Database("SELECT siteinvoiceno FROM invoiceno JOIN patient USING (invoiceid) " & _
+            "JOIN patientid USING (patientid) WHERE patientid.identifier = @value", CType(objLocalGuid, PatientsDataSet.PatientID).Identifier)
+        mobjAnswer = Function(frmF) AnswerFind(Of FindBill)(frmF, "txtInvoiceNo", strInvoiceNo)
+        Dim frmBill As Form = Menu("mnuFileOpenBill")
+        Dim ctlInvoice As Invoice = Member(Of Invoice)(frmBill, "Invoice")
+        Assert.Matches("^Day" & mstrRun & ", Ann - .*1970.* - 1\d{9}$", Member(Of Label)(ctlInvoice, "lblPatient").Text)
+        Assert.Equal("AB", Member(Of TextBox)(ctlInvoice, "txtVersion").Text)
+        Assert.StartsWith("Day" & mstrRun & ", Dr", Member(Of Label)(ctlInvoice, "lblProvider").Text)
+        mcolMessages.Clear()
+        frmBill.Close()
+        Assert.Empty(mcolMessages)
 
         ' File›Print Preview of the day view: the day sheet (db/scheduling.sql) with the day's appointment
         mobjAnswer = Function(frmF)

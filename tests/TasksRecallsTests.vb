@@ -154,11 +154,14 @@ Public Class TasksRecallsTests
         Assert.Equal(1L, RecallsAdminTests.Sql("herocms", "SELECT count(*) FROM task WHERE description = @p0", "Second " & mstrName))
     End Sub
 
-    ''' <summary>A new patient (F, born 1970-03-04) rostered (FHN) to the working provider, saved from the chart.</summary>
+    ''' <summary>A new patient (F, born 1970-03-04, a health number of version AB) rostered (FHN) to the working provider,
+    ''' saved from the chart.</summary>
     Private Function RosteredPatient() As Form
         SetWorkingProvider(mfrmMain, mstrNo)
         RosteredPatient = TypeNewPatient(mfrmMain, mstrName)
         Dim ctlDemographic As Object = Member(Of Object)(RosteredPatient, "Demographic")
+        Member(Of TextBox)(ctlDemographic, "txtHealthNo").Text = CStr(1000000000L + New Random().Next(1, 99999999))
+        Member(Of TextBox)(ctlDemographic, "txtVersion").Text = "AB"
         Click(Member(Of CheckBox)(ctlDemographic, "chkFhn"))
         Assert.Equal(Today, Member(Of HeroControl.DatePicker)(ctlDemographic, "dtpRosterDate").Value)
         With CType(RosteredPatient, _Interface.IRecord)
@@ -237,8 +240,16 @@ Public Class TasksRecallsTests
             "JOIN roleid d ON d.roleid = r.roleid WHERE d.identifier = @p0", mstrNo))
         FindBy(Of FindBill)("txtInvoiceNo", strInvoiceNo)
         Member(Of MenuItem)(mfrmMain, "mnuFileOpenBill").PerformClick()
-        Assert.Equal(strInvoiceNo, Member(Of Label)(Member(Of Object)(mfrmMain.MdiChildren.OfType(Of Bill).Single, "Invoice"), "lblInvoiceNo").Text)
+        Dim ctlInvoice As Object = Member(Of Object)(mfrmMain.MdiChildren.OfType(Of Bill).Single, "Invoice")
+        Assert.Equal(strInvoiceNo, Member(Of Label)(ctlInvoice, "lblInvoiceNo").Text)
+        ' with its patient's name, birth date, health number and version; closed unedited it asks nothing
+        Assert.Matches("^" & mstrName & ", Ann - .*1970.* - 1\d{9}$", Member(Of Label)(ctlInvoice, "lblPatient").Text)
+        Assert.Equal("AB", Member(Of TextBox)(ctlInvoice, "txtVersion").Text)
+        mfrmMain.MdiChildren.OfType(Of Bill).Single.Close()
         Assert.Empty(mobjAnswers.Messages.Where(Function(strMessage) Not strMessage.Contains("WARNING")))
+        ' the bill is the site's, as the FMS takes it after File›Transmit
+        Assert.Equal(1L, RecallsAdminTests.Sql("herocms", "SELECT count(*) FROM site s JOIN invoiceno n ON n.invoicenoid = s.invoicenoid " & _
+            "WHERE n.siteinvoiceno = @p0 AND s.universe = 'SITENO'", strInvoiceNo))
     End Sub
 
     <Fact>

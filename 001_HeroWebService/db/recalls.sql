@@ -165,19 +165,35 @@ DECLARE
   v_invoiceid integer;
   v_patientid integer;
   v_roleid integer;
+  -- the site's number, which the Recalls window sends
+  v_siteno text := billingcriteria(p_in, '//SiteNo/NameSpace');
 BEGIN
   FOR v_recall IN SELECT * FROM recall WHERE recallid IN (SELECT * FROM recallslist(p_in)) LOOP
     INSERT INTO invoice (invoicedate, deleted) VALUES (v_recall.completeddate, FALSE) RETURNING invoiceid INTO v_invoiceid;
     INSERT INTO invoiceno (invoiceid) VALUES (v_invoiceid);
+    INSERT INTO site (invoicenoid, namespace, universe) SELECT invoicenoid, v_siteno, 'SITENO' FROM invoiceno WHERE invoiceid = v_invoiceid;
     INSERT INTO patient (invoiceid, birthdate, sex) SELECT v_invoiceid, birthdate, sex FROM patient
       WHERE patientid = v_recall.patientid RETURNING patientid INTO v_patientid;
     INSERT INTO patientid (patientid, identifier) SELECT v_patientid, i.identifier FROM patientid i
       JOIN patientidtype t ON t.patientidid = i.patientidid WHERE i.patientid = v_recall.patientid AND t.code = 'LocalGuid';
+    -- typed and of the site, as the Bill window writes it, with the HealthNo id whose version is the bill's
+    INSERT INTO patientidtype (patientidid, code, codetable) SELECT patientidid, 'LocalGuid', 'PATIENTIDTYPE' FROM patientid WHERE patientid = v_patientid;
+    INSERT INTO patientsite (patientidid, namespace, universe) SELECT patientidid, v_siteno, 'SITENO' FROM patientid WHERE patientid = v_patientid;
+    WITH h AS (INSERT INTO patientid (patientid, identifier, version) SELECT v_patientid, i.identifier, i.version FROM patientid i
+      JOIN patientidtype t ON t.patientidid = i.patientidid WHERE i.patientid = v_recall.patientid AND t.code = 'HealthNo'
+        AND NOT COALESCE(i.deleted, FALSE) ORDER BY i.patientidid DESC LIMIT 1 RETURNING patientidid)
+    INSERT INTO patientidtype (patientidid, code, codetable) SELECT patientidid, 'HealthNo', 'PATIENTIDTYPE' FROM h;
+    UPDATE invoice SET version = (SELECT version FROM patientid WHERE patientid = v_patientid AND version IS NOT NULL LIMIT 1)
+      WHERE invoiceid = v_invoiceid;
     INSERT INTO patientname (patientid, firstname, lastname) SELECT v_patientid, firstname, lastname FROM name
       WHERE patientid = v_recall.patientid AND NOT COALESCE(deleted, FALSE) ORDER BY nameid DESC LIMIT 1;
     INSERT INTO role (invoiceid, deleted) VALUES (v_invoiceid, FALSE) RETURNING roleid INTO v_roleid;
     INSERT INTO roleid (roleid, identifier, deleted) VALUES (v_roleid, billingcriteria(p_in, '//RoleID/Identifier'), FALSE);
     INSERT INTO roletype (roleid, code, codetable) VALUES (v_roleid, billingcriteria(p_in, '//RecallList/RoleType/Code'), 'ROLETYPE');
+    INSERT INTO rolename (roleid, firstname, lastname) SELECT v_roleid, n.firstname, n.lastname FROM name n
+      JOIN role r ON r.providerid = n.providerid JOIN roleid d ON d.roleid = r.roleid
+      WHERE d.identifier = billingcriteria(p_in, '//RoleID/Identifier') ORDER BY n.nameid DESC LIMIT 1;
+    INSERT INTO rolesite (roleid, namespace) VALUES (v_roleid, v_siteno);
     INSERT INTO type (invoiceid, code, codetable) VALUES (v_invoiceid, 'HCP', 'INVOICETYPE');
     INSERT INTO sitestatus (invoiceid, code, codetable) VALUES (v_invoiceid, 'Incomplete', 'SITESTATUS');
     UPDATE recall SET billdate = current_date, editdate = localtimestamp WHERE recallid = v_recall.recallid;

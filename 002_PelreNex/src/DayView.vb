@@ -250,6 +250,16 @@ Partial Public Class DayView
         Dim objRetSiteStatus As InvoiceDataSet.SiteStatus
         Dim objRetType As InvoiceDataSet.Type
         Dim objRetPatientIDType As AppointmentsDataSet.PatientIDType
+        Dim objRetPatientIDCode As InvoiceDataSet.PatientIDType
+        Dim objRetPatientName As InvoiceDataSet.PatientName
+        Dim objRetRoleName As InvoiceDataSet.RoleName
+        Dim objPatientsDataSet As PatientsDataSet
+        Dim objPatientsPatient As PatientsDataSet.Patient
+        Dim objPatientsPatientID As PatientsDataSet.PatientID
+        Dim objPatientsPatientIDType As PatientsDataSet.PatientIDType
+        Dim objPatientsName As PatientsDataSet.Name
+        Dim objProviderName As ProviderDataSet.Name
+        Dim strHealthNo As String
 
         ' 12/30/1899 is the value used here for no date. The message has only an OK button, so
         ' each of these checks exits.
@@ -315,15 +325,49 @@ Partial Public Class DayView
                     objInvoiceDataSet.PatientIDs.AddPatientID(objRetPatientID)
                     For Each objPatientID In objAppointment.GetChildRows(objAppointmentChildRelationApp)
                         For Each objRetPatientIDType In objPatientID.GetChildRows(objAppointmentChildRelationPatientId)
-                            ' The LocalGuid id identifies the patient on the bill, and the
-                            ' HealthNo id supplies the bill's version.
+                            ' The LocalGuid id identifies the patient on the bill.
                             If objRetPatientIDType.Code = "LocalGuid" Then
                                 objRetPatientID.Identifier = objPatientID.Identifier
                             End If
-                            If objRetPatientIDType.Code = "HealthNo" Then
-                                objRetInvoice.Version = objPatientID.Version
+                        Next
+                    Next
+                    objRetPatientIDCode = objInvoiceDataSet.PatientIDTypes.NewPatientIDType
+                    objRetPatientIDCode.SetParentRow(objRetPatientID)
+                    objInvoiceDataSet.PatientIDTypes.AddPatientIDType(objRetPatientIDCode)
+                    objRetPatientIDCode.Code = "LocalGuid"
+                    objRetPatientIDCode.CodeTable = "PATIENTIDTYPE"
+
+                    ' The appointment keeps its patient's LocalGuid id and name alone, so the patient is
+                    ' read by that id as the chart reads it: its birth date, name and HealthNo id, whose
+                    ' version is the bill's, go on the bill as the Bill window writes them.
+                    objPatientsDataSet = New PatientsDataSet
+                    objPatientsDataSet.EnforceConstraints = False
+                    objPatientsPatient = objPatientsDataSet.Patients.NewPatient
+                    objPatientsDataSet.Patients.AddPatient(objPatientsPatient)
+                    objPatientsPatientID = objPatientsDataSet.PatientIDs.NewPatientID
+                    objPatientsPatientID.SetParentRow(objPatientsPatient)
+                    objPatientsDataSet.PatientIDs.AddPatientID(objPatientsPatientID)
+                    objPatientsPatientID.Identifier = objRetPatientID.Identifier
+                    objPatientsDataSet = ReadExecute(False, 1001, objPatientsDataSet, 1001, 19, ParentForm.Text, "")
+                    strHealthNo = ""
+                    For Each objPatientsPatient In objPatientsDataSet.Patients
+                        objRetPatient.BirthDate = objPatientsPatient.BirthDate
+                    Next
+                    For Each objPatientsPatientID In objPatientsDataSet.PatientIDs
+                        For Each objPatientsPatientIDType In objPatientsPatientID.GetPatientIDTypes
+                            If objPatientsPatientIDType.Code = "HealthNo" Then
+                                objRetInvoice.Version = objPatientsPatientID.Version
+                                strHealthNo = objPatientsPatientID.Identifier
                             End If
                         Next
+                    Next
+                    Invoice.AddHealthNo(objInvoiceDataSet, objRetPatient, strHealthNo)
+                    objRetPatientName = objInvoiceDataSet.PatientNames.NewPatientName
+                    objRetPatientName.SetParentRow(objRetPatient)
+                    objInvoiceDataSet.PatientNames.AddPatientName(objRetPatientName)
+                    For Each objPatientsName In objPatientsDataSet.Names
+                        objRetPatientName.LastName = objPatientsName.LastName
+                        objRetPatientName.FirstName = objPatientsName.FirstName
                     Next
 
                     objRetPatientIDNameSpace = objInvoiceDataSet.PatientSites.NewPatientSite
@@ -349,6 +393,14 @@ Partial Public Class DayView
                     For Each objProviderDataSetRoleType In HeroApplication.Provider.RoleTypes
                         objRetRoleType.Code = objProviderDataSetRoleType.Code
                         objRetRoleType.CodeTable = "ROLETYPE"
+                    Next
+                    ' The bill shows its provider by the name of the main toolbar's provider.
+                    objRetRoleName = objInvoiceDataSet.RoleNames.NewRoleName
+                    objRetRoleName.SetParentRow(objRetRole)
+                    objInvoiceDataSet.RoleNames.AddRoleName(objRetRoleName)
+                    For Each objProviderName In HeroApplication.Provider.Names
+                        objRetRoleName.LastName = objProviderName.LastName
+                        objRetRoleName.FirstName = objProviderName.FirstName
                     Next
 
                     objRetRoleIDNameSpace = objInvoiceDataSet.RoleSites.NewRoleSite

@@ -23,15 +23,16 @@ Partial Public Class Invoice
 #End Region
 
     ''' <summary>
-    ''' The patient's health number on a bill's patient, which the reopened bill shows with the bill's Version. None with
+    ''' The patient's health number on a bill's patient, with the bill's Version, which the reopened bill shows. None with
     ''' an empty number.
     ''' </summary>
-    Private Sub AddHealthNo(ByVal objInvoiceDataSet As HeroClass.InvoiceDataSet, ByVal objPatient As HeroClass.InvoiceDataSet.Patient, ByVal strHealthNo As String)
+    Friend Shared Sub AddHealthNo(ByVal objInvoiceDataSet As HeroClass.InvoiceDataSet, ByVal objPatient As HeroClass.InvoiceDataSet.Patient, ByVal strHealthNo As String)
         If Len(strHealthNo) = 0 Then Exit Sub
         Dim objPatientID As HeroClass.InvoiceDataSet.PatientID = objInvoiceDataSet.PatientIDs.NewPatientID
         objPatientID.SetParentRow(objPatient)
         objInvoiceDataSet.PatientIDs.AddPatientID(objPatientID)
         objPatientID.Identifier = strHealthNo
+        objPatientID.Version = objPatient.Invoice.Version
         Dim objPatientIDType As HeroClass.InvoiceDataSet.PatientIDType = objInvoiceDataSet.PatientIDTypes.NewPatientIDType
         objPatientIDType.SetParentRow(objPatientID)
         objInvoiceDataSet.PatientIDTypes.AddPatientIDType(objPatientIDType)
