@@ -428,9 +428,8 @@ Public Class Bills
         For Each objPatientName As InvoiceDataSet.Patient In objInvoice.GetChildRows(objInvoiceInvoiceNoRelation)
           For Each objPatientID As InvoiceDataSet.PatientID In objPatientName.GetChildRows(objPatientNameRelation)
             For Each objPatientIDType As InvoiceDataSet.PatientIDType In objPatientID.GetChildRows(objPatientIdPatientIDTypeRelation)
-              ' The invoice takes the version of the patient's HealthNo ID; a bill whose HealthNo ID
-              ' was written without one keeps its own.
-              If objPatientIDType.Code = "HealthNo" And Len(objPatientID.Version) <> 0 Then
+              ' The invoice takes the version of the patient's HealthNo ID.
+              If objPatientIDType.Code = "HealthNo" Then
                 objInvoice.Version = objPatientID.Version
               End If
             Next

@@ -325,9 +325,13 @@ Partial Public Class DayView
                     objInvoiceDataSet.PatientIDs.AddPatientID(objRetPatientID)
                     For Each objPatientID In objAppointment.GetChildRows(objAppointmentChildRelationApp)
                         For Each objRetPatientIDType In objPatientID.GetChildRows(objAppointmentChildRelationPatientId)
-                            ' The LocalGuid id identifies the patient on the bill.
+                            ' The LocalGuid id identifies the patient on the bill, and the
+                            ' HealthNo id supplies the bill's version.
                             If objRetPatientIDType.Code = "LocalGuid" Then
                                 objRetPatientID.Identifier = objPatientID.Identifier
+                            End If
+                            If objRetPatientIDType.Code = "HealthNo" Then
+                                objRetInvoice.Version = objPatientID.Version
                             End If
                         Next
                     Next
@@ -337,8 +341,8 @@ Partial Public Class DayView
                     objRetPatientIDCode.Code = "LocalGuid"
                     objRetPatientIDCode.CodeTable = "PATIENTIDTYPE"
 
-                    ' The appointment keeps its patient's LocalGuid id and name alone, so the patient is
-                    ' read by that id as the chart reads it: its birth date, name and HealthNo id, whose
+                    ' The appointment keeps its patient's LocalGuid id and name alone (no HealthNo id), so the
+                    ' patient is read by that id as the chart reads it: its birth date, name and HealthNo id, whose
                     ' version is the bill's, go on the bill as the Bill window writes them.
                     objPatientsDataSet = New PatientsDataSet
                     objPatientsDataSet.EnforceConstraints = False
