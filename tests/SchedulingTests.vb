@@ -372,6 +372,10 @@ Public Class SchedulingTests
         mcolMessages.Clear()
         frmBill.Close()
         Assert.Empty(mcolMessages)
+        ' the bill closed its appointment: the day view reads it Closed, and Auto-bill again makes no second bill
+        Assert.True(WaitFor(Function() CStr(ctlGrid.Item(1, 12)) = "Closed"), "the billed appointment is not closed")
+        Member(Of Button)(frmList, "cmdBill").PerformClick()
+        Assert.Equal("1", Database(Bills, CType(objLocalGuid, PatientsDataSet.PatientID).Identifier))
 
         ' File›Print Preview of the day view: the day sheet (db/scheduling.sql) with the day's appointment
         mobjAnswer = Function(frmF)
@@ -387,6 +391,37 @@ Public Class SchedulingTests
         Call New DataDynamics.ActiveReports.Export.Text.TextExport().Export(DialogAnswers.Find(Of DataDynamics.ActiveReports.Viewer.Viewer)(frmPreview, "objViewer").Document, strPathNFile)
         Assert.Contains("Day" & mstrRun, IO.File.ReadAllText(strPathNFile))
         IO.File.Delete(strPathNFile)
+    End Sub
+
+    <Fact>
+    Public Sub AClosedStatusOpensTheBillWhoseSaveClosesTheAppointmentWhenTicked()
+        Dim dtmDay As Date = Today.AddDays(4)
+        Dim objProvider As ProviderDataSet = NewProvider("Close", dtmDay.AddHours(9))
+        ChooseProvider(objProvider)
+        Book(NewPatient("Ticked"), objProvider, dtmDay.AddHours(9), 15).Close()
+        Book(NewPatient("Unticked"), objProvider, dtmDay.AddHours(9.25), 15).Close()
+        Dim frmList As Appointments = CType(Menu("mnuFileListAppointment"), Appointments)
+        frmList._Date = dtmDay
+        Dim ctlGrid As Grid = Member(Of Grid)(Member(Of DayView)(frmList, "DayView"), "ctlGrid")
+        Assert.True(WaitFor(Function() CStr(ctlGrid.Item(1, 9)) = "Unticked" & mstrRun & ", A"), "the appointments are not shown")
+        Dim strStatus As String = CStr(ctlGrid.Item(1, 12))
+
+        ' Closed in a slot's status cell opens the Bill window of its patient with Close Appointment ticked; the bill is
+        ' saved with an item, first for the second appointment with the box unticked
+        For Each intRow As Integer In {1, 0}
+            Open(ctlGrid, intRow, 12, "Closed")
+            Dim frmBill As Bill = Assert.IsType(Of Bill)(mfrmMain.ActiveMdiChild)
+            Dim ctlInvoice As Invoice = Member(Of Invoice)(frmBill, "Invoice")
+            Assert.True(Member(Of CheckBox)(ctlInvoice, "chkCloseAppointment").Checked)
+            Member(Of CheckBox)(ctlInvoice, "chkCloseAppointment").Checked = (intRow = 0)
+            Dim ctlItems As Grid = Member(Of Grid)(ctlInvoice, "ctlGrid")
+            ctlItems.RowCount = 1
+            ctlItems(0, 0) = dtmDay : ctlItems(0, 1) = "A001" : ctlItems(0, 3) = "A" : ctlItems(0, 7) = 1 : ctlItems(0, 10) = 30D
+            Assert.True(Save(frmBill), String.Join(" | ", mcolMessages))
+            frmBill.Close()
+        Next
+        Assert.True(WaitFor(Function() CStr(ctlGrid.Item(0, 12)) = "Closed"), "the ticked bill's appointment is not closed")
+        Assert.Equal(strStatus, CStr(ctlGrid.Item(1, 12)))
     End Sub
 
     <Fact>

@@ -154,6 +154,22 @@ Public Class TasksRecallsTests
         Assert.Equal(1L, RecallsAdminTests.Sql("herocms", "SELECT count(*) FROM task WHERE description = @p0", "Second " & mstrName))
     End Sub
 
+    ''' <summary>File›New›Setup›Provider: the provider of the working provider's number, its role of group 0000, saved.</summary>
+    Private Sub SaveProvider()
+        Dim frmProvider As Form = Menu("mnuFileNewSetupProvider")
+        Member(Of TextBox)(Member(Of Control)(frmProvider, "Demographic"), "txtLastName").Text = "Doctor" & mstrNo
+        Member(Of TextBox)(Member(Of Control)(frmProvider, "Demographic"), "txtFirstName").Text = "Dr"
+        Member(Of TextBox)(Member(Of Control)(frmProvider, "Demographic"), "txtProviderNo").Text = mstrNo
+        Dim ctlRoles As Grid = Member(Of Grid)(Member(Of Control)(frmProvider, "Demographic"), "ctlGrid")
+        ctlRoles.RowCount = 1
+        ctlRoles(0, 0) = "0000"
+        ctlRoles(0, 1) = "PH1"
+        With CType(frmProvider, _Interface.IRecord)
+            Assert.True(.Compare() AndAlso .Save(), "the provider was not saved")
+        End With
+        frmProvider.Close()
+    End Sub
+
     ''' <summary>A new patient (F, born 1970-03-04, a health number of version AB) rostered (FHN) to the working provider,
     ''' saved from the chart.</summary>
     Private Function RosteredPatient() As Form
@@ -172,6 +188,7 @@ Public Class TasksRecallsTests
     <Fact>
     Public Sub RecallsOfTheRosteredPatientsAreGeneratedLetteredAndBilled()
         mfrmMain = ShowMainLicensed("mblnIsFhn", "mnuFileListRecall")
+        SaveProvider()
         RosteredPatient()
         RecallsAdminTests.Sql("herocms", "INSERT INTO code (code, codetable, description) SELECT 'PAP', 'RECALL', 'Pap smear' " & _
             "WHERE NOT EXISTS (SELECT 1 FROM code WHERE codetable = 'RECALL' AND code = 'PAP')")
@@ -245,6 +262,8 @@ Public Class TasksRecallsTests
         ' with its patient's name, birth date, health number and version; closed unedited it asks nothing
         Assert.Matches("^" & mstrName & ", Ann - .*1970.* - 1\d{9}$", Member(Of Label)(ctlInvoice, "lblPatient").Text)
         Assert.Equal("AB", Member(Of TextBox)(ctlInvoice, "txtVersion").Text)
+        ' and its provider by name and number with the group
+        Assert.StartsWith("Doctor" & mstrNo & ", Dr - " & mstrNo & ".0000", Member(Of Label)(ctlInvoice, "lblProvider").Text)
         mfrmMain.MdiChildren.OfType(Of Bill).Single.Close()
         Assert.Empty(mobjAnswers.Messages.Where(Function(strMessage) Not strMessage.Contains("WARNING")))
         ' the bill is the site's, as the FMS takes it after File›Transmit
@@ -255,20 +274,9 @@ Public Class TasksRecallsTests
     <Fact>
     Public Sub QueryFromFindReportPicksTheProvidersPatientsByNameAndAddsTheirFields()
         mfrmMain = ShowMainLicensed("mblnIsQuery")
-        Dim frmProvider As Form = Menu("mnuFileNewSetupProvider")
-        Member(Of TextBox)(Member(Of Control)(frmProvider, "Demographic"), "txtLastName").Text = "Doctor" & mstrNo
-        Member(Of TextBox)(Member(Of Control)(frmProvider, "Demographic"), "txtFirstName").Text = "Dr"
-        Member(Of TextBox)(Member(Of Control)(frmProvider, "Demographic"), "txtProviderNo").Text = mstrNo
-        Dim ctlRoles As Grid = Member(Of Grid)(Member(Of Control)(frmProvider, "Demographic"), "ctlGrid")
-        ctlRoles.RowCount = 1
-        ctlRoles(0, 0) = "0000"
-        ctlRoles(0, 1) = "PH1"
-        With CType(frmProvider, _Interface.IRecord)
-            Assert.True(.Compare() AndAlso .Save(), "the provider was not saved")
-        End With
-        frmProvider.Close()
+        SaveProvider()
         FindBy(Of FindProvider)("txtProviderNo", mstrNo)
-        frmProvider = Menu("mnuFileOpenSetupProvider")
+        Dim frmProvider As Form = Menu("mnuFileOpenSetupProvider")
         Assert.IsType(Of Provider)(frmProvider)
         RosteredPatient()
 

@@ -188,7 +188,10 @@ BEGIN
     INSERT INTO patientname (patientid, firstname, lastname) SELECT v_patientid, firstname, lastname FROM name
       WHERE patientid = v_recall.patientid AND NOT COALESCE(deleted, FALSE) ORDER BY nameid DESC LIMIT 1;
     INSERT INTO role (invoiceid, deleted) VALUES (v_invoiceid, FALSE) RETURNING roleid INTO v_roleid;
-    INSERT INTO roleid (roleid, identifier, deleted) VALUES (v_roleid, billingcriteria(p_in, '//RoleID/Identifier'), FALSE);
+    -- with the provider's group (SubIdentifier), as the other bills name their provider
+    INSERT INTO roleid (roleid, identifier, subidentifier, deleted) VALUES (v_roleid, billingcriteria(p_in, '//RoleID/Identifier'),
+      (SELECT d.subidentifier FROM roleid d JOIN role r ON r.roleid = d.roleid WHERE r.providerid IS NOT NULL
+        AND d.identifier = billingcriteria(p_in, '//RoleID/Identifier') ORDER BY d.roleidid DESC LIMIT 1), FALSE);
     INSERT INTO roletype (roleid, code, codetable) VALUES (v_roleid, billingcriteria(p_in, '//RecallList/RoleType/Code'), 'ROLETYPE');
     INSERT INTO rolename (roleid, firstname, lastname) SELECT v_roleid, n.firstname, n.lastname FROM name n
       JOIN role r ON r.providerid = n.providerid JOIN roleid d ON d.roleid = r.roleid

@@ -177,3 +177,29 @@ CREATE OR REPLACE VIEW "appointmentstatus" AS SELECT statusid AS appointmentstat
 CREATE OR REPLACE VIEW "appointmentpriority" AS SELECT priorityid AS appointmentpriorityid, appointmentid, code FROM priority;
 CREATE OR REPLACE VIEW "appointmentuser" AS SELECT userid AS appointmentuserid, appointmentid, code FROM "user";
 CREATE OR REPLACE VIEW "appointmentdomain" AS SELECT domainid AS appointmentdomainid, appointmentid, code FROM domain;
+
+-- A bill written with DoCloseAppointment (the Bill window's Close Appointment, the day view's Auto-bill) closes the
+-- appointment it was made for: its patient's, of the bill's provider (not as referring), on the bill's date; Closed, or
+-- Closed/N.S. after a No Show, as DayView.CloseAppointment writes it (which the client runs when the bill's provider is
+-- another's). At the end of the save, when the bill's patient and role rows are written.
+CREATE OR REPLACE FUNCTION invoicecloseappointment() RETURNS trigger AS $$
+DECLARE v record;
+BEGIN
+  FOR v IN SELECT a.appointmentid, (SELECT code FROM status WHERE status.appointmentid = a.appointmentid ORDER BY statusid DESC LIMIT 1) AS code
+    FROM appointment a WHERE CAST(a.begdate AS date) = CAST(NEW.invoicedate AS date)
+      AND EXISTS (SELECT 1 FROM patient JOIN patientid b ON b.patientid = patient.patientid JOIN patientid p ON p.identifier = b.identifier
+        WHERE patient.invoiceid = NEW.invoiceid AND p.appointmentid = a.appointmentid)
+      AND EXISTS (SELECT 1 FROM role JOIN roleid b ON b.roleid = role.roleid, role r JOIN roleid d ON d.roleid = r.roleid
+        WHERE role.invoiceid = NEW.invoiceid AND r.appointmentid = a.appointmentid AND d.identifier = b.identifier
+          AND NOT EXISTS (SELECT 1 FROM roletype WHERE roletype.roleid IN (role.roleid, r.roleid) AND roletype.code = 'REF')) LOOP
+    IF COALESCE(v.code, '') NOT LIKE 'Closed%' THEN
+      DELETE FROM status WHERE appointmentid = v.appointmentid;
+      INSERT INTO status (appointmentid, code, codetable)
+        VALUES (v.appointmentid, CASE WHEN v.code = 'No Show' THEN 'Closed/N.S.' ELSE 'Closed' END, 'APPTSTATUS');
+    END IF;
+  END LOOP;
+  RETURN NULL;
+END $$ LANGUAGE plpgsql;
+DROP TRIGGER IF EXISTS invoicecloseappointment ON "invoice";
+CREATE CONSTRAINT TRIGGER invoicecloseappointment AFTER INSERT ON "invoice" DEFERRABLE INITIALLY DEFERRED FOR EACH ROW
+  WHEN (NEW.docloseappointment) EXECUTE FUNCTION invoicecloseappointment();
