@@ -293,6 +293,9 @@ Public Class SchedulingTests
         Assert.Equal(20, frmOpen.Duration)
         Assert.Equal("Booked" & mstrRun, objRead.PatientNames(0).LastName)
         Assert.StartsWith("Booking" & mstrRun & ", Dr", Member(Of Label)(frmOpen, "lblProvider").Text)
+        ' its patient as at booking: the birth date and health number of the patient its LocalGuid names
+        Assert.Matches("^Booked" & mstrRun & ", Ann - .*1970.* - 1\d{9}$", Member(Of Label)(frmOpen, "lblPatient").Text)
+        Assert.Equal(Member(Of Label)(frmAppointment, "lblPatient").Text, Member(Of Label)(frmOpen, "lblPatient").Text)
         Assert.False(CType(frmOpen, _Interface.IRecord).Compare())
     End Sub
 
@@ -398,7 +401,8 @@ Public Class SchedulingTests
         Dim dtmDay As Date = Today.AddDays(4)
         Dim objProvider As ProviderDataSet = NewProvider("Close", dtmDay.AddHours(9))
         ChooseProvider(objProvider)
-        Book(NewPatient("Ticked"), objProvider, dtmDay.AddHours(9), 15).Close()
+        Dim objTicked As PatientsDataSet = NewPatient("Ticked")
+        Book(objTicked, objProvider, dtmDay.AddHours(9), 15).Close()
         Book(NewPatient("Unticked"), objProvider, dtmDay.AddHours(9.25), 15).Close()
         Dim frmList As Appointments = CType(Menu("mnuFileListAppointment"), Appointments)
         frmList._Date = dtmDay
@@ -413,6 +417,8 @@ Public Class SchedulingTests
             Dim frmBill As Bill = Assert.IsType(Of Bill)(mfrmMain.ActiveMdiChild)
             Dim ctlInvoice As Invoice = Member(Of Invoice)(frmBill, "Invoice")
             Assert.True(Member(Of CheckBox)(ctlInvoice, "chkCloseAppointment").Checked)
+            Assert.Matches(" - 1\d{9}$", Member(Of Label)(ctlInvoice, "lblPatient").Text)
+            Assert.Equal("AB", Member(Of TextBox)(ctlInvoice, "txtVersion").Text)
             Member(Of CheckBox)(ctlInvoice, "chkCloseAppointment").Checked = (intRow = 0)
             Dim ctlItems As Grid = Member(Of Grid)(ctlInvoice, "ctlGrid")
             ctlItems.RowCount = 1
@@ -422,6 +428,13 @@ Public Class SchedulingTests
         Next
         Assert.True(WaitFor(Function() CStr(ctlGrid.Item(0, 12)) = "Closed"), "the ticked bill's appointment is not closed")
         Assert.Equal(strStatus, CStr(ctlGrid.Item(1, 12)))
+        ' the bill's patient has the patient's birth date, health number (HealthNo id) and version
+        Dim objHealthNo As DataRow = objTicked.PatientIDTypes.Select("Code = 'HealthNo'")(0).GetParentRow(objTicked.PatientIDs.ChildRelations(0))
+        Dim objLocalGuid As DataRow = objTicked.PatientIDTypes.Select("Code = 'LocalGuid'")(0).GetParentRow(objTicked.PatientIDs.ChildRelations(0))
+        Assert.Equal("1970-03-04 AB " & CType(objHealthNo, PatientsDataSet.PatientID).Identifier, Database("SELECT concat_ws(' ', " & _
+            "p.birthdate::date, v.version, h.identifier) FROM invoice v JOIN patient p USING (invoiceid) JOIN patientid l USING (patientid) " & _
+            "JOIN patientid h USING (patientid) JOIN patientidtype t ON t.patientidid = h.patientidid AND t.code = 'HealthNo' " & _
+            "WHERE l.identifier = @value", CType(objLocalGuid, PatientsDataSet.PatientID).Identifier))
     End Sub
 
     <Fact>

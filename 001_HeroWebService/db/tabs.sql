@@ -33,6 +33,16 @@ BEGIN
         USING v_patientid, CAST(v_copy ->> (v_table || 'id') AS integer);
     END IF;
   END LOOP;
+  -- an appointment's or a bill's copy, written without a birth date (an appointment's with its LocalGuid id and name
+  -- alone), reads back with the patient's; an appointment's also with the patient's HealthNo id and its version
+  UPDATE patient SET birthdate = (SELECT birthdate FROM patient WHERE patientid = v_patientid) WHERE patientid = NEW.patientid
+    AND num_nonnulls(appointmentid, invoiceid) > 0 AND (birthdate IS NULL OR birthdate < '1900-01-01');
+  WITH h AS (INSERT INTO patientid (patientid, identifier, version) SELECT NEW.patientid, i.identifier, i.version FROM patientid i
+    JOIN patientidtype t ON t.patientidid = i.patientidid WHERE i.patientid = v_patientid AND t.code = 'HealthNo'
+      AND v_copy ->> 'appointmentid' IS NOT NULL AND NOT COALESCE(i.deleted, FALSE)
+      AND NOT EXISTS (SELECT 1 FROM patientid c WHERE c.patientid = NEW.patientid AND c.identifier = i.identifier)
+    ORDER BY i.patientidid DESC LIMIT 1 RETURNING patientidid)
+  INSERT INTO patientidtype (patientidid, code, codetable) SELECT patientidid, 'HealthNo', 'PATIENTIDTYPE' FROM h;
   RETURN NULL;
 END $$ LANGUAGE plpgsql;
 CREATE OR REPLACE TRIGGER recordpatientid AFTER INSERT OR UPDATE OF identifier ON patientid FOR EACH ROW
