@@ -425,6 +425,8 @@ Public Class SchedulingTests
             ctlItems(0, 0) = dtmDay : ctlItems(0, 1) = "A001" : ctlItems(0, 3) = "A" : ctlItems(0, 7) = 1 : ctlItems(0, 10) = 30D
             Assert.True(Save(frmBill), String.Join(" | ", mcolMessages))
             frmBill.Close()
+            ' the save's notice clears the day view's date until its reload (Appointments.IRecord_Refresh), as a user finds it
+            WaitFor(Function() Not Member(Of Timer)(frmList, "objTimer").Enabled)
         Next
         Assert.True(WaitFor(Function() CStr(ctlGrid.Item(0, 12)) = "Closed"), "the ticked bill's appointment is not closed")
         Assert.Equal(strStatus, CStr(ctlGrid.Item(1, 12)))

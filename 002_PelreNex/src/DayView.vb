@@ -253,11 +253,7 @@ Partial Public Class DayView
         Dim objRetPatientIDCode As InvoiceDataSet.PatientIDType
         Dim objRetPatientName As InvoiceDataSet.PatientName
         Dim objRetRoleName As InvoiceDataSet.RoleName
-        Dim objPatientsDataSet As PatientsDataSet
-        Dim objPatientsPatient As PatientsDataSet.Patient
-        Dim objPatientsPatientID As PatientsDataSet.PatientID
-        Dim objPatientsPatientIDType As PatientsDataSet.PatientIDType
-        Dim objPatientsName As PatientsDataSet.Name
+        Dim objAppointmentName As AppointmentsDataSet.PatientName
         Dim objProviderName As ProviderDataSet.Name
         Dim strHealthNo As String
 
@@ -323,6 +319,7 @@ Partial Public Class DayView
                     objRetPatientID = objInvoiceDataSet.PatientIDs.NewPatientID
                     objRetPatientID.SetParentRow(objRetPatient)
                     objInvoiceDataSet.PatientIDs.AddPatientID(objRetPatientID)
+                    strHealthNo = ""
                     For Each objPatientID In objAppointment.GetChildRows(objAppointmentChildRelationApp)
                         For Each objRetPatientIDType In objPatientID.GetChildRows(objAppointmentChildRelationPatientId)
                             ' The LocalGuid id identifies the patient on the bill, and the
@@ -332,6 +329,7 @@ Partial Public Class DayView
                             End If
                             If objRetPatientIDType.Code = "HealthNo" Then
                                 objRetInvoice.Version = objPatientID.Version
+                                strHealthNo = objPatientID.Identifier
                             End If
                         Next
                     Next
@@ -341,37 +339,15 @@ Partial Public Class DayView
                     objRetPatientIDCode.Code = "LocalGuid"
                     objRetPatientIDCode.CodeTable = "PATIENTIDTYPE"
 
-                    ' The appointment keeps its patient's LocalGuid id and name alone (no HealthNo id), so the
-                    ' patient is read by that id as the chart reads it: its birth date, name and HealthNo id, whose
-                    ' version is the bill's, go on the bill as the Bill window writes them.
-                    objPatientsDataSet = New PatientsDataSet
-                    objPatientsDataSet.EnforceConstraints = False
-                    objPatientsPatient = objPatientsDataSet.Patients.NewPatient
-                    objPatientsDataSet.Patients.AddPatient(objPatientsPatient)
-                    objPatientsPatientID = objPatientsDataSet.PatientIDs.NewPatientID
-                    objPatientsPatientID.SetParentRow(objPatientsPatient)
-                    objPatientsDataSet.PatientIDs.AddPatientID(objPatientsPatientID)
-                    objPatientsPatientID.Identifier = objRetPatientID.Identifier
-                    objPatientsDataSet = ReadExecute(False, 1001, objPatientsDataSet, 1001, 19, ParentForm.Text, "")
-                    strHealthNo = ""
-                    For Each objPatientsPatient In objPatientsDataSet.Patients
-                        objRetPatient.BirthDate = objPatientsPatient.BirthDate
-                    Next
-                    For Each objPatientsPatientID In objPatientsDataSet.PatientIDs
-                        For Each objPatientsPatientIDType In objPatientsPatientID.GetPatientIDTypes
-                            If objPatientsPatientIDType.Code = "HealthNo" Then
-                                objRetInvoice.Version = objPatientsPatientID.Version
-                                strHealthNo = objPatientsPatientID.Identifier
-                            End If
-                        Next
-                    Next
+                    ' The appointment's HealthNo id and name go on the bill as the Bill window writes them; the bill's
+                    ' patient, written without a birth date, gets the patient's at the server.
                     Invoice.AddHealthNo(objInvoiceDataSet, objRetPatient, strHealthNo)
                     objRetPatientName = objInvoiceDataSet.PatientNames.NewPatientName
                     objRetPatientName.SetParentRow(objRetPatient)
                     objInvoiceDataSet.PatientNames.AddPatientName(objRetPatientName)
-                    For Each objPatientsName In objPatientsDataSet.Names
-                        objRetPatientName.LastName = objPatientsName.LastName
-                        objRetPatientName.FirstName = objPatientsName.FirstName
+                    For Each objAppointmentName In objAppointment.GetChildRows(mobjAppointmentsDataSet.Appointments.ChildRelations(3))
+                        objRetPatientName.LastName = objAppointmentName.LastName
+                        objRetPatientName.FirstName = objAppointmentName.FirstName
                     Next
 
                     objRetPatientIDNameSpace = objInvoiceDataSet.PatientSites.NewPatientSite
