@@ -196,7 +196,7 @@ namespace Leadtools.Kernel.Ocr
         /// </summary>
         public unsafe int RecGetImgPalette(IntPtr hImg, byte[] palette)
         {
-            GCHandle handle = GCHandle.Alloc(palette);
+            GCHandle handle = GCHandle.Alloc(palette, GCHandleType.Pinned);
             try
             {
                 // The engine writes the palette directly into this managed array, so the array
@@ -217,7 +217,7 @@ namespace Leadtools.Kernel.Ocr
         /// </summary>
         public unsafe int RecSetImgPalette(IntPtr hImg, byte[] palette)
         {
-            GCHandle handle = GCHandle.Alloc(palette);
+            GCHandle handle = GCHandle.Alloc(palette, GCHandleType.Pinned);
             try
             {
                 byte* data = (byte*)Marshal.UnsafeAddrOfPinnedArrayElement(palette, 0).ToPointer();
@@ -279,7 +279,7 @@ namespace Leadtools.Kernel.Ocr
         /// </summary>
         public unsafe int RecReadImg(byte[] pBuff)
         {
-            GCHandle handle = GCHandle.Alloc(pBuff);
+            GCHandle handle = GCHandle.Alloc(pBuff, GCHandleType.Pinned);
             try
             {
                 byte* data = (byte*)Marshal.UnsafeAddrOfPinnedArrayElement(pBuff, 0).ToPointer();
@@ -404,7 +404,7 @@ namespace Leadtools.Kernel.Ocr
         /// </summary>
         public unsafe int RecSetLanguages([In, Out] LANG_ENA[] pLanguages)
         {
-            GCHandle handle = GCHandle.Alloc(pLanguages);
+            GCHandle handle = GCHandle.Alloc(pLanguages, GCHandleType.Pinned);
             try
             {
                 int* languages = (int*)Marshal.UnsafeAddrOfPinnedArrayElement(pLanguages, 0).ToPointer();
@@ -423,7 +423,7 @@ namespace Leadtools.Kernel.Ocr
         /// </summary>
         public unsafe int RecGetLanguages([In, Out] LANG_ENA[] pLanguages)
         {
-            GCHandle handle = GCHandle.Alloc(pLanguages);
+            GCHandle handle = GCHandle.Alloc(pLanguages, GCHandleType.Pinned);
             try
             {
                 int* languages = (int*)Marshal.UnsafeAddrOfPinnedArrayElement(pLanguages, 0).ToPointer();
@@ -462,7 +462,7 @@ namespace Leadtools.Kernel.Ocr
             // The current builder contents are copied into the buffer before the call, so
             // pLanguagesPlus.Length must not exceed iSize.
             pLanguagesPlus.CopyTo(0, buffer, 0, pLanguagesPlus.Length);
-            GCHandle handle = GCHandle.Alloc(buffer);
+            GCHandle handle = GCHandle.Alloc(buffer, GCHandleType.Pinned);
             try
             {
                 ushort* data = (ushort*)Marshal.UnsafeAddrOfPinnedArrayElement(buffer, 0).ToPointer();
@@ -578,8 +578,8 @@ namespace Leadtools.Kernel.Ocr
             byte[] sectionBuffer = new byte[iSize2];
             Array.Copy(Encoding.ASCII.GetBytes(pDefaultSection.ToString()), sectionBuffer, pDefaultSection.Length);
 
-            GCHandle fileNameHandle = GCHandle.Alloc(fileNameBuffer);
-            GCHandle sectionHandle = GCHandle.Alloc(sectionBuffer);
+            GCHandle fileNameHandle = GCHandle.Alloc(fileNameBuffer, GCHandleType.Pinned);
+            GCHandle sectionHandle = GCHandle.Alloc(sectionBuffer, GCHandleType.Pinned);
             try
             {
                 sbyte* fileName = (sbyte*)Marshal.UnsafeAddrOfPinnedArrayElement(fileNameBuffer, 0).ToPointer();
@@ -641,7 +641,7 @@ namespace Leadtools.Kernel.Ocr
         {
             byte[] buffer = new byte[buflen];
             Array.Copy(Encoding.ASCII.GetBytes(pSection.ToString()), buffer, pSection.Length);
-            GCHandle handle = GCHandle.Alloc(buffer);
+            GCHandle handle = GCHandle.Alloc(buffer, GCHandleType.Pinned);
             try
             {
                 sbyte* section = (sbyte*)Marshal.UnsafeAddrOfPinnedArrayElement(buffer, 0).ToPointer();
@@ -665,7 +665,7 @@ namespace Leadtools.Kernel.Ocr
         {
             byte[] buffer = new byte[buflen];
             Array.Copy(Encoding.ASCII.GetBytes(pSection.ToString()), buffer, pSection.Length);
-            GCHandle handle = GCHandle.Alloc(buffer);
+            GCHandle handle = GCHandle.Alloc(buffer, GCHandleType.Pinned);
             try
             {
                 sbyte* section = (sbyte*)Marshal.UnsafeAddrOfPinnedArrayElement(buffer, 0).ToPointer();
@@ -803,7 +803,7 @@ namespace Leadtools.Kernel.Ocr
         {
             byte[] buffer = new byte[buflen];
             Array.Copy(Encoding.ASCII.GetBytes(pFormatName.ToString()), buffer, pFormatName.Length);
-            GCHandle handle = GCHandle.Alloc(buffer);
+            GCHandle handle = GCHandle.Alloc(buffer, GCHandleType.Pinned);
             try
             {
                 sbyte* formatName = (sbyte*)Marshal.UnsafeAddrOfPinnedArrayElement(buffer, 0).ToPointer();
@@ -827,7 +827,7 @@ namespace Leadtools.Kernel.Ocr
         {
             byte[] buffer = new byte[buflen];
             Array.Copy(Encoding.ASCII.GetBytes(pFormatName.ToString()), buffer, pFormatName.Length);
-            GCHandle handle = GCHandle.Alloc(buffer);
+            GCHandle handle = GCHandle.Alloc(buffer, GCHandleType.Pinned);
             try
             {
                 sbyte* formatName = (sbyte*)Marshal.UnsafeAddrOfPinnedArrayElement(buffer, 0).ToPointer();
@@ -847,7 +847,7 @@ namespace Leadtools.Kernel.Ocr
         {
             byte[] buffer = new byte[buflen];
             Array.Copy(Encoding.ASCII.GetBytes(pFormatName.ToString()), buffer, pFormatName.Length);
-            GCHandle handle = GCHandle.Alloc(buffer);
+            GCHandle handle = GCHandle.Alloc(buffer, GCHandleType.Pinned);
             try
             {
                 sbyte* formatName = (sbyte*)Marshal.UnsafeAddrOfPinnedArrayElement(buffer, 0).ToPointer();
@@ -874,18 +874,13 @@ namespace Leadtools.Kernel.Ocr
         /// </summary>
         public unsafe int RecPutLetters(IntPtr hImg, LETTER[] pLetter, int Length)
         {
-            GCHandle handle = GCHandle.Alloc(pLetter);
-            try
+            // .NET Framework refuses a pinned GCHandle on LETTER (its char fields are not blittable), so fixed pins the array.
+            fixed (LETTER* pinned = &pLetter[0])
             {
                 // The engine reads this memory as native LETTER records. That only works because
                 // LETTER has an explicit 36-byte layout with no padding.
-                tagLETTER* letters = (tagLETTER*)Marshal.UnsafeAddrOfPinnedArrayElement(pLetter, 0).ToPointer();
+                tagLETTER* letters = (tagLETTER*)pinned;
                 return Module.RecPutLetters((tagRECIMGSTRUCT*)hImg.ToPointer(), letters, Length);
-            }
-            finally
-            {
-                if (handle.IsAllocated)
-                    handle.Free();
             }
         }
 
