@@ -5,7 +5,7 @@ Imports HeroClass
 Imports PelreNex
 
 ''' <summary>
-''' Billing (issue 12) against the test host: bills made and opened through the Bill window, the bill
+''' Billing against the test host: bills made and opened through the Bill window, the bill
 ''' list and its named lists, payments applied to bill items, the payment list and the billing files.
 ''' </summary>
 Public Class BillingTests

@@ -4,7 +4,7 @@ Imports HeroClass
 Imports PelreNex
 
 ''' <summary>
-''' The clinical records (issues 28, 29) from the main window as Sub Main starts it, behind the licence gate: IsCms set in
+''' The clinical records from the main window as Sub Main starts it, behind the licence gate: IsCms set in
 ''' this process as the FMS's answer would set it. Patients are typed in through File›New›Patient, the working provider
 ''' chosen; each clinical window is opened from its menu with no chart active and given its patient with its Patient
 ''' button, as a user can.

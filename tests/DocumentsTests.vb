@@ -5,7 +5,7 @@ Imports HeroClass
 Imports PelreNex
 
 ''' <summary>
-''' A patient's documents (issue 27) from the main window as Sub Main starts it, behind the licence gate (IsCms, set in
+''' A patient's documents from the main window as Sub Main starts it, behind the licence gate (IsCms, set in
 ''' this process as the FMS's answer would), against the test host: File›New with the patient's chart the active window,
 ''' and a bill, payment and prescription that show, reopened, what they showed when they were made.
 ''' </summary>

@@ -5,7 +5,7 @@ Imports HeroClass
 Imports PelreNex
 
 ''' <summary>
-''' Scheduling (issue 11) from the main window as Sub Main starts it, against the test host: appointments booked, saved
+''' Scheduling from the main window as Sub Main starts it, against the test host: appointments booked, saved
 ''' again and found for patients and providers made for the run, with a referring provider, recurring, or in a free slot
 ''' (F9); the Appointments day view with the slots of the provider's schedule, its options and print; the month view;
 ''' the Schedule tab; the patient chart's Appointment tab.

@@ -7,7 +7,7 @@ Imports HeroClass._Interface
 Imports PelreNex
 
 ''' <summary>
-''' Setup (issue 16) against the test host, from the client's start: the provider, insurer, code and configuration
+''' Setup against the test host, from the client's start: the provider, insurer, code and configuration
 ''' windows through the main window's File menus, Save and Print, and the find dialogs those menus show.
 ''' </summary>
 Public Class SetupTests

@@ -1,4 +1,4 @@
--- Billing (issue 12), re-runnable: what the bills (InvoiceDataSet 15), payments (PaymentDataSet 17) and billing files (FileDataSet 28)
+-- Billing, re-runnable: what the bills (InvoiceDataSet 15), payments (PaymentDataSet 17) and billing files (FileDataSet 28)
 -- write beyond schema.sql, and the reads of the bill, payment and file lists (<DataSet><ModifyRead>Read, see schema.sql).
 -- the insurer tables come with setup.sql, which loads after this file: the functions are checked when they run
 SET check_function_bodies = false;

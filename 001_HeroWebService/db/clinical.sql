@@ -1,4 +1,4 @@
--- The clinical records in PostgreSQL (issues 13, 14): the tables and columns that the Encounter, Rx, Requisition, Lab,
+-- The clinical records in PostgreSQL: the tables and columns that the Encounter, Rx, Requisition, Lab,
 -- Task, Referral and Attachment DataSets write beyond schema.sql (named like their tables, a <parent>id for each table
 -- they hang under), and the read options (ModifyRead) of their lists as functions <DataSet><ModifyRead>Read that give
 -- the root keys (HeroClass.DataProcess, DataProcessServer.vb).

@@ -1,4 +1,4 @@
--- Report layouts (issue 17): the plainest working layout of each kind of record or list that File›Print, Print
+-- Report layouts: the plainest working layout of each kind of record or list that File›Print, Print
 -- Preview, E-mail, Fax and Export run through FindReport and HeroControl.Report. Their context is the name the
 -- window hands PrintExecute; the Designer (Setup›Report, licensed by IsReport) makes and edits others.
 INSERT INTO report (alldata, code, context, datasettype, daterange, description, override, query, xmltext, deleted)

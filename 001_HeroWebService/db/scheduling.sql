@@ -1,4 +1,4 @@
--- Scheduling (issue 11): the tables and columns that AppointmentDataSet (16) writes besides those of schema.sql, and
+-- Scheduling: the tables and columns that AppointmentDataSet (16) writes besides those of schema.sql, and
 -- the read functions (<DataSet><ModifyRead>Read) of the scheduling windows.
 
 -- an appointment: its location, and its patient, roles (provider, referring) and site as rows of the shared tables

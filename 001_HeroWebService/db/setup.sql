@@ -1,4 +1,4 @@
--- Setup (issue 16): what the setup windows read and write beside schema.sql
+-- Setup: what the setup windows read and write beside schema.sql
 
 -- the site's settings (Misc, ConfigDataSet 32): Misc edits the one row there is and can't start without it
 INSERT INTO config (ignorebillablewait, letter1wait, letter2wait, obecwindow, noauditappointment, noauditattachment,

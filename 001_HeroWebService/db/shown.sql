@@ -1,4 +1,4 @@
--- What a reopened bill, payment and prescription read back (issue 27), re-runnable: the rows the windows write hold
+-- What a reopened bill, payment and prescription read back, re-runnable: the rows the windows write hold
 -- codes and keys only (a bill item's fee and diagnosis code, a payment line's bill no., date and fee code, an Rx line's
 -- drug Seq and SIG code); what the window showed beside them when the record was made is kept with them as it is
 -- written, so the reads of InvoiceDataSet, PaymentDataSet and RxDataSet return it.
