@@ -295,7 +295,7 @@ Public Class ServerTests
         Assert.Throws(Of HeroException)(Function() objProxy.Execute(objMessage))
     End Sub
 
-    ' == the billing-file plug-ins (Process.2.vb) as a transmission runs them on a site: a provider with a billing number
+    ' == the billing-file plug-ins (ProcessBillingFile.vb) as a transmission runs them on a site: a provider with a billing number
     ' at the site, one of its bills, the files the ministry answers with
 
     Friend Function NewProvider(ByVal strSiteNo As String, ByVal strBillingNo As String) As Integer

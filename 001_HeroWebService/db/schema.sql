@@ -1657,7 +1657,7 @@ END
 $$ LANGUAGE plpgsql;
 CREATE TRIGGER updateprocessed BEFORE UPDATE ON "update" FOR EACH ROW EXECUTE FUNCTION updateprocessed();
 
--- the providers with a role at the site, for the billing-file plug-ins (Process.2.vb)
+-- the providers with a role at the site, for the billing-file plug-ins (ProcessBillingFile.vb)
 CREATE FUNCTION providerfilebysiteread(p_siteno text, p_date timestamp) RETURNS SETOF integer AS $$
   SELECT DISTINCT provider.providerid FROM provider JOIN role ON role.providerid = provider.providerid
     JOIN rolesite ON rolesite.roleid = role.roleid

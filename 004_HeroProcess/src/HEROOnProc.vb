@@ -1,4 +1,4 @@
-' The billing-file modules that Process.2.vb calls (the maker's own, missing from the first commit), with only the
+' The billing-file modules that ProcessBillingFile.vb calls (the maker's own, missing from the first commit), with only the
 ' members it calls. They work on the bills (InvoiceDataSet) through DataProcess: the ministry's fixed-width records,
 ' a bill found by its accounting number (InvoiceNo.SiteInvoiceNo) and the provider by its billing number (RoleID).
 Namespace Global.HEROOnMroProc

@@ -28,7 +28,7 @@ Partial Public Class DataProcess
   ''' "?" as wild cards, a child row as "has such a child"; or the SQL function of its ModifyRead) and their child
   ''' rows, and returns them as XML, at least &lt;Root&gt;&lt;/Root&gt;. The dates move by intUtcOffSet hours.
   ''' </summary>
-  ''' <param name="blnAll">The callers' flag (Process.2 passes False); this server reads the same either way.</param>
+  ''' <param name="blnAll">The callers' flag (ProcessBillingFile.vb passes False); this server reads the same either way.</param>
   Public Function Read(ByVal objInDS As DataSet, ByVal objRetDS As DataSet, Optional ByVal blnAll As Boolean = True, _
       Optional ByVal intUtcOffSet As Integer = 0) As XmlDocument
     Using objConnection As NpgsqlConnection = SqlConnection()
