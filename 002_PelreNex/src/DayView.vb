@@ -455,17 +455,17 @@ Partial Public Class DayView
     )
 
         Dim objProviderDataSetRoleId As ProviderDataSet.RoleID
-        Dim objRoleIdentifierProvider As String = Nothing
+        Dim strProviderRoleIdentifier As String = Nothing
         Dim objInvoiceDataSetRole As InvoiceDataSet.Role
         Dim objChildRelationRoleID As DataRelation
         Dim objChildRelationRoleType As DataRelation
-        Dim objRoleIdentifier As String = Nothing
+        Dim strRoleIdentifier As String = Nothing
         Dim objInvoiceDataSetRoleType As InvoiceDataSet.RoleType
         Dim objInvoiceDataSetRoleId As InvoiceDataSet.RoleID
 
         'Get Selected Provider RoleId.Identifier
         For Each objProviderDataSetRoleId In objFindProviderDataSet.RoleIDs
-            objRoleIdentifierProvider = objProviderDataSetRoleId.Identifier
+            strProviderRoleIdentifier = objProviderDataSetRoleId.Identifier
         Next
         objChildRelationRoleID = objFindInvoiceDataSet.Roles.ChildRelations(0)
         objChildRelationRoleType = objFindInvoiceDataSet.Roles.ChildRelations(1)
@@ -473,7 +473,7 @@ Partial Public Class DayView
             For Each objInvoiceDataSetRoleType In objInvoiceDataSetRole.GetChildRows(objChildRelationRoleType)
                 If objInvoiceDataSetRoleType.Code <> "REF" Then
                     For Each objInvoiceDataSetRoleId In objInvoiceDataSetRole.GetChildRows(objChildRelationRoleID)
-                        objRoleIdentifier = objInvoiceDataSetRoleId.Identifier
+                        strRoleIdentifier = objInvoiceDataSetRoleId.Identifier
                     Next
                 End If
             Next
@@ -481,7 +481,7 @@ Partial Public Class DayView
 
         ' If neither side has an identifier, both are Nothing and compare equal, so nothing is
         ' written.
-        If objRoleIdentifierProvider <> objRoleIdentifier Then
+        If strProviderRoleIdentifier <> strRoleIdentifier Then
             Dim objAppointmentsDataSet As AppointmentDataSet
             Dim objAppointmentsDataSetAppointment As AppointmentDataSet.Appointment
             Dim objAppointmentsDataSetAppointmentNo As AppointmentDataSet.AppointmentNo
@@ -1183,10 +1183,10 @@ Partial Public Class DayView
         Dim objSlot As Slot = CType(mobjSlots.GetByIndex(intRow), Slot)
         Dim objPatientID As AppointmentsDataSet.PatientID
         Dim objChildRelationPatient, objChildRelationPatientType As DataRelation
-        Dim objPatientTpe As AppointmentsDataSet.PatientIDType
+        Dim objPatientIDType As AppointmentsDataSet.PatientIDType
         Dim objRetPatientsDataSet As PatientsDataSet.Patient
-        Dim objRetPatientsDataSetPatiet As PatientsDataSet.PatientID
-        Dim objRetPatientsDataSetPatientiteNameSpace As PatientsDataSet.PatientIDSite
+        Dim objRetPatientsDataSetPatientID As PatientsDataSet.PatientID
+        Dim objRetPatientsDataSetPatientIDSite As PatientsDataSet.PatientIDSite
         Dim objFindAppointmentsDataSet As AppointmentsDataSet = Nothing
         Dim objRetAppointmentsDataSet As AppointmentsDataSet.Appointment
         Dim objRetAppointmentNa, objRetFindAppointmentsDataSetAppointmentNo As AppointmentsDataSet.AppointmentNo
@@ -1204,23 +1204,23 @@ Partial Public Class DayView
                     objChildRelationPatient = mobjAppointmentsDataSet.Appointments.ChildRelations(2)
                     objChildRelationPatientType = mobjAppointmentsDataSet.PatientIDs.ChildRelations(0)
                     For Each objPatientID In objAppointment.GetChildRows(objChildRelationPatient)
-                        For Each objPatientTpe In objPatientID.GetChildRows(objChildRelationPatientType)
-                            If objPatientTpe.Code = "LocalGuid" Then
+                        For Each objPatientIDType In objPatientID.GetChildRows(objChildRelationPatientType)
+                            If objPatientIDType.Code = "LocalGuid" Then
                                 objFindPatientsDataSet = New PatientsDataSet
                                 objFindPatientsDataSet.EnforceConstraints = False
                                 objRetPatientsDataSet = objFindPatientsDataSet.Patients.NewPatient
                                 objFindPatientsDataSet.Patients.AddPatient(objRetPatientsDataSet)
-                                objRetPatientsDataSetPatiet = objFindPatientsDataSet.PatientIDs.NewPatientID
-                                objRetPatientsDataSetPatiet.SetParentRow(objRetPatientsDataSet)
-                                objFindPatientsDataSet.PatientIDs.AddPatientID(objRetPatientsDataSetPatiet)
+                                objRetPatientsDataSetPatientID = objFindPatientsDataSet.PatientIDs.NewPatientID
+                                objRetPatientsDataSetPatientID.SetParentRow(objRetPatientsDataSet)
+                                objFindPatientsDataSet.PatientIDs.AddPatientID(objRetPatientsDataSetPatientID)
                                 With objFindPatientsDataSet
-                                    objRetPatientsDataSetPatientiteNameSpace = .PatientIDSites.NewPatientIDSite
-                                    objRetPatientsDataSetPatientiteNameSpace.SetParentRow(objRetPatientsDataSetPatiet)
-                                    .PatientIDSites.AddPatientIDSite(objRetPatientsDataSetPatientiteNameSpace)
-                                    objRetPatientsDataSetPatientiteNameSpace._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
-                                    objRetPatientsDataSetPatientiteNameSpace.Universe = "SITENO"
+                                    objRetPatientsDataSetPatientIDSite = .PatientIDSites.NewPatientIDSite
+                                    objRetPatientsDataSetPatientIDSite.SetParentRow(objRetPatientsDataSetPatientID)
+                                    .PatientIDSites.AddPatientIDSite(objRetPatientsDataSetPatientIDSite)
+                                    objRetPatientsDataSetPatientIDSite._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+                                    objRetPatientsDataSetPatientIDSite.Universe = "SITENO"
                                 End With
-                                objRetPatientsDataSetPatiet.Identifier = objPatientID.Identifier
+                                objRetPatientsDataSetPatientID.Identifier = objPatientID.Identifier
                             End If
                         Next
                     Next
@@ -1332,10 +1332,10 @@ Partial Public Class DayView
             Dim objRetPatientsDataSetPatient As PatientsDataSet.Patient = Nothing
             Dim objRetPatientsDataSetPatientID As PatientsDataSet.PatientID = Nothing
             Dim objRetPatientsDataSetPatientType As PatientsDataSet.PatientIDType
-            Dim objRetPatientsDataSetPatientiteNameSpace As PatientsDataSet.PatientIDSite
+            Dim objRetPatientsDataSetPatientIDSite As PatientsDataSet.PatientIDSite
             Dim objAppointmentsDataSetName As AppointmentsDataSet.PatientName
-            Dim objRetPatientsDataSetNameCodSubCod As PatientsDataSet.Name
-            Dim objRetPatientsDataSetHealthNa As PatientsDataSet.PatientID
+            Dim objRetPatientsDataSetName As PatientsDataSet.Name
+            Dim objRetPatientsDataSetHealthNo As PatientsDataSet.PatientID
             Dim objRetPatientsDataSetPatientIDType As PatientsDataSet.PatientIDType
 
             objChildRelationPatient = mobjAppointmentsDataSet.Appointments.ChildRelations(2)
@@ -1357,36 +1357,36 @@ Partial Public Class DayView
                     objRetPatientsDataSetPatientType.SetParentRow(objRetPatientsDataSetPatientID)
                     objRetPatientDataSet.PatientIDTypes.AddPatientIDType(objRetPatientsDataSetPatientType)
                     objRetPatientsDataSetPatientType.Code = "LocalGuid"
-                    objRetPatientsDataSetPatientiteNameSpace = objRetPatientDataSet.PatientIDSites.NewPatientIDSite
-                    objRetPatientsDataSetPatientiteNameSpace.SetParentRow(objRetPatientsDataSetPatientID)
-                    objRetPatientDataSet.PatientIDSites.AddPatientIDSite(objRetPatientsDataSetPatientiteNameSpace)
-                    objRetPatientsDataSetPatientiteNameSpace._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
-                    objRetPatientsDataSetPatientiteNameSpace.Universe = "SITENO"
+                    objRetPatientsDataSetPatientIDSite = objRetPatientDataSet.PatientIDSites.NewPatientIDSite
+                    objRetPatientsDataSetPatientIDSite.SetParentRow(objRetPatientsDataSetPatientID)
+                    objRetPatientDataSet.PatientIDSites.AddPatientIDSite(objRetPatientsDataSetPatientIDSite)
+                    objRetPatientsDataSetPatientIDSite._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+                    objRetPatientsDataSetPatientIDSite.Universe = "SITENO"
                 End If
                 For Each objAppointmentsDataSetPatientType In objPatientID.GetChildRows(objChildRelationPatientType)
                     If objAppointmentsDataSetPatientType.Code = "LocalGuid" Then
                         objRetPatientsDataSetPatientID.Identifier = objPatientID.Identifier
                     End If
                     If objAppointmentsDataSetPatientType.Code = "HealthNo" Then
-                        objRetPatientsDataSetHealthNa = objRetPatientDataSet.PatientIDs.NewPatientID
-                        objRetPatientsDataSetHealthNa.SetParentRow(objRetPatientsDataSetPatient)
-                        objRetPatientDataSet.PatientIDs.AddPatientID(objRetPatientsDataSetHealthNa)
+                        objRetPatientsDataSetHealthNo = objRetPatientDataSet.PatientIDs.NewPatientID
+                        objRetPatientsDataSetHealthNo.SetParentRow(objRetPatientsDataSetPatient)
+                        objRetPatientDataSet.PatientIDs.AddPatientID(objRetPatientsDataSetHealthNo)
                         objRetPatientsDataSetPatientIDType = objRetPatientDataSet.PatientIDTypes.NewPatientIDType
-                        objRetPatientsDataSetPatientIDType.SetParentRow(objRetPatientsDataSetHealthNa)
+                        objRetPatientsDataSetPatientIDType.SetParentRow(objRetPatientsDataSetHealthNo)
                         objRetPatientDataSet.PatientIDTypes.AddPatientIDType(objRetPatientsDataSetPatientIDType)
                         objRetPatientsDataSetPatientIDType.Code = "HealthNo"
-                        objRetPatientsDataSetHealthNa.Identifier = objPatientID.Identifier
-                        objRetPatientsDataSetHealthNa.Version = objPatientID.Version
+                        objRetPatientsDataSetHealthNo.Identifier = objPatientID.Identifier
+                        objRetPatientsDataSetHealthNo.Version = objPatientID.Version
                     End If
                 Next
             Next
             objChildRelationPatient = mobjAppointmentsDataSet.Appointments.ChildRelations(3)
             For Each objAppointmentsDataSetName In objAppointmentsDataSetAppointment.GetChildRows(objChildRelationPatient)
-                objRetPatientsDataSetNameCodSubCod = objRetPatientDataSet.Names.NewName
-                objRetPatientsDataSetNameCodSubCod.SetParentRow(objRetPatientsDataSetPatient)
-                objRetPatientDataSet.Names.AddName(objRetPatientsDataSetNameCodSubCod)
-                objRetPatientsDataSetNameCodSubCod.FirstName = objAppointmentsDataSetName.FirstName
-                objRetPatientsDataSetNameCodSubCod.LastName = objAppointmentsDataSetName.LastName
+                objRetPatientsDataSetName = objRetPatientDataSet.Names.NewName
+                objRetPatientsDataSetName.SetParentRow(objRetPatientsDataSetPatient)
+                objRetPatientDataSet.Names.AddName(objRetPatientsDataSetName)
+                objRetPatientsDataSetName.FirstName = objAppointmentsDataSetName.FirstName
+                objRetPatientsDataSetName.LastName = objAppointmentsDataSetName.LastName
             Next
             objBill = New Bill
             LoadForm(objBill, Nothing)
@@ -1408,8 +1408,8 @@ Partial Public Class DayView
             ' value.
             Dim objAppointmentsDataSet As AppointmentDataSet
             Dim objAppointmentDataSetAppointment As AppointmentDataSet.Appointment
-            Dim objAppointmentsDataSetAppointmentUNa As AppointmentDataSet.AppointmentNo
-            Dim objAppointmentsDataSetAppoinUFindAppointmentsDataSet As AppointmentsDataSet.AppointmentNo
+            Dim objAppointmentDataSetAppointmentNo As AppointmentDataSet.AppointmentNo
+            Dim objFindAppointmentNo As AppointmentsDataSet.AppointmentNo
             Dim objChildRelationAppointmentNo As DataRelation
             Dim objAppointmentDataSetStatus As AppointmentDataSet.Status
 
@@ -1418,18 +1418,18 @@ Partial Public Class DayView
             objAppointmentDataSetAppointment = objAppointmentsDataSet.Appointments.NewAppointment
             objAppointmentsDataSet.Appointments.AddAppointment(objAppointmentDataSetAppointment)
             objAppointmentDataSetAppointment.Location = strSlotLocation
-            objAppointmentsDataSetAppointmentUNa = objAppointmentsDataSet.AppointmentNos.NewAppointmentNo
-            objAppointmentsDataSetAppointmentUNa.SetParentRow(objAppointmentDataSetAppointment)
-            objAppointmentsDataSet.AppointmentNos.AddAppointmentNo(objAppointmentsDataSetAppointmentUNa)
+            objAppointmentDataSetAppointmentNo = objAppointmentsDataSet.AppointmentNos.NewAppointmentNo
+            objAppointmentDataSetAppointmentNo.SetParentRow(objAppointmentDataSetAppointment)
+            objAppointmentsDataSet.AppointmentNos.AddAppointmentNo(objAppointmentDataSetAppointmentNo)
             objChildRelationAppointmentNo = mobjAppointmentsDataSet.Appointments.ChildRelations(0)
-            For Each objAppointmentsDataSetAppoinUFindAppointmentsDataSet In objAppointmentsDataSetAppointment.GetChildRows(objChildRelationAppointmentNo)
-                objAppointmentsDataSetAppointmentUNa.Identifier = objAppointmentsDataSetAppoinUFindAppointmentsDataSet.Identifier
+            For Each objFindAppointmentNo In objAppointmentsDataSetAppointment.GetChildRows(objChildRelationAppointmentNo)
+                objAppointmentDataSetAppointmentNo.Identifier = objFindAppointmentNo.Identifier
             Next
             With objAppointmentsDataSet
                 Dim objAppointmentDataSetSite As AppointmentDataSet.Site
 
                 objAppointmentDataSetSite = .Sites.NewSite
-                objAppointmentDataSetSite.SetParentRow(objAppointmentsDataSetAppointmentUNa)
+                objAppointmentDataSetSite.SetParentRow(objAppointmentDataSetAppointmentNo)
                 .Sites.AddSite(objAppointmentDataSetSite)
                 objAppointmentDataSetSite._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
                 objAppointmentDataSetSite.Universe = "SITENO"

@@ -34,14 +34,14 @@ Partial Public Class PatientDemographic
         Dim _RoleIDRelation As DataRelation
         Dim _RoleType As HeroClass.CdsDataSet.RoleType
         Dim _RoleTypeRelation As DataRelation
-        Dim strRoleID0 As String
-        Dim strRoleType1 As String
+        Dim strProviderRoleID As String
+        Dim strProviderRoleType As String
         Dim enmRoleIDs As IEnumerator
         Dim enmRoleTypes As IEnumerator
         Dim found As Boolean
-        Dim _RoleID0 As HeroClass.ProviderDataSet.RoleID
-        Dim _RoleType1 As HeroClass.ProviderDataSet.RoleType
-        Dim _Name3 As HeroClass.ProviderDataSet.Name
+        Dim objProviderRoleID As HeroClass.ProviderDataSet.RoleID
+        Dim objProviderRoleType As HeroClass.ProviderDataSet.RoleType
+        Dim objProviderName As HeroClass.ProviderDataSet.Name
         Dim _RoleName As HeroClass.CdsDataSet.RoleName
         Dim _RoleSite As HeroClass.CdsDataSet.RoleSite
 
@@ -51,15 +51,15 @@ Partial Public Class PatientDemographic
             ' Get the last RoleID's value
             enmRoleIDs = objProviderDataSet.RoleIDs.GetEnumerator
             Do While enmRoleIDs.MoveNext
-                _RoleID0 = CType(enmRoleIDs.Current, HeroClass.ProviderDataSet.RoleID)
-                strRoleID0 = _RoleID0.Identifier
+                objProviderRoleID = CType(enmRoleIDs.Current, HeroClass.ProviderDataSet.RoleID)
+                strProviderRoleID = objProviderRoleID.Identifier
             Loop
 
             ' Get the last RoleType's value
             enmRoleTypes = objProviderDataSet.RoleTypes.GetEnumerator
             Do While enmRoleTypes.MoveNext
-                _RoleType1 = CType(enmRoleTypes.Current, HeroClass.ProviderDataSet.RoleType)
-                strRoleType1 = _RoleType1.Code
+                objProviderRoleType = CType(enmRoleTypes.Current, HeroClass.ProviderDataSet.RoleType)
+                strProviderRoleType = objProviderRoleType.Code
             Loop
         End If
 
@@ -82,14 +82,14 @@ Partial Public Class PatientDemographic
             While i < _Role.GetChildRows(_RoleIDRelation).Length()
                 value = _Role.GetChildRows(_RoleIDRelation)(i)
                 _RoleID = CType(value, HeroClass.CdsDataSet.RoleID)
-                If strRoleID0 = _RoleID.Identifier Then
+                If strProviderRoleID = _RoleID.Identifier Then
 
                     Dim j As Integer
                     j = 0
                     While j < _Role.GetChildRows(_RoleTypeRelation).Length()
                         value = _Role.GetChildRows(_RoleTypeRelation)(j)
                         _RoleType = CType(value, HeroClass.CdsDataSet.RoleType)
-                        If strRoleType1 = _RoleType.Code Then
+                        If strProviderRoleType = _RoleType.Code Then
                             ' found is never reset between roles. Once set, it stays True for
                             ' every later role, and it also blocks the insert below.
                             found = True
@@ -119,13 +119,13 @@ Partial Public Class PatientDemographic
                 _RoleID = objLoadDataSet.RoleIDs.NewRoleID
                 _RoleID.SetParentRow(_Role)
                 objLoadDataSet.RoleIDs.AddRoleID(_RoleID)
-                _RoleID.Identifier = strRoleID0
+                _RoleID.Identifier = strProviderRoleID
 
                 _RoleType = objLoadDataSet.RoleTypes.NewRoleType
                 _RoleType.SetParentRow(_Role)
                 objLoadDataSet.RoleTypes.AddRoleType(_RoleType)
 
-                _RoleType.Code = strRoleType1
+                _RoleType.Code = strProviderRoleType
                 _RoleType.CodeTable = "ROLETYPE"
 
                 _RoleName = objLoadDataSet.RoleNames.NewRoleName
@@ -137,9 +137,9 @@ Partial Public Class PatientDemographic
                 Dim enmNames As IEnumerator
                 enmNames = objProviderDataSet.Names.GetEnumerator
                 Do While enmNames.MoveNext
-                    _Name3 = CType(enmNames.Current, HeroClass.ProviderDataSet.Name)
-                    _RoleName.LastName = _Name3.LastName
-                    _RoleName.FirstName = _Name3.FirstName
+                    objProviderName = CType(enmNames.Current, HeroClass.ProviderDataSet.Name)
+                    _RoleName.LastName = objProviderName.LastName
+                    _RoleName.FirstName = objProviderName.FirstName
                 Loop
 
                 _RoleSite = objLoadDataSet.RoleSites.NewRoleSite

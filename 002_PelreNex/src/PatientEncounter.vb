@@ -86,48 +86,48 @@ Public Class PatientEncounter
     ''' </summary>
     Public Overrides Sub OpenSource()
         Dim intRow As Integer
-        Dim _aACRObject As HeroClass.EncounterDataSet
-        Dim _aACR As HeroClass.EncounterDataSet.Encounter
-        Dim _ID As HeroClass.EncounterDataSet.EncounterNo
-        Dim _ACR As HeroClass.CdsDataSet.Encounter
-        Dim _IDCR As HeroClass.CdsDataSet.EncounterNo
+        Dim objEncounterDataSet As HeroClass.EncounterDataSet
+        Dim objEncounter As HeroClass.EncounterDataSet.Encounter
+        Dim objEncounterNo As HeroClass.EncounterDataSet.EncounterNo
+        Dim objCdsEncounter As HeroClass.CdsDataSet.Encounter
+        Dim objCdsEncounterNo As HeroClass.CdsDataSet.EncounterNo
         Dim _IDRelation As DataRelation
 
         If mobjDataSet Is Nothing = False Then
             ' A selection past the displayed rows does nothing.
             If ctlGrid.Row < RowCount Then
-                _aACRObject = New HeroClass.EncounterDataSet
-                _aACRObject.EnforceConstraints = False
-                _aACR = _aACRObject.Encounters.NewEncounter
-                _aACRObject.Encounters.AddEncounter(_aACR)
+                objEncounterDataSet = New HeroClass.EncounterDataSet
+                objEncounterDataSet.EnforceConstraints = False
+                objEncounter = objEncounterDataSet.Encounters.NewEncounter
+                objEncounterDataSet.Encounters.AddEncounter(objEncounter)
 
-                _ID = _aACRObject.EncounterNos.NewEncounterNo
-                _ID.SetParentRow(_aACR)
-                _aACRObject.EncounterNos.AddEncounterNo(_ID)
+                objEncounterNo = objEncounterDataSet.EncounterNos.NewEncounterNo
+                objEncounterNo.SetParentRow(objEncounter)
+                objEncounterDataSet.EncounterNos.AddEncounterNo(objEncounterNo)
 
                 Dim enmEncounters As IEnumerator
                 enmEncounters = mobjDataSet.Encounters.GetEnumerator
                 Do While enmEncounters.MoveNext
-                    _ACR = CType(enmEncounters.Current, HeroClass.CdsDataSet.Encounter)
+                    objCdsEncounter = CType(enmEncounters.Current, HeroClass.CdsDataSet.Encounter)
 
                     ' Uses the same filter as RowCount and ctlGrid_DataLoad, so grid row numbers
                     ' line up with data rows.
-                    If Me(_ACR, True) = True Then
+                    If Me(objCdsEncounter, True) = True Then
                         If intRow = ctlGrid.Row Then
                             _IDRelation = mobjDataSet.Encounters.ChildRelations(0)
                             Dim value As DataRow
                             Dim i As Integer
                             i = 0
-                            While i < (_ACR.GetChildRows(_IDRelation)).Length()
-                                value = (_ACR.GetChildRows(_IDRelation))(i)
-                                _IDCR = CType(value, HeroClass.CdsDataSet.EncounterNo)
+                            While i < (objCdsEncounter.GetChildRows(_IDRelation)).Length()
+                                value = (objCdsEncounter.GetChildRows(_IDRelation))(i)
+                                objCdsEncounterNo = CType(value, HeroClass.CdsDataSet.EncounterNo)
                                 ' With several encounter numbers the last wins; with none, the
                                 ' identifier stays unset.
-                                _ID.Identifier = _IDCR.Identifier
+                                objEncounterNo.Identifier = objCdsEncounterNo.Identifier
                                 i = i + 1
                             End While
 
-                            HeroApplication.LoadForm(New Encounter, _aACRObject)
+                            HeroApplication.LoadForm(New Encounter, objEncounterDataSet)
                             Exit Sub
                         Else
                             intRow = intRow + 1
@@ -158,13 +158,13 @@ Public Class PatientEncounter
     Private ReadOnly Property RowCount() As Integer
         Get
             Dim intRowCount As Integer
-            Dim _AOTDR As HeroClass.CdsDataSet.Encounter
+            Dim objEncounter As HeroClass.CdsDataSet.Encounter
 
             Dim enmEncounters As IEnumerator
             enmEncounters = mobjDataSet.Encounters.GetEnumerator
             Do While enmEncounters.MoveNext
-                _AOTDR = CType(enmEncounters.Current, HeroClass.CdsDataSet.Encounter)
-                If Me(_AOTDR, True) = True Then intRowCount = intRowCount + 1
+                objEncounter = CType(enmEncounters.Current, HeroClass.CdsDataSet.Encounter)
+                If Me(objEncounter, True) = True Then intRowCount = intRowCount + 1
             Loop
             Return intRowCount
         End Get
@@ -210,15 +210,15 @@ Public Class PatientEncounter
     ''' </summary>
     Private Sub ctlGrid_DataLoad() Handles ctlGrid.DataLoad
         Dim intRow As Integer
-        Dim _AOTDR As HeroClass.CdsDataSet.Encounter
+        Dim objEncounter As HeroClass.CdsDataSet.Encounter
         Dim _RoleRelation As DataRelation
         Dim _StatusRelation As DataRelation
         Dim _UserRelation As DataRelation
         Dim _DomainRelation As DataRelation
-        Dim _AIOTDRDR As HeroClass.CdsDataSet.EncounterDomain
-        Dim _IDRDR As HeroClass.CdsDataSet.EncounterRoleName
-        Dim _ASDR As HeroClass.CdsDataSet.EncounterStatus
-        Dim _AUDR As HeroClass.CdsDataSet.EncounterUser
+        Dim objEncounterDomain As HeroClass.CdsDataSet.EncounterDomain
+        Dim objEncounterRoleName As HeroClass.CdsDataSet.EncounterRoleName
+        Dim objEncounterStatus As HeroClass.CdsDataSet.EncounterStatus
+        Dim objEncounterUser As HeroClass.CdsDataSet.EncounterUser
         Dim strTmp As String
 
         ' Assumes Encounters' child relations 2 to 5 are role name, status, user and domain, in
@@ -230,19 +230,19 @@ Public Class PatientEncounter
         Dim enmEncounters As IEnumerator
         enmEncounters = mobjDataSet.Encounters.GetEnumerator
         Do While enmEncounters.MoveNext
-            _AOTDR = CType(enmEncounters.Current, HeroClass.CdsDataSet.Encounter)
+            objEncounter = CType(enmEncounters.Current, HeroClass.CdsDataSet.Encounter)
 
-            If Me(_AOTDR, True) = True Then
+            If Me(objEncounter, True) = True Then
                 ' Colour follows the Active flag alone, even when inactive rows are displayed.
-                strTmp = IIf(Me(_AOTDR, False), CodeTable.Encounter_ACT_.ToString, CodeTable.Encounter_INACT_.ToString)
+                strTmp = IIf(Me(objEncounter, False), CodeTable.Encounter_ACT_.ToString, CodeTable.Encounter_INACT_.ToString)
                 ctlGrid.Color(CodeTable.Internal_.ToString + ControlChars.Lf + strTmp, HeroApplication.Color(strTmp))
 
-                ctlGrid.Item(intRow, ColumnIndex.EncounterDate) = _AOTDR.EncounterDate
+                ctlGrid.Item(intRow, ColumnIndex.EncounterDate) = objEncounter.EncounterDate
 
-                ctlGrid.Item(intRow, ColumnIndex.Notes) = _AOTDR.Notes
-                ctlGrid.Item(intRow, ColumnIndex.Template) = _AOTDR.Template
-                ctlGrid.Item(intRow, ColumnIndex.Type) = _AOTDR.Type
-                ctlGrid.Item(intRow, ColumnIndex.Description) = _AOTDR.Description
+                ctlGrid.Item(intRow, ColumnIndex.Notes) = objEncounter.Notes
+                ctlGrid.Item(intRow, ColumnIndex.Template) = objEncounter.Template
+                ctlGrid.Item(intRow, ColumnIndex.Type) = objEncounter.Type
+                ctlGrid.Item(intRow, ColumnIndex.Description) = objEncounter.Description
 
 
                 Dim value As DataRow
@@ -250,39 +250,39 @@ Public Class PatientEncounter
                 j = 0
                 ' Several child rows overwrite one cell, so the last wins. With none, the cell is
                 ' not set. The same holds for the role, user and domain loops.
-                While j < _AOTDR.GetChildRows(_StatusRelation).Length()
-                    value = _AOTDR.GetChildRows(_StatusRelation)(j)
-                    _ASDR = CType(value, HeroClass.CdsDataSet.EncounterStatus)
-                    ctlGrid.Item(intRow, ColumnIndex.Status) = _ASDR.Code
+                While j < objEncounter.GetChildRows(_StatusRelation).Length()
+                    value = objEncounter.GetChildRows(_StatusRelation)(j)
+                    objEncounterStatus = CType(value, HeroClass.CdsDataSet.EncounterStatus)
+                    ctlGrid.Item(intRow, ColumnIndex.Status) = objEncounterStatus.Code
                     j = j + 1
                 End While
                 Dim k As Integer
                 k = 0
-                While k < _AOTDR.GetChildRows(_RoleRelation).Length()
-                    value = _AOTDR.GetChildRows(_RoleRelation)(k)
-                    _IDRDR = CType(value, HeroClass.CdsDataSet.EncounterRoleName)
+                While k < objEncounter.GetChildRows(_RoleRelation).Length()
+                    value = objEncounter.GetChildRows(_RoleRelation)(k)
+                    objEncounterRoleName = CType(value, HeroClass.CdsDataSet.EncounterRoleName)
                     ' Shown as "LastName, FirstName".
-                    ctlGrid.Item(intRow, ColumnIndex.Role) = _IDRDR.LastName & ", " & _IDRDR.FirstName
+                    ctlGrid.Item(intRow, ColumnIndex.Role) = objEncounterRoleName.LastName & ", " & objEncounterRoleName.FirstName
                     k = k + 1
                 End While
                 ' Both cells get EditDate; the Edit Time column is typed Time.
-                ctlGrid.Item(intRow, ColumnIndex.EditDate) = _AOTDR.EditDate
-                ctlGrid.Item(intRow, ColumnIndex.EditTime) = _AOTDR.EditDate
+                ctlGrid.Item(intRow, ColumnIndex.EditDate) = objEncounter.EditDate
+                ctlGrid.Item(intRow, ColumnIndex.EditTime) = objEncounter.EditDate
 
                 Dim l As Integer
                 l = 0
-                While l < _AOTDR.GetChildRows(_UserRelation).Length()
-                    value = _AOTDR.GetChildRows(_UserRelation)(l)
-                    _AUDR = CType(value, HeroClass.CdsDataSet.EncounterUser)
-                    ctlGrid.Item(intRow, ColumnIndex.User) = _AUDR.Code
+                While l < objEncounter.GetChildRows(_UserRelation).Length()
+                    value = objEncounter.GetChildRows(_UserRelation)(l)
+                    objEncounterUser = CType(value, HeroClass.CdsDataSet.EncounterUser)
+                    ctlGrid.Item(intRow, ColumnIndex.User) = objEncounterUser.Code
                     l = l + 1
                 End While
                 Dim m As Integer
                 m = 0
-                While m < _AOTDR.GetChildRows(_DomainRelation).Length()
-                    value = _AOTDR.GetChildRows(_DomainRelation)(m)
-                    _AIOTDRDR = CType(value, HeroClass.CdsDataSet.EncounterDomain)
-                    ctlGrid.Item(intRow, ColumnIndex.Domain) = _AIOTDRDR.Code
+                While m < objEncounter.GetChildRows(_DomainRelation).Length()
+                    value = objEncounter.GetChildRows(_DomainRelation)(m)
+                    objEncounterDomain = CType(value, HeroClass.CdsDataSet.EncounterDomain)
+                    ctlGrid.Item(intRow, ColumnIndex.Domain) = objEncounterDomain.Code
                     m = m + 1
                 End While
                 intRow = intRow + 1

@@ -304,17 +304,17 @@ Public Class Problem
         ' everywhere else.
         ctlGrid.Column(New HeroControl.GridColumn(HeroControl.GridDataType.DateTime, "Begin Date", Nothing, 0, 0, False, False, False, False, True, Nothing))
         ctlGrid.Column(New HeroControl.GridColumn(HeroControl.GridDataType.DateTime, "End Date", Nothing, 0, 0, False, Me.Profile, False, False, False, Nothing))
-        Dim objStatuswInfo As New HeroControl.LookUpInfo()
-        objStatuswInfo.ColumnCode = 2
-        objStatuswInfo.ColumnDescription = 3
-        objStatuswInfo.ColumnSearch = 2
-        objStatuswInfo.Data = "A,Active|C,Chronic|O,Controlled|I,Inactive|R,Resolved"
-        objStatuswInfo.Name = "LookUp Status"
-        objStatuswInfo.Height = 170
-        objStatuswInfo.Width = 140
-        objStatuswInfo.WidthCode = 30
-        ctlGrid.Column(New HeroControl.GridColumn(HeroControl.GridDataType.AlphaNumeric, "S", "Status", 20, 0, False, True, False, True, False, objStatuswInfo))
-        ctlGrid.Column(New HeroControl.GridColumn(HeroControl.GridDataType.AlphaNumeric, "Status", "Status Description", 52, 0, False, False, False, True, False, objStatuswInfo))
+        Dim objStatusInfo As New HeroControl.LookUpInfo()
+        objStatusInfo.ColumnCode = 2
+        objStatusInfo.ColumnDescription = 3
+        objStatusInfo.ColumnSearch = 2
+        objStatusInfo.Data = "A,Active|C,Chronic|O,Controlled|I,Inactive|R,Resolved"
+        objStatusInfo.Name = "LookUp Status"
+        objStatusInfo.Height = 170
+        objStatusInfo.Width = 140
+        objStatusInfo.WidthCode = 30
+        ctlGrid.Column(New HeroControl.GridColumn(HeroControl.GridDataType.AlphaNumeric, "S", "Status", 20, 0, False, True, False, True, False, objStatusInfo))
+        ctlGrid.Column(New HeroControl.GridColumn(HeroControl.GridDataType.AlphaNumeric, "Status", "Status Description", 52, 0, False, False, False, True, False, objStatusInfo))
         ctlGrid.Column(New HeroControl.GridColumn(HeroControl.GridDataType.AlphaNumeric, "Problem", Nothing, 50, 0, False, False, False, True, True, Nothing))
         ctlGrid.Column(New HeroControl.GridColumn(HeroControl.GridDataType.AlphaNumeric, "Description", Nothing, CInt(IIf(Me.Profile, 120, 300)), 0, False, False, False, True, False, Nothing))
         ctlGrid.Column(New HeroControl.GridColumn(HeroControl.GridDataType.AlphaNumeric, "Class", Nothing, 50, 0, False, Me.Profile, True, False, False, Nothing))
