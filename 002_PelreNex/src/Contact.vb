@@ -447,8 +447,8 @@ Public Class Contact
         ' patient row the dataset is left unchanged, since new contacts need Patients(0) as their
         ' parent.
         If mobjDataSet IsNot Nothing Then
-            Dim objContractDataSet As CdsDataSet = CType(objDataSet, CdsDataSet)
-            If 0 <> objContractDataSet.Patients.Count Then
+            Dim objCdsDataSet As CdsDataSet = CType(objDataSet, CdsDataSet)
+            If 0 <> objCdsDataSet.Patients.Count Then
                 Dim intRow As Integer
                 Dim objContactType As CdsDataSet.ContactType
                 Dim objContactUser As CdsDataSet.ContactUser
@@ -463,7 +463,7 @@ Public Class Contact
                 ' Every existing contact is marked deleted first. Contacts still present in the
                 ' grid are undeleted below, so a grid row that was removed stays deleted when
                 ' saved.
-                For Each objContact In objContractDataSet.Contacts
+                For Each objContact In objCdsDataSet.Contacts
                     objContact.Deleted = True
                 Next
                 ' Add the rows from the grid
@@ -473,13 +473,13 @@ Public Class Contact
                         ' Check if the row already exits to undelete
                         Dim blnFlag As Boolean = False
                         Dim blnHasData As Boolean
-                        For Each objContact In objContractDataSet.Contacts
+                        For Each objContact In objCdsDataSet.Contacts
                             ' A saved contact matches a grid row only when both its date and its
                             ' contact type code agree. blnFlag keeps the result for the last type
                             ' row checked.
                             If objContact._Date = CDate(ctlGrid.Item(intRow, CInt(ColumnIndex._Date), False)) Then
                                 ' Check the key field
-                                For Each objContactType In objContact.GetChildRows(objContractDataSet.Contacts.ChildRelations(0))
+                                For Each objContactType In objContact.GetChildRows(objCdsDataSet.Contacts.ChildRelations(0))
                                     blnFlag = (objContactType.Code = CStr(ctlGrid.Item(intRow, CInt(ColumnIndex.Code), False)))
                                 Next
                                 If blnFlag Then Exit For
@@ -494,26 +494,26 @@ Public Class Contact
                             ' A new contact is attached to the first patient row and always gets a
                             ' type, user and domain child row. The name, address and phone rows
                             ' are added only when the grid row has data for them.
-                            objContact = objContractDataSet.Contacts.NewContact
-                            objContact.SetParentRow(objContractDataSet.Patients(0))
-                            objContractDataSet.Contacts.AddContact(objContact)
+                            objContact = objCdsDataSet.Contacts.NewContact
+                            objContact.SetParentRow(objCdsDataSet.Patients(0))
+                            objCdsDataSet.Contacts.AddContact(objContact)
 
-                            objContactType = objContractDataSet.ContactTypes.NewContactType
+                            objContactType = objCdsDataSet.ContactTypes.NewContactType
                             objContactType.SetParentRow(objContact)
-                            objContractDataSet.ContactTypes.AddContactType(objContactType)
-                            objContactUser = objContractDataSet.ContactUsers.NewContactUser
+                            objCdsDataSet.ContactTypes.AddContactType(objContactType)
+                            objContactUser = objCdsDataSet.ContactUsers.NewContactUser
                             objContactUser.SetParentRow(objContact)
-                            objContractDataSet.ContactUsers.AddContactUser(objContactUser)
-                            objContactDomain = objContractDataSet.ContactDomains.NewContactDomain
+                            objCdsDataSet.ContactUsers.AddContactUser(objContactUser)
+                            objContactDomain = objCdsDataSet.ContactDomains.NewContactDomain
                             objContactDomain.SetParentRow(objContact)
-                            objContractDataSet.ContactDomains.AddContactDomain(objContactDomain)
+                            objCdsDataSet.ContactDomains.AddContactDomain(objContactDomain)
                         End If
                         ' _Date
                         objContact._Date = CDate(ctlGrid.Item(intRow, CInt(ColumnIndex._Date), False))
                         ' Notes
                         objContact.Notes = CStr(ctlGrid.Item(intRow, CInt(ColumnIndex.Notes), False))
                         ' Code, Description
-                        For Each objContactType In objContact.GetChildRows(objContractDataSet.Contacts.ChildRelations(0))
+                        For Each objContactType In objContact.GetChildRows(objCdsDataSet.Contacts.ChildRelations(0))
                             objContactType.Code = CStr(ctlGrid.Item(intRow, CInt(ColumnIndex.Code), False))
                             objContactType.CodeTable = "CONTACT"
                         Next
@@ -522,25 +522,25 @@ Public Class Contact
                                    Len(RTrim(CStr(ctlGrid.Item(intRow, CInt(ColumnIndex.FirstName), False)))) <> 0)
                         blnFlag = False
                         Dim objName As CdsDataSet.ContactName
-                        For Each objName In objContact.GetChildRows(objContractDataSet.Contacts.ChildRelations(1))
+                        For Each objName In objContact.GetChildRows(objCdsDataSet.Contacts.ChildRelations(1))
                             blnFlag = True
                             objName.Deleted = Not blnHasData
                         Next
                         If blnHasData Then
                             If Not blnFlag Then
-                                objName = objContractDataSet.ContactNames.NewContactName
+                                objName = objCdsDataSet.ContactNames.NewContactName
                                 objName.SetParentRow(objContact)
-                                objContractDataSet.ContactNames.AddContactName(objName)
-                                objNameType = objContractDataSet.ContactNameTypes.NewContactNameType
+                                objCdsDataSet.ContactNames.AddContactName(objName)
+                                objNameType = objCdsDataSet.ContactNameTypes.NewContactNameType
                                 objNameType.SetParentRow(objName)
-                                objContractDataSet.ContactNameTypes.AddContactNameType(objNameType)
+                                objCdsDataSet.ContactNameTypes.AddContactNameType(objNameType)
                             End If
                             ' Last, First, Middle, Title
                             objName.FirstName = CStr(ctlGrid.Item(intRow, CInt(ColumnIndex.FirstName), False))
                             objName.LastName = CStr(ctlGrid.Item(intRow, CInt(ColumnIndex.LastName), False))
                             objName.MiddleName = CStr(ctlGrid.Item(intRow, CInt(ColumnIndex.MiddleName), False))
                             objName.Title = CStr(ctlGrid.Item(intRow, CInt(ColumnIndex.Title), False))
-                            For Each objNameType In objName.GetChildRows(objContractDataSet.ContactNames.ChildRelations(0))
+                            For Each objNameType In objName.GetChildRows(objCdsDataSet.ContactNames.ChildRelations(0))
                                 objNameType.Code = "Legal"
                                 objNameType.CodeTable = "NAMETYPE"
                             Next
@@ -552,18 +552,18 @@ Public Class Contact
                                    Len(RTrim(CStr(ctlGrid.Item(intRow, CInt(ColumnIndex.Postal), False)))) <> 0)
                         blnFlag = False
                         Dim objAddress As CdsDataSet.ContactAddress
-                        For Each objAddress In objContact.GetChildRows(objContractDataSet.Contacts.ChildRelations(2))
+                        For Each objAddress In objContact.GetChildRows(objCdsDataSet.Contacts.ChildRelations(2))
                             blnFlag = True
                             objAddress.Deleted = Not blnHasData
                         Next
                         If blnHasData Then
                             If Not blnFlag Then
-                                objAddress = objContractDataSet.ContactAddresses.NewContactAddress
+                                objAddress = objCdsDataSet.ContactAddresses.NewContactAddress
                                 objAddress.SetParentRow(objContact)
-                                objContractDataSet.ContactAddresses.AddContactAddress(objAddress)
-                                objAddressType = objContractDataSet.ContactAddressTypes.NewContactAddressType
+                                objCdsDataSet.ContactAddresses.AddContactAddress(objAddress)
+                                objAddressType = objCdsDataSet.ContactAddressTypes.NewContactAddressType
                                 objAddressType.SetParentRow(objAddress)
-                                objContractDataSet.ContactAddressTypes.AddContactAddressType(objAddressType)
+                                objCdsDataSet.ContactAddressTypes.AddContactAddressType(objAddressType)
                             End If
                             ' Address1, Address2, City, Postal
                             objAddress.Address1 = CStr(ctlGrid.Item(intRow, CInt(ColumnIndex.Address1), False))
@@ -571,28 +571,28 @@ Public Class Contact
                             objAddress.City = CStr(ctlGrid.Item(intRow, CInt(ColumnIndex.City), False))
                             objAddress.Postal = CStr(ctlGrid.Item(intRow, CInt(ColumnIndex.Postal), False))
                             ' Province
-                            If Len(RTrim(CStr(ctlGrid.Item(intRow, CInt(ColumnIndex.Province), False)))) <> 0 And objAddress.GetChildRows(objContractDataSet.ContactAddresses.ChildRelations(0)).GetUpperBound(0) < 0 Then
-                                objProvince = objContractDataSet.ContactProvinces.NewContactProvince
+                            If Len(RTrim(CStr(ctlGrid.Item(intRow, CInt(ColumnIndex.Province), False)))) <> 0 And objAddress.GetChildRows(objCdsDataSet.ContactAddresses.ChildRelations(0)).GetUpperBound(0) < 0 Then
+                                objProvince = objCdsDataSet.ContactProvinces.NewContactProvince
                                 objProvince.SetParentRow(objAddress)
-                                objContractDataSet.ContactProvinces.AddContactProvince(objProvince)
+                                objCdsDataSet.ContactProvinces.AddContactProvince(objProvince)
                             End If
-                            For Each objProvince In objAddress.GetChildRows(objContractDataSet.ContactAddresses.ChildRelations(0))
+                            For Each objProvince In objAddress.GetChildRows(objCdsDataSet.ContactAddresses.ChildRelations(0))
                                 objProvince.Code = RTrim(CStr(ctlGrid.Item(intRow, CInt(ColumnIndex.Province), False)))
                                 ' CodeTable is set only when there is a code, so a blank province
                                 ' has no code table.
                                 objProvince.CodeTable = CStr(IIf(Len(objProvince.Code) <> 0, "PROVINCE", ""))
                             Next
                             ' Country
-                            If Len(RTrim(CStr(ctlGrid.Item(intRow, CInt(ColumnIndex.Country), False)))) <> 0 And objAddress.GetChildRows(objContractDataSet.ContactAddresses.ChildRelations(1)).GetUpperBound(0) < 0 Then
-                                objCountry = objContractDataSet.ContactCountries.NewContactCountry
+                            If Len(RTrim(CStr(ctlGrid.Item(intRow, CInt(ColumnIndex.Country), False)))) <> 0 And objAddress.GetChildRows(objCdsDataSet.ContactAddresses.ChildRelations(1)).GetUpperBound(0) < 0 Then
+                                objCountry = objCdsDataSet.ContactCountries.NewContactCountry
                                 objCountry.SetParentRow(objAddress)
-                                objContractDataSet.ContactCountries.AddContactCountry(objCountry)
+                                objCdsDataSet.ContactCountries.AddContactCountry(objCountry)
                             End If
-                            For Each objCountry In objAddress.GetChildRows(objContractDataSet.ContactAddresses.ChildRelations(1))
+                            For Each objCountry In objAddress.GetChildRows(objCdsDataSet.ContactAddresses.ChildRelations(1))
                                 objCountry.Code = RTrim(CStr(ctlGrid.Item(intRow, CInt(ColumnIndex.Country), False)))
                                 objCountry.CodeTable = CStr(IIf(Len(objCountry.Code) <> 0, "COUNTRY", ""))
                             Next
-                            For Each objAddressType In objAddress.GetChildRows(objContractDataSet.ContactAddresses.ChildRelations(2))
+                            For Each objAddressType In objAddress.GetChildRows(objCdsDataSet.ContactAddresses.ChildRelations(2))
                                 objAddressType.Code = "Primary"
                                 objAddressType.CodeTable = "ADDRESSTYPE"
                             Next
@@ -601,18 +601,18 @@ Public Class Contact
                         blnHasData = (CInt("0" & CStr(ctlGrid.Item(intRow, CInt(ColumnIndex.PhonePrefix), False))) * 10000 + CInt("0" & CStr(ctlGrid.Item(intRow, CInt(ColumnIndex.PhoneSuffix), False))) <> 0)
                         blnFlag = False
                         Dim objPhoneNo As CdsDataSet.ContactPhoneNo
-                        For Each objPhoneNo In objContact.GetChildRows(objContractDataSet.Contacts.ChildRelations(3))
+                        For Each objPhoneNo In objContact.GetChildRows(objCdsDataSet.Contacts.ChildRelations(3))
                             blnFlag = True
                             objPhoneNo.Deleted = Not blnHasData
                         Next
                         If blnHasData Then
                             If Not blnFlag Then
-                                objPhoneNo = objContractDataSet.ContactPhoneNos.NewContactPhoneNo
+                                objPhoneNo = objCdsDataSet.ContactPhoneNos.NewContactPhoneNo
                                 objPhoneNo.SetParentRow(objContact)
-                                objContractDataSet.ContactPhoneNos.AddContactPhoneNo(objPhoneNo)
-                                objPhoneNoType = objContractDataSet.ContactPhoneNoTypes.NewContactPhoneNoType
+                                objCdsDataSet.ContactPhoneNos.AddContactPhoneNo(objPhoneNo)
+                                objPhoneNoType = objCdsDataSet.ContactPhoneNoTypes.NewContactPhoneNoType
                                 objPhoneNoType.SetParentRow(objPhoneNo)
-                                objContractDataSet.ContactPhoneNoTypes.AddContactPhoneNoType(objPhoneNoType)
+                                objCdsDataSet.ContactPhoneNoTypes.AddContactPhoneNoType(objPhoneNoType)
                             End If
                             objPhoneNo.AreaCode = CInt("0" & CStr(ctlGrid.Item(intRow, CInt(ColumnIndex.AreaCode), False)))
                             ' This is the reverse of the split in DataLoad. "555" and "1234" give
@@ -621,7 +621,7 @@ Public Class Contact
                             objPhoneNo.PhoneNo = CInt("0" & CStr(ctlGrid.Item(intRow, CInt(ColumnIndex.PhonePrefix), False))) * 10000 + CInt("0" & CStr(ctlGrid.Item(intRow, CInt(ColumnIndex.PhoneSuffix), False)))
                             objPhoneNo.Extension = CInt("0" & CStr(ctlGrid.Item(intRow, CInt(ColumnIndex.Extension), False)))
                             objPhoneNo.Memo = CStr(ctlGrid.Item(intRow, CInt(ColumnIndex.PhoneMemo), False))
-                            For Each objPhoneNoType In objPhoneNo.GetChildRows(objContractDataSet.ContactPhoneNos.ChildRelations(0))
+                            For Each objPhoneNoType In objPhoneNo.GetChildRows(objCdsDataSet.ContactPhoneNos.ChildRelations(0))
                                 objPhoneNoType.Code = "Primary"
                                 objPhoneNoType.CodeTable = "PHONENOTYPE"
                             Next
@@ -629,13 +629,13 @@ Public Class Contact
                     End If
                 Next
                 ' User
-                Dim objContactUserRelation As DataRelation = objContractDataSet.Contacts.ChildRelations(4)
-                Dim objContactDomainRelation As DataRelation = objContractDataSet.Contacts.ChildRelations(5)
-                For Each objContact In objContractDataSet.Contacts
+                Dim objContactUserRelation As DataRelation = objCdsDataSet.Contacts.ChildRelations(4)
+                Dim objContactDomainRelation As DataRelation = objCdsDataSet.Contacts.ChildRelations(5)
+                For Each objContact In objCdsDataSet.Contacts
                     ' User and domain are restamped with the current Proxy user and domain only
                     ' for contacts that CompareRow returns True for. No other contact changes its
                     ' audit codes.
-                    If (New DataProcess).CompareRow(objContractDataSet, objContractDataSet.Contacts, objContact) Then
+                    If (New DataProcess).CompareRow(objCdsDataSet, objCdsDataSet.Contacts, objContact) Then
                         ' User
                         Dim objUser As CdsDataSet.ContactUser
                         For Each objUser In objContact.GetChildRows(objContactUserRelation)

@@ -49,43 +49,43 @@ Public Class Fee
             ' Quelldaten laden
             Dim objDs As HeroClass.FeeDataSet = value
 
-            Dim namFee As HeroClass.FeeDataSet.Fee
+            Dim objFee As HeroClass.FeeDataSet.Fee
 
             ' If several fee rows exist, the last row's values are the ones shown.
-            For Each namFee In objDs.Fees
+            For Each objFee In objDs.Fees
                 ' Amount columns are not in screen order (General 1, Technical 2, Speciality 3,
                 ' Private 4, Professional 5); keep this mapping identical to the save below.
-                Me.amtGeneral.Value = namFee.Amt1
-                Me.amtSpeciality.Value = namFee.Amt3
-                Me.amtTechnical.Value = namFee.Amt2
-                Me.amtProfessional.Value = namFee.Amt5
-                Me.amtPrivate.Value = namFee.Amt4
-                Me.amtGeneralOld.Value = namFee.Amt1Old
-                Me.amtSpecialityOld.Value = namFee.Amt3Old
-                Me.amtTechnicalOld.Value = namFee.Amt2Old
-                Me.amtProfessionalOld.Value = namFee.Amt5Old
-                Me.chkDiagnosis.Checked = namFee.RequireDiagnosis
-                Me.chkFacility.Checked = namFee.RequireFacility
-                Me.chkAdmitted.Checked = namFee.RequireAdmitted
-                Me.chkRefering.Checked = namFee.RequireRefering
+                Me.amtGeneral.Value = objFee.Amt1
+                Me.amtSpeciality.Value = objFee.Amt3
+                Me.amtTechnical.Value = objFee.Amt2
+                Me.amtProfessional.Value = objFee.Amt5
+                Me.amtPrivate.Value = objFee.Amt4
+                Me.amtGeneralOld.Value = objFee.Amt1Old
+                Me.amtSpecialityOld.Value = objFee.Amt3Old
+                Me.amtTechnicalOld.Value = objFee.Amt2Old
+                Me.amtProfessionalOld.Value = objFee.Amt5Old
+                Me.chkDiagnosis.Checked = objFee.RequireDiagnosis
+                Me.chkFacility.Checked = objFee.RequireFacility
+                Me.chkAdmitted.Checked = objFee.RequireAdmitted
+                Me.chkRefering.Checked = objFee.RequireRefering
                 ' BaseAssist appears as Base Technical and BaseAnesth as Base Professional, here
                 ' and on save.
-                Me.txtBaseTechnical.Text = namFee.BaseAssist
-                Me.txtBaseProfessional.Text = namFee.BaseAnesth
-                Me.amtPremium.Value = namFee.Premium
-                Me.txtBaseTechnicalOld.Text = namFee.BaseAssistOld
-                Me.txtBaseProfessionalOld.Text = namFee.BaseAnesthOld
-                Me.amtPremiumOld.Value = namFee.PremiumOld
+                Me.txtBaseTechnical.Text = objFee.BaseAssist
+                Me.txtBaseProfessional.Text = objFee.BaseAnesth
+                Me.amtPremium.Value = objFee.Premium
+                Me.txtBaseTechnicalOld.Text = objFee.BaseAssistOld
+                Me.txtBaseProfessionalOld.Text = objFee.BaseAnesthOld
+                Me.amtPremiumOld.Value = objFee.PremiumOld
 
-                Me.dtpEffectiveDate.Value = namFee.EffectiveDate
+                Me.dtpEffectiveDate.Value = objFee.EffectiveDate
 
-                Me.txtCount.Text = namFee.RestrictCount
-                Me.txtPeriod.Text = namFee.RestrictPeriod
-                Me.txtStay.Text = namFee.RestrictStay
-                Me.txtMinYears.Text = namFee.RestrictMinYears
-                Me.txtMaxYears.Text = namFee.RestrictMaxYears
-                Me.txtMaxDays.Text = namFee.RestrictMaxDays
-                Me.txtSubstitute.Text = namFee.Substitute
+                Me.txtCount.Text = objFee.RestrictCount
+                Me.txtPeriod.Text = objFee.RestrictPeriod
+                Me.txtStay.Text = objFee.RestrictStay
+                Me.txtMinYears.Text = objFee.RestrictMinYears
+                Me.txtMaxYears.Text = objFee.RestrictMaxYears
+                Me.txtMaxDays.Text = objFee.RestrictMaxDays
+                Me.txtSubstitute.Text = objFee.Substitute
 
             Next
 
@@ -95,51 +95,51 @@ Public Class Fee
     Protected Overrides Sub LoadDataSetSub(ByVal objDataSet As System.Data.DataSet)
         Dim objDs As HeroClass.FeeDataSet = objDataSet
 
-        Dim namFee As HeroClass.FeeDataSet.Fee
+        Dim objFee As HeroClass.FeeDataSet.Fee
         ' Reuse the first fee row, or add one when the code has none yet, so saving always has a
         ' row to fill.
         If objDs.Fees.Count = 0 Then
-            namFee = objDs.Fees.NewFee()
-            objDs.Fees.AddFee(namFee)
+            objFee = objDs.Fees.NewFee()
+            objDs.Fees.AddFee(objFee)
         Else
-            namFee = objDs.Fees(0)
+            objFee = objDs.Fees(0)
         End If
 
-        namFee.Amt1 = Me.amtGeneral.Value
-        namFee.Amt3 = Me.amtSpeciality.Value
-        namFee.Amt2 = Me.amtTechnical.Value
-        namFee.Amt5 = Me.amtProfessional.Value
-        namFee.Amt4 = Me.amtPrivate.Value
-        namFee.Amt1Old = Me.amtGeneralOld.Value
-        namFee.Amt3Old = Me.amtSpecialityOld.Value
-        namFee.Amt2Old = Me.amtTechnicalOld.Value
-        namFee.Amt5Old = Me.amtProfessionalOld.Value
+        objFee.Amt1 = Me.amtGeneral.Value
+        objFee.Amt3 = Me.amtSpeciality.Value
+        objFee.Amt2 = Me.amtTechnical.Value
+        objFee.Amt5 = Me.amtProfessional.Value
+        objFee.Amt4 = Me.amtPrivate.Value
+        objFee.Amt1Old = Me.amtGeneralOld.Value
+        objFee.Amt3Old = Me.amtSpecialityOld.Value
+        objFee.Amt2Old = Me.amtTechnicalOld.Value
+        objFee.Amt5Old = Me.amtProfessionalOld.Value
 
-        namFee.RequireDiagnosis = Me.chkDiagnosis.Checked
-        namFee.RequireFacility = Me.chkFacility.Checked
-        namFee.RequireAdmitted = Me.chkAdmitted.Checked
-        namFee.RequireRefering = Me.chkRefering.Checked
+        objFee.RequireDiagnosis = Me.chkDiagnosis.Checked
+        objFee.RequireFacility = Me.chkFacility.Checked
+        objFee.RequireAdmitted = Me.chkAdmitted.Checked
+        objFee.RequireRefering = Me.chkRefering.Checked
 
         ' Prefixing "0" turns an empty box into 0; for example "12" becomes "012", which is 12.
-        namFee.BaseAssist = CInt("0" & Me.txtBaseTechnical.Text)
-        namFee.BaseAnesth = CInt("0" & Me.txtBaseProfessional.Text)
-        namFee.Premium = Me.amtPremium.Value
-        namFee.BaseAssistOld = CInt("0" & Me.txtBaseTechnicalOld.Text)
-        namFee.BaseAnesthOld = CInt("0" & Me.txtBaseProfessionalOld.Text)
-        namFee.PremiumOld = Me.amtPremiumOld.Value
+        objFee.BaseAssist = CInt("0" & Me.txtBaseTechnical.Text)
+        objFee.BaseAnesth = CInt("0" & Me.txtBaseProfessional.Text)
+        objFee.Premium = Me.amtPremium.Value
+        objFee.BaseAssistOld = CInt("0" & Me.txtBaseTechnicalOld.Text)
+        objFee.BaseAnesthOld = CInt("0" & Me.txtBaseProfessionalOld.Text)
+        objFee.PremiumOld = Me.amtPremiumOld.Value
 
-        namFee.EffectiveDate = Me.dtpEffectiveDate.Value
+        objFee.EffectiveDate = Me.dtpEffectiveDate.Value
 
-        namFee.RestrictCount = CInt("0" & Me.txtCount.Text)
-        namFee.RestrictPeriod = CInt("0" & Me.txtPeriod.Text)
-        namFee.RestrictStay = CInt("0" & Me.txtStay.Text)
-        namFee.RestrictMinYears = CInt("0" & Me.txtMinYears.Text)
-        namFee.RestrictMaxYears = CInt("0" & Me.txtMaxYears.Text)
-        namFee.RestrictMaxDays = CInt("0" & Me.txtMaxDays.Text)
-        namFee.Substitute = Me.txtSubstitute.Text
+        objFee.RestrictCount = CInt("0" & Me.txtCount.Text)
+        objFee.RestrictPeriod = CInt("0" & Me.txtPeriod.Text)
+        objFee.RestrictStay = CInt("0" & Me.txtStay.Text)
+        objFee.RestrictMinYears = CInt("0" & Me.txtMinYears.Text)
+        objFee.RestrictMaxYears = CInt("0" & Me.txtMaxYears.Text)
+        objFee.RestrictMaxDays = CInt("0" & Me.txtMaxDays.Text)
+        objFee.Substitute = Me.txtSubstitute.Text
 
         ' Links the fee to the first code row, so Codes must hold at least one row.
-        CType(objDs.Codes(0), DataRow).SetParentRow(namFee)
+        CType(objDs.Codes(0), DataRow).SetParentRow(objFee)
     End Sub
 
 

@@ -176,7 +176,7 @@ Public Class Files
 	End Sub
 	
 	Private Sub cmdAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAdd.Click
-		Dim blnReally As Boolean
+		Dim blnLineTooLong As Boolean
 		Dim objDataSet As FileDataSet
 		Dim objFile As FileDataSet.File
 		Dim objFileNo As FileDataSet.FileNo
@@ -209,14 +209,14 @@ Public Class Files
 			' Reading stops at the first line longer than 132 characters, so stbNotes then
 			' holds only part of the file. That is harmless because such a file is rejected
 			' below.
-			Do While Not EOF(intFile) And Not blnReally
+			Do While Not EOF(intFile) And Not blnLineTooLong
 				strInput = LineInput(intFile)
 				stbNotes.Append(strInput & vbCrLf)
-				blnReally = Len(strInput) > 132
+				blnLineTooLong = Len(strInput) > 132
 			Loop
 			FileClose(intFile)
 			
-			If blnReally Then
+			If blnLineTooLong Then
 				MsgBox("File appears not to be a proper EDT file.", MsgBoxStyle.Exclamation, Me.Name)
 			Else
 				objDataSet = New FileDataSet

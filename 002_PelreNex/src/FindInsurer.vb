@@ -117,14 +117,14 @@ Public Class FindInsurer
         Dim objInsurer As HeroClass.InsurerDataSet.Insurer
         ' Index 1 of Insurers.ChildRelations holds the Name rows and index 0 the InsurerID rows;
         ' the DataSet getter relies on the same order.
-        Dim ndxChildRelation As DataRelation = mobjDataSet.Insurers.ChildRelations(1)
+        Dim objNameRelation As DataRelation = mobjDataSet.Insurers.ChildRelations(1)
 
         For Each objInsurer In mobjDataSet.Insurers
             Dim objName As InsurerDataSet.Name
             ' Grid row intIndex matches the position in mobjDataSet.Insurers, which the DataSet
             ' getter uses to read the selection back. If an insurer has several names, the last
             ' one fills the cell.
-            For Each objName In objInsurer.GetChildRows(ndxChildRelation)
+            For Each objName In objInsurer.GetChildRows(objNameRelation)
                 ctlGrid.Item(intIndex, ColumnIndex.Name, False) = objName.LastName
             Next
             intIndex += 1

@@ -361,8 +361,8 @@ Partial Public Class HeroApplication
 
         If TypeOf ActiveMdiChild Is Patient Then
             Dim frmP As Patient = ActiveMdiChild
-            Dim intView As Boolean = True
-            If CType(ActiveMdiChild, IAudit).LoadInfo(True, intView, strIdentifier, strModule, strTag) Then
+            Dim blnNew As Boolean = True
+            If CType(ActiveMdiChild, IAudit).LoadInfo(True, blnNew, strIdentifier, strModule, strTag) Then
                 ' Past EMR rebuilds the patient's risks and alerts as they stood at a chosen date
                 ' by replaying edit audit records onto a fresh read of the current patient.
                 ' LoadInfo returns False for a record that has never been saved, which leads to
@@ -618,15 +618,15 @@ Partial Public Class HeroApplication
     ''' stays responsive.
     ''' </summary>
     Private Sub AuditSub(ByVal blnEdit As Boolean)
-        Dim intView As Boolean
+        Dim blnNew As Boolean
         Dim strIdentifier As String
         Dim strTag As String
         Dim strModule As String
 
         If TypeOf ActiveMdiChild Is IAudit Then
-            ' intView set by LoadInfo separates a new, unsaved document from a tab that has no
+            ' blnNew set by LoadInfo separates a new, unsaved document from a tab that has no
             ' audit of the requested kind, and picks the message below.
-            If CType(ActiveMdiChild, IAudit).LoadInfo(blnEdit, intView, strIdentifier, strTag, strModule) Then
+            If CType(ActiveMdiChild, IAudit).LoadInfo(blnEdit, blnNew, strIdentifier, strTag, strModule) Then
                 Dim frmF As New SaveFileDialog
                 frmF.Filter = "XML files(*.xml)|*.xml"
                 If (frmF.ShowDialog = System.Windows.Forms.DialogResult.OK) Then
@@ -641,7 +641,7 @@ Partial Public Class HeroApplication
                 End If
                 frmF.Dispose()
             Else
-                MsgBox(IIf(intView, "No auditing for a new document.", "No " & IIf(blnEdit, "edit", "access") & " auditing for currently selected tab."), MsgBoxStyle.Exclamation, ActiveMdiChild.Text)
+                MsgBox(IIf(blnNew, "No auditing for a new document.", "No " & IIf(blnEdit, "edit", "access") & " auditing for currently selected tab."), MsgBoxStyle.Exclamation, ActiveMdiChild.Text)
             End If
         Else
             MsgBox("No auditing for this document.", MsgBoxStyle.Exclamation, If(ActiveMdiChild, Me).Text)

@@ -224,7 +224,7 @@ Public Class Immunization
     End Sub
 
     Private Sub LoadDataSet(ByVal objDataSet As DataSet) Implements IData.LoadDataSet
-        Dim RowDeleting As Integer
+        Dim intRow As Integer
 
         Dim immDeleted As CdsDataSet.Immunization
         Dim immObject As CdsDataSet.Immunization
@@ -232,28 +232,28 @@ Public Class Immunization
 
         ' Nothing is written if the screen was never activated or there is no patient.
         If Not mobjDataSet Is Nothing Then
-            Dim DataRow As CdsDataSet = CType(objDataSet, CdsDataSet)
+            Dim objCdsDataSet As CdsDataSet = CType(objDataSet, CdsDataSet)
 
-            If DataRow.Patients.Count <> 0 Then
-                Dim datPatient As CdsDataSet.Patient = DataRow.Patients(0)
-                Dim rdrType As DataRelation = DataRow.Immunizations.ChildRelations(0)
+            If objCdsDataSet.Patients.Count <> 0 Then
+                Dim datPatient As CdsDataSet.Patient = objCdsDataSet.Patients(0)
+                Dim rdrType As DataRelation = objCdsDataSet.Immunizations.ChildRelations(0)
 
                 ' Every record is flagged deleted first. Only records matched to a valid grid row
                 ' are unflagged, so removed or invalid rows stay deleted.
-                For Each immDeleted In DataRow.Immunizations
+                For Each immDeleted In objCdsDataSet.Immunizations
                     immDeleted.Deleted = True
                 Next immDeleted
 
-                For RowDeleting = 0 To ctlGrid.RowCount - 1
-                    If ValidRow(RowDeleting) Then
+                For intRow = 0 To ctlGrid.RowCount - 1
+                    If ValidRow(intRow) Then
                         Dim blnExists As Boolean = False
 
                         ' A match needs the same date and type code. The last type child decides
                         ' blnExists, and Exit For leaves immObject on the matched record.
-                        For Each immObject In DataRow.Immunizations
-                            If immObject._Date = CDate(ctlGrid.Item(RowDeleting, ColumnIndex._Date)) Then
+                        For Each immObject In objCdsDataSet.Immunizations
+                            If immObject._Date = CDate(ctlGrid.Item(intRow, ColumnIndex._Date)) Then
                                 For Each typObject In immObject.GetChildRows(rdrType)
-                                    blnExists = (typObject.Code = CStr(ctlGrid.Item(RowDeleting, ColumnIndex.Code)))
+                                    blnExists = (typObject.Code = CStr(ctlGrid.Item(intRow, ColumnIndex.Code)))
                                 Next typObject
 
                                 If blnExists Then Exit For
@@ -266,54 +266,54 @@ Public Class Immunization
                         Else
                             ' A new record gets type, user and domain children here so the loops
                             ' below always find them.
-                            immObject = DataRow.Immunizations.NewImmunization
+                            immObject = objCdsDataSet.Immunizations.NewImmunization
                             immObject.SetParentRow(datPatient)
 
-                            DataRow.Immunizations.AddImmunization(immObject)
-                            typObject = DataRow.ImmunizationTypes.NewImmunizationType
+                            objCdsDataSet.Immunizations.AddImmunization(immObject)
+                            typObject = objCdsDataSet.ImmunizationTypes.NewImmunizationType
                             typObject.SetParentRow(immObject)
-                            DataRow.ImmunizationTypes.AddImmunizationType(typObject)
+                            objCdsDataSet.ImmunizationTypes.AddImmunizationType(typObject)
 
-                            Dim iduObject As CdsDataSet.ImmunizationUser = DataRow.ImmunizationUsers.NewImmunizationUser
+                            Dim iduObject As CdsDataSet.ImmunizationUser = objCdsDataSet.ImmunizationUsers.NewImmunizationUser
                             iduObject.SetParentRow(immObject)
-                            DataRow.ImmunizationUsers.AddImmunizationUser(iduObject)
+                            objCdsDataSet.ImmunizationUsers.AddImmunizationUser(iduObject)
 
-                            Dim idmObject As CdsDataSet.ImmunizationDomain = DataRow.ImmunizationDomains.NewImmunizationDomain
+                            Dim idmObject As CdsDataSet.ImmunizationDomain = objCdsDataSet.ImmunizationDomains.NewImmunizationDomain
                             idmObject.SetParentRow(immObject)
-                            DataRow.ImmunizationDomains.AddImmunizationDomain(idmObject)
+                            objCdsDataSet.ImmunizationDomains.AddImmunizationDomain(idmObject)
                         End If
 
                         ' The date is rewritten on matched rows too.
-                        immObject._Date = CDate(ctlGrid.Item(RowDeleting, ColumnIndex._Date))
+                        immObject._Date = CDate(ctlGrid.Item(intRow, ColumnIndex._Date))
 
                         For Each typObject In immObject.GetChildRows(rdrType)
-                            typObject.Code = CStr(ctlGrid.Item(RowDeleting, ColumnIndex.Code))
+                            typObject.Code = CStr(ctlGrid.Item(intRow, ColumnIndex.Code))
                             ' Same code table as the grid's lookup.
                             typObject.CodeTable = "IMMUNIZE"
                         Next typObject
 
-                        immObject.Refused = CBool(ctlGrid.Item(RowDeleting, ColumnIndex.Refused))
-                        immObject.Confidential = CBool(ctlGrid.Item(RowDeleting, ColumnIndex.Confidential))
-                        immObject.Notes = CStr(ctlGrid.Item(RowDeleting, ColumnIndex.Notes))
+                        immObject.Refused = CBool(ctlGrid.Item(intRow, ColumnIndex.Refused))
+                        immObject.Confidential = CBool(ctlGrid.Item(intRow, ColumnIndex.Confidential))
+                        immObject.Notes = CStr(ctlGrid.Item(intRow, ColumnIndex.Notes))
                     End If
-                Next RowDeleting
+                Next intRow
 
-                Dim rdrUser As DataRelation = DataRow.Immunizations.ChildRelations(1)
-                Dim rdrDomain As DataRelation = DataRow.Immunizations.ChildRelations(2)
+                Dim rdrUser As DataRelation = objCdsDataSet.Immunizations.ChildRelations(1)
+                Dim rdrDomain As DataRelation = objCdsDataSet.Immunizations.ChildRelations(2)
 
-                For Each immObject In DataRow.Immunizations
+                For Each immObject In objCdsDataSet.Immunizations
                     ' Only records for which CompareRow returns True are stamped with the current
                     ' user and domain.
-                    If New HeroClass.DataProcess().CompareRow(DataRow, DataRow.Immunizations, immObject) Then
+                    If New HeroClass.DataProcess().CompareRow(objCdsDataSet, objCdsDataSet.Immunizations, immObject) Then
                         For Each iduObject As CdsDataSet.ImmunizationUser In immObject.GetChildRows(rdrUser)
                             iduObject.Code = HeroClass.Proxy.User
                             iduObject.CodeTable = "USER"
                         Next
 
-                        For Each idmObjObject As CdsDataSet.ImmunizationDomain In immObject.GetChildRows(rdrDomain)
-                            idmObjObject.Code = HeroClass.Proxy.Domain
+                        For Each objImmunizationDomain As CdsDataSet.ImmunizationDomain In immObject.GetChildRows(rdrDomain)
+                            objImmunizationDomain.Code = HeroClass.Proxy.Domain
                             ' The code table is left empty when there is no domain.
-                            idmObjObject.CodeTable = CStr(IIf(Len(idmObjObject.Code) = 0, "", "DOMAIN"))
+                            objImmunizationDomain.CodeTable = CStr(IIf(Len(objImmunizationDomain.Code) = 0, "", "DOMAIN"))
                         Next
                     End If
                 Next

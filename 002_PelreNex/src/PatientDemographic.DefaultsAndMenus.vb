@@ -200,67 +200,67 @@ Partial Public Class PatientDemographic
     ''' The handlers below follow the same pattern.
     ''' </summary>
     Private Sub mnuNewAppointment_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim fmaData As Appointment
+        Dim frmNew As Appointment
 
-        fmaData = New Appointment
-        HeroApplication.LoadForm(fmaData, Nothing)
-        CType(fmaData, _Interface.IData).DataSet = PatientsDataSet
+        frmNew = New Appointment
+        HeroApplication.LoadForm(frmNew, Nothing)
+        CType(frmNew, _Interface.IData).DataSet = PatientsDataSet
     End Sub
 
     Private Sub mnuNewBill_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim fmaData As Bill
+        Dim frmNew As Bill
 
-        fmaData = New Bill
-        HeroApplication.LoadForm(fmaData, Nothing)
-        CType(fmaData, _Interface.IData).DataSet = PatientsDataSet
+        frmNew = New Bill
+        HeroApplication.LoadForm(frmNew, Nothing)
+        CType(frmNew, _Interface.IData).DataSet = PatientsDataSet
     End Sub
 
     Private Sub mnuNewEncounter_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim fmaData As Encounter
+        Dim frmNew As Encounter
 
-        fmaData = New Encounter
-        HeroApplication.LoadForm(fmaData, Nothing)
-        CType(fmaData, _Interface.IData).DataSet = PatientsDataSet
+        frmNew = New Encounter
+        HeroApplication.LoadForm(frmNew, Nothing)
+        CType(frmNew, _Interface.IData).DataSet = PatientsDataSet
     End Sub
 
     Private Sub mnuNewRx_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim fmaData As Rx
+        Dim frmNew As Rx
 
-        fmaData = New Rx
-        HeroApplication.LoadForm(fmaData, Nothing)
-        CType(fmaData, _Interface.IData).DataSet = PatientsDataSet
+        frmNew = New Rx
+        HeroApplication.LoadForm(frmNew, Nothing)
+        CType(frmNew, _Interface.IData).DataSet = PatientsDataSet
     End Sub
 
     Private Sub mnuNewRequisition_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim fmaData As Requisition
+        Dim frmNew As Requisition
 
-        fmaData = New Requisition
-        HeroApplication.LoadForm(fmaData, Nothing)
-        CType(fmaData, _Interface.IData).DataSet = PatientsDataSet
+        frmNew = New Requisition
+        HeroApplication.LoadForm(frmNew, Nothing)
+        CType(frmNew, _Interface.IData).DataSet = PatientsDataSet
     End Sub
 
     Private Sub mnuNewTask_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim fmaData As Task
+        Dim frmNew As Task
 
-        fmaData = New Task
-        HeroApplication.LoadForm(fmaData, Nothing)
-        CType(fmaData, _Interface.IData).DataSet = PatientsDataSet
+        frmNew = New Task
+        HeroApplication.LoadForm(frmNew, Nothing)
+        CType(frmNew, _Interface.IData).DataSet = PatientsDataSet
     End Sub
 
     Private Sub mnuNewReferral_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim fmaData As Referral
+        Dim frmNew As Referral
 
-        fmaData = New Referral
-        HeroApplication.LoadForm(fmaData, Nothing)
-        CType(fmaData, _Interface.IData).DataSet = PatientsDataSet
+        frmNew = New Referral
+        HeroApplication.LoadForm(frmNew, Nothing)
+        CType(frmNew, _Interface.IData).DataSet = PatientsDataSet
     End Sub
 
     Private Sub mnuNewAttachment_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim fmaData As Attachment
+        Dim frmNew As Attachment
 
-        fmaData = New Attachment
-        HeroApplication.LoadForm(fmaData, Nothing)
-        CType(fmaData, _Interface.IData).DataSet = PatientsDataSet
+        frmNew = New Attachment
+        HeroApplication.LoadForm(frmNew, Nothing)
+        CType(frmNew, _Interface.IData).DataSet = PatientsDataSet
     End Sub
 
     Private Sub mnuOpenPatient_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -272,11 +272,11 @@ Partial Public Class PatientDemographic
     ''' replaces the form's data.
     ''' </summary>
     Private Sub OpenPatientSub(Optional ByVal blnHealthNoFocus As Boolean = False, Optional ByVal blnChartNoFocus As Boolean = False, Optional ByVal blnPhoneNoFocus As Boolean = False)
-        Dim fmaSearch As FindPatient
+        Dim frmFindPatient As FindPatient
         Dim objTemp As HeroClass.PatientsDataSet
         Dim _Patient As HeroClass.PatientsDataSet.Patient
 
-        fmaSearch = New FindPatient
+        frmFindPatient = New FindPatient
         objTemp = New HeroClass.PatientsDataSet
         ' This set is only a search template of partial rows. The patient row itself is never
         ' added to Patients.
@@ -306,13 +306,13 @@ Partial Public Class PatientDemographic
             _ID.Identifier = RTrim(txtHealthNo.Text)
         End If
 
-        CType(fmaSearch, _Interface.IData).DataSet = objTemp
+        CType(frmFindPatient, _Interface.IData).DataSet = objTemp
         ' The chart and phone flags add no criteria; they only move focus inside the search form.
-        If blnHealthNoFocus = True Then fmaSearch.HealthNoFocus()
-        If blnChartNoFocus = True Then fmaSearch.ChartNoFocus()
-        If blnPhoneNoFocus = True Then fmaSearch.PhoneNoFocus()
+        If blnHealthNoFocus = True Then frmFindPatient.HealthNoFocus()
+        If blnChartNoFocus = True Then frmFindPatient.ChartNoFocus()
+        If blnPhoneNoFocus = True Then frmFindPatient.PhoneNoFocus()
 
-        If fmaSearch.ShowDialog() = DialogResult.OK Then
+        If frmFindPatient.ShowDialog() = DialogResult.OK Then
             ' We have a patientIdentifier
             System.Windows.Forms.Application.DoEvents()
             If HeroApplication.ClosingForm(ParentForm) = False Then
@@ -321,12 +321,12 @@ Partial Public Class PatientDemographic
                 ' is not turned off.
                 HeroApplication.WaitCursor(True)
                 CType(ParentForm, _Interface.IData).Clear()
-                CType(ParentForm, _Interface.IData).DataSet = CType(fmaSearch, _Interface.IData).DataSet
+                CType(ParentForm, _Interface.IData).DataSet = CType(frmFindPatient, _Interface.IData).DataSet
                 HeroApplication.WaitCursor(False)
             End If
         End If
         ' A form shown with ShowDialog is not disposed when it closes, so it is released here.
-        fmaSearch.Dispose()
+        frmFindPatient.Dispose()
     End Sub
 
     Private Sub mnuProvider_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)

@@ -73,11 +73,11 @@ Public Class PatientEncounter
     End Property
 
     Public Overrides Sub NewSource()
-        Dim fmaData As Encounter
+        Dim frmNew As Encounter
 
-        fmaData = New Encounter
-        HeroApplication.LoadForm(fmaData, Nothing)
-        CType(fmaData, _Interface.IData).DataSet = PatientsDataSet
+        frmNew = New Encounter
+        HeroApplication.LoadForm(frmNew, Nothing)
+        CType(frmNew, _Interface.IData).DataSet = PatientsDataSet
     End Sub
 
     ''' <summary>

@@ -94,9 +94,9 @@ Public Class Progress
   ''' </summary>
   Private ReadOnly Property DataSet() As System.Data.DataSet
     Get
-      Dim hsnHistory As HistoryEntriesDataSet.Progress = SelectedHistory
-      If Not hsnHistory Is Nothing Then
-        With hsnHistory
+      Dim objProgress As HistoryEntriesDataSet.Progress = SelectedHistory
+      If Not objProgress Is Nothing Then
+        With objProgress
           Select Case .Type
             ' Each case follows the same pattern: a stub parent row, then a child number row
             ' linked to it that carries ProgressNo.
@@ -227,9 +227,9 @@ Public Class Progress
     Get
       Dim blnDisplayType As Boolean
       Dim blnDisplay As Boolean
-      Dim hsnHistory As HistoryEntriesDataSet.Progress = _
+      Dim objProgress As HistoryEntriesDataSet.Progress = _
           CType(objDataRow, HistoryEntriesDataSet.Progress)
-      Select Case hsnHistory.Type
+      Select Case objProgress.Type
         Case HeroApplication.Types.Appointment
           blnDisplayType = chkAppointment.Checked
 
@@ -256,7 +256,7 @@ Public Class Progress
 
       End Select
       blnDisplay = blnDisplayType And _
-        ((mblnAllItem And blnDisplayAllItem) OrElse hsnHistory.Active)
+        ((mblnAllItem And blnDisplayAllItem) OrElse objProgress.Active)
       Return blnDisplay
     End Get
   End Property
@@ -285,10 +285,10 @@ Public Class Progress
       Dim intIndex As Integer
       If Not mobjDataSet Is Nothing Then
         If ctlGrid.Row < RowCount Then
-          For Each hsnHistory As HistoryEntriesDataSet.Progress In mobjDataSet.Progresses
-            If Me(hsnHistory) Then
+          For Each objProgress As HistoryEntriesDataSet.Progress In mobjDataSet.Progresses
+            If Me(objProgress) Then
               If intIndex = ctlGrid.Row Then
-                Return hsnHistory
+                Return objProgress
               Else
                 intIndex += 1
               End If
@@ -316,9 +316,9 @@ Public Class Progress
   ''' </summary>
   Private ReadOnly Property RowCount() As Integer
     Get
-      Dim hsnHistory As HistoryEntriesDataSet.Progress
-      For Each hsnHistory In mobjDataSet.Progresses
-        If Me(hsnHistory) Then RowCount += 1
+      Dim objProgress As HistoryEntriesDataSet.Progress
+      For Each objProgress In mobjDataSet.Progresses
+        If Me(objProgress) Then RowCount += 1
       Next
     End Get
   End Property
@@ -539,7 +539,7 @@ Public Class Progress
   ''' </summary>
   Private Sub ctlGrid_DataLoad() Handles ctlGrid.DataLoad
     Dim intIndex As Integer
-    Dim hsnHistory As HistoryEntriesDataSet.Progress
+    Dim objProgress As HistoryEntriesDataSet.Progress
     ' Relations are taken by position: 0 gives provider names, 1 the editing user, 2 the domain.
     ' Reordering the relations in CdsDataSet would fill the wrong columns.
     Dim drrDate As System.Data.DataRelation = mobjDataSet.Progresses.ChildRelations(0)
@@ -550,15 +550,15 @@ Public Class Progress
     Dim drDomain As HistoryEntriesDataSet.ProgressDomain
     Dim strTag As String
     Dim strType As String
-    For Each hsnHistory In mobjDataSet.Progresses
-      If Me(hsnHistory) Then
+    For Each objProgress In mobjDataSet.Progresses
+      If Me(objProgress) Then
         ' The row already passed the filter, so this check with all-items mode ignored only
         ' picks the active or inactive colour.
-        strTag = CStr(IIf(Me(hsnHistory, False), "PROGRESS-ACT", "PROGRESS-INACT"))
+        strTag = CStr(IIf(Me(objProgress, False), "PROGRESS-ACT", "PROGRESS-INACT"))
         ctlGrid.Color("Internal$" & strTag, HeroApplication.Color(strTag))
 
-        ctlGrid(intIndex, ColumnIndex.ProgressDate) = hsnHistory.ProgressDate
-        Select Case hsnHistory.Type
+        ctlGrid(intIndex, ColumnIndex.ProgressDate) = objProgress.ProgressDate
+        Select Case objProgress.Type
           Case HeroApplication.Types.Appointment
             strType = "Appointment"
           Case HeroApplication.Types.Encounter
@@ -578,17 +578,17 @@ Public Class Progress
         End Select
         ctlGrid(intIndex, ColumnIndex.Type) = strType
         ' If a row has several children, the last one wins.
-        For Each drRoleName In hsnHistory.GetChildRows(drrDate)
+        For Each drRoleName In objProgress.GetChildRows(drrDate)
           ctlGrid(intIndex, ColumnIndex.Role) = drRoleName.LastName & ", " & drRoleName.FirstName
         Next
-        ctlGrid(intIndex, ColumnIndex.EditDate) = hsnHistory.EditDate
+        ctlGrid(intIndex, ColumnIndex.EditDate) = objProgress.EditDate
         ' The same value goes in both columns; the Date and Time column types decide which part
         ' shows.
-        ctlGrid(intIndex, ColumnIndex.EditTime) = hsnHistory.EditDate
-        For Each drUser In hsnHistory.GetChildRows(drrEdit)
+        ctlGrid(intIndex, ColumnIndex.EditTime) = objProgress.EditDate
+        For Each drUser In objProgress.GetChildRows(drrEdit)
           ctlGrid(intIndex, ColumnIndex.User) = drUser.Code
         Next
-        For Each drDomain In hsnHistory.GetChildRows(drrDomain)
+        For Each drDomain In objProgress.GetChildRows(drrDomain)
           ctlGrid(intIndex, ColumnIndex.Domain) = drDomain.Code
         Next
         ctlGrid.RePaintRow(intIndex)

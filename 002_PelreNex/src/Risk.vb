@@ -123,14 +123,14 @@ Public Class Risk
         Dim objRiskType As HeroClass.CdsDataSet.RiskType
         Dim objRiskUser As HeroClass.CdsDataSet.RiskUser
         Dim objRiskDomain As HeroClass.CdsDataSet.RiskDomain
-        Dim objDateDifferent As Date
+        Dim dtmDate As Date
         Dim intSequence As Integer
         Dim intDatePart As Integer
         Dim intRow As Integer
         Dim blnFound As Boolean
         Dim blnChanged As Boolean
         Dim blnSequence As Boolean
-        Dim tblParentRelation As DataRelation
+        Dim objRiskTypeRelation As DataRelation
 
         ' Runs at most twice. The first pass writes grid values back. A second pass runs only when
         ' rows were moved, and it also writes SequenceNo. Risks added in the first pass are
@@ -142,7 +142,7 @@ Public Class Risk
 
                 intSequence = 1
 
-                tblParentRelation = .Risks.ChildRelations(0)
+                objRiskTypeRelation = .Risks.ChildRelations(0)
 
                 For Each objRisk In .Risks
                     ' Every risk the grid currently shows is marked deleted for now. Rows still in
@@ -158,7 +158,7 @@ Public Class Risk
                             ' A risk matches on begin date and risk type code; the date part is
                             ' not compared.
                             If objRisk.BegDate = CDate(ctlGrid.GetItem(intRow, ColumnIndex.BegDate, intDatePart)) Then
-                                For Each objRiskType In objRisk.GetChildRows(tblParentRelation)
+                                For Each objRiskType In objRisk.GetChildRows(objRiskTypeRelation)
                                     blnFound = (objRiskType.Code = CStr(ctlGrid(intRow, ColumnIndex.Code, False)))
                                 Next
 
@@ -207,17 +207,17 @@ Public Class Risk
                             .RiskDomains.AddRiskDomain(objRiskDomain)
                         End If
 
-                        objDateDifferent = ctlGrid.GetItem(intRow, ColumnIndex.BegDate, intDatePart)
+                        dtmDate = ctlGrid.GetItem(intRow, ColumnIndex.BegDate, intDatePart)
                         ' Each changed field stamps the current user and domain again; risks with
                         ' no changes keep their earlier stamp.
-                        If (objRisk.BegDate <> objDateDifferent) Or (objRisk.BegDatePart <> intDatePart) Then
-                            objRisk.BegDate = objDateDifferent
+                        If (objRisk.BegDate <> dtmDate) Or (objRisk.BegDatePart <> intDatePart) Then
+                            objRisk.BegDate = dtmDate
                             objRisk.BegDatePart = intDatePart
                             Call LoadDataSetSub(objLoadDataSet, objRisk)
                         End If
-                        objDateDifferent = ctlGrid.GetItem(intRow, ColumnIndex.EndDate, intDatePart)
-                        If (objRisk.EndDate <> objDateDifferent) Or (objRisk.EndDatePart <> intDatePart) Then
-                            objRisk.EndDate = objDateDifferent
+                        dtmDate = ctlGrid.GetItem(intRow, ColumnIndex.EndDate, intDatePart)
+                        If (objRisk.EndDate <> dtmDate) Or (objRisk.EndDatePart <> intDatePart) Then
+                            objRisk.EndDate = dtmDate
                             objRisk.EndDatePart = intDatePart
                             Call LoadDataSetSub(objLoadDataSet, objRisk)
                         End If
@@ -237,7 +237,7 @@ Public Class Risk
                         End If
                         intSequence = intSequence + 1
 
-                        For Each objRiskType In objRisk.GetChildRows(tblParentRelation)
+                        For Each objRiskType In objRisk.GetChildRows(objRiskTypeRelation)
                             If objRiskType.Code <> CStr(ctlGrid(intRow, ColumnIndex.Code, False)) Then
                                 objRiskType.Code = ctlGrid(intRow, ColumnIndex.Code, False)
                                 objRiskType.Description = ctlGrid(intRow, ColumnIndex.Description, False)

@@ -450,7 +450,7 @@ Partial Public Class Security
 
 	Private Sub ctlGrid_LookUp(ByVal intRow As Integer, ByVal intCol As Integer, ByVal blnStartEdit As Boolean) Handles ctlGrid.LookUp
 		Dim objFindProvider As FindProvider
-		Dim objProviderDateSet As HeroClass.ProviderDataSet
+		Dim objProviderDataSet As HeroClass.ProviderDataSet
 		Dim objRoleType As HeroClass.ProviderDataSet.RoleType
 
 		Select Case intCol
@@ -463,10 +463,10 @@ Partial Public Class Security
 				' Cancel leaves the role cells as they were. OK without a returned DataSet clears
 				' them.
 				If objFindProvider.ShowDialog(Me) = DialogResult.OK Then
-					objProviderDateSet = CType(CType(objFindProvider, HeroClass._Interface.IData).DataSet, HeroClass.ProviderDataSet)
-					If Not (objProviderDateSet Is Nothing) Then
+					objProviderDataSet = CType(CType(objFindProvider, HeroClass._Interface.IData).DataSet, HeroClass.ProviderDataSet)
+					If Not (objProviderDataSet Is Nothing) Then
 						' When several role types come back, the last one stays in the cells.
-						For Each objRoleType In objProviderDateSet.RoleTypes
+						For Each objRoleType In objProviderDataSet.RoleTypes
 							ctlGrid.Item(intRow, ColumnIndex.RoleType, False) = objRoleType.Code
 							ctlGrid.Item(intRow, ColumnIndex.RoleTypeDescription, False) = objRoleType.Description
 						Next
@@ -534,23 +534,23 @@ Partial Public Class Security
 		'----------------------------------------------------------------
 		If Not (mobjDataSet Is Nothing) Then
 
-			Dim objProviderDateSet As HeroClass.ProviderDataSet
+			Dim objProviderDataSet As HeroClass.ProviderDataSet
 			Dim objProvider As HeroClass.ProviderDataSet.Provider
 			Dim objSecurity As HeroClass.ProviderDataSet.Security
-			Dim objBoolean As Boolean
+			Dim blnRoleTypeMatch As Boolean
 			Dim intCount As Integer
 
 			' Throws if objDataSet is not a ProviderDataSet.
-			objProviderDateSet = CType(objDataSet, HeroClass.ProviderDataSet)
-			If objProviderDateSet.Providers.Count = 0 Then
+			objProviderDataSet = CType(objDataSet, HeroClass.ProviderDataSet)
+			If objProviderDataSet.Providers.Count = 0 Then
 				Exit Sub
 			End If
-			objProvider = objProviderDateSet.Providers(0)
+			objProvider = objProviderDataSet.Providers(0)
 
 			' Every record is first flagged through its Deleted column. Only records matched to a
 			' valid grid row below are cleared again. A record removed from the grid, or left
 			' without a user, stays flagged. The rows are not removed from the table.
-			For Each objSecurity In objProviderDateSet.Securities
+			For Each objSecurity In objProviderDataSet.Securities
 				objSecurity.Deleted = True
 			Next
 
@@ -573,7 +573,7 @@ Partial Public Class Security
 			Dim objSecurityUser As HeroClass.ProviderDataSet.SecurityUser
 			Dim strProviderRoleType As String
 
-			With objProviderDateSet.Securities
+			With objProviderDataSet.Securities
 				' The relation indexes must match the ones used in ctlGrid_DataLoad.
 				objDataRelationRoleType = .ChildRelations(0)
 				objDataRelationUser = .ChildRelations(1)
@@ -610,8 +610,8 @@ Partial Public Class Security
 				' A grid row matches a record only when both the user code and the role code are
 				' equal.
 				If ValidRow(intCount) Then
-					objBoolean = False
-					For Each objSecurity In objProviderDateSet.Securities
+					blnRoleTypeMatch = False
+					For Each objSecurity In objProviderDataSet.Securities
 						For Each objSecurityUser In objSecurity.GetChildRows(objDataRelationUser)
 							If (CStr(ctlGrid.Item(intCount, ColumnIndex.User, False)) = objSecurityUser.Code) Then
 								' A record without a role type child compares as "". VB compares a
@@ -625,94 +625,94 @@ Partial Public Class Security
 								Next
 								' After the Exit For statements, objSecurity still holds the
 								' matched record. The branch below depends on that.
-								objBoolean = (CStr(ctlGrid.Item(intCount, ColumnIndex.RoleType, False)) = strProviderRoleType)
-								If (objBoolean) Then
+								blnRoleTypeMatch = (CStr(ctlGrid.Item(intCount, ColumnIndex.RoleType, False)) = strProviderRoleType)
+								If (blnRoleTypeMatch) Then
 									Exit For
 								End If
 							End If
 						Next
-						If (objBoolean) Then
+						If (blnRoleTypeMatch) Then
 							Exit For
 						End If
 					Next
 					' When two grid rows share a user and role, both match the same record. Only
 					' one record is saved, holding the later row's values.
-					If (objBoolean) Then
+					If (blnRoleTypeMatch) Then
 						objSecurity.Deleted = False
 					Else
 						' A new record gets one child row for the user and one for each module,
 						' but no role type child. That child is added below only when the role
 						' cell is filled.
-						objSecurity = objProviderDateSet.Securities.NewSecurity()
+						objSecurity = objProviderDataSet.Securities.NewSecurity()
 						objSecurity.SetParentRow(objProvider)
-						objProviderDateSet.Securities.AddSecurity(objSecurity)
+						objProviderDataSet.Securities.AddSecurity(objSecurity)
 
 						' AddDate is set only for new records. Matched records keep theirs.
 						objSecurity.AddDate = Now
 
-						objSecurityUser = objProviderDateSet.SecurityUsers.NewSecurityUser()
+						objSecurityUser = objProviderDataSet.SecurityUsers.NewSecurityUser()
 						objSecurityUser.SetParentRow(objSecurity)
-						objProviderDateSet.SecurityUsers.AddSecurityUser(objSecurityUser)
+						objProviderDataSet.SecurityUsers.AddSecurityUser(objSecurityUser)
 
-						objAccessProvider = objProviderDateSet.AccessProviders.NewAccessProvider()
+						objAccessProvider = objProviderDataSet.AccessProviders.NewAccessProvider()
 						objAccessProvider.SetParentRow(objSecurity)
-						objProviderDateSet.AccessProviders.AddAccessProvider(objAccessProvider)
+						objProviderDataSet.AccessProviders.AddAccessProvider(objAccessProvider)
 
-						objAccessSecurity = objProviderDateSet.AccessSecurities.NewAccessSecurity()
+						objAccessSecurity = objProviderDataSet.AccessSecurities.NewAccessSecurity()
 						objAccessSecurity.SetParentRow(objSecurity)
-						objProviderDateSet.AccessSecurities.AddAccessSecurity(objAccessSecurity)
+						objProviderDataSet.AccessSecurities.AddAccessSecurity(objAccessSecurity)
 
-						objAccessDemographic = objProviderDateSet.AccessDemographics.NewAccessDemographic()
+						objAccessDemographic = objProviderDataSet.AccessDemographics.NewAccessDemographic()
 						objAccessDemographic.SetParentRow(objSecurity)
-						objProviderDateSet.AccessDemographics.AddAccessDemographic(objAccessDemographic)
+						objProviderDataSet.AccessDemographics.AddAccessDemographic(objAccessDemographic)
 
-						objAccessRoster = objProviderDateSet.AccessRosters.NewAccessRoster()
+						objAccessRoster = objProviderDataSet.AccessRosters.NewAccessRoster()
 						objAccessRoster.SetParentRow(objSecurity)
-						objProviderDateSet.AccessRosters.AddAccessRoster(objAccessRoster)
+						objProviderDataSet.AccessRosters.AddAccessRoster(objAccessRoster)
 
-						objAccessCds = objProviderDateSet.AccessCdses.NewAccessCds()
+						objAccessCds = objProviderDataSet.AccessCdses.NewAccessCds()
 						objAccessCds.SetParentRow(objSecurity)
-						objProviderDateSet.AccessCdses.AddAccessCds(objAccessCds)
+						objProviderDataSet.AccessCdses.AddAccessCds(objAccessCds)
 
-						objAccessBilling = objProviderDateSet.AccessBillings.NewAccessBilling()
+						objAccessBilling = objProviderDataSet.AccessBillings.NewAccessBilling()
 						objAccessBilling.SetParentRow(objSecurity)
-						objProviderDateSet.AccessBillings.AddAccessBilling(objAccessBilling)
+						objProviderDataSet.AccessBillings.AddAccessBilling(objAccessBilling)
 
-						objAccessAppointment = objProviderDateSet.AccessAppointments.NewAccessAppointment()
+						objAccessAppointment = objProviderDataSet.AccessAppointments.NewAccessAppointment()
 						objAccessAppointment.SetParentRow(objSecurity)
-						objProviderDateSet.AccessAppointments.AddAccessAppointment(objAccessAppointment)
+						objProviderDataSet.AccessAppointments.AddAccessAppointment(objAccessAppointment)
 
-						objAccessRx = objProviderDateSet.AccessRxs.NewAccessRx()
+						objAccessRx = objProviderDataSet.AccessRxs.NewAccessRx()
 						objAccessRx.SetParentRow(objSecurity)
-						objProviderDateSet.AccessRxs.AddAccessRx(objAccessRx)
+						objProviderDataSet.AccessRxs.AddAccessRx(objAccessRx)
 
-						objAccessLab = objProviderDateSet.AccessLabs.NewAccessLab()
+						objAccessLab = objProviderDataSet.AccessLabs.NewAccessLab()
 						objAccessLab.SetParentRow(objSecurity)
-						objProviderDateSet.AccessLabs.AddAccessLab(objAccessLab)
+						objProviderDataSet.AccessLabs.AddAccessLab(objAccessLab)
 
-						objAccessTask = objProviderDateSet.AccessTasks.NewAccessTask()
+						objAccessTask = objProviderDataSet.AccessTasks.NewAccessTask()
 						objAccessTask.SetParentRow(objSecurity)
-						objProviderDateSet.AccessTasks.AddAccessTask(objAccessTask)
+						objProviderDataSet.AccessTasks.AddAccessTask(objAccessTask)
 
-						objAccessEncounter = objProviderDateSet.AccessEncounters.NewAccessEncounter()
+						objAccessEncounter = objProviderDataSet.AccessEncounters.NewAccessEncounter()
 						objAccessEncounter.SetParentRow(objSecurity)
-						objProviderDateSet.AccessEncounters.AddAccessEncounter(objAccessEncounter)
+						objProviderDataSet.AccessEncounters.AddAccessEncounter(objAccessEncounter)
 
-						objAccessReferral = objProviderDateSet.AccessReferrals.NewAccessReferral()
+						objAccessReferral = objProviderDataSet.AccessReferrals.NewAccessReferral()
 						objAccessReferral.SetParentRow(objSecurity)
-						objProviderDateSet.AccessReferrals.AddAccessReferral(objAccessReferral)
+						objProviderDataSet.AccessReferrals.AddAccessReferral(objAccessReferral)
 
-						objAccessRecall = objProviderDateSet.AccessRecalls.NewAccessRecall()
+						objAccessRecall = objProviderDataSet.AccessRecalls.NewAccessRecall()
 						objAccessRecall.SetParentRow(objSecurity)
-						objProviderDateSet.AccessRecalls.AddAccessRecall(objAccessRecall)
+						objProviderDataSet.AccessRecalls.AddAccessRecall(objAccessRecall)
 
 					End If
 					' GetUpperBound(0) is -1 for an empty child array. A matched record already
 					' has the grid's role, so this adds a role type only to new records.
 					If Len(CStr(ctlGrid.Item(intCount, ColumnIndex.RoleType, False))) <> 0 And objSecurity.GetChildRows(objDataRelationRoleType).GetUpperBound(0) < 0 Then
-						objSecurityRoleType = objProviderDateSet.SecurityRoleTypes.NewSecurityRoleType()
+						objSecurityRoleType = objProviderDataSet.SecurityRoleTypes.NewSecurityRoleType()
 						objSecurityRoleType.SetParentRow(objSecurity)
-						objProviderDateSet.SecurityRoleTypes.AddSecurityRoleType(objSecurityRoleType)
+						objProviderDataSet.SecurityRoleTypes.AddSecurityRoleType(objSecurityRoleType)
 					End If
 
 					For Each objSecurityRoleType In objSecurity.GetChildRows(objDataRelationRoleType)

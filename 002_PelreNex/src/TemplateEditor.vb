@@ -475,30 +475,30 @@ Partial Public Class TemplateEditor
 
             Dim intSave As Integer
             Dim intLength As Integer
-            Dim catFont As Font
-            Dim booFont As Font
-            Dim catPriorFont As Font
+            Dim fntBox As Font
+            Dim fntAfter As Font
+            Dim fntPrior As Font
 
             intSave = Me.SelectionStart
             intLength = SelectionLength
             SelectionLength = 0
 
-            catPriorFont = SelectionFont
+            fntPrior = SelectionFont
             Me.SelectionStart += 1
-            catFont = SelectionFont
+            fntBox = SelectionFont
             Me.SelectionStart += 1
-            booFont = SelectionFont
+            fntAfter = SelectionFont
 
             Me.SelectionStart = intSave
             ' Select the single character at the caret so that the cut and paste replace it in
             ' place.
             SelectionLength = 1
 
-            If catPriorFont.FontFamily.Name <> "Lucida Console" And catFont.FontFamily.Name = "Lucida Console" And booFont.FontFamily.Name <> "Lucida Console" Then
+            If fntPrior.FontFamily.Name <> "Lucida Console" And fntBox.FontFamily.Name = "Lucida Console" And fntAfter.FontFamily.Name <> "Lucida Console" Then
                 ' boolean logic N-Y-N
                 Dim catData As String = IIf(SelectedText = SymbolTrue, SymbolFalse, SymbolTrue)
                 DoCut()
-                PasteData(Me, catData, , catFont)
+                PasteData(Me, catData, , fntBox)
                 DoBoolean = True
             End If
 
