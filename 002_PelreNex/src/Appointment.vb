@@ -1107,7 +1107,7 @@ Partial Public Class Appointment
     ''' <summary>
     ''' Holds only the appointment number. For an unsaved record it has no rows.
     ''' </summary>
-    Private ReadOnly Property DataSet1() As System.Data.DataSet Implements _Interface.IDatas.DataSet
+    Private ReadOnly Property IDatas_DataSet() As System.Data.DataSet Implements _Interface.IDatas.DataSet
         Get
             Dim objDataSet As New HeroClass.AppointmentsDataSet
             Dim objAppointment As HeroClass.AppointmentsDataSet.Appointment
@@ -1219,7 +1219,7 @@ Partial Public Class Appointment
     ''' one and set ModifyRead on it.
     ''' </summary>
     Private Function FetchData(ByVal objDataRow As System.Data.DataRow, ByVal intViewIndex As Integer, ByVal intOperation As Integer, ByVal dtmBegDate As Date, ByVal dtmEndDate As Date, ByVal strFilter As String) As System.Data.DataSet Implements _Interface.IRecord.FetchData
-        Dim objAppointments As HeroClass.AppointmentsDataSet = CType(Me.DataSet1, HeroClass.AppointmentsDataSet)
+        Dim objAppointments As HeroClass.AppointmentsDataSet = CType(Me.IDatas_DataSet, HeroClass.AppointmentsDataSet)
 
         If Not objDataRow Is Nothing AndAlso Len(CType(objDataRow, HeroClass.ReportsDataSet.Report).Override) <> 0 Then
             Dim objDataSet As System.Data.DataSet
@@ -1246,7 +1246,7 @@ Partial Public Class Appointment
     ''' <summary>
     ''' Printing needs a saved record. The zero date is passed for both date bounds.
     ''' </summary>
-    Private Function Print1(ByVal intPrintType As Integer) As Boolean Implements _Interface.IRecord.Print
+    Private Function IRecord_Print(ByVal intPrintType As Integer) As Boolean Implements _Interface.IRecord.Print
         If Me.mobjDataSet.Appointments.Count <> 0 Then
             Utility.PrintExecute(intPrintType, Me.Name, Me, #12/30/1899#, #12/30/1899#)
         Else
@@ -1314,7 +1314,7 @@ Partial Public Class Appointment
     End Sub
 
     Private Sub Refresh() Implements _Interface.IRecord.Refresh
-        Utility.RefreshExecute(Me.DataSet1, Me)
+        Utility.RefreshExecute(Me.IDatas_DataSet, Me)
     End Sub
 
     ''' <summary>

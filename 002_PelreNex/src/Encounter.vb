@@ -1133,7 +1133,7 @@ Public Class Encounter
         HeroApplication.RefreshTree(Me)
     End Sub
 
-    Private Sub Refresh_Renamed() Implements _Interface.IRecord.Refresh
+    Private Sub IRecord_Refresh() Implements _Interface.IRecord.Refresh
         Utility.RefreshExecute(IData_DataSet, Me)
     End Sub
     Private Sub UnDo() Implements _Interface.IRecord.Undo

@@ -585,7 +585,7 @@ Public Class Family
         End If
     End Sub
 
-    ReadOnly Property IProfile_this(ByVal intViewIndex As Integer) As HeroClass._Interface.IProfile Implements HeroClass._Interface.IProfile.Profile
+    ReadOnly Property IProfile_Profile(ByVal intViewIndex As Integer) As HeroClass._Interface.IProfile Implements HeroClass._Interface.IProfile.Profile
         Get
             Return Nothing
         End Get

@@ -346,11 +346,11 @@ Public Class Referrals
 
     End Sub
 
-    Private Function ZCompare() As Boolean Implements HeroClass._Interface.IRecord.Compare
+    Private Function IRecord_Compare() As Boolean Implements HeroClass._Interface.IRecord.Compare
         Return True
     End Function
 
-    Private Function ZDelete() As Boolean Implements HeroClass._Interface.IRecord.Delete
+    Private Function IRecord_Delete() As Boolean Implements HeroClass._Interface.IRecord.Delete
     End Function
 
     Private Function Description() As String Implements HeroClass._Interface.IRecord.Description
@@ -375,10 +375,10 @@ Public Class Referrals
 
     End Function
 
-    Private Sub ZCopy() Implements HeroClass._Interface.IRecord.Copy
+    Private Sub IRecord_Copy() Implements HeroClass._Interface.IRecord.Copy
     End Sub
 
-    Private Sub ZRefresh() Implements HeroClass._Interface.IRecord.Refresh
+    Private Sub IRecord_Refresh() Implements HeroClass._Interface.IRecord.Refresh
         objTimer.Start()
     End Sub
 
