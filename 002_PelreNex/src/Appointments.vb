@@ -320,7 +320,7 @@ Public Class Appointments
                       For Each objChildRow12 In objParentRow1.GetChildRows(objChildRelation12)
                         ' Or does not short-circuit, so the loops always run to the end. The
                         ' result starts False and can only turn True.
-                        IsCovered = IsCovered Or CBool(objChildRow12.Code <> "REF")
+                        IsCovered = IsCovered Or (objChildRow12.Code <> "REF")
                       Next objChildRow12
                     End If
                   Next objChildRow11
@@ -338,7 +338,7 @@ Public Class Appointments
                   For Each objChildRow13 In objParentRow3.GetChildRows(objChildRelation13)
                     If mobjProviderDataSet.RoleIDs.Item(0).Identifier = objChildRow13.Identifier Then
                       For Each objChildRow14 In objParentRow3.GetChildRows(objChildRelation14)
-                        IsCovered = IsCovered Or CBool(objChildRow14.Code <> "REF")
+                        IsCovered = IsCovered Or (objChildRow14.Code <> "REF")
                       Next objChildRow14
                     End If
                   Next objChildRow13

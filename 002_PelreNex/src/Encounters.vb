@@ -293,7 +293,7 @@ Partial Public Class Encounters
 				' provider. This means an encounter moved away from the provider also
 				' refreshes. The query uses the current filters.
 				If IsCovered(objNewDataSet) Or IsCovered(objOldDataSet) Then
-					Utility.ReadAsyncExecute(New AsyncCallback(AddressOf Me.ProxyCallBack), CType(DataSets.Encounters, Integer), Datas(mobjProviderDataSet, cboStatus.Text, cboType.Text, dtpBegDate.Value, dtpEndDate.Value), CType(DataSets.Encounters, Integer), CType(_Interface.INotifyType.Encounter, Integer), Text)
+					Utility.ReadAsyncExecute(New AsyncCallback(AddressOf Me.ProxyCallBack), DataSets.Encounters, Datas(mobjProviderDataSet, cboStatus.Text, cboType.Text, dtpBegDate.Value, dtpEndDate.Value), DataSets.Encounters, CType(_Interface.INotifyType.Encounter, Integer), Text)
 				End If
 		End Select
 	End Sub
@@ -356,7 +356,7 @@ Partial Public Class Encounters
 		mobjDataSet = Nothing
 		If mobjProviderDataSet IsNot Nothing Then
 			HeroApplication.WaitCursor(True)
-			mobjDataSet = CType(Utility.ReadExecute(False, CType(DataSets.Encounters, Integer), Datas(mobjProviderDataSet, cboStatus.Text, cboType.Text, dtpBegDate.Value, dtpEndDate.Value), CType(DataSets.Encounters, Integer), CType(_Interface.INotifyType.Encounter, Integer), Text, ""), EncountersDataSet)
+			mobjDataSet = CType(Utility.ReadExecute(False, DataSets.Encounters, Datas(mobjProviderDataSet, cboStatus.Text, cboType.Text, dtpBegDate.Value, dtpEndDate.Value), DataSets.Encounters, CType(_Interface.INotifyType.Encounter, Integer), Text, ""), EncountersDataSet)
 			HeroApplication.WaitCursor(False)
 		End If
 		DataLoad()

@@ -793,7 +793,7 @@ Public Class Labs
     Private Sub txt_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtReport.KeyPress
         ' Only character code 3 passes. Every other key is swallowed, so the report can be
         ' copied but not typed into.
-        e.Handled = CBool(Asc(e.KeyChar) <> 3)
+        e.Handled = Asc(e.KeyChar) <> 3
     End Sub
 
     Private Sub txt_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtReport.TextChanged

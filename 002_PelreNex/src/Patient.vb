@@ -1583,7 +1583,7 @@ Public Class Patient
         mobjDataSet = mobjLoadDataSet
         Call New DataProcess().UnClean(mobjDataSet)
         ' A non-empty strMessage after the write is stored as the chart number.
-        If Len(CType(strMessage, String)) Then
+        If Len(strMessage) Then
           blnIsFound = False
           objRelation = mobjDataSet.PatientIDs.ChildRelations(1)
           For Each objPatientID In mobjDataSet.PatientIDs

@@ -716,7 +716,7 @@ Public Class PatientLab
     End Sub
 
     Private Sub splHorizontal_SplitterMoved(ByVal sender As Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles splHorizontal.SplitterMoved
-        RegistryKey.SetValue("GridHeight", CInt(ctlGrid.Height))
+        RegistryKey.SetValue("GridHeight", ctlGrid.Height)
     End Sub
 
     Private Sub ctlGrid_BuildLayout() Handles ctlGrid.BuildLayout

@@ -183,7 +183,7 @@ Public Class Patients
     ''' </summary>
     Private ReadOnly Property Paged() As Boolean
         Get
-            Return CBool(cboStatus.Text = StatusIncomplete Or cboStatus.Text = StatusError Or cboStatus.Text = "Open")
+            Return cboStatus.Text = StatusIncomplete Or cboStatus.Text = StatusError Or cboStatus.Text = "Open"
         End Get
     End Property
 
@@ -243,7 +243,7 @@ Public Class Patients
         End If
         ' A change with no status rows only affects the Incomplete view.
         If CType(objDataSet, CdsDataSet).PatientStatuses.Count = 0 Then
-            Return CBool(cboStatus.Text = StatusIncomplete)
+            Return cboStatus.Text = StatusIncomplete
         End If
 
         ' Only the last status row decides the result outside the Error view, because IsCovered is

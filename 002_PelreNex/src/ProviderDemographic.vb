@@ -563,7 +563,7 @@ Public Class ProviderDemographic
 				objRoleID.SetParentRow(objRole)
 				mobjDataSet.RoleIDs.AddRoleID(objRoleID)
 				objRoleID.Identifier = System.Guid.NewGuid.ToString
-				objRoleID.SubIdentifier = CType("", String)
+				objRoleID.SubIdentifier = ""
 
 				objRoleAssignor = .RoleAssignors.NewRoleAssignor
 				objRoleAssignor.SetParentRow(objRoleID)

@@ -608,7 +608,7 @@ Public Class Recalls
 		Dim objRecallPatientIDType As RecallsDataSet.PatientIDType
 		' This reverses the mapping used in ctlGrid_DataLoad. With 5 recalls, grid row 0 maps to
 		' Recalls(5 - 0 - 1) = Recalls(4). It reads ctlGrid.Row, not the intRow argument.
-		For Each objRecallPatient In mobjDataSet.Recalls(mobjDataSet.Recalls.Count - CInt(ctlGrid.Row) - 1).GetChildRows(objRecallPatientRelation)
+		For Each objRecallPatient In mobjDataSet.Recalls(mobjDataSet.Recalls.Count - ctlGrid.Row - 1).GetChildRows(objRecallPatientRelation)
 			For Each objRecallPatientID In objRecallPatient.GetChildRows(objPatientNameRelation)
 				For Each objRecallPatientIDType In objRecallPatientID.GetChildRows(objPatientPatientIDRelation)
                     ' Only an ID typed LocalGuid is passed. Without one, Identifier is left unset.

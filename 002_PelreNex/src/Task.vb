@@ -649,7 +649,7 @@ Public Class Task
                 blnFound = False
                 Dim objAudioItemRow As HeroClass.TaskDataSet.AudioItem
                 For Each objAudioItemRow In objReadDataSet.AudioItems
-                    blnFound = CBool(objAudioItemRow.AudioItemNo = intAudioItemNo)
+                    blnFound = (objAudioItemRow.AudioItemNo = intAudioItemNo)
                     If blnFound Then Exit For
                 Next
                 If blnFound Then

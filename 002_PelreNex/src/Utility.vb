@@ -1382,7 +1382,7 @@ Friend Module Utility
                         If Not blnNoError AndAlso MsgBoxResult.Yes <> MsgBox( _
                           "WARNING: " & objHeroMessage1.RetWarning & ".  Accept anyway?", _
                         MsgBoxStyle.Question Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, _
-                        CType(frmMain, Form).Text) Then _
+                        frmMain.Text) Then _
                             blnExit = True Else blnExit = False
                         Application.DoEvents()
                     End If
@@ -1407,7 +1407,7 @@ Friend Module Utility
                     ' blnNoError silences the RecordExist and Validation messages, but not the
                     ' DuplicateRecord question or other errors.
                     If Not blnNoError AndAlso MsgBoxResult.Yes = MsgBox("NEW FAILED: Record with same identifier already exists. Find record?", _
-                        MsgBoxStyle.Question Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, CType(frmMain, Form).Text) Then
+                        MsgBoxStyle.Question Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, frmMain.Text) Then
                         ' The load set has its utility columns removed before the find form
                         ' receives it.
                         objDataProcess.UnClean(objLoadDataSet)
@@ -1416,7 +1416,7 @@ Friend Module Utility
                 Case HeroException.ErrorEnum.DuplicateRecord
                     Select Case MsgBox("NEW FAILED: Similar record(s) exist. Find record(s)?", _
                         MsgBoxStyle.Question Or MsgBoxStyle.YesNoCancel Or _
-                        MsgBoxStyle.Critical, CType(frmMain, Form).Text)
+                        MsgBoxStyle.Critical, frmMain.Text)
                         Case MsgBoxResult.Yes
                             Find(objLoadDataSet, frmMain, frmFind)
                         Case MsgBoxResult.No
@@ -1424,18 +1424,18 @@ Friend Module Utility
                             ' on the main form. A following WriteExecute that gets this flag
                             ' with an empty dataset then sends an Insert.
                             If MsgBoxResult.Yes = MsgBox("WARNING: About to create a possible duplicate record. Continue?", _
-                                MsgBoxStyle.Question Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, CType(frmMain, Form).Text) Then _
+                                MsgBoxStyle.Question Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, frmMain.Text) Then _
                                 blnOverRide = True : CType(frmMain, _Interface.IRecord).Save()
                     End Select
                 Case HeroException.ErrorEnum.Validation
-                    If Not blnNoError Then MsgBox(objException.Message, MsgBoxStyle.Exclamation, CType(frmMain, Form).Text)
+                    If Not blnNoError Then MsgBox(objException.Message, MsgBoxStyle.Exclamation, frmMain.Text)
                 Case Else
-                    MsgBox(objException.Message, MsgBoxStyle.Critical, CType(frmMain, Form).Text)
+                    MsgBox(objException.Message, MsgBoxStyle.Critical, frmMain.Text)
             End Select
         Catch objException As Exception
 
             ' catch all other exceptions in deployment, since they should not happen
-            MsgBox(objException.Message, MsgBoxStyle.Critical, CType(frmMain, Form).Text)
+            MsgBox(objException.Message, MsgBoxStyle.Critical, frmMain.Text)
         Finally
             ' frmFind is disposed on every path, success included, so a caller cannot show it
             ' again after this call.
