@@ -39,10 +39,7 @@ Partial Public Class Bill
 
     Private ReadOnly Property RegistryKeyLocalMachine() As RegistryKey
         Get
-            Dim objRegistryKey As RegistryKey
-
-            objRegistryKey = Registry.LocalMachine.OpenSubKey("Software\Soldevo\HEROCMS\")
-            Return objRegistryKey
+            Return Registry.LocalMachine.OpenSubKey("Software\Soldevo\HEROCMS\")
         End Get
     End Property
 

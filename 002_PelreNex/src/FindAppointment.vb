@@ -20,8 +20,7 @@ Public Class FindAppointment
 
     Private ReadOnly Property RegistryKeyLocalMachine() As RegistryKey
         Get
-            Dim objKey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Soldevo\HEROCMS\")
-            Return objKey
+            Return Registry.LocalMachine.OpenSubKey("Software\Soldevo\HEROCMS\")
         End Get
     End Property
 

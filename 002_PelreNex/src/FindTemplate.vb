@@ -21,15 +21,11 @@ Public Class FindTemplate
     Private ReadOnly Property Filter(ByVal objRow As DataRow) As Boolean
         Get
 
-            Dim blnMatch As Boolean
-
             With CType(objRow, HeroClass.TemplateDataSet.Template)
-                blnMatch = _
+                Return _
                     (HeroApplication.Match(.Code, txtName.Text) And _
                      HeroApplication.Match(.Description, txtDescription.Text))
             End With 'objRow
-
-            Return blnMatch
 
         End Get
     End Property 'Filter

@@ -56,19 +56,17 @@ Public Class PatientEncounter
     End Sub
 
     ''' <summary>
-    ''' Always False, since blnRetVal is never assigned. HasOpenCode below works the same way.
+    ''' Always False. HasOpenCode below works the same way.
     ''' </summary>
     Public Overrides ReadOnly Property HasNewCode() As Boolean
         Get
-            Dim blnRetVal As Boolean
-            Return blnRetVal
+            Return False
         End Get
     End Property
 
     Public Overrides ReadOnly Property HasOpenCode() As Boolean
         Get
-            Dim blnRetVal As Boolean
-            Return blnRetVal
+            Return False
         End Get
     End Property
 

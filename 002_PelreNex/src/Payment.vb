@@ -42,21 +42,15 @@ Public Class Payment
 
     Private ReadOnly Property RegistryKey() As Microsoft.Win32.RegistryKey
         Get
-            Dim objRegistryKey As Microsoft.Win32.RegistryKey
-
             ' The key is created when absent and is separate for each user and each form name.
-            objRegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\FormLayout\" & HeroClass.Proxy.User & "\" & Name)
-            Return objRegistryKey
+            Return Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\FormLayout\" & HeroClass.Proxy.User & "\" & Name)
         End Get
     End Property
 
     Private ReadOnly Property RegistryKeyLocalMachine() As Microsoft.Win32.RegistryKey
         Get
-            Dim objRegistryKey As Microsoft.Win32.RegistryKey
-
             ' Read-only. It supplies SiteNo for new payment, role and invoice sites.
-            objRegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Soldevo\HEROCMS\")
-            Return objRegistryKey
+            Return Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Soldevo\HEROCMS\")
         End Get
     End Property
 

@@ -226,7 +226,6 @@ Public Class Progress
   Default Friend ReadOnly Property DisplayRow(objDataRow As System.Data.DataRow, Optional ByVal blnDisplayAllItem As Boolean = True) As Boolean
     Get
       Dim blnDisplayType As Boolean
-      Dim blnDisplay As Boolean
       Dim objProgress As HistoryEntriesDataSet.Progress = _
           CType(objDataRow, HistoryEntriesDataSet.Progress)
       Select Case objProgress.Type
@@ -255,9 +254,8 @@ Public Class Progress
           blnDisplayType = chkAttachment.Checked
 
       End Select
-      blnDisplay = blnDisplayType And _
+      Return blnDisplayType And _
         ((mblnAllItem And blnDisplayAllItem) OrElse objProgress.Active)
-      Return blnDisplay
     End Get
   End Property
 

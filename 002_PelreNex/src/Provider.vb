@@ -32,11 +32,8 @@ Public Class Provider
 
     Private ReadOnly Property RegistryKeyLocalMachine() As Microsoft.Win32.RegistryKey
         Get
-            Dim objReg As Microsoft.Win32.RegistryKey
             ' OpenSubKey opens the key read-only and returns Nothing when it does not exist.
-            objReg = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Soldevo\HEROCMS\")
-
-            Return objReg
+            Return Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Soldevo\HEROCMS\")
         End Get
     End Property
 

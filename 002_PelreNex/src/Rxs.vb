@@ -83,10 +83,7 @@ Partial Public Class Rxs
 
     Private Shared ReadOnly Property RegistryKeyLocalMachine() As Microsoft.Win32.RegistryKey
         Get
-            Dim objRegistryKey As Microsoft.Win32.RegistryKey
-
-            objRegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Soldevo\HEROCMS\")
-            Return objRegistryKey
+            Return Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Soldevo\HEROCMS\")
         End Get
     End Property
 

@@ -96,8 +96,7 @@ Public Class Tasks
     End Sub
 
     Private Function IsCovered(ByVal objDataSet As DataSet) As Boolean
-        Dim blnIsCovered As Boolean = True
-        Return blnIsCovered
+        Return True
     End Function
 
     Private Delegate Sub ProxyInvoke(ByVal objAsyncResult As IAsyncResult)
