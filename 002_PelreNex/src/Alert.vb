@@ -38,7 +38,7 @@ Public Class Alert : Inherits CdsBase : Implements HeroClass._Interface.IData, H
                 HeroApplication.WaitCursor(True)
             End If
 
-            mobjDataSet = CType(CType(Me.ParentForm, HeroClass._Interface.IRecord).FetchData(Nothing, 13, intOperation, #12/30/1899#, #12/30/1899#, ""), HeroClass.CdsDataSet)
+            mobjDataSet = CType(CType(Me.ParentForm, HeroClass._Interface.IRecord).FetchData(Nothing, FormPatientIndex.AlertView, intOperation, #12/30/1899#, #12/30/1899#, ""), HeroClass.CdsDataSet)
 
             If intOperation = 19 Then
                 HeroApplication.WaitCursor(False)
@@ -61,7 +61,7 @@ Public Class Alert : Inherits CdsBase : Implements HeroClass._Interface.IData, H
         End Get
     End Property
     Public Overrides Sub ViewChange()
-        mobjDataSet = CType(CType(Me.ParentForm, HeroClass._Interface.IRecord).FetchData(Nothing, 13, 20, #12/30/1899#, #12/30/1899#, ""), HeroClass.CdsDataSet)
+        mobjDataSet = CType(CType(Me.ParentForm, HeroClass._Interface.IRecord).FetchData(Nothing, FormPatientIndex.AlertView, 20, #12/30/1899#, #12/30/1899#, ""), HeroClass.CdsDataSet)
 
         Me.IProfile_LoadDataSet(mobjDataSet, False)
         ' The grid is written back before the filter flips. That way the delete marking at the
@@ -197,9 +197,8 @@ Public Class Alert : Inherits CdsBase : Implements HeroClass._Interface.IData, H
 
                 For intIndex1 = 0 To adrTypes.Length - 1
                     objDataRecord = CType(adrTypes(intIndex1), HeroClass.CdsDataSet.AlertType)
-                    ' The literals 0 and 1 are ColumnIndex.Code and ColumnIndex.Description.
-                    objDataRecord.Code = ctlGrid.Item(intIndex, 0)
-                    objDataRecord.Description = ctlGrid.Item(intIndex, 1)
+                    objDataRecord.Code = ctlGrid.Item(intIndex, ColumnIndex.Code)
+                    objDataRecord.Description = ctlGrid.Item(intIndex, ColumnIndex.Description)
                     objDataRecord.CodeTable = "ALERT"
                 Next intIndex1
 

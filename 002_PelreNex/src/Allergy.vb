@@ -51,7 +51,7 @@ Partial Public Class Allergy : Inherits CdsBase : Implements HeroClass._Interfac
 
             ' The fetched data is copied, so edits in the grid do not touch the data set the
             ' parent form returned.
-            mobjDataSet = CType(CType(Me.ParentForm, HeroClass._Interface.IRecord).FetchData(Nothing, 11, intOperation, #1/1/1900#, #1/1/1900#, "").Copy, HeroClass.CdsDataSet)
+            mobjDataSet = CType(CType(Me.ParentForm, HeroClass._Interface.IRecord).FetchData(Nothing, FormPatientIndex.AllergyView, intOperation, #1/1/1900#, #1/1/1900#, "").Copy, HeroClass.CdsDataSet)
 
             If (intOperation = 19) Then
                 HeroApplication.WaitCursor(False)

@@ -148,9 +148,9 @@ Partial Public Class Appointment
             Dim objHeroMessage As New HeroClass.HeroMessage
 
             objHeroMessage.Data = New System.Xml.XmlDataDocument(Me.mobjPatientDataSet.Copy)
-            objHeroMessage.InDataSet = 1001
-            objHeroMessage.RetDataSet = 2006
-            objHeroMessage.Operation = 19
+            objHeroMessage.InDataSet = HeroClass.HeroMessage.DataSetName.PatientDataSet
+            objHeroMessage.RetDataSet = HeroClass.HeroMessage.DataSetName.DefaultPatientDataSet
+            objHeroMessage.Operation = HeroClass.HeroMessage.OperationTypes.Read
 
             Dim objProxy As New HeroClass.Proxy
 

@@ -374,7 +374,7 @@ Public Class Attachment
                 objImage = objData
 
                 mintImageWidth = objImage.Width
-                intWidth = 425
+                intWidth = DefaultImageWidth
 
                 If Not (RegistryKey.GetValue(mintImageWidth) Is Nothing) Then intWidth = RegistryKey.GetValue(mintImageWidth)
 

@@ -34,7 +34,7 @@ Public Class AttachmentView
                 objImage = CType(objData, Image)
 
                 mintImageWidth = objImage.Width
-                intPicWidth = 425
+                intPicWidth = DefaultImageWidth
 
                 ' Zoom is remembered under the image's own pixel width, so every image with the
                 ' same source width shares one zoom. 425 is the default width.

@@ -635,7 +635,7 @@ Public Class Attachments
            DirectCast(AttachmentView, _Interface.IData).DataSet = AttachmentsDataSet
        End Sub
        Private Sub ctlGrid_SortData(ByRef intSortData As Integer) Handles ctlGrid.SortData
-           intSortData = -1000
+           intSortData = NoSort
        End Sub
        '============================================
        ' INotify Interface

@@ -314,7 +314,7 @@ Partial Public Class Bill
         End If
         objDataSet = mobjDataSet
         ' When the write fails, nothing below runs and the function returns False by default.
-        If WriteExecute(15, mobjLoadDataSet, Me, Nothing, objDataSet, mblnOverRide, strInvoiceNo, 0, False, 0, Nothing, False) Then
+        If WriteExecute(DataSetType.Invoice, mobjLoadDataSet, Me, Nothing, objDataSet, mblnOverRide, strInvoiceNo, 0, False, 0, Nothing, False) Then
             If Not (mobjAppointmentsDataSet Is Nothing) Then
                 DayView.CloseAppointment(mobjProviderDataSet, mobjAppointmentsDataSet, mobjAppointment, mobjAppointments, objDataSet)
             End If

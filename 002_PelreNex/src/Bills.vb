@@ -368,7 +368,7 @@ Public Class Bills
     HeroApplication.WaitCursor(True)
     ' Lets the wait cursor paint before the blocking write.
     Application.DoEvents()
-    Utility.WriteExecute(15, objInvoiceDataSet, Me, Nothing, objInvoiceDataSet, False, Nothing, 14, False, 0, Nothing, False)
+    Utility.WriteExecute(DataSetType.Invoice, objInvoiceDataSet, Me, Nothing, objInvoiceDataSet, False, Nothing, OperationEnum.Insert, False, 0, Nothing, False)
     HeroApplication.WaitCursor(False)
   End Sub
 
@@ -686,7 +686,7 @@ Public Class Bills
 
   Private Sub ctlGrid_SortData(ByRef intSortData As Integer) Handles ctlGrid.SortData
 
-    intSortData = -1000
+    intSortData = NoSort
   End Sub
 
   Private Sub INotify_Notify(ByVal intNotifyType As Integer, ByVal objNewDataSet As DataSet, ByVal objOldDataSet As DataSet) Implements _Interface.INotify.Notify

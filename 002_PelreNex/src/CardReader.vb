@@ -95,7 +95,7 @@ Public Class CardReader
 				With Now.Subtract(mdtmEndReadTime)
 					' For example, 2 s 300 ms gives 300 + 2000 = 2300, which is inside the 2500 ms
 					' window.
-					InGobble = (.Milliseconds + 1000 * .Seconds + 60000 * .Minutes) < 2500
+					InGobble = (.Milliseconds + 1000 * .Seconds + 60000 * .Minutes) < CardReadGobbleTime
 				End With
 			Else
 				InGobble = False

@@ -57,7 +57,7 @@ Public Class Contact
     Public Sub Activate(Optional ByVal intOperation As Integer = 19)
         If mobjDataSet Is Nothing Then
             If intOperation = 19 Then HeroApplication.WaitCursor(True)
-            mobjDataSet = CType(CType(ParentForm, _Interface.IRecord).FetchData(Nothing, 1, intOperation, #12/30/1899#, #12/30/1899#, ""), CdsDataSet)
+            mobjDataSet = CType(CType(ParentForm, _Interface.IRecord).FetchData(Nothing, FormPatientIndex.ContactView, intOperation, #12/30/1899#, #12/30/1899#, ""), CdsDataSet)
             If intOperation = 19 Then HeroApplication.WaitCursor(False)
             ctlGrid.LoadData(mobjDataSet.Contacts.Count)
         End If

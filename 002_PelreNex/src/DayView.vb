@@ -526,7 +526,7 @@ Partial Public Class DayView
                 objAppointmentsDataSetStatusNo.Code = CStr(IIf(blnNoShowCancelled, "Closed/N.S.", "Closed"))
                 objAppointmentsDataSetStatusNo.CodeTable = "APPTSTATUS"
             End With
-            WriteExecute(HeroClass.Proxy.ExecuteInfo.enuAction.SaveCloseAppointment, objAppointmentsDataSet, Nothing, Nothing, objAppointmentsDataSet, False, Nothing, 11, False, 0, Nothing, False)
+            WriteExecute(HeroClass.Proxy.ExecuteInfo.enuAction.SaveCloseAppointment, objAppointmentsDataSet, Nothing, Nothing, objAppointmentsDataSet, False, Nothing, OperationEnum.Update, False, 0, Nothing, False)
             ' A failure while refreshing the list is ignored, because the status has already been
             ' written.
             Try
@@ -1445,7 +1445,7 @@ Partial Public Class DayView
 
             WaitCursor(True)
             System.Windows.Forms.Application.DoEvents()
-            WriteExecute(HeroClass.Proxy.ExecuteInfo.enuAction.SaveCloseAppointment, objAppointmentsDataSet, ParentForm, Nothing, objAppointmentsDataSet, False, Nothing, 11, False, 0, Nothing, False)
+            WriteExecute(HeroClass.Proxy.ExecuteInfo.enuAction.SaveCloseAppointment, objAppointmentsDataSet, ParentForm, Nothing, objAppointmentsDataSet, False, Nothing, OperationEnum.Update, False, 0, Nothing, False)
             WaitCursor(False)
 
             CType(mobjAppointments, IRecord).Refresh()
@@ -1465,7 +1465,7 @@ Partial Public Class DayView
     End Sub
 
     Private Sub ctlGrid_SortData(ByRef intSortData As Integer) Handles ctlGrid.SortData
-        intSortData = -1000
+        intSortData = NoSort
     End Sub
 
 #Region "_Interface.IData"

@@ -283,7 +283,7 @@ Partial Public Class Encounters
 	End Sub
 
 	Private Sub ctlGrid_SortData(ByRef intSortData As Integer) Handles ctlGrid.SortData
-		intSortData = -1000
+		intSortData = NoSort
 	End Sub
 
 	Private Sub INotify_Notify(ByVal intNotifyType As Integer, ByVal objNewDataSet As System.Data.DataSet, ByVal objOldDataSet As System.Data.DataSet) Implements _Interface.INotify.Notify

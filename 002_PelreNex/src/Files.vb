@@ -212,7 +212,7 @@ Public Class Files
 			Do While Not EOF(intFile) And Not blnLineTooLong
 				strInput = LineInput(intFile)
 				stbNotes.Append(strInput & vbCrLf)
-				blnLineTooLong = Len(strInput) > 132
+				blnLineTooLong = Len(strInput) > MaxEdtFileLineLength
 			Loop
 			FileClose(intFile)
 			
@@ -402,7 +402,7 @@ Public Class Files
 	End Sub
 	
 	Private Sub ctlGrid_SortData(ByRef intSortData As Integer) Handles ctlGrid.SortData
-		intSortData = -1000
+		intSortData = NoSort
 	End Sub
 	
 	Private Sub INotify_Notify(ByVal intNotifyType As Integer, ByVal objNewDataSet As System.Data.DataSet, ByVal objOldDataSet As System.Data.DataSet) Implements HeroClass._Interface.INotify.Notify

@@ -343,7 +343,7 @@ Public Class FindAppointment
 
     Private Sub ctlGrid_SortData(ByRef intSortData As Integer) Handles ctlGrid.SortData
 
-        intSortData = -1000
+        intSortData = NoSort
 
     End Sub
 

@@ -236,9 +236,9 @@ Public Class FindBill
     EnableCriteria()
   End Sub
   Private Sub txt_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtInvoiceNo.KeyPress
-    ' Only digits, backspace, "*", "?" and the &H16 control character get through. The box also
+    ' Only digits, backspace, "*", "?" and Ctrl+V get through. The box also
     ' upper-cases input and stops at 8 characters.
-    e.Handled = e.KeyChar <> Chr(8) And e.KeyChar <> "*" And e.KeyChar <> "?" And Asc(e.KeyChar) <> &H16 And (e.KeyChar < "0" Or e.KeyChar > "9")
+    e.Handled = e.KeyChar <> Chr(8) And e.KeyChar <> "*" And e.KeyChar <> "?" And Asc(e.KeyChar) <> KeyControlV And (e.KeyChar < "0" Or e.KeyChar > "9")
   End Sub
 
   Private Sub ctlGrid_BuildLayout() Handles ctlGrid.BuildLayout
@@ -299,7 +299,7 @@ Public Class FindBill
     cmdOK.PerformClick()
   End Sub
   Private Sub ctlGrid_SortData(ByRef intSortData As Integer) Handles ctlGrid.SortData
-    intSortData = -1000
+    intSortData = NoSort
   End Sub
 
   Private Sub objTimer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles objTimer.Tick

@@ -264,7 +264,7 @@ Public Class FindBillItem
    End Sub
 
    Private Sub ctlGrid_SortData(ByRef intSortData As Integer) Handles ctlGrid.SortData
-      intSortData = -1000
+      intSortData = NoSort
    End Sub
 
    Private Sub objTimer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles objTimer.Tick

@@ -299,7 +299,7 @@ Public Class FindPayment
     End Sub
 
     Private Sub ctlGrid_SortData(ByRef intSortData As Integer) Handles ctlGrid.SortData
-        intSortData = -1000
+        intSortData = NoSort
     End Sub
 
     Private Sub objTimer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles objTimer.Tick

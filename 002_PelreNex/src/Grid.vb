@@ -582,8 +582,8 @@ Public Class Grid
                     ctlFlexGrid.AllowDragging = AllowDraggingEnum.Both
                     ctlFlexGrid.Cols.Fixed = 1 'otherwise, it also dragged.
             End Select
-            ' -1000 turns sorting off for every column added afterwards.
-            If mintSortData = -1000 Then ctlFlexGrid.AllowSorting = AllowSortingEnum.None
+            ' NoSort turns sorting off for every column added afterwards.
+            If mintSortData = NoSort Then ctlFlexGrid.AllowSorting = AllowSortingEnum.None
             objColumn.AllowSorting = ctlFlexGrid.AllowSorting <> AllowSortingEnum.None
             ' With no saved sort, the column named 0 sorts ascending.
             If objColumn.AllowSorting And mintSortData = 0 Then mintSortData = 1
@@ -1041,9 +1041,9 @@ Public Class Grid
 
         If Not LoadLayout() Then RaiseEvent BuildLayout()
 
-        ' The host's -1000 wins over any saved sort, because LoadLayout may have replaced
+        ' The host's NoSort wins over any saved sort, because LoadLayout may have replaced
         ' mintSortData with the saved value.
-        If intSortData = -1000 Then
+        If intSortData = NoSort Then
             mintSortData = intSortData
             ctlFlexGrid.AllowSorting = AllowSortingEnum.None
         End If
@@ -1442,7 +1442,7 @@ Public Class Grid
                 mblnStartEdit = objTimeSpan.Hours * 3600000 + _
                                 objTimeSpan.Minutes * 60000 + _
                                 objTimeSpan.Seconds * 1000 + _
-                                objTimeSpan.Milliseconds > 600
+                                objTimeSpan.Milliseconds > DoubleClickTime
             Else
                 ' Grid coordinates, not caller numbers, so AfterEdit and ChangeEdit can find the
                 ' editor's cell.

@@ -9,7 +9,7 @@ Partial Public Class HeroApplication
       WaitCursor(True)
 
       objMessage = New HeroClass.HeroMessage
-      objMessage.Operation = 22
+      objMessage.Operation = HeroClass.Operation.TransmizeSql
       objMessage.Command = "DBCC CHECKDB" & vbCrLf & _
                            "GO" & vbCrLf & _
                            "EXEC ReIndexAll" & vbCrLf & _
@@ -48,7 +48,7 @@ Partial Public Class HeroApplication
       WaitCursor(True)
 
       objMessage = New HeroClass.HeroMessage
-      objMessage.Operation = 22
+      objMessage.Operation = HeroClass.Operation.TransmizeSql
       ' Brackets are doubled for the identifier and quotes for the string literal, e.g. Clinic
       ' with SiteNo 3 gives .\Clinic.3.BAK. WITH INIT overwrites the backup sets already in that
       ' file.

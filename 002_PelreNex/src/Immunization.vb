@@ -187,15 +187,14 @@ Public Class Immunization
     End Sub
 
     Private Sub ctlGrid_RowChange(ByVal intRow As Integer) Handles ctlGrid.RowChange
-        ' 5 is ColumnIndex.Notes. It reads the grid's current Row, not intRow, so it must be kept
-        ' in step with the enum.
-        tpeNotes.Data = CStr(ctlGrid.Item(ctlGrid.Row, 5))
+        ' It reads the grid's current Row, not intRow.
+        tpeNotes.Data = CStr(ctlGrid.Item(ctlGrid.Row, ColumnIndex.Notes))
     End Sub
 
     Private Sub tpeNotes_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tpeNotes.TextChanged
-        ' Writes back to the same Notes column (5) so the notes editor and the grid cell stay in
+        ' Writes back to the same Notes column so the notes editor and the grid cell stay in
         ' step.
-        ctlGrid.Item(ctlGrid.Row, 5) = tpeNotes.Data
+        ctlGrid.Item(ctlGrid.Row, ColumnIndex.Notes) = tpeNotes.Data
     End Sub
 
     Private Property DataSet() As DataSet Implements IData.DataSet

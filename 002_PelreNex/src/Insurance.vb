@@ -63,7 +63,7 @@ Public Class Insurance
     Public Sub Activate(Optional ByVal intOperation As Integer = 19)
         If (mobjDataSet Is Nothing) Then
             If (intOperation = 19) Then HeroApplication.WaitCursor(True)
-            mobjDataSet = CType(CType(Me.ParentForm, HeroClass._Interface.IRecord).FetchData(Nothing, 2, intOperation, #12/30/1899#, #12/30/1899#, ""), HeroClass.CdsDataSet)
+            mobjDataSet = CType(CType(Me.ParentForm, HeroClass._Interface.IRecord).FetchData(Nothing, FormPatientIndex.InsuranceView, intOperation, #12/30/1899#, #12/30/1899#, ""), HeroClass.CdsDataSet)
             If (intOperation = 19) Then HeroApplication.WaitCursor(False)
             ' The grid then raises DataLoad, which fills one grid row per insurance row.
             ctlGrid.LoadData(mobjDataSet.Insurances.Count)

@@ -150,9 +150,9 @@ Partial Public Class Invoice
             ' A copy of the patient data is sent, so edits made while the call is running do not
             ' change the request.
             objHM.Data = New XmlDataDocument(mobjPatientDataSet.Copy())
-            objHM.InDataSet = 1001
-            objHM.RetDataSet = 2006
-            objHM.Operation = 19
+            objHM.InDataSet = HeroMessage.DataSetName.PatientDataSet
+            objHM.RetDataSet = HeroMessage.DataSetName.DefaultPatientDataSet
+            objHM.Operation = HeroMessage.OperationTypes.Read
             Dim objProxy As New Proxy()
 
             ' The call is asynchronous and its result arrives in ProxyCallback. The proxy itself

@@ -453,7 +453,7 @@ Public Class Labs
 
         HeroApplication.WaitCursor(True)
         Application.DoEvents()
-        Utility.WriteExecute(HeroClass.Utility.NotifyTypes.Write, objWriteDataSet, Me, Nothing, DirectCast(objWriteDataSet, DataSet), False, Nothing, 11, False, 0, Nothing, False)
+        Utility.WriteExecute(HeroClass.Utility.NotifyTypes.Write, objWriteDataSet, Me, Nothing, DirectCast(objWriteDataSet, DataSet), False, Nothing, OperationEnum.Update, False, 0, Nothing, False)
         HeroApplication.WaitCursor(False)
     End Sub
 
@@ -683,7 +683,7 @@ Public Class Labs
                 ' DoEvents lets the wait cursor and pending paints show before the blocking
                 ' write.
                 Application.DoEvents()
-                Utility.WriteExecute(HeroClass.Utility.NotifyTypes.Write, objDataSetNarrative, Me, Nothing, DirectCast(objDataSetNarrative, DataSet), False, Nothing, 11, False, 0, Nothing, False)
+                Utility.WriteExecute(HeroClass.Utility.NotifyTypes.Write, objDataSetNarrative, Me, Nothing, DirectCast(objDataSetNarrative, DataSet), False, Nothing, OperationEnum.Update, False, 0, Nothing, False)
                 HeroApplication.WaitCursor(False)
 
                 ' The grid reloads asynchronously after the write. ProxyCallBack then
@@ -791,9 +791,9 @@ Public Class Labs
     End Sub
 
     Private Sub txt_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtReport.KeyPress
-        ' Only character code 3 passes. Every other key is swallowed, so the report can be
+        ' Only Ctrl+C passes. Every other key is swallowed, so the report can be
         ' copied but not typed into.
-        e.Handled = Asc(e.KeyChar) <> 3
+        e.Handled = Asc(e.KeyChar) <> KeyControlC
     End Sub
 
     Private Sub txt_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtReport.TextChanged
@@ -886,7 +886,7 @@ Public Class Labs
     End Sub
 
     Private Sub ctlGrid_SortData(ByRef intSortData As Integer) Handles ctlGrid.SortData
-        intSortData = -1000
+        intSortData = NoSort
     End Sub
 
     Private Sub Notify(ByVal intNotifyType As Integer, ByVal objNewDataSet As DataSet, ByVal objOldDataSet As DataSet) Implements _Interface.INotify.Notify

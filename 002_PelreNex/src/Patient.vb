@@ -1572,7 +1572,7 @@ Public Class Patient
       For Each strTable As String In New String() {"Appointment", "Attachment", "Encounter", "Lab", "Progress", "Referral", "Requisition", "RxDomain", "RxRoleName", "RxUser", "StatementItem", "Task"}
         ClearTable(objSaveDataSet.Tables(strTable))
       Next
-      If Utility.WriteExecute(14, objSaveDataSet, Me, New FindPatient, objDataSet, mblnOverRide, strMessage, 0, False, 0, Nothing, False) Then
+      If Utility.WriteExecute(DataSetType.Patient, objSaveDataSet, Me, New FindPatient, objDataSet, mblnOverRide, strMessage, 0, False, 0, Nothing, False) Then
         ' Sent with objDataSet and the previous mobjDataSet before mobjDataSet is reassigned
         ' below.
         HeroApplication.Notify(NotifyIndex.Patient, objDataSet, mobjDataSet)

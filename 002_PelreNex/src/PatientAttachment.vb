@@ -462,7 +462,7 @@ Public Class PatientAttachment
                 HeroApplication.WaitCursor(True)
             End If
 
-            mobjDataSet = CType(CType(Me.ParentForm, HeroClass._Interface.IRecord).FetchData(Nothing, 18, intOperation, #1/1/1900#, #1/1/1900#, ""), CdsDataSet)
+            mobjDataSet = CType(CType(Me.ParentForm, HeroClass._Interface.IRecord).FetchData(Nothing, FormPatientIndex.AttachmentView, intOperation, #1/1/1900#, #1/1/1900#, ""), CdsDataSet)
 
             If intOperation = 19 Then
                 HeroApplication.WaitCursor(False)

@@ -603,7 +603,7 @@ Public Class PatientRx
 	End Sub
 
 	Private Sub ctlGrid_SortData(ByRef intSortData As Integer) Handles ctlGrid.SortData
-		intSortData = -1000
+		intSortData = NoSort
 	End Sub
 
 	''' <summary>

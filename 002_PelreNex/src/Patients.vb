@@ -169,7 +169,7 @@ Public Class Patients
         HeroApplication.WaitCursor(True)
         ' Lets the wait cursor paint before the synchronous write blocks the UI thread.
         Application.DoEvents()
-        WriteExecute(14, objDataSet, frmMain, Nothing, CType(objDataSet, DataSet), False, Nothing, 14, False, 0, Nothing, False)
+        WriteExecute(DataSetType.Patient, objDataSet, frmMain, Nothing, CType(objDataSet, DataSet), False, Nothing, OperationEnum.Insert, False, 0, Nothing, False)
         HeroApplication.WaitCursor(False)
     End Sub
 
@@ -544,7 +544,7 @@ Public Class Patients
         ctlGrid.LoadData(mobjDataSet.Patients.Count)
     End Sub
     Private Sub ctlGrid_SortData(ByRef intSortData As Integer) Handles ctlGrid.SortData
-        intSortData = -1000
+        intSortData = NoSort
     End Sub
 
     Private Sub _Interface_INotify_Notify _

@@ -382,7 +382,7 @@ Partial Public Class Payments : Inherits System.Windows.Forms.Form : Implements 
 
   Private Sub ctlGrid_SortData(ByRef intSortData As System.Int32) Handles ctlGrid.SortData
 
-    intSortData = -1000
+    intSortData = NoSort
 
   End Sub
 

@@ -26,7 +26,7 @@ Public Class Problem
             If intOperation = 19 Then HeroApplication.WaitCursor(True)
             ' The wait cursor is shown only for the default operation 19. Activate(20) from the
             ' DataSet setter runs without it.
-            mobjDataSet = CType(CType(Me.ParentForm, HeroClass._Interface.IRecord).FetchData(Nothing, 6, intOperation, #1/1/1900#, #1/1/1900#, ""), HeroClass.CdsDataSet)
+            mobjDataSet = CType(CType(Me.ParentForm, HeroClass._Interface.IRecord).FetchData(Nothing, FormPatientIndex.ProblemView, intOperation, #1/1/1900#, #1/1/1900#, ""), HeroClass.CdsDataSet)
             If intOperation = 19 Then HeroApplication.WaitCursor(False)
 
             ' IIf evaluates both branches, so both profile lookups run in either mode. Only the
@@ -102,7 +102,7 @@ Public Class Problem
     Public Overrides Sub ViewChange()
         ' Grid edits are written into the freshly fetched data before the view flag flips. The
         ' reload then counts and fills rows under the new filter.
-        mobjDataSet = CType(CType(Me.ParentForm, HeroClass._Interface.IRecord).FetchData(Nothing, 6, 20, #1/1/1900#, #1/1/1900#, ""), HeroClass.CdsDataSet)
+        mobjDataSet = CType(CType(Me.ParentForm, HeroClass._Interface.IRecord).FetchData(Nothing, FormPatientIndex.ProblemView, 20, #1/1/1900#, #1/1/1900#, ""), HeroClass.CdsDataSet)
         IProfile_LoadDataSet(mobjDataSet, False)
         DisplayAllItem = Not DisplayAllItem
         ctlGrid.LoadData(RowCount(mobjDataSet))

@@ -78,7 +78,7 @@ Public Class Progress
       If intOperation = 19 Then HeroApplication.WaitCursor(True)
       mobjDataSet = _
         CType(CType(ParentForm, HeroClass._Interface.IRecord). _
-          FetchData(Nothing, 20, intOperation, #1/1/1900#, #1/1/1900#, ""), HeroClass.CdsDataSet)
+          FetchData(Nothing, FormPatientIndex.ProgressView, intOperation, #1/1/1900#, #1/1/1900#, ""), HeroClass.CdsDataSet)
       If intOperation = 19 Then HeroApplication.WaitCursor(False)
       ctlGrid.LoadData(RowCount)
     End If

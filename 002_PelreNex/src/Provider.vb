@@ -339,7 +339,7 @@ Public Class Provider
         objOutDataSet.AcceptChanges()
 
         objDataSet = mobjDataSet
-        If WriteExecute(13, objOutDataSet, Me, New FindProvider(), objDataSet, mblnOverRide, strProviderId, 0, True, 0, Nothing, False) Then
+        If WriteExecute(DataSetType.Provider, objOutDataSet, Me, New FindProvider(), objDataSet, mblnOverRide, strProviderId, 0, True, 0, Nothing, False) Then
             objOutDataSet = objCompactDataSet.Copy
             objDataProcess.DeleteTable(objOutDataSet.Securities)
             objOutDataSet.AcceptChanges()
@@ -350,10 +350,10 @@ Public Class Provider
                 If mobjLoadDataSet.Providers(0).Deleted = False Then
                     ' A failed second write returns False after the first write has gone through,
                     ' and mobjDataSet keeps the data it held before Save.
-                    If WriteExecute(13, objOutDataSet, Me, New FindProvider(), objDataSet, mblnOverRide, Nothing, 12, True, 0, Nothing, False) = False Then Exit Function
+                    If WriteExecute(DataSetType.Provider, objOutDataSet, Me, New FindProvider(), objDataSet, mblnOverRide, Nothing, 12, True, 0, Nothing, False) = False Then Exit Function
                 End If
             Else
-                If WriteExecute(13, objOutDataSet, Me, New FindProvider(), objDataSet, mblnOverRide, Nothing, 12, True, 0, Nothing, False) = False Then Exit Function
+                If WriteExecute(DataSetType.Provider, objOutDataSet, Me, New FindProvider(), objDataSet, mblnOverRide, Nothing, 12, True, 0, Nothing, False) = False Then Exit Function
             End If
 
             ' Only after every write succeeds is the record read back, by the key the first write's answer gives, so that

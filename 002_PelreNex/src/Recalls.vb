@@ -636,7 +636,7 @@ Public Class Recalls
     End Sub
 
 	Private Sub ctlGrid_SortData(ByRef intSortData As Integer) Handles ctlGrid.SortData
-		intSortData = -1000
+		intSortData = NoSort
 	End Sub
 
 #End Region

@@ -41,7 +41,7 @@ Public Class Risk
             ' The wait cursor shows only for the default operation; Activate(20) from the DataSet
             ' setter runs without it.
             If intOperation = 19 Then HeroApplication.WaitCursor(True)
-            mobjDataSet = CType(CType(Me.ParentForm, HeroClass._Interface.IRecord).FetchData(Nothing, 12, intOperation, #12/30/1899#, #12/30/1899#, ""), HeroClass.CdsDataSet)
+            mobjDataSet = CType(CType(Me.ParentForm, HeroClass._Interface.IRecord).FetchData(Nothing, FormPatientIndex.RiskView, intOperation, #12/30/1899#, #12/30/1899#, ""), HeroClass.CdsDataSet)
             If intOperation = 19 Then HeroApplication.WaitCursor(False)
 
             ' IIf evaluates all its arguments, so Profile(12) and Profile(19).Profile(12) are both
@@ -65,7 +65,7 @@ Public Class Risk
     End Property
 
     Public Overrides Sub ViewChange()
-        mobjDataSet = CType(CType(Me.ParentForm, HeroClass._Interface.IRecord).FetchData(Nothing, 12, 20, #12/30/1899#, #12/30/1899#, ""), HeroClass.CdsDataSet)
+        mobjDataSet = CType(CType(Me.ParentForm, HeroClass._Interface.IRecord).FetchData(Nothing, FormPatientIndex.RiskView, 20, #12/30/1899#, #12/30/1899#, ""), HeroClass.CdsDataSet)
 
         Call IProfile_LoadDataSet(mobjDataSet, False)
 

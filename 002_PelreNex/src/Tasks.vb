@@ -439,7 +439,7 @@ Public Class Tasks
     End Sub
 
     Private Sub ctlGrid_SortData(ByRef intSortData As Integer) Handles ctlGrid.SortData
-        intSortData = -1000
+        intSortData = NoSort
     End Sub
 
 #End Region
