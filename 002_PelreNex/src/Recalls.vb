@@ -146,7 +146,7 @@ Public Class Recalls
 
 	Private Sub AutoGenerateQuery()
 		Dim objQuery As New PelreNex.Query
-		objQuery.DataSet = 14																	'***1006 ***
+		objQuery.DataSet = 14
 		objQuery.FormDataSet = mobjProviderDataSet
 		If objQuery.ShowDialog() = DialogResult.OK Then
 			Dim strMessage As String = _
@@ -173,7 +173,7 @@ Public Class Recalls
 				' The recall type travels to the process in the SubIdentifier of every RoleID.
 				objRoleID.SubIdentifier = txtType.Text
 			Next
-			ReadExecute(True, 13, objProviderDataSet, 14, 19, Me.Text, objQuery.Filter(False))															'***1006 ***
+			ReadExecute(True, 13, objProviderDataSet, 14, 19, Me.Text, objQuery.Filter(False))
 			WaitCursor(False)
 			' Reloading through the timer leaves the list refresh to objTimer_Tick, so it follows
 			' the same path as every filter change.
@@ -284,7 +284,7 @@ Public Class Recalls
 			' AsyncState must be the Proxy that started the call, so EndExecute can complete it.
 			mobjDataSet.ReadXml(New System.Xml.XmlNodeReader(CType(objAsyncResult.AsyncState, Proxy).EndExecute(objAsyncResult).Data))
             Dim objDataProcess As DataProcess = New DataProcess
-			objDataProcess.UnClean(mobjDataSet, False)										'***1006 ***
+			objDataProcess.UnClean(mobjDataSet, False)
         Catch objException As Exception
              MsgBox(objException.Message, MsgBoxStyle.Critical, Me.Text)
         End Try

@@ -1209,7 +1209,7 @@ Partial Public Class TemplateEditor
             Me.SelectionStart = Me.SelectionStart + 1
             blnField = MoveField(True, Me.SelectionStart)
             If Not blnField Then
-                If Me.SelectionStart > 0 Then 'Fix Bug-1963
+                If Me.SelectionStart > 0 Then
                     Me.SelectionStart = intStart
                     SelectionLength = intLength
                 End If
@@ -1262,7 +1262,7 @@ Partial Public Class TemplateEditor
                 Case Keys.Tab
                     ' For tab-stops.  Autoinserts are left alone.  Goes to prior.
                     If Not MoveField(e.Shift, 0) Then Parent.SelectNextControl(Me, Not e.Shift, True, True, True)
-                    ' Bug-4444 delete action
+                    ' Delete action
                 Case Keys.Delete
                     e.Handled = DoDelete()
                     ' On a mixed line, a Delete not used for a bracket group is swallowed.
@@ -1291,7 +1291,7 @@ Partial Public Class TemplateEditor
                         End If
                     End If
                 Case Keys.Return
-                    ' Bug-4444 enter action
+                    ' Enter action
                     e.Handled = DoEnter()
                     ' On a mixed line, a Return not used for a bracket group is swallowed.
                     If Not e.Handled Then
