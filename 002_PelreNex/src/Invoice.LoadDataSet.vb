@@ -4,7 +4,7 @@ Imports Leadtools.Codecs
 Imports System.Data.SqlClient
 Imports System.EventArgs
 Imports System.Globalization.CultureInfo
-Imports ActiveReports.Export.Pdf
+Imports DataDynamics.ActiveReports.Export.Pdf
 Imports HeroClass.PatientsDataSetTableAdapters
 Imports HeroClass.ProviderDataSetTableAdapters
 Imports HeroClass.PatientPayorDataSetTableAdapters
