@@ -864,7 +864,7 @@ internal class Module
 	/// instance is read on every call, so a handler attached or cleared between reports takes
 	/// effect at the next report.
 	/// </summary>
-	public static unsafe int d(tagPROGRESSMONITOR* progressMonitor)
+	public static unsafe int ProgressRelay(tagPROGRESSMONITOR* progressMonitor)
 	{
 		ScanSoftSDK sdk = ScanSoftSDK.Instance;
 		// With no handler attached, 0 is returned to the engine and the record is not read at all.
@@ -885,7 +885,7 @@ internal class Module
 	/// Word-check relay called from native code for each word in a zone. pTobechecked is a
 	/// zero-terminated UTF-16 string. pOpinion is an in/out value that the handler may overwrite.
 	/// </summary>
-	public static unsafe uint e(int nZone, ushort* pTobechecked, int* pOpinion)
+	public static unsafe uint CheckWordRelay(int nZone, ushort* pTobechecked, int* pOpinion)
 	{
 		ScanSoftSDK sdk = ScanSoftSDK.Instance;
 		// With no handler attached, 0 is returned and *pOpinion is left exactly as the engine set
