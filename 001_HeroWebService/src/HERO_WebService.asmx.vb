@@ -51,10 +51,10 @@ Public Class HeroWebService
         HeroProcess.Process.Init(Constant.VersionClient, Constant.VersionServer, Constant.VersionClientToSite, _
             Constant.VersionSiteToFms, Constant.VersionDataBase)
 
-        Dim p As New HeroProcess.Process()
+        Dim objProcess As New HeroProcess.Process()
         ' Passes the application's virtual root path and the caller's principal, which may be
         ' anonymous.
-        Return p.Execute(Context.Request.ApplicationPath, User, InMessage)
+        Return objProcess.Execute(Context.Request.ApplicationPath, User, InMessage)
 
     End Function
 End Class

@@ -161,7 +161,7 @@ Public Class WaveOut
     Protected Declare Function waveOutGetNumDevs Lib "winmm.dll" () As Integer
     Private Declare Function waveOutOpen Lib "winmm.dll" (ByRef phwo As IntPtr, ByVal uDeviceID As Integer, ByVal pwfx As Wave.WAVEFORMATEX, ByVal dwCallback As IntPtr, ByVal dwInstance As Integer, ByVal fdwOpen As Integer) As Wave.MMSYSERR
     Private Declare Function waveOutPrepareHeader Lib "winmm.dll" (ByVal hwo As IntPtr, ByVal pwh As Wave.WAVEHDR, ByVal cbwh As Integer) As Wave.MMSYSERR
-    Private Declare Function waveOutWrite Lib "winmm.dll" (ByVal how As IntPtr, ByVal pwh As Wave.WAVEHDR, ByVal cbwh As Integer) As Wave.MMSYSERR
+    Private Declare Function waveOutWrite Lib "winmm.dll" (ByVal hwo As IntPtr, ByVal pwh As Wave.WAVEHDR, ByVal cbwh As Integer) As Wave.MMSYSERR
     Private Declare Function waveOutUnprepareHeader Lib "winmm.dll" (ByVal hwo As IntPtr, ByVal pwh As Wave.WAVEHDR, ByVal cbwh As Integer) As Wave.MMSYSERR
 
 

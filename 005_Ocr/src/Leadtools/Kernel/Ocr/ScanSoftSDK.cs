@@ -507,9 +507,9 @@ namespace Leadtools.Kernel.Ocr
             return Module.RecSetMorFaxed(bFaxed);
         }
 
-        public int RecSetHnrStyle(HNR_STYLE db)
+        public int RecSetHnrStyle(HNR_STYLE Style)
         {
-            return Module.RecSetHnrStyle((int)db);
+            return Module.RecSetHnrStyle((int)Style);
         }
 
         /// <summary>
