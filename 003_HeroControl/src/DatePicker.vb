@@ -35,7 +35,7 @@ Public Class DatePicker
         Set(ByVal Value As Boolean)
             ' With MinDate at 1800, EmptyDate falls after MinDate, so the setter tests for it
             ' explicitly.
-            If Value Then dtpMain.MinDate = CDate(#1/1/1800#)
+            If Value Then dtpMain.MinDate = #1/1/1800#
         End Set
     End Property
 

@@ -83,7 +83,7 @@ Public Class Report
         ' example, 9:15 to 11:40 gives 2 * 60 + 25 = 145. An end before the start gives a negative
         ' result.
         spnDuration = dtmEndDate.Subtract(dtmBegDate)
-        Return spnDuration.Hours * 60 + dtmEndDate.Subtract(dtmBegDate).Minutes
+        Return spnDuration.Hours * 60 + spnDuration.Minutes
     End Function
     '----------------------------------------------------------------------------------------------
     '   Function:   FormatAge

@@ -45,7 +45,7 @@ Public Class ReportViewer
             objViewer.Toolbar.Visible = blnToolBar
             ' Zoom is set only when the document has pages. Fit-to-window passes -1, and otherwise
             ' the fixed factor is used.
-            If objViewer.Document.Pages.Count <> Nothing Then objViewer.ReportViewer.Zoom = CType(CDec(IIf(blnFitToWindow, -1, ReadableZoomFactor)), Single)
+            If objViewer.Document.Pages.Count <> Nothing Then objViewer.ReportViewer.Zoom = CSng(IIf(blnFitToWindow, -1, ReadableZoomFactor))
         End If
     End Sub
 

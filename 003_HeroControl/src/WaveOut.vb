@@ -92,8 +92,7 @@ Public Class WaveOut
         Public Function Block() As Integer
             ' Index of the last block read. With two buffers queued this is one ahead of the block
             ' playing.
-            Dim i As Integer = (m_readBlock - 1)
-            Return i
+            Return m_readBlock - 1
 
         End Function
         Public Sub LoadBuffer()
@@ -197,7 +196,7 @@ Public Class WaveOut
                 Case MM_WOM_OPEN
                     mobjTimer.Start()
                 Case MM_WOM_DONE
-                    i = CInt(m_wo.BlockDone())
+                    i = m_wo.BlockDone()
                     If (i <> 0) Then
                         ' The next buffer is loaded 50 ms later, outside this message.
                         mobjTimer.Interval = 50
