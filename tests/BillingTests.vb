@@ -284,7 +284,7 @@ Public Class BillingTests
         objRoleID.SetParentRow(objItem) : objDataSet.RoleIDs.AddRoleID(objRoleID)
         objRoleID.Identifier = HeroApplication.Provider.RoleIDs(0).Identifier
         ' sent as the client's ReadExecute sends it
-        Dim objMessage As New HeroMessage With {.User = Proxy.User, .InDataSet = 1015, .RetDataSet = 1015, .Operation = 19}
+        Dim objMessage As New HeroMessage With {.User = Proxy.User, .InDataSet = 1015, .RetDataSet = 1015, .Operation = Operation.AuditRead}
         objMessage.Data = New Xml.XmlDataDocument(New DataProcess().Compact(objDataSet))
         BillItems = New InvoiceItemsDataSet With {.EnforceConstraints = False}
         BillItems.ReadXml(New Xml.XmlNodeReader(New Proxy().Execute(objMessage).Data))

@@ -57,7 +57,7 @@ Public Class HeroClassTests
     Dim objServer As New OneAnswer(200, Envelope("<ExecuteResult xmlns=""http://www.vendor.example""><RoleNos>5</RoleNos><RetValue>42</RetValue>" & _
       "<Data><PatientsDataSet><Name><LastName>Smith</LastName></Name></PatientsDataSet></Data></ExecuteResult>"))
     Dim objMessage As New HeroMessage
-    objMessage.Operation = 19
+    objMessage.Operation = Operation.AuditRead
     objMessage.RetDataSet = 2000
     Dim objReply As HeroMessage = Execute(objServer, objMessage)
 

@@ -47,7 +47,7 @@ Public Class ReportTests
         objReport.Context = "List"
         objReport.XmlText = Layout
         Dim objMessage As New HeroMessage
-        objMessage.InDataSet = 12
+        objMessage.InDataSet = DataSetType.Report
         objMessage.Operation = Operation.Add
         objMessage.Data = New Xml.XmlDataDocument(New DataProcess().Compact(objReports))
         Dim objProxy As New Proxy

@@ -464,8 +464,8 @@ Public Class Report
         Dim objHeroMessage As New HeroClass.HeroMessage
         objHeroMessage.Data = New Xml.XmlDataDocument(objReportsDataSet)
         objHeroMessage.InDataSet = 1000
-        objHeroMessage.RetDataSet = 12
-        objHeroMessage.Operation = 19
+        objHeroMessage.RetDataSet = HeroClass.DataSetType.Report
+        objHeroMessage.Operation = HeroClass.Operation.AuditRead
         objHeroMessage = New HeroClass.Proxy().Execute(objHeroMessage)
         Dim objReportDataSet As New HeroClass.ReportDataSet
         objReportDataSet.EnforceConstraints = False

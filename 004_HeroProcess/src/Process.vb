@@ -289,7 +289,7 @@ Public Class Process
             'call ferry.transmizeupdate()
             objInProcessMessage.Data = New Xml.XmlDataDocument(objFmsDS)
             VersionSite(objFmsDS, False)
-            objInProcessMessage.RetDataSet = 0
+            objInProcessMessage.RetDataSet = HeroClass.DataSet.Null
             FmsExecute(objInProcessMessage)
 
           Case HeroClass.Operation.TransmizeWriteUpDate
@@ -348,7 +348,7 @@ Public Class Process
                 objOutProcessMessage.Data = objInProcessMessage.Data
               End While
               If objInProcessMessage.Data IsNot Nothing Then
-                objOutProcessMessage.RetDataSet = 0
+                objOutProcessMessage.RetDataSet = HeroClass.DataSet.Null
                 FmsExecute(objOutProcessMessage)
               End If
             End If

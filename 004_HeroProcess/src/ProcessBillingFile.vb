@@ -18,9 +18,9 @@ Public Class ProcessFileProcess
     Private Const RoleIDTypeLocalGuid As String = "LocalGuid"
 
     Private Sub Execute(ByVal strDataBaseName As String, ByVal intOperation As Integer, ByVal objDS As System.Data.DataSet, ByVal strSiteNo As String) Implements _Interface.IProcess.Execute
-        ' Nothing happens unless the operation code is 17 and the first table of objDS has at
-        ' least one row.
-        If intOperation = 17 And objDS.Tables(0).Rows.Count <> 0 Then
+        ' Nothing happens unless the operation is TransmizeUpDateSite and the first table of objDS
+        ' has at least one row.
+        If intOperation = HeroClass.Operation.TransmizeUpDateSite And objDS.Tables(0).Rows.Count <> 0 Then
             Dim objDataProcess As New DataProcess
             Dim objStaticProviderDataSet As ProviderDataSet
             Dim objStaticProvider As ProviderDataSet.Provider
@@ -130,7 +130,7 @@ Public Class ProcessMriPrepare
     Implements HeroClass._Interface.IProcess
 
     Private Sub Execute(ByVal strDataBaseName As String, ByVal intOperation As Integer, ByVal objDS As System.Data.DataSet, ByVal strSiteNo As String) Implements _Interface.IProcess.Execute
-        If intOperation = 17 And objDS.Tables(0).Rows.Count <> 0 Then
+        If intOperation = HeroClass.Operation.TransmizeUpDateSite And objDS.Tables(0).Rows.Count <> 0 Then
             Dim objDataProcess As New DataProcess
             Dim objStaticProviderDataSet As ProviderDataSet
             Dim objOnMri As HeroOnMriProc.OnMri
@@ -155,7 +155,7 @@ Public Class ProcessObecInPrepare
     Implements HeroClass._Interface.IProcess
 
     Private Sub Execute(ByVal strDataBaseName As String, ByVal intOperation As Integer, ByVal objDS As System.Data.DataSet, ByVal strSiteNo As String) Implements _Interface.IProcess.Execute
-        If intOperation = 17 And objDS.Tables(0).Rows.Count <> 0 Then
+        If intOperation = HeroClass.Operation.TransmizeUpDateSite And objDS.Tables(0).Rows.Count <> 0 Then
             Dim objDataProcess As New DataProcess
             Dim objStaticProviderDataSet As ProviderDataSet
             Dim objOnObecIn As HeroOnObecInProc.OnObecIn
