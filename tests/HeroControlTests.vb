@@ -68,8 +68,8 @@ Public Class ReportTests
         Dim strText As String = IO.Path.GetTempFileName()
 
         Try
-            Run(strCode, objData, 0, strPdf)
-            Run(strCode, objData, 6, strText)
+            Run(strCode, objData, PrintType.PdfAttachment, strPdf)
+            Run(strCode, objData, PrintType.Text, strText)
         Finally
             objClientSite.Dispose()
         End Try

@@ -362,35 +362,35 @@ Public Class Report
             End If
 
             ' The viewer is bound before Run, so it holds the same document that Run fills.
-            If intPrintType = 3 And Not objReportViewer Is Nothing Then objReportViewer.Document = objActiveReport.Document
+            If intPrintType = HeroClass.PrintType.Preview And Not objReportViewer Is Nothing Then objReportViewer.Document = objActiveReport.Document
 
             objActiveReport.Run(True)
             ' Output happens only after Run, once the document has its pages.
             Select Case intPrintType
-                Case 2
+                Case HeroClass.PrintType.Printer
                     ' No printer chosen yet (File›Printer Setup) leaves the default printer and its one copy.
                     If Len(strPrinterName) Then CType(objActiveReport.Document.Printer, System.Drawing.Printing.PrintDocument).PrinterSettings.PrinterName = strPrinterName
                     ' A copy count above 32767 overflows Int16 and ends in the error message box.
                     If intPrintCopies > 0 Then CType(objActiveReport.Document.Printer, System.Drawing.Printing.PrintDocument).PrinterSettings.Copies = CType(intPrintCopies, System.Int16)
                     objActiveReport.Document.Print(False, False, True)
-                Case 0, 4, 9
+                Case HeroClass.PrintType.PdfAttachment, HeroClass.PrintType.PdfFile, HeroClass.PrintType.PdfFax
                     objPdfExport = New DataDynamics.ActiveReports.Export.Pdf.PdfExport
                     ' The export types write to strPathNFile, so its default empty path ends in
                     ' the error message box.
                     objPdfExport.Export(objActiveReport.Document, strPathNFile)
-                Case 1, 5, 10
+                Case HeroClass.PrintType.RtfAttachment, HeroClass.PrintType.RtfFile, HeroClass.PrintType.RtfFax
                     objRtfExport = New DataDynamics.ActiveReports.Export.Rtf.RtfExport
                     objRtfExport.Export(objActiveReport.Document, strPathNFile)
-                Case 6
+                Case HeroClass.PrintType.Text
                     objTextExport = New DataDynamics.ActiveReports.Export.Text.TextExport
                     objTextExport.Export(objActiveReport.Document, strPathNFile)
-                Case 7
+                Case HeroClass.PrintType.Excel
                     objXlsExport = New DataDynamics.ActiveReports.Export.Xls.XlsExport
                     objXlsExport.Export(objActiveReport.Document, strPathNFile)
             End Select
         Catch objException As Exception
             ' On failure the viewer is detached so it does not show a partly built document.
-            If intPrintType = 3 And Not objReportViewer Is Nothing Then objReportViewer.Document = Nothing
+            If intPrintType = HeroClass.PrintType.Preview And Not objReportViewer Is Nothing Then objReportViewer.Document = Nothing
             strMessage = objException.Message
             If Not objException.InnerException Is Nothing Then
                 ' Only one level of inner exception is added to the message.
