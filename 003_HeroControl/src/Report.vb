@@ -480,7 +480,7 @@ Public Class Report
             ' database and throws on every request.
             mobjStringDictionary.Add(strKey, strReportDefinition)
         Else
-            Throw New HeroClass.HeroException(100, "ERROR:  Report [" & strReportName & "] does not exist.", Nothing)
+            Throw New HeroClass.HeroException(HeroClass.HeroException.ErrorEnum.General, "ERROR:  Report [" & strReportName & "] does not exist.", Nothing)
         End If
         Return strReportDefinition
     End Function

@@ -101,7 +101,7 @@ Public Class Process
                 ' ok to do last transaction against invalid databases on fms
               Case Else
                 If Me("VersionDataBaseInvalid") Then
-                  Throw New HeroClass.HeroException(100, _
+                  Throw New HeroClass.HeroException(HeroClass.HeroException.ErrorEnum.General, _
                       "Please do a transmission to the FMS to update the database and then exit the application.", _
                       Nothing)
                 End If
@@ -111,13 +111,13 @@ Public Class Process
             Select Case objInMessage.Operation
               Case HeroClass.Operation.TransmizeWrite, HeroClass.Operation.TransmizeUpDateSiteDate
                 If Decimal.Truncate(objInMessage.Version) <> Decimal.Truncate(mdecVersionSiteToFms) Then
-                  Throw New HeroClass.HeroException(100, _
+                  Throw New HeroClass.HeroException(HeroClass.HeroException.ErrorEnum.General, _
                     "Site message major version (" & objInMessage.Version & ") does not equal FMS message major version (" & mdecVersionSiteToFms & ").", _
                     Nothing)
                 End If
               Case Else
                 If Decimal.Truncate(objInMessage.Version) <> Decimal.Truncate(mdecVersionClientToSite) Then
-                  Throw New HeroClass.HeroException(100, _
+                  Throw New HeroClass.HeroException(HeroClass.HeroException.ErrorEnum.General, _
                     "Client message major version (" & objInMessage.Version & ") does not equal server message major version (" & mdecVersionClientToSite & ")." & vbCrLf & _
                     "Please issue menu item /File/Update to update the client software.", _
                     Nothing)
@@ -153,7 +153,7 @@ Public Class Process
                   Next
                   objDataEntry.Invoke("ChangePassword", strOldPassWord, strNewPassWord)
                 Catch objException As Exception
-                  Throw New HeroClass.HeroException(100, _
+                  Throw New HeroClass.HeroException(HeroClass.HeroException.ErrorEnum.General, _
                   "Could not change password.  Could be invalid Old Password, blank New Password, or operation not permitted.", _
                   Nothing)
                 End Try
@@ -190,7 +190,7 @@ Public Class Process
                   objWebConfig.ConnectionStrings.ConnectionStrings("HEROCMS").ConnectionString = strSql
                   objWebConfig.Save()
                 Catch objException As System.Exception
-                  Throw New HeroClass.HeroException(100, objException.Message, objException)
+                  Throw New HeroClass.HeroException(HeroClass.HeroException.ErrorEnum.General, objException.Message, objException)
                 End Try
               Case Else
                 objDP.RetWarningNo = objInMessage.RetWarningNo
@@ -218,7 +218,7 @@ Public Class Process
                   objDP.Read(objInDS, objRetDS, , 0 - mintUtcOffSet)
                   objSortedList(strProcessID) = New ProcessInfo(objRetDS, Nothing)
                 Catch objException As Exception
-                  Dim objHeroException As New HeroClass.HeroException(100, objException.Message, objException)
+                  Dim objHeroException As New HeroClass.HeroException(HeroClass.HeroException.ErrorEnum.General, objException.Message, objException)
                   objSortedList(strProcessID) = New ProcessInfo(Nothing, objHeroException)
                   Throw objHeroException
                 End Try
@@ -458,7 +458,7 @@ Public Class Process
         objException)
 
     Catch objException As Exception
-      Throw New HeroClass.HeroException(100, objException.Message, objException)
+      Throw New HeroClass.HeroException(HeroClass.HeroException.ErrorEnum.General, objException.Message, objException)
     End Try
 
     Return objRetMessage
@@ -671,7 +671,7 @@ Public Class Process
       Return objProxy.Execute(objMessage)
     Catch objException As Exception
       Disconnect()
-      Throw New HeroClass.HeroException(100, "At Fms URL: " & mstrFmsUrl & " - " & objException.Message, objException)
+      Throw New HeroClass.HeroException(HeroClass.HeroException.ErrorEnum.General, "At Fms URL: " & mstrFmsUrl & " - " & objException.Message, objException)
     End Try
   End Function
   Private Sub LoadConfigAndSynchronize(ByVal blnOnSite As Boolean)
@@ -709,7 +709,7 @@ Public Class Process
           End If
         End If
         If blnConflict Then
-          Throw New HeroClass.HeroException(100, "Not authorized to access database " & mstrDataBaseName, Nothing)
+          Throw New HeroClass.HeroException(HeroClass.HeroException.ErrorEnum.General, "Not authorized to access database " & mstrDataBaseName, Nothing)
         End If
 
         Dim objDP As New HeroClass.DataProcess
@@ -802,9 +802,9 @@ Public Class Process
       Return objProxy.Execute(objMessage)
     Catch objException As HeroClass.HeroException
       If InStr(objException.Message, "401") > 0 Then
-        Throw New HeroClass.HeroException(100, "Access is denied to the Pass-thru server.", objException)
+        Throw New HeroClass.HeroException(HeroClass.HeroException.ErrorEnum.General, "Access is denied to the Pass-thru server.", objException)
       ElseIf InStr(objException.Message, "404") > 0 Then
-        Throw New HeroClass.HeroException(100, "The Pass-thru server can not find the web service.", objException)
+        Throw New HeroClass.HeroException(HeroClass.HeroException.ErrorEnum.General, "The Pass-thru server can not find the web service.", objException)
       Else
         Throw New HeroClass.HeroException(objException.Number, objException.Message, objException)
       End If
@@ -839,7 +839,7 @@ Public Class Process
           Process.Log(strOperation, strSiteNo, "Post Execute")
         Catch objException As Exception
           Process.Log(strOperation, strSiteNo, "Exception: " & objException.Message)
-          Dim objHeroException As New HeroClass.HeroException(100, objException.Message, objException)
+          Dim objHeroException As New HeroClass.HeroException(HeroClass.HeroException.ErrorEnum.General, objException.Message, objException)
           objSortedList(strProcessID) = New ProcessInfo(Nothing, objHeroException)
           Throw objHeroException
         End Try
@@ -869,7 +869,7 @@ Public Class Process
         Dim objDateInterval As System.TimeSpan = Now.Subtract(CType(Me("ReplicateDateTime"), DateTime))
         If Len(CStr(Me("ReplicateID"))) <> 0 And objDateInterval.Hours * 3600 + objDateInterval.Minutes * 60 + objDateInterval.Seconds < 90 Then
           'another session is presently doing a transmission or one has been done within the last 90 seconds
-          Throw New HeroClass.HeroException(100, "Another session is already doing (or within the last 90 seconds) a transmission.", Nothing)
+          Throw New HeroClass.HeroException(HeroClass.HeroException.ErrorEnum.General, "Another session is already doing (or within the last 90 seconds) a transmission.", Nothing)
         End If
         Me("ReplicateID") = objInMessage.ReplicateID
       End If
@@ -906,7 +906,7 @@ Public Class Process
             objDP.ExecuteSql(Replace(objUpdate.Notes, "$/r$/n", "/r/n"))
           Catch objException As Exception
             Me("OnUpDate") = False
-            Throw New HeroClass.HeroException(100, objException.Message, objException)
+            Throw New HeroClass.HeroException(HeroClass.HeroException.ErrorEnum.General, objException.Message, objException)
           End Try
           blnExecute = True
         Next

@@ -319,7 +319,7 @@ Public Class Proxy
     If TypeOf objException Is HeroException Then Return objException
     If TypeOf objException Is System.Net.WebException AndAlso _
         CType(objException, System.Net.WebException).Status = System.Net.WebExceptionStatus.Timeout Then
-      Return New HeroException(100, OperationTimedOut, objException)
+      Return New HeroException(HeroException.ErrorEnum.General, OperationTimedOut, objException)
     End If
     If TypeOf objException Is System.Web.Services.Protocols.SoapException Then
       For Each strText As String In New String() {CType(objException, System.Web.Services.Protocols.SoapException).Actor, objException.Message}
@@ -332,10 +332,10 @@ Public Class Proxy
         TypeOf CType(objException, System.Net.WebException).Response Is System.Net.HttpWebResponse Then
       ' the status number in the text, which callers look for (401, 404)
       With CType(CType(objException, System.Net.WebException).Response, System.Net.HttpWebResponse)
-        Return New HeroException(100, "The request failed with HTTP status " & CInt(.StatusCode) & ": " & .StatusDescription & ".", objException)
+        Return New HeroException(HeroException.ErrorEnum.General, "The request failed with HTTP status " & CInt(.StatusCode) & ": " & .StatusDescription & ".", objException)
       End With
     End If
-    Return New HeroException(100, objException.Message, objException)
+    Return New HeroException(HeroException.ErrorEnum.General, objException.Message, objException)
   End Function
 
   Private Shared Function LocalMachineValue(ByVal strName As String) As String
