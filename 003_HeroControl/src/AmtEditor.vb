@@ -143,11 +143,11 @@ Public Class AmtEditor
         Try
             lngTest = CLng("0" + strStart)
         Catch
-            lngTest = 1000000
+            lngTest = Constant.MaxDecimal + 1
         End Try
 
         ' Rejects "12.345": length 6, period at 3, three digits after it.
-        If (lngTest > 999999) Or ((intDecLoc <> 0) And (Len(strStart) - intDecLoc > 2)) Then
+        If (lngTest > Constant.MaxDecimal) Or ((intDecLoc <> 0) And (Len(strStart) - intDecLoc > 2)) Then
             strStart = mstrEditText
         End If
 

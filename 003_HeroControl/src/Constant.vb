@@ -38,7 +38,7 @@ Friend Module [Constant]
     Public Const SubreportContext As String = "Subreport"
 
     ''' <summary>
-    ''' Same bound as the integer-part limit that AmtEditor enforces with a literal.
+    ''' The integer-part limit that AmtEditor enforces.
     ''' </summary>
     Public Const MaxDecimal As Long = 999999
     Public Const WildCard As String = "*"

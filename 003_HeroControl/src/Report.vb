@@ -40,7 +40,7 @@ Public Class Report
         ' midnight of 12/30/1899 counts as the empty marker, because the comparison includes the
         ' time of day.
         Dim dtmDate As Date = CType(objDate, Date)
-        If dtmDate <> #12/30/1899# Then
+        If dtmDate <> Constant.EmptyDate Then
             Return dtmDate.Date
         End If
     End Function
@@ -95,7 +95,7 @@ Public Class Report
         ' today. A date 25 months back gives "2 yrs.", 14 months back gives "14 mths.", and 40
         ' days back gives "40 days". A future date gives "0 days".
         Dim dtmDate As Date = CType(objDate, Date)
-        If dtmDate <> #12/30/1899# Then
+        If dtmDate <> Constant.EmptyDate Then
             Dim intYears As Int32
             ' AddYears and AddMonths clamp to the last valid day of the month, so a Feb 29 date
             ' reaches its anniversary on Feb 28.
@@ -128,7 +128,7 @@ Public Class Report
     '----------------------------------------------------------------------------------------------
     Public Shared Function FormatDate(ByVal objDate As Object) As String
         Dim dtmDate As Date = CType(objDate, Date)
-        If dtmDate <> #12/30/1899# Then
+        If dtmDate <> Constant.EmptyDate Then
             ' "d" is the short date pattern of the current culture.
             Return Format(dtmDate, "d")
         End If
@@ -140,7 +140,7 @@ Public Class Report
     '----------------------------------------------------------------------------------------------
     Public Shared Function FormatDayOfWeek(ByVal objDate As Object) As String
         Dim dtmDate As Date = CType(objDate, Date)
-        If dtmDate <> #12/30/1899# Then
+        If dtmDate <> Constant.EmptyDate Then
             Return Format(dtmDate, "dddd")
         End If
     End Function
@@ -151,7 +151,7 @@ Public Class Report
     '----------------------------------------------------------------------------------------------
     Public Shared Function FormatLongDate(ByVal objDate As Object) As String
         Dim dtmDate As Date = CType(objDate, Date)
-        If dtmDate <> #12/30/1899# Then
+        If dtmDate <> Constant.EmptyDate Then
             Return Format(dtmDate, "D")
         End If
     End Function
@@ -162,7 +162,7 @@ Public Class Report
     '----------------------------------------------------------------------------------------------
     Public Shared Function FormatTime(ByVal objDate As Object) As String
         Dim dtmDate As Date = CType(objDate, Date)
-        If dtmDate <> #12/30/1899# Then
+        If dtmDate <> Constant.EmptyDate Then
             ' This is a 12-hour clock with an AM/PM designator.
             Return Format(dtmDate, "hh:mm tt")
         End If
@@ -308,8 +308,8 @@ Public Class Report
                           Optional ByVal blnToolBar As Boolean = False, _
                           Optional ByVal blnFitToWindow As Boolean = False, _
                           Optional ByVal strPathNFile As String = "", _
-                          Optional ByVal dtmBegDate As Date = #12/30/1899#, _
-                          Optional ByVal dtmEndDate As Date = #12/30/1899#, _
+                          Optional ByVal dtmBegDate As Date = Constant.EmptyDate, _
+                          Optional ByVal dtmEndDate As Date = Constant.EmptyDate, _
                           Optional ByVal strCriteria0 As String = "", _
                           Optional ByVal strCriteria1 As String = "", _
                           Optional ByVal blnLetterhead As Boolean = False)

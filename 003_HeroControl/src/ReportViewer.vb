@@ -58,16 +58,16 @@ Public Class ReportViewer
         objViewer.Toolbar.Wrappable = False
         ' Separators are removed from the highest index down so each removal leaves the positions
         ' of the remaining ones unchanged.
-        objViewer.Toolbar.Tools.RemoveAt(5)  'remove print group separator
-        objViewer.Toolbar.Tools.RemoveAt(3)  'remove copy group separator
-        objViewer.Toolbar.Tools.RemoveAt(1)  'remove find/navigate group separator
+        objViewer.Toolbar.Tools.RemoveAt(Separator2Index)  'remove print group separator
+        objViewer.Toolbar.Tools.RemoveAt(Separator1Index)  'remove copy group separator
+        objViewer.Toolbar.Tools.RemoveAt(Separator0Index)  'remove find/navigate group separator
         ' ToolById finds tools by ID, not position, so the removals above do not affect these
         ' lookups.
-        objViewer.Toolbar.Tools.ToolById(2).Caption = ""
+        objViewer.Toolbar.Tools.ToolById(PrintToolId).Caption = ""
         objViewer.Toolbar.Tools.ToolById(TocToolId).Visible = False
         objViewer.Toolbar.Tools.ToolById(CopyToolId).Visible = False
-        objViewer.Toolbar.Tools.ToolById(6).Visible = False
-        objViewer.Toolbar.Tools.ToolById(19).Visible = False
-        objViewer.Toolbar.Tools.ToolById(20).Visible = False
+        objViewer.Toolbar.Tools.ToolById(FindToolId).Visible = False
+        objViewer.Toolbar.Tools.ToolById(PriorToolId).Visible = False
+        objViewer.Toolbar.Tools.ToolById(NextToolId).Visible = False
     End Sub
 End Class

@@ -41,7 +41,7 @@ Module Host
         Dim objBody As New IO.MemoryStream
         objContext.Request.InputStream.CopyTo(objBody)
         Dim objHandler As Handler = Handler(Nothing)
-        Dim objAnswer As New Answer With {.Status = 503, .Body = New Byte() {}}
+        Dim objAnswer As New Answer With {.Status = Net.HttpStatusCode.ServiceUnavailable, .Body = New Byte() {}}
         For intTry As Integer = 1 To 3
             Try
                 objAnswer = objHandler.Process(objContext.Request.HttpMethod, objContext.Request.Url.AbsolutePath, _
@@ -49,7 +49,7 @@ Module Host
             Catch objException As AppDomainUnloadedException
             End Try
             ' unanswered (the domain unloaded) or "Service unavailable": the application is going, the new one answers
-            If objAnswer.Status <> 503 Then Exit For
+            If objAnswer.Status <> Net.HttpStatusCode.ServiceUnavailable Then Exit For
             objHandler = Handler(objHandler)
         Next
         objContext.Response.StatusCode = objAnswer.Status
@@ -63,7 +63,7 @@ End Module
 
 ''' <summary>ASP.NET's answer to a request: status, headers and body.</summary>
 <Serializable()> Public Class Answer
-    Public Status As Integer = 200
+    Public Status As Integer = Net.HttpStatusCode.OK
     Public Headers As New Specialized.NameValueCollection
     Public Body() As Byte
 End Class

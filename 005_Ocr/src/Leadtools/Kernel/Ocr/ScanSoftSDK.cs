@@ -1457,7 +1457,7 @@ namespace Leadtools.Kernel.Ocr
             /// Fixed 17-byte inline buffer, the same as MY_MAXSECTNAMELEN, so the array assigned
             /// here must hold 17 bytes.
             /// </summary>
-            [MarshalAs(UnmanagedType.ByValArray, SizeConst = 17)]
+            [MarshalAs(UnmanagedType.ByValArray, SizeConst = MY_MAXSECTNAMELEN)]
             public byte[] chk_sect;                                     /* neighborhood dictionary filename or section in UD   */
         }
 
