@@ -20,7 +20,7 @@ Namespace _Interface
     Function Description() As String
     Function FetchData(ByVal objDataRow As DataRow, ByVal intViewIndex As Integer, ByVal intOperation As Integer, _
       ByVal dtmBegDate As Date, ByVal dtmEndDate As Date, ByVal strFilter As String) As System.Data.DataSet
-    Function OkCopy() As Boolean
+    Function OkCOpy() As Boolean
     Function OkDelete() As Boolean
     Function Print(ByVal intPrintType As Integer) As Boolean
     Sub Refresh()
