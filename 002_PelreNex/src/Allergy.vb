@@ -517,13 +517,13 @@ Partial Public Class Allergy : Inherits CdsBase : Implements HeroClass._Interfac
         AddHandler mnuItemContext.Click, AddressOf mnuNewReaction_Click
         Me.ContextMenu.MenuItems.Add(mnuItemContext)
 
-        Me.btnNew.DropDownMenu.MenuItems.Add(mnuItemContext)
+        Me.btnNew.DropDownMenu.MenuItems.Add(mnuItemContext.CloneMenu())
 
         mnuItemContext = New MenuItem("Reaction")
         AddHandler mnuItemContext.Click, AddressOf mnuOpenReaction_Click
         Me.ContextMenu.MenuItems.Add(mnuItemContext)
 
-        Me.btnOpen.DropDownMenu.MenuItems.Add(mnuItemContext)
+        Me.btnOpen.DropDownMenu.MenuItems.Add(mnuItemContext.CloneMenu())
 
         ' Save buttons are hidden in the profile view. The active/all filter buttons are hidden in
         ' both views.
