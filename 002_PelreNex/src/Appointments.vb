@@ -97,7 +97,9 @@ Public Class Appointments
     objChildRow2.SetParentRow(objParentRow)
     objDataSet.SiteNos.AddSiteNo(objChildRow2)
     ' The site number is read from the local machine key, not from the per-user key.
-    objChildRow2._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
+    Using objKey As RegistryKey = RegistryKeyLocalMachine
+      objChildRow2._NameSpace = objKey.GetValue("SiteNo")
+    End Using
 #End Region
 
 #Region " IDs "
@@ -229,34 +231,46 @@ Public Class Appointments
     Get
       ' When the value is missing, the getter returns False. SetValue stores the Boolean as text,
       ' and it is converted back here on read.
-      If Not RegistryKeyDayView.GetValue("NoPersonal") Is Nothing Then
-        NoPersonal = RegistryKeyDayView.GetValue("NoPersonal")
-      End If
+      Using objKey As RegistryKey = RegistryKeyDayView
+        If Not objKey.GetValue("NoPersonal") Is Nothing Then
+          NoPersonal = objKey.GetValue("NoPersonal")
+        End If
+      End Using
     End Get
     Set(ByVal Value As Boolean)
-      RegistryKeyDayView.SetValue("NoPersonal", Value)
+      Using objKey As RegistryKey = RegistryKeyDayView
+        objKey.SetValue("NoPersonal", Value)
+      End Using
     End Set
   End Property
 
   Private Property NoSlot() As Boolean
     Get
-      If Not RegistryKeyDayView.GetValue("NoSlot") Is Nothing Then
-        NoSlot = RegistryKeyDayView.GetValue("NoSlot")
-      End If
+      Using objKey As RegistryKey = RegistryKeyDayView
+        If Not objKey.GetValue("NoSlot") Is Nothing Then
+          NoSlot = objKey.GetValue("NoSlot")
+        End If
+      End Using
     End Get
     Set(ByVal Value As Boolean)
-      RegistryKeyDayView.SetValue("NoSlot", Value)
+      Using objKey As RegistryKey = RegistryKeyDayView
+        objKey.SetValue("NoSlot", Value)
+      End Using
     End Set
   End Property
 
   Private Property NoSynch() As Boolean
     Get
-      If Not RegistryKeyDayView.GetValue("NoSynch") Is Nothing Then
-        NoSynch = RegistryKeyDayView.GetValue("NoSynch")
-      End If
+      Using objKey As RegistryKey = RegistryKeyDayView
+        If Not objKey.GetValue("NoSynch") Is Nothing Then
+          NoSynch = objKey.GetValue("NoSynch")
+        End If
+      End Using
     End Get
     Set(ByVal Value As Boolean)
-      RegistryKeyDayView.SetValue("NoSynch", Value)
+      Using objKey As RegistryKey = RegistryKeyDayView
+        objKey.SetValue("NoSynch", Value)
+      End Using
     End Set
   End Property
 #End Region
