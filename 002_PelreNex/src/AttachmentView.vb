@@ -38,9 +38,11 @@ Public Class AttachmentView
 
                 ' Zoom is remembered under the image's own pixel width, so every image with the
                 ' same source width shares one zoom. 425 is the default width.
-                If RegistryKey.GetValue(CStr(mintImageWidth)) IsNot Nothing Then
-                    intPicWidth = CInt(RegistryKey.GetValue(CStr(mintImageWidth)))
-                End If
+                Using objKey As RegistryKey = RegistryKey
+                    If objKey.GetValue(CStr(mintImageWidth)) IsNot Nothing Then
+                        intPicWidth = CInt(objKey.GetValue(CStr(mintImageWidth)))
+                    End If
+                End Using
 
                 picMain.Width = intPicWidth
                 ' Height keeps the aspect ratio: an 850x1100 image shown 425 wide gets a height of
@@ -282,9 +284,14 @@ Public Class AttachmentView
         If objInDataSet Is Nothing Or objRetDataSet Is Nothing Then Exit Function
 
         For Each objInAttachmentNo In objInDataSet.AttachmentNos
+            ReadMatch = False
             For Each objRetAttachmentNo In objRetDataSet.AttachmentNos
-                ReadMatch = objInAttachmentNo.Identifier = objRetAttachmentNo.Identifier
+                If objInAttachmentNo.Identifier = objRetAttachmentNo.Identifier Then
+                    ReadMatch = True
+                    Exit For
+                End If
             Next
+            If Not ReadMatch Then Exit Function
         Next
     End Function
 
@@ -296,7 +303,9 @@ Public Class AttachmentView
 
         ' A width of 0 means no image is shown. Skipping it keeps the remembered zoom.
         If picMain.Width Then
-            RegistryKey.SetValue(CStr(mintImageWidth), picMain.Width)
+            Using objKey As RegistryKey = RegistryKey
+                objKey.SetValue(CStr(mintImageWidth), picMain.Width)
+            End Using
         End If
     End Sub
 
@@ -305,7 +314,9 @@ Public Class AttachmentView
         picMain.Height = picMain.Height * 100 / 90
 
         If picMain.Width Then
-            RegistryKey.SetValue(CStr(mintImageWidth), picMain.Width)
+            Using objKey As RegistryKey = RegistryKey
+                objKey.SetValue(CStr(mintImageWidth), picMain.Width)
+            End Using
         End If
     End Sub
 
@@ -327,6 +338,7 @@ Public Class AttachmentView
                 objByte = System.Convert.FromBase64String(mstrBase64Data)
                 objStream = New System.IO.FileStream(strPath, IO.FileMode.Create, IO.FileAccess.Write)
                 objStream.Write(objByte, 0, objByte.Length)
+                objStream.Close()
 
                 System.Diagnostics.Process.Start(strPath)
             Finally
@@ -362,16 +374,20 @@ Public Class AttachmentView
 
     Private Sub splHorizontal_SplitterMoved(ByVal sender As Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles splHorizontal.SplitterMoved
         ' The stored height is restored in Load.
-        RegistryKey.SetValue("NotesHeight", tpeNotes.Height)
+        Using objKey As RegistryKey = RegistryKey
+            objKey.SetValue("NotesHeight", tpeNotes.Height)
+        End Using
     End Sub
 
     Private Sub tpeNotes_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles tpeNotes.LostFocus
         RaiseEvent NotesLostFocus()
     End Sub
     Private Sub AttachmentView_Load(ByVal sender As System.Object, ByVal e As EventArgs) Handles MyBase.Load
-        If RegistryKey.GetValue("NotesHeight") IsNot Nothing Then
-            tpeNotes.Height = CInt(RegistryKey.GetValue("NotesHeight"))
-        End If
+        Using objKey As RegistryKey = RegistryKey
+            If objKey.GetValue("NotesHeight") IsNot Nothing Then
+                tpeNotes.Height = CInt(objKey.GetValue("NotesHeight"))
+            End If
+        End Using
 
         ' The temp folder is per user. MkDir fails when the folder already exists, and that
         ' failure is ignored.
