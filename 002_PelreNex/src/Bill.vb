@@ -127,7 +127,9 @@ Partial Public Class Bill
 
                 ' OpenSubKey returns Nothing when the key is absent, so this read needs the
                 ' HEROCMS key present.
-                objSiteNos._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+                Using objRegistryKey As RegistryKey = RegistryKeyLocalMachine
+                    objSiteNos._NameSpace = CStr(objRegistryKey.GetValue("SiteNo"))
+                End Using
             End If
 
             Return objDataSet
