@@ -80,7 +80,9 @@ Public Class Bills
     Dim objSiteNo As InvoicesDataSet.SiteNo = objInvoicesDataSet.SiteNos.NewSiteNo
     objSiteNo.SetParentRow(objInvoice)
     objInvoicesDataSet.SiteNos.AddSiteNo(objSiteNo)
-    objSiteNo._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
+    Using objKey As RegistryKey = RegistryKeyLocalMachine
+      objSiteNo._NameSpace = objKey.GetValue("SiteNo")
+    End Using
 
     Dim objProviderRelation, objRoleRelation As DataRelation
     Dim strProviderID, strRoleType As String
@@ -244,10 +246,11 @@ Public Class Bills
               For Each Invoice As InvoiceDataSet.Invoice In .Invoices
                 For Each Role As InvoiceDataSet.Role In .Roles
                   For Each objRoleID As InvoiceDataSet.RoleID In Role.GetChildRows(objProviderRelation)
-                    ' Matches only against the first RoleID and RoleType of the selected provider.
-                    If mobjProviderDataSet.RoleIDs(0).Identifier = objRoleID.Identifier Then
+                    ' Matches against the last RoleID and RoleType of the selected provider, as the request
+                    ' sends them.
+                    If mobjProviderDataSet.RoleIDs(mobjProviderDataSet.RoleIDs.Count - 1).Identifier = objRoleID.Identifier Then
                       For Each objRoleType As InvoiceDataSet.RoleType In Role.GetChildRows(objRoleRelation)
-                        If Not IsCovered And mobjProviderDataSet.RoleTypes(0).Code = objRoleType.Code Then
+                        If Not IsCovered And mobjProviderDataSet.RoleTypes(mobjProviderDataSet.RoleTypes.Count - 1).Code = objRoleType.Code Then
                           Dim strSiteStatus As String
                           For Each objSiteStatus As InvoiceDataSet.SiteStatus In .SiteStatuses
                             strSiteStatus = objSiteStatus.Code
@@ -279,7 +282,7 @@ Public Class Bills
               For Each objRoleID As PaymentDataSet.RoleID In .RoleIDs
                 ' Payments only matter when Private invoices can be shown. The last RoleID
                 ' decides.
-                IsCovered = mobjProviderDataSet.RoleIDs(0).Identifier = objRoleID.Identifier _
+                IsCovered = mobjProviderDataSet.RoleIDs(mobjProviderDataSet.RoleIDs.Count - 1).Identifier = objRoleID.Identifier _
                     And (cboType.Text = "All" Or cboType.Text = "Private")
               Next
             End With
@@ -350,7 +353,9 @@ Public Class Bills
     Dim objSite As InvoiceDataSet.Site = objInvoiceDataSet.Sites.NewSite
     objSite.SetParentRow(objInvoiceNo)
     objInvoiceDataSet.Sites.AddSite(objSite)
-    objSite._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
+    Using objKey As RegistryKey = RegistryKeyLocalMachine
+      objSite._NameSpace = objKey.GetValue("SiteNo")
+    End Using
     objSite.Universe = "SITENO"
 
     Dim objList As InvoiceDataSet.List = objInvoiceDataSet.Lists.NewList
@@ -719,7 +724,11 @@ Public Class Bills
 
   Private Function IRecord_FetchData(ByVal objDataRow As System.Data.DataRow, ByVal intViewIndex As Integer, ByVal intOperation As Integer, ByVal dtmBegDate As Date, ByVal dtmEndDate As Date, ByVal strFilter As String) As System.Data.DataSet Implements _Interface.IRecord.FetchData
 
-    Return Utility.ReadExecute(Not objDataRow Is Nothing, GridVersion, Datas(15, mobjProviderDataSet, mobjInsurerDataSet, cboStatus.Text, cboType.Text, dtmBegDate.Date, dtmEndDate.Date, CType(objDataRow, ReportsDataSet.Report).Override, mstrListCode), 15, 21, Text, "")
+    Dim strOverride As String = ""
+    If Not objDataRow Is Nothing Then
+      strOverride = CType(objDataRow, ReportsDataSet.Report).Override
+    End If
+    Return Utility.ReadExecute(Not objDataRow Is Nothing, GridVersion, Datas(15, mobjProviderDataSet, mobjInsurerDataSet, cboStatus.Text, cboType.Text, dtmBegDate.Date, dtmEndDate.Date, strOverride, mstrListCode), 15, 21, Text, "")
   End Function
 
   Private Function IRecord_OkCOpy() As Boolean Implements _Interface.IRecord.OkCOpy
