@@ -179,7 +179,9 @@ Public Class CdsBase
             Dim drvSiteNosSiteNo As HeroClass.InvoicesDataSet.SiteNo = dsoInvoices.SiteNos.NewSiteNo
             drvSiteNosSiteNo.SetParentRow(dtrInvoicesInvoice)
             dsoInvoices.SiteNos.AddSiteNo(drvSiteNosSiteNo)
-            drvSiteNosSiteNo._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+            Using rkyLocalMachine As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                drvSiteNosSiteNo._NameSpace = CStr(rkyLocalMachine.GetValue("SiteNo"))
+            End Using
 
             HeroApplication.LoadForm(New Bill, dsoInvoices)
         Else
@@ -241,7 +243,7 @@ Public Class CdsBase
             Case ToolBarIndex.Notes
                 ' For a toggle button, Pushed already holds the new state when ButtonClick fires,
                 ' so the saved value matches what the user now sees.
-                RegistryKey.SetValue("NotesVisible", btnNotes.Pushed)
+                Me.SaveLayout("NotesVisible", btnNotes.Pushed)
 
                 Call Me.AdjustDisplay()
 
@@ -249,12 +251,12 @@ Public Class CdsBase
                 ' The Active and All buttons are kept opposite each other.
                 btnAllItem.Pushed = Not btnActiveItem.Pushed
                 Me.ViewChange()
-                RegistryKey.SetValue("ActiveItem", True)
+                Me.SaveLayout("ActiveItem", btnActiveItem.Pushed)
 
             Case ToolBarIndex.AllItem
                 btnActiveItem.Pushed = Not btnAllItem.Pushed
                 Me.ViewChange()
-                RegistryKey.SetValue("ActiveItem", False)
+                Me.SaveLayout("ActiveItem", Not btnAllItem.Pushed)
         End Select
     End Sub
 
@@ -278,13 +280,13 @@ Public Class CdsBase
             _MenuItem = New MenuItem(Me.Source, _
                     AddressOf Me.mnuNewSource_Click, Shortcut.CtrlN)
             Me.ContextMenu.MenuItems.Add(_MenuItem)
-            btnNew.DropDownMenu.MenuItems.Add(_MenuItem)
+            btnNew.DropDownMenu.MenuItems.Add(_MenuItem.CloneMenu())
         End If
         If Me.HasNewCode Then
             _MenuItem = New MenuItem(Me.Code, _
                     AddressOf Me.mnuNewCode_Click)
             Me.ContextMenu.MenuItems.Add(_MenuItem)
-            btnNew.DropDownMenu.MenuItems.Add(_MenuItem)
+            btnNew.DropDownMenu.MenuItems.Add(_MenuItem.CloneMenu())
         End If
 
         btnOpen.DropDownMenu = New ContextMenu
@@ -292,23 +294,25 @@ Public Class CdsBase
             _MenuItem = New MenuItem(Me.Source, _
                     AddressOf Me.mnuOpenSource_Click, Shortcut.CtrlO)
             Me.ContextMenu.MenuItems.Add(_MenuItem)
-            btnOpen.DropDownMenu.MenuItems.Add(_MenuItem)
+            btnOpen.DropDownMenu.MenuItems.Add(_MenuItem.CloneMenu())
         End If
         If Me.HasOpenCode Then
             _MenuItem = New MenuItem(Me.Code, _
                     AddressOf Me.mnuOpenCode_Click)
             Me.ContextMenu.MenuItems.Add(_MenuItem)
-            btnOpen.DropDownMenu.MenuItems.Add(_MenuItem)
+            btnOpen.DropDownMenu.MenuItems.Add(_MenuItem.CloneMenu())
         End If
 
         ' With no saved value, the grid gets half the control's height; for example, a height of
         ' 378 gives 189.
-        ctlGrid.Height = CInt(RegistryKey.GetValue("GridHeight", Me.Height / 2))
+        Dim rkyLayout As Microsoft.Win32.RegistryKey = RegistryKey
+        ctlGrid.Height = CInt(rkyLayout.GetValue("GridHeight", Me.Height / 2))
 
         ' SetValue stores a Boolean as the text "True" or "False", and CBool reads that text back.
         ' Inside a Profile, notes are hidden by default and the view shows only active items.
-        btnNotes.Pushed = CBool(RegistryKey.GetValue("NotesVisible", Not Me.Profile))
-        btnActiveItem.Pushed = CBool(RegistryKey.GetValue("ActiveItem", Me.Profile))
+        btnNotes.Pushed = CBool(rkyLayout.GetValue("NotesVisible", Not Me.Profile))
+        btnActiveItem.Pushed = CBool(rkyLayout.GetValue("ActiveItem", Me.Profile))
+        rkyLayout.Close()
 
         Me.AdjustDisplay()
     End Sub
@@ -324,13 +328,19 @@ Public Class CdsBase
         mblnAllItem = Not btnActiveItem.Pushed
         btnAllItem.Pushed = mblnAllItem
     End Sub
+
+    Private Sub SaveLayout(ByVal strName As String, ByVal objValue As Object)
+        Dim rkyLayout As Microsoft.Win32.RegistryKey = RegistryKey
+        rkyLayout.SetValue(strName, objValue)
+        rkyLayout.Close()
+    End Sub
 #End Region
 
 #Region " Control.OnEvent "
     Private Sub splHorizontal_SplitterMoved(ByVal sender As System.Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles splHorizontal.SplitterMoved
         ' This saves a new value only while notes are visible, because the splitter is hidden
         ' otherwise.
-        RegistryKey.SetValue("GridHeight", ctlGrid.Height)
+        Me.SaveLayout("GridHeight", ctlGrid.Height)
     End Sub
 
     Private Sub mnuNewSource_Click( _
