@@ -36,14 +36,21 @@ Public Class ChangePassword
             ' A saved copy is replaced only if it decrypts to the old password exactly as typed; a
             ' different saved value is left unchanged.
             If HeroClass.Proxy.Decrypt(CStr(regKey.GetValue("SitePassword")), True) = txtOldPassword.Text Then
-                regKey.SetValue("SitePassword", HeroClass.Proxy.Encrypt(RTrim(txtNewPassword.Text), True))
+                regKey.SetValue("SitePassword", HeroClass.Proxy.Encrypt(txtNewPassword.Text, True))
             End If
+            regKey.Close()
 
             ' The machine-wide saved copy gets the same check as the per-user copy.
-            regKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Soldevo\HEROCMS\")
-            If HeroClass.Proxy.Decrypt(CStr(regKey.GetValue("SitePassword")), True) = txtOldPassword.Text Then
-                regKey.SetValue("SitePassword", HeroClass.Proxy.Encrypt(RTrim(txtNewPassword.Text), True))
-            End If
+            Try
+                regKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Soldevo\HEROCMS\")
+                If HeroClass.Proxy.Decrypt(CStr(regKey.GetValue("SitePassword")), True) = txtOldPassword.Text Then
+                    regKey.SetValue("SitePassword", HeroClass.Proxy.Encrypt(txtNewPassword.Text, True))
+                End If
+            Catch ex As UnauthorizedAccessException
+            Catch ex As System.Security.SecurityException
+            Finally
+                regKey.Close()
+            End Try
             MsgBox("NOTE:  The application will now be immediately exited.", MsgBoxStyle.Information, Me.Text)
             ' Exit so the user signs in again with the new password.
             Application.Exit()
