@@ -278,7 +278,7 @@ Public Class Code
                 Exit Sub
             End If
             IData_Clear()
-            DataSet = Nothing
+            CType(Me, IData).DataSet = Nothing
         End If
     End Sub
 
@@ -303,12 +303,13 @@ Public Class Code
         If CType(objLookUp, Form).ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
             Application.DoEvents()
             If HeroApplication.ClosingForm(Me) = True Then
+                CType(objLookUp, Form).Dispose()
                 Exit Sub
             End If
             Application.DoEvents()
             HeroApplication.WaitCursor(True)
             IData_Clear()
-            DataSet = CType(objLookUp, IData).DataSet
+            CType(Me, IData).DataSet = CType(objLookUp, IData).DataSet
             HeroApplication.WaitCursor(False)
         End If
         ' Forms shown with ShowDialog are not disposed when they close, so it is disposed on every
