@@ -144,8 +144,8 @@ Public Class CodeComplex
     End Sub
 
     Private Sub txt_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtData1.KeyPress
-        ' Only backspace and digits get through; a decimal point only for SIG.
-        e.Handled = Not (e.KeyChar = Chr(8) Or (e.KeyChar >= "0" And e.KeyChar <= "9" Or e.KeyChar = "." And mobjLookUpInfo.Name = "SIG"))
+        ' Only backspace and digits get through; a single decimal point only for SIG.
+        e.Handled = Not (e.KeyChar = Chr(8) Or (e.KeyChar >= "0" And e.KeyChar <= "9" Or e.KeyChar = "." And mobjLookUpInfo.Name = "SIG" And (txtData1.Text.IndexOf(".") < 0 Or txtData1.SelectedText.IndexOf(".") >= 0)))
     End Sub
 
 #End Region
