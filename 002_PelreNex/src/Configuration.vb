@@ -38,33 +38,35 @@ Public Class Configuration
         cmdDomain.Enabled = Proxy.Authenticated And cmdServer.Enabled
         cmdMisc.Enabled = cmdDomain.Enabled
 
-        If Not RegistryKeyLocalMachine Is Nothing Then
-            txtSiteNo.Text = RegistryKeyLocalMachine.GetValue("SiteNo")
+        Using objMachineKey As RegistryKey = RegistryKeyLocalMachine, objUserKey As RegistryKey = RegistryKey
+        If Not objMachineKey Is Nothing Then
+            txtSiteNo.Text = objMachineKey.GetValue("SiteNo")
             ' A missing value converts to False here and to an empty string for text boxes. Save
             ' stores booleans as the strings True and False, which this conversion reads back.
-            chkIsSsl.Checked = RegistryKeyLocalMachine.GetValue("SiteIsSsl")
-            txtSiteUrl.Text = RegistryKeyLocalMachine.GetValue("SiteUrl")
-            txtSiteDataBaseName.Text = RegistryKeyLocalMachine.GetValue("SiteDataBaseName")
+            chkIsSsl.Checked = objMachineKey.GetValue("SiteIsSsl")
+            txtSiteUrl.Text = objMachineKey.GetValue("SiteUrl")
+            txtSiteDataBaseName.Text = objMachineKey.GetValue("SiteDataBaseName")
             ' The web service, site user and site password load from the per-user key, and all
             ' other values from the machine key. Compare reads the same keys, so change both
             ' together or unsaved changes are misreported.
-            txtSiteWebService.Text = RegistryKey.GetValue("SiteWebService")
-            txtSiteUserName.Text = RegistryKey.GetValue("SiteUserName")
+            txtSiteWebService.Text = objUserKey.GetValue("SiteWebService")
+            txtSiteUserName.Text = objUserKey.GetValue("SiteUserName")
             ' Decrypt's second argument must match the one Save passes to Encrypt.
-            txtSitePassword.Text = Proxy.Decrypt(RegistryKey.GetValue("SitePassword"), True)
-            txtFmsUserName.Text = RegistryKeyLocalMachine.GetValue("FmsUserName")
-            txtFmsPassword.Text = Proxy.Decrypt(RegistryKeyLocalMachine.GetValue("FmsPassword"), True)
-            txtSmtp.Text = RegistryKeyLocalMachine.GetValue("Smtp")
-            txtReturn.Text = RegistryKeyLocalMachine.GetValue("Return")
-            txtFaxServer.Text = RegistryKeyLocalMachine.GetValue("FaxServer")
-            txtCover.Text = RegistryKeyLocalMachine.GetValue("Cover")
-            chkLogOn.Checked = RegistryKeyLocalMachine.GetValue("LogOn")
-            chkCardReader.Checked = RegistryKeyLocalMachine.GetValue("CardReader")
-            txtAutoLockSession.Text = RegistryKeyLocalMachine.GetValue("AutoLockSession")
+            txtSitePassword.Text = Proxy.Decrypt(objUserKey.GetValue("SitePassword"), True)
+            txtFmsUserName.Text = objMachineKey.GetValue("FmsUserName")
+            txtFmsPassword.Text = Proxy.Decrypt(objMachineKey.GetValue("FmsPassword"), True)
+            txtSmtp.Text = objMachineKey.GetValue("Smtp")
+            txtReturn.Text = objMachineKey.GetValue("Return")
+            txtFaxServer.Text = objMachineKey.GetValue("FaxServer")
+            txtCover.Text = objMachineKey.GetValue("Cover")
+            chkLogOn.Checked = objMachineKey.GetValue("LogOn")
+            chkCardReader.Checked = objMachineKey.GetValue("CardReader")
+            txtAutoLockSession.Text = objMachineKey.GetValue("AutoLockSession")
             ' Syncs the auto lock field with the loaded checkbox. The handler ignores e, so
             ' Nothing is accepted.
             chkLogOn_Click(Me, Nothing)
         End If
+        End Using
     End Sub
 
     Private Sub Configuration_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
@@ -101,26 +103,27 @@ Public Class Configuration
     End Function
 
     Private Function Compare() As Boolean Implements HeroClass._Interface.IRecord.Compare
-        If Not RegistryKeyLocalMachine Is Nothing Then
+        Using objMachineKey As RegistryKey = RegistryKeyLocalMachine, objUserKey As RegistryKey = RegistryKey
+        If Not objMachineKey Is Nothing Then
             ' True when any field differs from what is stored. Save writes trimmed text, so
             ' trailing spaces alone do not count as a change. CStr(Nothing) is "", so a missing
             ' value equals an empty field.
-            Return RTrim(txtSiteNo.Text) <> CStr(RegistryKeyLocalMachine.GetValue("SiteNo")) _
-            Or chkIsSsl.Checked <> CBool(RegistryKeyLocalMachine.GetValue("SiteIsSsl")) _
-            Or RTrim(txtSiteUrl.Text) <> CStr(RegistryKeyLocalMachine.GetValue("SiteUrl")) _
-            Or RTrim(txtSiteDataBaseName.Text) <> CStr(RegistryKeyLocalMachine.GetValue("SiteDataBaseName")) _
-            Or RTrim(txtSiteWebService.Text) <> CStr(RegistryKey.GetValue("SiteWebService")) _
-            Or RTrim(txtSiteUserName.Text) <> CStr(RegistryKey.GetValue("SiteUserName")) _
-            Or RTrim(txtSitePassword.Text) <> Proxy.Decrypt(RegistryKey.GetValue("SitePassword"), True) _
-            Or RTrim(txtFmsUserName.Text) <> CStr(RegistryKeyLocalMachine.GetValue("FmsUserName")) _
-            Or RTrim(txtFmsPassword.Text) <> Proxy.Decrypt(RegistryKeyLocalMachine.GetValue("FmsPassword"), True) _
-            Or RTrim(txtSmtp.Text) <> CStr(RegistryKeyLocalMachine.GetValue("Smtp")) _
-            Or RTrim(txtReturn.Text) <> CStr(RegistryKeyLocalMachine.GetValue("Return")) _
-            Or RTrim(txtFaxServer.Text) <> CStr(RegistryKeyLocalMachine.GetValue("FaxServer")) _
-            Or RTrim(txtCover.Text) <> CStr(RegistryKeyLocalMachine.GetValue("Cover")) _
-            Or chkLogOn.Checked <> CBool(RegistryKeyLocalMachine.GetValue("LogOn")) _
-            Or RTrim(txtAutoLockSession.Text) <> CStr(RegistryKeyLocalMachine.GetValue("AutoLockSession")) _
-            Or chkCardReader.Checked <> CBool(RegistryKeyLocalMachine.GetValue("CardReader"))
+            Return RTrim(txtSiteNo.Text) <> CStr(objMachineKey.GetValue("SiteNo")) _
+            Or chkIsSsl.Checked <> CBool(objMachineKey.GetValue("SiteIsSsl")) _
+            Or RTrim(txtSiteUrl.Text) <> CStr(objMachineKey.GetValue("SiteUrl")) _
+            Or RTrim(txtSiteDataBaseName.Text) <> CStr(objMachineKey.GetValue("SiteDataBaseName")) _
+            Or RTrim(txtSiteWebService.Text) <> CStr(objUserKey.GetValue("SiteWebService")) _
+            Or RTrim(txtSiteUserName.Text) <> CStr(objUserKey.GetValue("SiteUserName")) _
+            Or RTrim(txtSitePassword.Text) <> Proxy.Decrypt(objUserKey.GetValue("SitePassword"), True) _
+            Or RTrim(txtFmsUserName.Text) <> CStr(objMachineKey.GetValue("FmsUserName")) _
+            Or RTrim(txtFmsPassword.Text) <> Proxy.Decrypt(objMachineKey.GetValue("FmsPassword"), True) _
+            Or RTrim(txtSmtp.Text) <> CStr(objMachineKey.GetValue("Smtp")) _
+            Or RTrim(txtReturn.Text) <> CStr(objMachineKey.GetValue("Return")) _
+            Or RTrim(txtFaxServer.Text) <> CStr(objMachineKey.GetValue("FaxServer")) _
+            Or RTrim(txtCover.Text) <> CStr(objMachineKey.GetValue("Cover")) _
+            Or chkLogOn.Checked <> CBool(objMachineKey.GetValue("LogOn")) _
+            Or RTrim(txtAutoLockSession.Text) <> CStr(objMachineKey.GetValue("AutoLockSession")) _
+            Or chkCardReader.Checked <> CBool(objMachineKey.GetValue("CardReader"))
         Else
             ' With no machine key, any non-empty field or checked box counts as unsaved.
             Return Len(RTrim(txtSiteNo.Text)) <> 0 _
@@ -139,6 +142,7 @@ Public Class Configuration
         Or chkLogOn.Checked _
         Or chkCardReader.Checked
         End If
+        End Using
 
     End Function
 
@@ -170,19 +174,19 @@ Public Class Configuration
         Try
             ' Writing under HKEY_LOCAL_MACHINE needs elevated rights. A failure at any step goes
             ' to Catch, and values written before it stay written.
-            Dim key As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\Soldevo\HEROCMS\")
+            Using key As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\Soldevo\HEROCMS\"), objUserKey As RegistryKey = RegistryKey
 
             key.SetValue("SiteNo", RTrim(txtSiteNo.Text))
             key.SetValue("SiteIsSsl", chkIsSsl.Checked)
             key.SetValue("SiteUrl", RTrim(txtSiteUrl.Text))
             key.SetValue("SiteDataBaseName", RTrim(txtSiteDataBaseName.Text))
-            RegistryKey.SetValue("SiteWebService", RTrim(txtSiteWebService.Text))
+            objUserKey.SetValue("SiteWebService", RTrim(txtSiteWebService.Text))
             ' The site user and password are written to both keys, but Load and Compare read them
             ' from the per-user key.
             key.SetValue("SiteUserName", RTrim(txtSiteUserName.Text))
-            RegistryKey.SetValue("SiteUserName", RTrim(txtSiteUserName.Text))
+            objUserKey.SetValue("SiteUserName", RTrim(txtSiteUserName.Text))
             key.SetValue("SitePassword", Proxy.Encrypt(RTrim(txtSitePassword.Text), True))
-            RegistryKey.SetValue("SitePassword", Proxy.Encrypt(RTrim(txtSitePassword.Text), True))
+            objUserKey.SetValue("SitePassword", Proxy.Encrypt(RTrim(txtSitePassword.Text), True))
             key.SetValue("FmsUserName", RTrim(txtFmsUserName.Text))
             key.SetValue("FmsPassword", Proxy.Encrypt(RTrim(txtFmsPassword.Text), True))
             key.SetValue("Smtp", RTrim(txtSmtp.Text))
@@ -192,12 +196,14 @@ Public Class Configuration
             key.SetValue("LogOn", chkLogOn.Checked)
             key.SetValue("AutoLockSession", RTrim(txtAutoLockSession.Text))
             key.SetValue("CardReader", chkCardReader.Checked)
+            End Using
 
             ' This is reached only if every write succeeded. On failure the form stays open.
             MsgBox("NOTE:  The application will now be immediately exited.", MsgBoxStyle.Information, Text)
             System.Windows.Forms.Application.Exit()
         Catch
             MsgBox("You must have permission to create/write HKEY_LOCAL_MACHINE registry entries", MsgBoxStyle.Critical, Text)
+            Return False
         End Try
         Return True
     End Function
