@@ -360,17 +360,17 @@ Partial Public Class Designer
         btnOpen.DropDownMenu = New ContextMenu
         mnuItem = New MenuItem("Database", AddressOf mnuOpenDatabase_Click, Shortcut.CtrlO)
         Me.ContextMenu.MenuItems.Add(mnuItem)
-        btnOpen.DropDownMenu.MenuItems.Add(mnuItem)
+        btnOpen.DropDownMenu.MenuItems.Add(mnuItem.CloneMenu())
         mnuItem = New MenuItem("File", AddressOf mnuOpenFile_Click)
         Me.ContextMenu.MenuItems.Add(mnuItem)
-        btnOpen.DropDownMenu.MenuItems.Add(mnuItem)
+        btnOpen.DropDownMenu.MenuItems.Add(mnuItem.CloneMenu())
         btnSave.DropDownMenu = New ContextMenu
         mnuItem = New MenuItem("Database", AddressOf mnuSaveDatabase_Click, Shortcut.CtrlS)
         Me.ContextMenu.MenuItems.Add(mnuItem)
-        btnSave.DropDownMenu.MenuItems.Add(mnuItem)
+        btnSave.DropDownMenu.MenuItems.Add(mnuItem.CloneMenu())
         mnuItem = New MenuItem("File", AddressOf mnuSaveFile_Click)
         Me.ContextMenu.MenuItems.Add(mnuItem)
-        btnSave.DropDownMenu.MenuItems.Add(mnuItem)
+        btnSave.DropDownMenu.MenuItems.Add(mnuItem.CloneMenu())
 
         ' Each fill sets SelectedIndex 0, which throws on an empty list. The report therefore
         ' needs at least one style, and the machine at least one font family.
@@ -641,7 +641,7 @@ Partial Public Class Designer
                                 New Font(cmbFonts.Text, Long.Parse(cmbFontSize.Text))
                         Else
                             CType(objDesigner.Selection.Item(i), DataDynamics.ActiveReports.TextBox).Font = _
-                                New Font(cmbFonts.Text, Long.Parse(Font.Size.ToString))
+                                New Font(cmbFonts.Text, Font.Size)
                         End If
                     Case "DataDynamics.ActiveReports.Label"
                         If cmbFontSize.Text <> "" Then
@@ -649,7 +649,7 @@ Partial Public Class Designer
                                 New Font(cmbFonts.Text, Long.Parse(cmbFontSize.Text))
                         Else
                             CType(objDesigner.Selection.Item(i), DataDynamics.ActiveReports.Label).Font = _
-                                New Font(cmbFonts.Text, Long.Parse(Font.Size.ToString))
+                                New Font(cmbFonts.Text, Font.Size)
                         End If
                     Case "DataDynamics.ActiveReports.CheckBox"
                         If cmbFontSize.Text <> "" Then
@@ -657,7 +657,7 @@ Partial Public Class Designer
                                 New Font(cmbFonts.Text, Long.Parse(cmbFontSize.Text))
                         Else
                             CType(objDesigner.Selection.Item(i), DataDynamics.ActiveReports.CheckBox).Font = _
-                                New Font(cmbFonts.Text, Long.Parse(Font.Size.ToString))
+                                New Font(cmbFonts.Text, Font.Size)
                         End If
                 End Select
             End If
@@ -1027,6 +1027,7 @@ Partial Public Class Designer
         Dim blnChanged As Boolean
         Dim memStr As MemoryStream
         Dim txtr As StreamReader
+        Dim strFileURL As String
 
         objLoadDataSet = CType(objDataSet, ReportDataSet)
         ' Updates the first report row, or adds a new one when the data set has none.
@@ -1050,6 +1051,7 @@ Partial Public Class Designer
         objReport.Query = chkQuery.Checked
         ' FileURL is set the same way as when the baseline is stored in IData_DataSet, so an
         ' unchanged report serialises to the same text.
+        strFileURL = CType(objDesigner.Report.DataSource, XMLDataSource).FileURL
         CType(objDesigner.Report.DataSource, XMLDataSource).FileURL() = IIf(cboData.SelectedIndex = 0, "", "C:\$$$.xml")
 
         memStr = New MemoryStream()
@@ -1058,6 +1060,7 @@ Partial Public Class Designer
         txtr = New StreamReader(memStr)
         ' "]]>" is stored as "]]&gt;", and loading in the DataSet property reverses this.
         objReport.XmlText = Replace(txtr.ReadToEnd, "]]>", "]]&gt;")
+        CType(objDesigner.Report.DataSource, XMLDataSource).FileURL = strFileURL
 
         If Not blnChanged Then
             objLoadDataSet.RejectChanges()
@@ -1133,7 +1136,7 @@ Partial Public Class Designer
     Private Sub mnuNewReport_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         ' ClosingForm returns True to cancel, as in Designer_Closing.
         If Not HeroApplication.ClosingForm(Me) Then
-            Me.DataSet = Nothing
+            CType(Me, _Interface.IData).DataSet = Nothing
         End If
     End Sub
     Private Sub mnuOpenDatabase_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -1148,7 +1151,7 @@ Partial Public Class Designer
                 Application.DoEvents()
                 HeroApplication.WaitCursor(True)
                 Me.DataSet = Nothing
-                Me.DataSet = CType(objData, _Interface.IData).DataSet
+                CType(Me, _Interface.IData).DataSet = CType(objData, _Interface.IData).DataSet
                 HeroApplication.WaitCursor(False)
             End If
         End If
