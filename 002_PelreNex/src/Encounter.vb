@@ -590,6 +590,7 @@ Public Class Encounter
 
         Dim blnChanged As Boolean
         Dim blnPatient As Boolean
+        Dim blnMatched As Boolean
         Dim strPatientLookupGuid As String
         Dim objEditEncounter As HeroClass.EncounterDataSet = CType(objDataSet, HeroClass.EncounterDataSet)
         Dim objFindEncounter As HeroClass.EncounterDataSet.Encounter
@@ -675,7 +676,9 @@ Public Class Encounter
             objFindEncounterSiteNumber = objEditEncounter.Sites.NewSite
             objFindEncounterSiteNumber.SetParentRow(objFindEncounterNo)
             objEditEncounter.Sites.AddSite(objFindEncounterSiteNumber)
-            objFindEncounterSiteNumber._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
+            Dim objSiteKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+            objFindEncounterSiteNumber._NameSpace = objSiteKey.GetValue("SiteNo")
+            objSiteKey.Close()
             objFindEncounterSiteNumber.Universe = "SITENO"
 
             'Add the default status.
@@ -758,6 +761,7 @@ Public Class Encounter
             'Find the same record
 
             blnChanged = True
+            blnMatched = False
             For Each objFindEncounterPatientID In objFindEncounterPatient.GetChildRows(objEncounterPatientIDRelations)
                 For Each objFindEncounterPatientIDType In objFindEncounterPatientID.GetChildRows(objEncounterPatientIDTypeRelations)
 
@@ -766,15 +770,16 @@ Public Class Encounter
 
                         ' we have a match.
                         ' ------------------------------------------------------------------
-                        blnPatient = True
+                        blnMatched = True
                         Exit For
                     End If
                 Next
-                If blnPatient Then Exit For
+                If blnMatched Then Exit For
             Next
             ' An encounter patient is kept only when its LocalGuid identifier matches the selected
             ' patient. Otherwise it is marked deleted.
-            objFindEncounterPatient.Deleted = Not blnPatient
+            objFindEncounterPatient.Deleted = Not blnMatched
+            If blnMatched Then blnPatient = True
         Next
 
         ' If we have a local patient dataset and do not have a pointer to the global
@@ -927,7 +932,9 @@ Public Class Encounter
                 objFindEncounterRoleSite.SetParentRow(objFindEncounterRole)
                 objEditEncounter.RoleSites.AddRoleSite(objFindEncounterRoleSite)
                 ' The role site is read from the registry each time a new role is built.
-                objFindEncounterRoleSite._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
+                Dim objRoleSiteKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                objFindEncounterRoleSite._NameSpace = objRoleSiteKey.GetValue("SiteNo")
+                objRoleSiteKey.Close()
 
 
             End If
