@@ -50,7 +50,9 @@ Partial Public Class Encounters
 		objSiteNoDataRow.SetParentRow(objEncounterDataRow)
 		objDataSet.SiteNos.AddSiteNo(objSiteNoDataRow)
 		' The registry key must exist, because OpenSubKey returns Nothing when it is absent.
-		objSiteNoDataRow._NameSpace = CType(RegistryKeyLocalMachine.GetValue("SiteNo"), String)
+		Using objRegistryKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+			objSiteNoDataRow._NameSpace = CType(objRegistryKey.GetValue("SiteNo"), String)
+		End Using
 		'
 		Dim objStatusDataRow As EncountersDataSet.Status = objDataSet.Statuses.NewStatus
 		objStatusDataRow.SetParentRow(objEncounterDataRow)
@@ -106,8 +108,8 @@ Partial Public Class Encounters
 
 	''' <summary>
 	''' Returns False when no provider is chosen and True for a missing data set. With several
-	''' RoleIDs only the last comparison counts, and it is made against the provider's first
-	''' RoleID.
+	''' RoleIDs only the last comparison counts, and it is made against the provider's last
+	''' RoleID, as the request sends it.
 	''' </summary>
 	Private Function IsCovered(ByVal objDataSet As DataSet) As Boolean
 		If mobjProviderDataSet IsNot Nothing Then
@@ -119,7 +121,7 @@ Partial Public Class Encounters
 					'
 					'             Same Enrolled RoleID
 					'
-					IsCovered = mobjProviderDataSet.RoleIDs(0).Identifier = objRoleIDDataRow.Identifier
+					IsCovered = mobjProviderDataSet.RoleIDs.Count > 0 AndAlso mobjProviderDataSet.RoleIDs(mobjProviderDataSet.RoleIDs.Count - 1).Identifier = objRoleIDDataRow.Identifier
 				Next
 			End If
 		End If
