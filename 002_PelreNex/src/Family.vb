@@ -33,7 +33,7 @@ Public Class Family
         End With
 
         With btnNew.DropDownMenu.MenuItems
-            .Add(mniItem)
+            .Add(mniItem.CloneMenu())
         End With
 
         mniItem = New MenuItem("Treatment", New EventHandler(AddressOf mnuNewTreatment_Click))
@@ -43,7 +43,7 @@ Public Class Family
         End With
 
         With btnNew.DropDownMenu.MenuItems
-            .Add(mniItem)
+            .Add(mniItem.CloneMenu())
         End With
 
         mniItem = New MenuItem("Relation", New EventHandler(AddressOf mnuOpenRelation_Click))
@@ -53,7 +53,7 @@ Public Class Family
         End With
 
         With btnOpen.DropDownMenu.MenuItems
-            .Add(mniItem)
+            .Add(mniItem.CloneMenu())
         End With
 
         mniItem = New MenuItem("Treatment", New EventHandler(AddressOf mnuOpenTreatment_Click))
@@ -63,7 +63,7 @@ Public Class Family
         End With
 
         With btnOpen.DropDownMenu.MenuItems
-            .Add(mniItem)
+            .Add(mniItem.CloneMenu())
         End With
 
         btnSave.Visible = Not Profile
@@ -239,8 +239,8 @@ Public Class Family
 
                 frmFindProblem.Dispose()
 
-                ' If the chosen problem code already appears in another row, the description and
-                ' class are cleared, but the code itself stays in the row.
+                ' If the chosen problem code already appears in another row, CheckUnique clears
+                ' it, and the description and class are cleared here.
                 If Not ctlGrid.CheckUnique(ColumnIndex.Code) Then
                     ctlGrid.Item(intRow, ColumnIndex.Description, False) = Nothing
                     ctlGrid.Item(intRow, ColumnIndex._Class, False) = Nothing
