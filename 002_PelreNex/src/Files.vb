@@ -69,7 +69,9 @@ Public Class Files
 		objSiteNo = objDataSet.SiteNos.NewSiteNo
 		objSiteNo.SetParentRow(objFile)
 		objDataSet.SiteNos.AddSiteNo(objSiteNo)
-		objSiteNo._NameSpace = CStr(Files.RegistryKeyLocalMachine.GetValue("SiteNo"))
+		Using objKey As Microsoft.Win32.RegistryKey = Files.RegistryKeyLocalMachine
+			objSiteNo._NameSpace = CStr(objKey.GetValue("SiteNo"))
+		End Using
 		
 		objType = objDataSet.Types.NewType
 		objType.SetParentRow(objFile)
@@ -246,7 +248,9 @@ Public Class Files
 				objSite = objDataSet.Sites.NewSite()
 				objSite.SetParentRow(objFileNo)
 				objDataSet.Sites.AddSite(objSite)
-				objSite._NameSpace = CStr(Files.RegistryKeyLocalMachine.GetValue("SiteNo"))
+				Using objKey As Microsoft.Win32.RegistryKey = Files.RegistryKeyLocalMachine
+					objSite._NameSpace = CStr(objKey.GetValue("SiteNo"))
+				End Using
 				objSite.Universe = "SITENO"
 				
 				objRole = objDataSet.Roles.NewRole
@@ -273,7 +277,9 @@ Public Class Files
 				objRoleSite = objDataSet.RoleSites.NewRoleSite()
 				objRoleSite.SetParentRow(objRole)
 				objDataSet.RoleSites.AddRoleSite(objRoleSite)
-				objRoleSite._NameSpace = CStr(Files.RegistryKeyLocalMachine.GetValue("SiteNo"))
+				Using objKey As Microsoft.Win32.RegistryKey = Files.RegistryKeyLocalMachine
+					objRoleSite._NameSpace = CStr(objKey.GetValue("SiteNo"))
+				End Using
 				
 				objType = objDataSet.Types.NewType
 				objType.SetParentRow(objFile)
@@ -452,9 +458,10 @@ Public Class Files
 		Dim strFile As String
 		
 		' The order of the replacements matters. Notes is renamed to Note before Data is
-		' wrapped in, so every piece gets its own Data element. "<Notes>a/r/nb</Notes>"
+		' wrapped in, so every piece gets its own Data element. "<Notes>a", a line break, "b</Notes>"
 		' becomes "<Note><Data>a</Data></Note><Note><Data>b</Data></Note>".
-		strFile = Replace(objProviderStreamReader.ReadLine(), "/r/n", "</Note><Note>")
+		strFile = Replace(objProviderStreamReader.ReadToEnd(), vbCrLf, "</Note><Note>")
+		strFile = Replace(strFile, vbLf, "</Note><Note>")
 		strFile = Replace(strFile, "<Notes>", "<Note>")
 		strFile = Replace(strFile, "</Notes>", "</Note>")
 		strFile = Replace(strFile, "<Note>", "<Note><Data>")
