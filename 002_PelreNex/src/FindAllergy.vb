@@ -149,7 +149,7 @@ Partial Public Class FindAllergy
             objAllergyDrugDin.BrandName = RTrim(txtAllergy.Text) & "*"
 
             mobjDataSet = Utility.ReadExecute(False, 36, objDataSet, 36, 19, Me.Text, "")
-            ctlGrid.LoadData(mobjDataSet.Allergies.Count)
+            ctlGrid.LoadData(RowCount)
 
             HeroApplication.WaitCursor(False)
             Enable(True)
