@@ -122,7 +122,9 @@ Public Class FindAppointment
             objDataSet.SiteNos.AddSiteNo(objSiteNo)
             ' OpenSubKey returns Nothing when the key is missing, so this read requires the site
             ' key to exist under HKLM.
-            objSiteNo._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
+            Using objKey As RegistryKey = RegistryKeyLocalMachine
+                objSiteNo._NameSpace = objKey.GetValue("SiteNo")
+            End Using
 
             ''''''''''''''''''''''''
             ' Look up Patient GUID /if allowed for one patient/
