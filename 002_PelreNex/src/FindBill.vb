@@ -136,7 +136,9 @@ Public Class FindBill
       objRead.SiteNos.AddSiteNo(objSiteNo)
       ' The site number comes from the SiteNo value under the HKLM key. OpenSubKey returns Nothing
       ' when that key is absent.
-      objSiteNo._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
+      Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+        objSiteNo._NameSpace = objKey.GetValue("SiteNo")
+      End Using
       If Len(RTrim(txtInvoiceNo.Text)) <> 0 Then
         objInvoiceNo = objRead.InvoiceNos.NewInvoiceNo
         objInvoiceNo.SetParentRow(objInvoice)
@@ -261,7 +263,7 @@ Public Class FindBill
     Dim objRoleNameRelation As System.Data.DataRelation = mobjDataSet.Invoices.ChildRelations.Item(6)
     For Each objObj In mobjDataSet.Invoices
       Dim intCol As Integer
-      Dim intRole As Integer
+      Dim intRole As Integer = 0
 
       ctlGrid.Item(intRow, ColumnIndex.InvoiceDate, False) = objObj.InvoiceDate
       For Each objInvoiceNo As HeroClass.InvoicesDataSet.InvoiceNo In objObj.GetChildRows(objRelation)
