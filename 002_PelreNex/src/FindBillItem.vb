@@ -149,7 +149,9 @@ Public Class FindBillItem
       objSiteNo = objDataSet.SiteNos.NewSiteNo
       objSiteNo.SetParentRow(objInvoiceItem)
       objDataSet.SiteNos.AddSiteNo(objSiteNo)
-      objSiteNo._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+      Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+         objSiteNo._NameSpace = CStr(objKey.GetValue("SiteNo"))
+      End Using
 
       ' The patient and provider data must both be set before a search. Only the insurer is
       ' optional.
