@@ -110,7 +110,8 @@ Public Class FindDrug
     ''' ctlGrid_DataLoad, WriteDrug and IDataSet together.
     ''' </summary>
     Private Sub WriteDrug(ByVal blnDelete As Boolean)
-        If Not mobjDataSet Is Nothing AndAlso ctlGrid.Row < mobjDataSet.DrugGenerics.Count Then
+        If Not mobjDataSet Is Nothing AndAlso (ctlGrid.Row < mobjDataSet.DrugGenerics.Count OrElse _
+         (OnGeneric AndAlso chkShowBrand.Checked AndAlso ctlGrid.Row < mobjDataSet.DrugDins.Count)) Then
             Dim intCount As Integer
             Dim objGeneric As DrugDataSet.DrugGeneric
             Dim objDin As DrugDataSet.DrugDin
@@ -119,6 +120,7 @@ Public Class FindDrug
                 If Filter(objGeneric) Then
                     For Each objDin In objGeneric.GetChildRows(mobjDataSet.DrugGenerics.ChildRelations(0))
                         intCount = intCount + 1
+                        If intCount > ctlGrid.Row Then Exit For
                         ' Without show-brand mode each generic fills one grid row, so only its
                         ' first DIN is counted.
                         If Not OnGeneric Or Not chkShowBrand.Checked Then Exit For
@@ -170,7 +172,9 @@ Public Class FindDrug
             Dim objDrugRoleSite As DrugDataSet.RoleSite = objDrugDataSet.RoleSites.NewRoleSite()
             objDrugRoleSite.SetParentRow(objRole)
             objDrugDataSet.RoleSites.AddRoleSite(objDrugRoleSite)
-            objDrugRoleSite._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+            Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                objDrugRoleSite._NameSpace = CStr(objKey.GetValue("SiteNo"))
+            End Using
 
             WaitCursor(True)
             ' Lets pending messages run before the write blocks.
@@ -191,13 +195,17 @@ Public Class FindDrug
 
         ' The option is saved on every click. The grid is then recounted and reloaded from the
         ' current data without a new search.
-        RegistryKey.SetValue(ShowBrand, chkShowBrand.Checked)
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+            objKey.SetValue(ShowBrand, chkShowBrand.Checked)
+        End Using
         txt_TextChanged(Me, Nothing)
 
     End Sub
     Private Sub chkFavourite_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkFavourite.Click
 
-        RegistryKey.SetValue(Favourite, chkFavourite.Checked)
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+            objKey.SetValue(Favourite, chkFavourite.Checked)
+        End Using
         ' Insert works in normal search mode and Delete in favourites mode; both need a provider.
         cmdDelete.Enabled = (chkFavourite.Checked And Not mobjProviderDataSet Is Nothing)
         cmdInsert.Enabled = (Not chkFavourite.Checked And Not mobjProviderDataSet Is Nothing)
@@ -531,14 +539,16 @@ Public Class FindDrug
             ' Favourites and provider controls are only enabled once a caller sets this property.
             chkFavourite.Enabled = True
             cmdProvider.Enabled = True
-            If Not RegistryKey.GetValue(Favourite) Is Nothing Then
-                ' SetValue stored the Boolean as the text "True" or "False", which CBool converts
-                ' back.
-                chkFavourite.Checked = CBool(RegistryKey.GetValue(Favourite))
-            End If
-            If Not RegistryKey.GetValue(ShowBrand) Is Nothing Then
-                chkShowBrand.Checked = CBool(RegistryKey.GetValue(ShowBrand))
-            End If
+            Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+                If Not objKey.GetValue(Favourite) Is Nothing Then
+                    ' SetValue stored the Boolean as the text "True" or "False", which CBool converts
+                    ' back.
+                    chkFavourite.Checked = CBool(objKey.GetValue(Favourite))
+                End If
+                If Not objKey.GetValue(ShowBrand) Is Nothing Then
+                    chkShowBrand.Checked = CBool(objKey.GetValue(ShowBrand))
+                End If
+            End Using
             ' Any other data set type leaves the current provider unchanged.
             If TypeOf value Is ProviderDataSet Then
                 mobjProviderDataSet = value
@@ -564,8 +574,10 @@ Public Class FindDrug
                 txtBrand.SelectionStart = Len(txtBrand.Text)
                 ' Drops a search already queued by the timer unless favourites mode is saved on,
                 ' so the single typed character does not start a brand search.
-                If RegistryKey.GetValue(Favourite) Is Nothing OrElse _
-                 Not CBool(RegistryKey.GetValue(Favourite)) Then objTimer.Stop()
+                Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+                    If objKey.GetValue(Favourite) Is Nothing OrElse _
+                     Not CBool(objKey.GetValue(Favourite)) Then objTimer.Stop()
+                End Using
             End If
         End Set
     End Property
