@@ -76,7 +76,9 @@ Public Class FindInsurer
         objNameSite = objDataSet.NameSites.NewNameSite()
         objNameSite.SetParentRow(objName)
         objDataSet.NameSites.AddNameSite(objNameSite)
-        objNameSite._NameSpace = CStr(Me.RegistryKeyLocalMachine.GetValue("SiteNo"))
+        Using objKey As Microsoft.Win32.RegistryKey = Me.RegistryKeyLocalMachine
+            objNameSite._NameSpace = CStr(objKey.GetValue("SiteNo"))
+        End Using
 
         mobjDataSet = CType(Utility.ReadExecute(False, 24, objDataSet, _
                                                24, 19, Me.Text, ""), HeroClass.InsurerDataSet)
