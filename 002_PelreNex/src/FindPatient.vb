@@ -87,6 +87,12 @@ Partial Public Class FindPatient
         End Get
     End Property
 
+    Private Function SiteNo() As Object
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+            Return objKey.GetValue("SiteNo")
+        End Using
+    End Function
+
 #End Region
 
 #Region "Procedures"
@@ -200,7 +206,7 @@ Partial Public Class FindPatient
                 objDataSet.PatientNameSites.AddPatientNameSite(objPatientNameSite)
                 ' Each access opens the key again. The key must exist, since OpenSubKey returns
                 ' Nothing when it is absent.
-                objPatientNameSite._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
+                objPatientNameSite._NameSpace = SiteNo()
             End If
 
             If Len(RTrim(Me.txtHealthNo.Text)) Or Len(RTrim(Me.txtChartNo.Text)) Then
@@ -224,7 +230,7 @@ Partial Public Class FindPatient
                 ' A chart number is searched across all namespaces ("*"), while a health number is
                 ' scoped to the registry SiteNo. IIf evaluates both branches, so the registry is
                 ' read either way.
-                objPatientIDSite._NameSpace = IIf(Len(RTrim(Me.txtHealthNo.Text)), RegistryKeyLocalMachine.GetValue("SiteNo"), "*")
+                objPatientIDSite._NameSpace = IIf(Len(RTrim(Me.txtHealthNo.Text)), SiteNo(), "*")
             End If
             If Len(RTrim(Me.txtArea.Text)) Or Len(RTrim(Me.txtPrefix.Text)) Or Len(RTrim(Me.txtSuffix.Text)) Then
                 Dim objStatusNSite As HeroClass.PatientsDataSet.StatusNSite
@@ -242,7 +248,7 @@ Partial Public Class FindPatient
                 objSite = objDataSet.Sites.NewSite
                 objSite.SetParentRow(objStatusNSite)
                 objDataSet.Sites.AddSite(objSite)
-                objSite._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
+                objSite._NameSpace = SiteNo()
                 ' The suffix is appended only when the prefix has exactly 3 characters. Prefix
                 ' "555" with suffix "0199" gives "5550199", and prefix "55" gives "55".
                 objSite.Universe = RTrim(Me.txtPrefix.Text) + IIf(Len(RTrim(Me.txtPrefix.Text)) = 3, RTrim(Me.txtSuffix.Text), "")
