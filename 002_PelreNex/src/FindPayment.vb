@@ -137,7 +137,9 @@ Public Class FindPayment
             objDataSet.SiteNos.AddSiteNo(objSiteNo)
             ' RegistryKeyLocalMachine returns Nothing when the subkey is absent, so a search needs
             ' that key to exist.
-            objSiteNo._NameSpace = CType(Me.RegistryKeyLocalMachine.GetValue("SiteNo"), String)
+            Using objKey As Microsoft.Win32.RegistryKey = Me.RegistryKeyLocalMachine
+                objSiteNo._NameSpace = CType(objKey.GetValue("SiteNo"), String)
+            End Using
 
             If Not mobjPatientDataSet Is Nothing Then
                 ' Get local system patient guid
