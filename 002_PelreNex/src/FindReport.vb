@@ -163,7 +163,9 @@ Partial Public Class FindReport
 
 			With mobjDataSet.Reports(ctlGrid.Row)
 
-				RegistryKey(.Context, .Code).SetValue("PrintLetterhead", chkLetterhead.Checked)
+				Using objKey As Microsoft.Win32.RegistryKey = RegistryKey(.Context, .Code)
+					objKey.SetValue("PrintLetterhead", chkLetterhead.Checked)
+				End Using
 
 			End With
 
@@ -283,20 +285,20 @@ Partial Public Class FindReport
 
 				With mobjDataSet.Reports(ctlGrid.Row)
 
-					Using objPrintDialog As New PrintDialog
+					Using objKey As Microsoft.Win32.RegistryKey = RegistryKey(.Context, .Code), objPrintDialog As New PrintDialog
 
 						Try
 
 							objPrintDialog.PrinterSettings = New Printing.PrinterSettings
 
-							objPrintDialog.PrinterSettings.PrinterName = CStr(RegistryKey(.Context, .Code).GetValue("PrinterName"))
+							objPrintDialog.PrinterSettings.PrinterName = CStr(objKey.GetValue("PrinterName"))
 							' Absent values give "" and 0.
-							objPrintDialog.PrinterSettings.Copies = CShort(RegistryKey(.Context, .Code).GetValue("PrintCopies"))
+							objPrintDialog.PrinterSettings.Copies = CShort(objKey.GetValue("PrintCopies"))
 
 							If objPrintDialog.ShowDialog() = DialogResult.OK Then
 
-								RegistryKey(.Context, .Code).SetValue("PrinterName", objPrintDialog.PrinterSettings.PrinterName)
-								RegistryKey(.Context, .Code).SetValue("PrintCopies", objPrintDialog.PrinterSettings.Copies)
+								objKey.SetValue("PrinterName", objPrintDialog.PrinterSettings.PrinterName)
+								objKey.SetValue("PrintCopies", objPrintDialog.PrinterSettings.Copies)
 
 								' Reloads the grid so the copies column shows the new count.
 								ctlGrid_DataLoad()
@@ -309,9 +311,9 @@ Partial Public Class FindReport
 
 							' Clears a saved printer name once and retries. A failure with the
 							' name already empty ends the loop.
-							If Len(CStr(RegistryKey(.Context, .Code).GetValue("PrinterName"))) <> 0 Then
+							If Len(CStr(objKey.GetValue("PrinterName"))) <> 0 Then
 
-								RegistryKey(.Context, .Code).SetValue("PrinterName", "")
+								objKey.SetValue("PrinterName", "")
 
 								blnReset = True
 
@@ -351,7 +353,9 @@ Partial Public Class FindReport
 			ctlGrid.Item(intRow, ColumnIndex.Context) = objReport.Context
 			ctlGrid.Item(intRow, ColumnIndex.Name) = objReport.Code
 
-			intCopies = CInt(RegistryKey(objReport.Context, objReport.Code).GetValue("PrintCopies"))
+			Using objKey As Microsoft.Win32.RegistryKey = RegistryKey(objReport.Context, objReport.Code)
+				intCopies = CInt(objKey.GetValue("PrintCopies"))
+			End Using
 
 			' No stored count is shown as 1.
 			ctlGrid.Item(intRow, ColumnIndex.Copies) = CInt(IIf(intCopies = 0, 1, intCopies))
@@ -375,7 +379,7 @@ Partial Public Class FindReport
 
 	Private Sub ctlGrid_RowChange(ByVal intRow As Integer) Handles ctlGrid.RowChange
 
-		If mblnOnContext And (intRow >= 0) Then
+		If mblnOnContext AndAlso (intRow >= 0) AndAlso (intRow < mobjDataSet.Reports.Count) Then
 
 			With mobjDataSet.Reports(ctlGrid.Row)
 
@@ -398,7 +402,9 @@ Partial Public Class FindReport
 
 				If (mintPrintType = 2) Or (mintPrintType = 3) Then
 
-					chkLetterhead.Checked = CBool(RegistryKey(.Context, .Code).GetValue("PrintLetterhead"))
+					Using objKey As Microsoft.Win32.RegistryKey = RegistryKey(.Context, .Code)
+						chkLetterhead.Checked = CBool(objKey.GetValue("PrintLetterhead"))
+					End Using
 
 				End If
 
