@@ -130,6 +130,16 @@ Namespace C1.Win.C1FlexGrid
         Public DataType As Type
         Public AllowEditing As Boolean = True
         Public AllowSorting As Boolean = True
+        Friend mobjColumns As ArrayList
+
+        ''' <summary>
+        ''' The column's place in the grid's columns, in display order.
+        ''' </summary>
+        Public ReadOnly Property Index() As Integer
+            Get
+                Return mobjColumns.IndexOf(Me)
+            End Get
+        End Property
 
         Friend Sub New()
             mobjColumn.SortMode = DataGridViewColumnSortMode.Programmatic
@@ -277,6 +287,7 @@ Namespace C1.Win.C1FlexGrid
 
         Public Function Add() As Column
             Dim objColumn As New Column
+            objColumn.mobjColumns = mobjColumns
             mobjColumns.Add(objColumn)
             mobjGrid.AddColumn(objColumn)
             Return objColumn

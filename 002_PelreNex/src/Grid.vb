@@ -435,7 +435,7 @@ Public Class Grid
             If Not blnInternal AndAlso mintEditRow <> 0 Then FinishEditing()
             ' Every write applies the style chosen by the last Color call, so call Color before
             ' writing a group of cells.
-            ctlFlexGrid.SetCellStyle(intRow + 1, intCol, mobjCellStyle)
+            ctlFlexGrid.SetCellStyle(intRow + 1, objColumn.Index, mobjCellStyle)
 
             ctlFlexGrid.Item(intRow + 1, CStr(intCol)) = objValue
 
@@ -887,8 +887,10 @@ Public Class Grid
                         objLookUpInfo.DataSet = CInt(objSubRegistryKey.GetValue(CStr(LayoutIndex.LookUpDataSet)))
                         objLookUpInfo.Wild = CBool(objSubRegistryKey.GetValue(CStr(LayoutIndex.LookUpWild)))
                     End If
+                    objSubRegistryKey.Close()
                     Column(objGridColumn)
                 Next
+                objRegistryKey.Close()
                 Return True
             End If
         End If
@@ -905,9 +907,11 @@ Public Class Grid
             Dim objRegistryKey As Microsoft.Win32.RegistryKey
             ' The old tree is deleted first, so ColNN subkeys from columns that no longer exist do
             ' not linger.
-            If Not Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Soldevo\HEROCMS\GridLayout\" & _
+            objRegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Soldevo\HEROCMS\GridLayout\" & _
                                                                    Proxy.User & _
-                                                                   "\" & strRegistryKey) Is Nothing Then
+                                                                   "\" & strRegistryKey)
+            If Not objRegistryKey Is Nothing Then
+                objRegistryKey.Close()
                 Microsoft.Win32.Registry.CurrentUser. _
                     DeleteSubKeyTree("Software\Soldevo\HEROCMS\GridLayout\" & _
                                      Proxy.User & _
@@ -959,9 +963,11 @@ Public Class Grid
                         objSubRegistryKey.SetValue(CStr(LayoutIndex.LookUpDataSet), objLookUpInfo.DataSet)
                         objSubRegistryKey.SetValue(CStr(LayoutIndex.LookUpWild), objLookUpInfo.Wild)
                     End If
+                    objSubRegistryKey.Close()
                 End With
                 intColumn += 1
             Next
+            objRegistryKey.Close()
         End If
     End Sub
 
