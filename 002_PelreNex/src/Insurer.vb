@@ -59,7 +59,9 @@ Public Class Insurer
 		objSiteNo.SetParentRow(objInvoice)
 		objDataSet.SiteNos.AddSiteNo(objSiteNo)
 		' The SiteNo value must exist under the registry key, or this line fails.
-		objSiteNo._NameSpace = CType(RegistryKeyLocalMachine.GetValue("SiteNo"), String)
+		Using objKey As RegistryKey = RegistryKeyLocalMachine
+			objSiteNo._NameSpace = CType(objKey.GetValue("SiteNo"), String)
+		End Using
 
 		objPatientID = objDataSet.PatientIDs.NewPatientID
 		objPatientID.SetParentRow(objInvoice)
@@ -362,7 +364,9 @@ Public Class Insurer
 			objInsurerSite = objInsurerDataSet.InsurerSites.NewInsurerSite
 			objInsurerSite.SetParentRow(objInsurerID)
 			objInsurerDataSet.InsurerSites.AddInsurerSite(objInsurerSite)
-			objInsurerSite._NameSpace = CType(RegistryKeyLocalMachine.GetValue("SiteNo"), String)
+			Using objKey As RegistryKey = RegistryKeyLocalMachine
+				objInsurerSite._NameSpace = CType(objKey.GetValue("SiteNo"), String)
+			End Using
 			objInsurerSite.Universe = "SITENO"
 		End If
 		'Name
@@ -673,7 +677,7 @@ Public Class Insurer
 				System.Windows.Forms.Application.DoEvents()
 				WaitCursor(True)
 				IData_Clear()
-				Me.DataSet = CType(objFindInsurer, _Interface.IData).DataSet
+				CType(Me, _Interface.IData).DataSet = CType(objFindInsurer, _Interface.IData).DataSet
 				WaitCursor(False)
 			End If
 		End If
