@@ -22,11 +22,13 @@ Partial Public Class Invoice
 
         For Each objInvoice In mobjDataSet.Invoices
             ' Len is used as a Boolean here, so any non-empty stored string passes the test.
-            If RegistryKeyDefault.GetValue(chkCloseAppointment.Name) IsNot Nothing AndAlso Len(CStr(RegistryKeyDefault.GetValue(chkCloseAppointment.Name))) Then
-                objInvoice.DoCloseAppointment = CBool(RegistryKeyDefault.GetValue(chkCloseAppointment.Name))
-            Else
-                objInvoice.DoCloseAppointment = True
-            End If
+            Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyDefault
+                If objKey.GetValue(chkCloseAppointment.Name) IsNot Nothing AndAlso Len(CStr(objKey.GetValue(chkCloseAppointment.Name))) Then
+                    objInvoice.DoCloseAppointment = CBool(objKey.GetValue(chkCloseAppointment.Name))
+                Else
+                    objInvoice.DoCloseAppointment = True
+                End If
+            End Using
         Next
     End Sub
 
@@ -119,7 +121,9 @@ Partial Public Class Invoice
             Case 12
                 ' The notes setting is saved before the layout changes, so it is restored per user
                 ' next time.
-                RegistryKey.SetValue("NotesVisible", btnNotes.Pushed)
+                Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+                    objKey.SetValue("NotesVisible", btnNotes.Pushed)
+                End Using
                 AdjustDisplay()
             Case 18
                 ListBill()
@@ -139,12 +143,16 @@ Partial Public Class Invoice
     Private Sub DefaultFromPatient()
         ' A missing registry value converts to False. "Col" & Mid(CStr(101), 2, 2) gives "Col01",
         ' and 105 gives "Col05". "Or" evaluates all six reads.
-        If CBool(RegistryKeyDefault.GetValue(dtpAdmitDate.Name & "FromPatient")) _
-            Or CBool(RegistryKeyDefault.GetValue(cmdFacility.Name & "FromPatient")) _
-            Or CBool(RegistryKeyDefault.GetValue(cmdRefering.Name & "FromPatient")) _
-            Or CBool(RegistryKeyDefault.GetValue(cmdPayor.Name & "FromPatient")) _
-            Or CBool(RegistryKeyDefault.GetValue("Col" & Mid(CStr(101), 2, 2) & "FromPatient")) _
-            Or CBool(RegistryKeyDefault.GetValue("Col" & Mid(CStr(105), 2, 2) & "FromPatient")) Then
+        Dim blnFromPatient As Boolean
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyDefault
+            blnFromPatient = CBool(objKey.GetValue(dtpAdmitDate.Name & "FromPatient")) _
+                Or CBool(objKey.GetValue(cmdFacility.Name & "FromPatient")) _
+                Or CBool(objKey.GetValue(cmdRefering.Name & "FromPatient")) _
+                Or CBool(objKey.GetValue(cmdPayor.Name & "FromPatient")) _
+                Or CBool(objKey.GetValue("Col" & Mid(CStr(101), 2, 2) & "FromPatient")) _
+                Or CBool(objKey.GetValue("Col" & Mid(CStr(105), 2, 2) & "FromPatient"))
+        End Using
+        If blnFromPatient Then
 
             Dim objHM As New HeroMessage
             ' A copy of the patient data is sent, so edits made while the call is running do not
@@ -170,7 +178,11 @@ Partial Public Class Invoice
 
         ' "And" does not short-circuit, so the registry is read even when no default data is
         ' loaded.
-        If mobjDefaultPatientDataSet IsNot Nothing And CBool(RegistryKeyDefault.GetValue(cmdPayor.Name & "FromPatient")) Then
+        Dim blnFromPatient As Boolean
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyDefault
+            blnFromPatient = CBool(objKey.GetValue(cmdPayor.Name & "FromPatient"))
+        End Using
+        If mobjDefaultPatientDataSet IsNot Nothing And blnFromPatient Then
             ' Each insurer name replaces mobjInsurerDataSet, so only the last one is kept.
             For Each objInsurerName In mobjDefaultPatientDataSet.InsurerNames
                 mobjInsurerDataSet = New InsurerDataSet
@@ -209,7 +221,11 @@ Partial Public Class Invoice
         Dim objPatientIDSite As PatientsDataSet.PatientIDSite
         Dim objPatientIDType As PatientsDataSet.PatientIDType
 
-        If mobjDefaultPatientDataSet IsNot Nothing And CBool(RegistryKeyDefault.GetValue(cmdPayor.Name & "FromPatient")) Then
+        Dim blnFromPatient As Boolean
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyDefault
+            blnFromPatient = CBool(objKey.GetValue(cmdPayor.Name & "FromPatient"))
+        End Using
+        If mobjDefaultPatientDataSet IsNot Nothing And blnFromPatient Then
             ' As with insurers, each payor name replaces the dataset and the last one wins.
             For Each objPayerName In mobjDefaultPatientDataSet.PayorNames
                 mobjPatientPayorDataSet = New PatientsDataSet
