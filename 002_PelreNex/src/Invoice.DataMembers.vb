@@ -26,11 +26,12 @@ Partial Public Class Invoice
 
             ' Start from the application's provider; a saved non-REF role replaces it.
             mobjProviderDataSet = HeroApplication.Provider
+            Dim objKey As Microsoft.Win32.RegistryKey = Me.RegistryKeyDefault
 
             ' A registry default is used only when present and not empty; otherwise today's date
             ' is used. A saved invoice date below overrides either.
-            If Me.RegistryKeyDefault.GetValue(dtpDate.Name) IsNot Nothing AndAlso Len(CType(Me.RegistryKeyDefault.GetValue(dtpDate.Name), String)) <> 0 Then
-                dtpDate.Value = CDate(Me.RegistryKeyDefault.GetValue(dtpDate.Name)).Date
+            If objKey.GetValue(dtpDate.Name) IsNot Nothing AndAlso Len(CType(objKey.GetValue(dtpDate.Name), String)) <> 0 Then
+                dtpDate.Value = CDate(objKey.GetValue(dtpDate.Name)).Date
             Else
                 dtpDate.Value = Today()
             End If
@@ -63,14 +64,14 @@ Partial Public Class Invoice
 
             ' These two check boxes default to checked when nothing is stored and are never read
             ' from the invoice.
-            If Me.RegistryKeyDefault.GetValue(chkCloseAppointment.Name) IsNot Nothing AndAlso Len(CType(Me.RegistryKeyDefault.GetValue(chkCloseAppointment.Name), String)) <> 0 Then
-                chkCloseAppointment.Checked = CType(Me.RegistryKeyDefault.GetValue(chkCloseAppointment.Name), Boolean)
+            If objKey.GetValue(chkCloseAppointment.Name) IsNot Nothing AndAlso Len(CType(objKey.GetValue(chkCloseAppointment.Name), String)) <> 0 Then
+                chkCloseAppointment.Checked = CType(objKey.GetValue(chkCloseAppointment.Name), Boolean)
             Else
                 chkCloseAppointment.Checked = True
             End If
 
-            If Me.RegistryKeyDefault.GetValue(chkPstGst.Name) IsNot Nothing AndAlso Len(CType(Me.RegistryKeyDefault.GetValue(chkPstGst.Name), String)) <> 0 Then
-                chkPstGst.Checked = CType(Me.RegistryKeyDefault.GetValue(chkPstGst.Name), Boolean)
+            If objKey.GetValue(chkPstGst.Name) IsNot Nothing AndAlso Len(CType(objKey.GetValue(chkPstGst.Name), String)) <> 0 Then
+                chkPstGst.Checked = CType(objKey.GetValue(chkPstGst.Name), Boolean)
             Else
                 chkPstGst.Checked = True
             End If
@@ -184,18 +185,20 @@ Partial Public Class Invoice
             End If
 
             Me.DisplayPatient()
+            objKey.Close()
+            objKey = Me.RegistryKeyDefault
 
             ' Reset first. It stays Nothing when no referring default is stored and no saved role
             ' has type REF.
             mobjReferingDataSet = Nothing
-            If Me.RegistryKeyDefault.GetValue(cmdRefering.Name) IsNot Nothing AndAlso Len(CType(Me.RegistryKeyDefault.GetValue(cmdRefering.Name), String)) <> 0 Then
+            If objKey.GetValue(cmdRefering.Name) IsNot Nothing AndAlso Len(CType(objKey.GetValue(cmdRefering.Name), String)) <> 0 Then
                 Dim iSepPos As Integer
                 Dim strData As String
                 Dim strGuid As String
                 Dim strFirstName As String
                 Dim strLastName As String
 
-                strData = CType(Me.RegistryKeyDefault.GetValue(cmdRefering.Name), String)
+                strData = CType(objKey.GetValue(cmdRefering.Name), String)
                 ' The stored value must hold GUID|LastName|FirstName with two separators. For
                 ' "X|Last|First" the first InStr gives 2, so the GUID is "X" and the rest is
                 ' "Last|First". The second InStr gives 5, leaving "Last" and "First". Any further
@@ -231,7 +234,9 @@ Partial Public Class Invoice
                 mobjReferingDataSet.RoleSites.AddRoleSite(objRoleSite)
                 ' The site namespace comes from the machine-wide SiteNo value, not from the stored
                 ' default.
-                objRoleSite._NameSpace = Me.RegistryKeyLocalMachine.GetValue("SiteNo")
+                Using objSiteKey As Microsoft.Win32.RegistryKey = Me.RegistryKeyLocalMachine
+                    objRoleSite._NameSpace = objSiteKey.GetValue("SiteNo")
+                End Using
 
                 'This
                 objRoleID = mobjReferingDataSet.RoleIDs.NewRoleID
@@ -268,8 +273,10 @@ Partial Public Class Invoice
             DisplayProvider(mobjProviderDataSet, False)
             ' mobjReferingDataSet may be Nothing here.
             DisplayProvider(mobjReferingDataSet, True)
+            objKey.Close()
+            objKey = Me.RegistryKeyDefault
 
-            If Me.RegistryKeyDefault.GetValue(cmdFacility.Name) IsNot Nothing AndAlso Len(CType(Me.RegistryKeyDefault.GetValue(cmdFacility.Name), String)) <> 0 Then
+            If objKey.GetValue(cmdFacility.Name) IsNot Nothing AndAlso Len(CType(objKey.GetValue(cmdFacility.Name), String)) <> 0 Then
                 Dim iSepPos As Integer
                 Dim strData As String
 
@@ -280,7 +287,7 @@ Partial Public Class Invoice
 
                 objCode = mobjFacilityDataSet.Codes.NewCode
                 mobjFacilityDataSet.Codes.AddCode(objCode)
-                strData = CType(Me.RegistryKeyDefault.GetValue(cmdFacility.Name), String)
+                strData = CType(objKey.GetValue(cmdFacility.Name), String)
                 ' The stored facility is Code|Description, split on the first "|" only, so "X|Y|Z"
                 ' gives code "X" and description "Y|Z". A facility saved on the invoice replaces
                 ' it below.
@@ -313,12 +320,13 @@ Partial Public Class Invoice
 
             Dim objType As HeroClass.InvoiceDataSet.Type
             ' The saved invoice type below overrides this, and the last type row wins.
-            If Me.RegistryKeyDefault.GetValue(cboType.Name) IsNot Nothing AndAlso Len(CType(Me.RegistryKeyDefault.GetValue(cboType.Name), String)) <> 0 Then
-                cboType.Text = Me.RegistryKeyDefault.GetValue(cboType.Name)
+            If objKey.GetValue(cboType.Name) IsNot Nothing AndAlso Len(CType(objKey.GetValue(cboType.Name), String)) <> 0 Then
+                cboType.Text = objKey.GetValue(cboType.Name)
             Else
                 ' Needs at least one item in cboType.
                 cboType.SelectedIndex = 0
             End If
+            objKey.Close()
             For Each objType In mobjDataSet.Types
                 cboType.Text = objType.Code
             Next objType
@@ -503,7 +511,9 @@ Partial Public Class Invoice
         objRoleSite.SetParentRow(objRole)
         objProviderDataSet.RoleSites.AddRoleSite(objRoleSite)
         ' The site namespace always comes from the SiteNo machine value, not from the saved role.
-        objRoleSite._NameSpace = Me.RegistryKeyLocalMachine.GetValue("SiteNo")
+        Using objSiteKey As Microsoft.Win32.RegistryKey = Me.RegistryKeyLocalMachine
+            objRoleSite._NameSpace = objSiteKey.GetValue("SiteNo")
+        End Using
 
         objRoleID = objProviderDataSet.RoleIDs.NewRoleID
         objRoleID.SetParentRow(objRole)
