@@ -73,13 +73,14 @@ Partial Public Class Invoice
         Dim objFeeRow As HeroClass.DefaultPatientDataSet.Fee
         Dim objDiagnosisRow As HeroClass.DefaultPatientDataSet.Diagnosis
         Dim objProviderRow As HeroClass.ProviderDataSet.Suffix
+        Dim objKey As Microsoft.Win32.RegistryKey = RegistryKeyDefault
 
         With ctlGrid
             .Item(.RowCount - 1, 0) = dtpDate.Value
 
             ' Patient defaults are used only when a default patient set exists and the FromPatient
             ' setting is on. Otherwise the saved column default applies.
-            If Not mobjDefaultPatientDataSet Is Nothing And CBool(RegistryKeyDefault.GetValue("Col" & Mid(CStr(100 + ColumnIndex.Fee), 2, 2) & "FromPatient")) Then
+            If Not mobjDefaultPatientDataSet Is Nothing And CBool(objKey.GetValue("Col" & Mid(CStr(100 + ColumnIndex.Fee), 2, 2) & "FromPatient")) Then
                 For Each objFeeRow In mobjDefaultPatientDataSet.Fees
                     strCode = objFeeRow.Code
                     .Item(.RowCount - 1, 1) = strCode
@@ -87,8 +88,8 @@ Partial Public Class Invoice
                 Next
             Else
                 strKey = "Col" & Mid(CStr(100 + ColumnIndex.Fee), 2, 2)
-                If Not RegistryKeyDefault.GetValue(strKey) Is Nothing AndAlso Len(CStr(RegistryKeyDefault.GetValue(strKey))) <> 0 Then
-                    strValue = CStr(RegistryKeyDefault.GetValue(strKey))
+                If Not objKey.GetValue(strKey) Is Nothing AndAlso Len(CStr(objKey.GetValue(strKey))) <> 0 Then
+                    strValue = CStr(objKey.GetValue(strKey))
                     ' The saved value holds "code|description", split at the first bar.
                     intValue = InStr(strValue, "|")
                     strCode = Mid(strValue, 1, intValue - 1)
@@ -97,7 +98,7 @@ Partial Public Class Invoice
                 End If
             End If
 
-            If Not mobjDefaultPatientDataSet Is Nothing And CBool(RegistryKeyDefault.GetValue("Col" & Mid(CStr(100 + ColumnIndex.Diagnosis), 2, 2) & "FromPatient")) Then
+            If Not mobjDefaultPatientDataSet Is Nothing And CBool(objKey.GetValue("Col" & Mid(CStr(100 + ColumnIndex.Diagnosis), 2, 2) & "FromPatient")) Then
                 For Each objDiagnosisRow In mobjDefaultPatientDataSet.Diagnosises
                     .Item(.RowCount - 1, 5) = objDiagnosisRow.Code
                     .Item(.RowCount - 1, 6) = objDiagnosisRow.Description
@@ -105,8 +106,8 @@ Partial Public Class Invoice
             Else
                 strKey = "Col" & Mid(CStr(100 + ColumnIndex.Diagnosis), 2, 2)
 
-                If Not RegistryKeyDefault.GetValue(strKey) Is Nothing AndAlso Len(CStr(RegistryKeyDefault.GetValue(strKey))) <> 0 Then
-                    strValue = CStr(RegistryKeyDefault.GetValue(strKey))
+                If Not objKey.GetValue(strKey) Is Nothing AndAlso Len(CStr(objKey.GetValue(strKey))) <> 0 Then
+                    strValue = CStr(objKey.GetValue(strKey))
                     intValue = InStr(strValue, "|")
                     .Item(.RowCount - 1, 5) = Mid(strValue, 1, intValue - 1)
                     .Item(.RowCount - 1, 6) = Mid(strValue, intValue + 1)
@@ -130,11 +131,12 @@ Partial Public Class Invoice
             .Item(.RowCount - 1, 7) = 1
 
             strKey = "Col" & Mid(CStr(100 + ColumnIndex.ToCds), 2, 2)
-            If Not RegistryKeyDefault.GetValue(strKey) Is Nothing AndAlso Len(CStr(RegistryKeyDefault.GetValue(strKey))) <> 0 Then
-                .Item(.RowCount - 1, 16) = CBool(RegistryKeyDefault.GetValue(strKey))
+            If Not objKey.GetValue(strKey) Is Nothing AndAlso Len(CStr(objKey.GetValue(strKey))) <> 0 Then
+                .Item(.RowCount - 1, 16) = CBool(objKey.GetValue(strKey))
             Else
                 .Item(.RowCount - 1, 16) = False
             End If
+            objKey.Close()
 
             ' The fee is looked up only when its code is not already in the grid. A duplicate
             ' default is blanked instead.
@@ -249,6 +251,7 @@ Partial Public Class Invoice
 				ctlGrid.Item(intRow, 7) = intQty
                 ctlGrid.Item(intRow, 10) = ctlGrid.Item(intRow, 9, False) * intQty
 			Case 8 'Percentage
+				blnCalc = True
                 ' Percentage is applied once and then cleared. For example, 40 × 2 × 50 / 100
                 ' gives 40.
                 ctlGrid.Item(intRow, 10) = ctlGrid.Item(intRow, 9, False) * ctlGrid.Item(intRow, 7, False) * ctlGrid.Item(intRow, 8, False) / 100
