@@ -117,6 +117,9 @@ Partial Public Class Invoice
                     End If
                 End If
             Next objRoleID
+            If blnFound Then
+                Exit For
+            End If
         Next objRole
 
         ' A new role is added only when a provider was passed in and none matched. With no
@@ -158,7 +161,9 @@ Partial Public Class Invoice
             objRoleSite.SetParentRow(objRole)
             objLoadDataSet.RoleSites.AddRoleSite(objRoleSite)
             ' GetValue returns Nothing when SiteNo is absent, leaving the namespace empty.
-            objRoleSite._NameSpace = CType(RegistryKeyLocalMachine.GetValue("SiteNo"), String)
+            Using objSiteKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                objRoleSite._NameSpace = CType(objSiteKey.GetValue("SiteNo"), String)
+            End Using
         End If
     End Sub
 
@@ -527,6 +532,7 @@ Partial Public Class Invoice
         If objForm.ShowDialog() = Windows.Forms.DialogResult.OK Then
             HeroApplication.LoadForm(New Payment, CType(objForm, _Interface.IData).DataSet)
         End If
+        objForm.Dispose()
     End Sub
 
     Private Sub mnuOpenFacility_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
