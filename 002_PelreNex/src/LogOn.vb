@@ -56,7 +56,9 @@ Public Class LogOn
     Public ReadOnly Property NetworkCredential() As System.Net.NetworkCredential
         Get
             ' Reading this property saves the trimmed user name as a side effect.
-            RegistryKey.SetValue("UserName", RTrim(txtUserName.Text))
+            Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+                objKey.SetValue("UserName", RTrim(txtUserName.Text))
+            End Using
             NetworkCredential = New System.Net.NetworkCredential(txtUserName.Text, txtPassword.Text, "")
         End Get
     End Property
@@ -68,7 +70,9 @@ Public Class LogOn
 
 #Region " Private Routine "
     Private Sub LogOn_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        txtUserName.Text = CType(RegistryKey.GetValue("UserName"), String)
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+            txtUserName.Text = CType(objKey.GetValue("UserName"), String)
+        End Using
         ' A domain equal to the machine name or "Win98" leaves mstrDomain blank, so Authenticate
         ' falls back to HeroClass.Proxy.Domain.
         If (HeroClass.Proxy.Domain <> System.Environment.MachineName) And (HeroClass.Proxy.Domain <> "Win98") Then mstrDomain = HeroClass.Proxy.Domain
