@@ -586,8 +586,8 @@ Public Class LookUpCode
                         objDataRowCode = objDataSet.Tables(0).NewRow
                         objDataSet.Tables(0).Rows.Add(objDataRowCode)
                         objDataRow.SetParentRow(objDataRowCode)
-                        ' Copies the table-0 row at the same index as the selected Code row.
-                        objDataRowCode.ItemArray = mobjDataSet.Tables(0).Rows(intRow).ItemArray
+                        ' Copies the table-0 parent row of the selected Code row.
+                        objDataRowCode.ItemArray = mobjDataSet.Tables("Code").Rows(intRow).GetParentRow(mobjDataSet.Tables("Code").ParentRelations(0)).ItemArray
 
                     End If
 
