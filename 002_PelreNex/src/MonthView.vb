@@ -68,7 +68,9 @@ Public Class MonthView
 
         ' mdtmDate was set to the appointment date just above, before PaintDays runs; otherwise
         ' PaintDays would see a month change and call ClearGrid again.
-        pnlMain.CreateGraphics.Clear(Color.FromKnownColor(KnownColor.Control))
+        Using objClearGraphics As Graphics = pnlMain.CreateGraphics
+            objClearGraphics.Clear(Color.FromKnownColor(KnownColor.Control))
+        End Using
         PaintGrid()
         PaintDays()
         ' Fills of the previous month are dropped before the read, so pnlMain_Paint does not
@@ -161,6 +163,8 @@ Public Class MonthView
             Next
         Next
 
+        objDayFont.Dispose()
+        objGraphics.Dispose()
 
     End Sub
 
@@ -265,6 +269,9 @@ Public Class MonthView
             Next
         Next
 
+        objPenControlLight.Dispose()
+        objGraphics.Dispose()
+
     End Sub
 
     Private Sub PaintGrid()
@@ -298,6 +305,10 @@ Public Class MonthView
 
             Next
         Next
+
+        objPenControlDarkDark.Dispose()
+        objPenControlLight.Dispose()
+        objGraphics.Dispose()
 
     End Sub
 
@@ -386,7 +397,9 @@ Public Class MonthView
 
                 ' Check for change of day
 
-                If objProviderDataSchedule.BegDate.Day <> dtmCurSchedule.Day Then
+                If dtmCurSchedule = #12/30/1899# Or _
+                    objProviderDataSchedule.BegDate.Day <> dtmCurSchedule.Day _
+                Then
                     dtmCurSchedule = objProviderDataSchedule.BegDate
                     blnBlocked = objProviderDataSchedule.Blocked
                 End If
@@ -452,9 +465,15 @@ Public Class MonthView
                 Else
                     Dim objFont As System.Drawing.Font = New Font(FontFamily.GenericSansSerif, 7, FontStyle.Regular)
                     objGraphics.DrawString(objProviderDataSchedule.Description, objFont, Brushes.Black, New RectangleF(intXPos + 3, intYPos + 3, intXAdd, intDuration))
+                    objFont.Dispose()
                 End If
 
             Next
+
+            objBrush.Dispose()
+            objPenControlDarkDark.Dispose()
+            objPenControlLight.Dispose()
+            objGraphics.Dispose()
 
         End If
 
@@ -850,8 +869,10 @@ Public Class MonthView
 
         ' The target day is cleared first so the pasted schedules replace it rather than add to
         ' it.
-        ProviderScheduleClear(mdtmDate, 1)
-        ProviderScheduleCopy(mdtmCopyDate, mdtmDate, 1)
+        If mdtmDate.Date <> mdtmCopyDate.Date Then
+            ProviderScheduleClear(mdtmDate, 1)
+            ProviderScheduleCopy(mdtmCopyDate, mdtmDate, 1)
+        End If
 
     End Sub
 
@@ -862,8 +883,10 @@ Public Class MonthView
         ' Target is the Sunday of the clicked week; its seven days are cleared before the copied
         ' week is pasted.
         dtmDate = mdtmDate.AddDays(-mdtmDate.DayOfWeek)
-        ProviderScheduleClear(dtmDate, 7)
-        ProviderScheduleCopy(mdtmCopyDate, dtmDate, 7)
+        If dtmDate.Date <> mdtmCopyDate.Date Then
+            ProviderScheduleClear(dtmDate, 7)
+            ProviderScheduleCopy(mdtmCopyDate, dtmDate, 7)
+        End If
 
     End Sub
 
@@ -889,16 +912,19 @@ Public Class MonthView
         ' clicked date is earlier, and then nothing happens.
         intDays = mdtmDate.Subtract(mdtmFromDate).Days + 1
         If intDays > 0 Then
-            ' The whole range is cleared once, then the copied week is pasted in chunks of 7 days,
-            ' the last one shortened. Example: 17 days paste 7, 7 and 3 days.
-            ProviderScheduleClear(mdtmFromDate, intDays)
+            ' Each chunk of 7 days is cleared and the copied week pasted into it, the last one
+            ' shortened; the copied week itself is left as it is. Example: 17 days paste 7, 7 and
+            ' 3 days.
             While intIndex < intDays
                 intCopyRange = 7
                 If intDays - intIndex < 7 Then
                     intCopyRange = intDays - intIndex
                 End If
                 ' Refresh is skipped per chunk and done once below.
-                ProviderScheduleCopy(mdtmCopyDate, mdtmFromDate, intCopyRange, False)
+                If mdtmFromDate.Date <> mdtmCopyDate.Date Then
+                    ProviderScheduleClear(mdtmFromDate, intCopyRange)
+                    ProviderScheduleCopy(mdtmCopyDate, mdtmFromDate, intCopyRange, False)
+                End If
                 intIndex = intIndex + 7
                 ' mdtmFromDate is advanced in place and no longer holds the start afterwards;
                 ' Paste to was disabled above, so a new Paste from is needed.
@@ -1001,6 +1027,7 @@ Public Class MonthView
             objBlock = New Block
             objBlock.ShowDialog()
             strDescription = objBlock.Description
+            objBlock.Dispose()
         End If
 
         For Each objProviderSchedule In objProviderDataSet.Schedules
