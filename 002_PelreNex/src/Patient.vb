@@ -84,7 +84,9 @@ Public Class Patient
     objDataSet.SiteNos.AddSiteNo(objSiteNo)
     ' Needs the application registry key, since RegistryKeyLocalMachine returns Nothing when the
     ' key is absent.
-    objSiteNo._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+    Using objRegistryKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+      objSiteNo._NameSpace = CStr(objRegistryKey.GetValue("SiteNo"))
+    End Using
 
     'Patient
     objNewPatientID = objDataSet.PatientIDs.NewPatientID
@@ -1785,6 +1787,7 @@ Public Class Patient
     DirectCast(Alert, _Interface.IData).DataSet = Nothing
     DirectCast(Family, _Interface.IData).DataSet = Nothing
     DirectCast(Recall, _Interface.IData).DataSet = Nothing
+    DirectCast(Rx, _Interface.IData).DataSet = Nothing
     DirectCast(Profile, _Interface.IData).DataSet = Nothing
     DisplayLabel()
   End Sub
