@@ -221,14 +221,18 @@ Public Class PatientAttachment
                 ' Setting DataSet to Nothing below refetches only if data was already loaded.
                 btnAllItem.Pushed = Not btnActiveItem.Pushed
                 Me.mblnAllItem = btnAllItem.Pushed
-                RegistryKey.SetValue("ActiveItem", True)
+                Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+                    objKey.SetValue("ActiveItem", btnActiveItem.Pushed)
+                End Using
 
                 CType(Me, HeroClass._Interface.IData).DataSet = Nothing
 
             Case ToolBarIndex.AllItem
                 btnActiveItem.Pushed = Not btnAllItem.Pushed
                 Me.mblnAllItem = btnAllItem.Pushed
-                RegistryKey.SetValue("ActiveItem", False)
+                Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+                    objKey.SetValue("ActiveItem", btnActiveItem.Pushed)
+                End Using
 
                 CType(Me, HeroClass._Interface.IData).DataSet = Nothing
         End Select
@@ -261,22 +265,26 @@ Public Class PatientAttachment
         btnOpen.DropDownMenu.MenuItems.Add(muiMenu)
 
         ' Without a saved value the designer height of 166 stays.
-        If Not RegistryKey.GetValue("GridHeight") Is Nothing Then
-            ctlGrid.Height = CType(RegistryKey.GetValue("GridHeight"), Integer)
-        End If
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+            If Not objKey.GetValue("GridHeight") Is Nothing Then
+                ctlGrid.Height = CType(objKey.GetValue("GridHeight"), Integer)
+            End If
 
-        ' SetValue stores a Boolean as the string "True" or "False", which CType turns back into a
-        ' Boolean.
-        If Not RegistryKey.GetValue("ActiveItem") Is Nothing Then
-            btnActiveItem.Pushed = CType(RegistryKey.GetValue("ActiveItem"), Boolean)
-        End If
+            ' SetValue stores a Boolean as the string "True" or "False", which CType turns back into a
+            ' Boolean.
+            If Not objKey.GetValue("ActiveItem") Is Nothing Then
+                btnActiveItem.Pushed = CType(objKey.GetValue("ActiveItem"), Boolean)
+            End If
+        End Using
 
         ' Runs after the saved state is restored, so the All button and mblnAllItem follow it.
         Me.AdjustDisplay()
     End Sub
 
     Private Sub splHorizontal_SplitterMoved(ByVal sender As Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles splHorizontal.SplitterMoved
-        RegistryKey.SetValue("GridHeight", ctlGrid.Height)
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+            objKey.SetValue("GridHeight", ctlGrid.Height)
+        End Using
     End Sub
 
     Private Sub ctlGrid_BuildLayout() Handles ctlGrid.BuildLayout
