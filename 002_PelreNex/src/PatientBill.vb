@@ -142,7 +142,9 @@ Public Class PatientBill
             objInvoicesDataSet.SiteNos.AddSiteNo(objSiteNo)
             ' The key must exist: OpenSubKey returns Nothing for a missing key, and GetValue would
             ' then throw.
-            objSiteNo._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+            Dim objSiteKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+            objSiteNo._NameSpace = CStr(objSiteKey.GetValue("SiteNo"))
+            objSiteKey.Close()
 
             ' Relations are picked by position, here and in the DataLoad handlers. Reordering
             ' relations in the data set schema silently changes which child rows are read.
@@ -267,7 +269,9 @@ Public Class PatientBill
 
             Case ToolBarIndex.Notes
                 ' Notes visibility is kept per user and restored in PatientBill_Load.
-                RegistryKey.SetValue("NotesVisible", btnNotes.Pushed)
+                Dim objLayoutKey As Microsoft.Win32.RegistryKey = RegistryKey
+                objLayoutKey.SetValue("NotesVisible", btnNotes.Pushed)
+                objLayoutKey.Close()
                 AdjustDisplay()
 
         End Select
@@ -306,12 +310,14 @@ Public Class PatientBill
 
         ' SetValue stores the Boolean as the text "True" or "False", which CBool reads back. The
         ' restored height takes effect once AdjustDisplay docks the grid to Top.
-        If Not RegistryKey.GetValue("GridHeight") Is Nothing Then
-            ctlGridBills.Height = CInt(RegistryKey.GetValue("GridHeight"))
+        Dim objLayoutKey As Microsoft.Win32.RegistryKey = RegistryKey
+        If Not objLayoutKey.GetValue("GridHeight") Is Nothing Then
+            ctlGridBills.Height = CInt(objLayoutKey.GetValue("GridHeight"))
         End If
-        If Not RegistryKey.GetValue("NotesVisible") Is Nothing Then
-            btnNotes.Pushed = CBool(RegistryKey.GetValue("NotesVisible"))
+        If Not objLayoutKey.GetValue("NotesVisible") Is Nothing Then
+            btnNotes.Pushed = CBool(objLayoutKey.GetValue("NotesVisible"))
         End If
+        objLayoutKey.Close()
 
         ' Index 4 is "All" in cboType's items (HCP, WSIB, Private, Insurer, All). Setting it
         ' raises SelectedIndexChanged, which starts the timer, so the first load happens on the
@@ -395,7 +401,9 @@ Public Class PatientBill
         lblUnAppliedAmt.Visible = False
     End Sub
     Private Sub splHorizontal_SplitterMoved(ByVal sender As Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles splHorizontal.SplitterMoved
-        RegistryKey.SetValue("GridHeight", ctlGridBills.Height)
+        Dim objLayoutKey As Microsoft.Win32.RegistryKey = RegistryKey
+        objLayoutKey.SetValue("GridHeight", ctlGridBills.Height)
+        objLayoutKey.Close()
     End Sub
 
     ''' <summary>
@@ -745,7 +753,9 @@ Public Class PatientBill
                     objSiteNo = objInvoicesDataSet.SiteNos.NewSiteNo
                     objSiteNo.SetParentRow(objInvoiceInvoice)
                     objInvoicesDataSet.SiteNos.AddSiteNo(objSiteNo)
-                    objSiteNo._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+                    Dim objSiteKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                    objSiteNo._NameSpace = CStr(objSiteKey.GetValue("SiteNo"))
+                    objSiteKey.Close()
 
                     Dim objStatementItemInvoiceDataRowRelation As DataRelation = mobjDataSet.StatementItems.ChildRelations(0)
                     Dim objInvoiceNoDataRowRelation As DataRelation = mobjDataSet.Invoices.ChildRelations(0)
@@ -779,7 +789,9 @@ Public Class PatientBill
                 objSiteNo = objInvoicesDataSet.SiteNos.NewSiteNo
                 objSiteNo.SetParentRow(objInvoiceInvoice)
                 objInvoicesDataSet.SiteNos.AddSiteNo(objSiteNo)
-                objSiteNo._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+                Dim objSiteKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                objSiteNo._NameSpace = CStr(objSiteKey.GetValue("SiteNo"))
+                objSiteKey.Close()
 
                 ' The invoice item must have a parent invoice. GetParentRow returns Nothing
                 ' otherwise, and the chained call would then throw.
