@@ -269,6 +269,7 @@ Partial Public Class PatientDemographic
         btnNew.DropDownMenu.MenuItems.Add(objMenuItem)
         objMenuItem = New MenuItem("-")
         Me.ContextMenu.MenuItems.Add(objMenuItem)
+        btnNew.DropDownMenu.MenuItems.Add(objMenuItem)
         objMenuItem = New MenuItem("Requisition", New System.EventHandler(AddressOf mnuNewRequisition_Click), Shortcut.CtrlQ)
         objMenuItem.Enabled = HeroApplication.IsCms
         Me.ContextMenu.MenuItems.Add(objMenuItem)
