@@ -153,13 +153,17 @@ Public Class PatientLab
     Private Sub tlbMain_ButtonClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolBarButtonClickEventArgs) Handles tlbMain.ButtonClick
         Select Case tlbMain.Buttons.IndexOf(e.Button)
             Case ToolBarIndex.Notes
-                RegistryKey.SetValue("NotesVisible", CBool(btnNotes.Pushed))
+                Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+                    objKey.SetValue("NotesVisible", CBool(btnNotes.Pushed))
+                End Using
                 AdjustDisplay()
             Case ToolBarIndex.ActiveItem
                 ' The two filter buttons are always kept opposite each other.
                 btnAllItem.Pushed = Not btnActiveItem.Pushed
                 mblnAllItem = btnAllItem.Pushed
-                RegistryKey.SetValue("ActiveItem", True)
+                Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+                    objKey.SetValue("ActiveItem", CBool(btnActiveItem.Pushed))
+                End Using
                 ' Goes through the IData setter, which drops the cached data and refetches with
                 ' operation 20 when data is loaded. The timer then rebuilds the table and graph
                 ' after this handler returns.
@@ -169,7 +173,9 @@ Public Class PatientLab
             Case ToolBarIndex.AllItem
                 btnActiveItem.Pushed = Not btnAllItem.Pushed
                 mblnAllItem = btnAllItem.Pushed
-                RegistryKey.SetValue("ActiveItem", False)
+                Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+                    objKey.SetValue("ActiveItem", CBool(btnActiveItem.Pushed))
+                End Using
                 CType(Me, HEROClass._Interface.IData).DataSet = Nothing
                 objTimer.Start()
         End Select
@@ -179,10 +185,12 @@ Public Class PatientLab
         tpeNotes.IsReadOnly = True
         ' The monospaced font is what lines up the padded table columns.
         txtTable.Font = New System.Drawing.Font("Lucida Console", 10 - 1)
-        If RegistryKey.GetValue("GridHeight") IsNot Nothing Then ctlGrid.Height = RegistryKey.GetValue("GridHeight")
-        ' SetValue stores these booleans as text, and assignment converts them back to Boolean.
-        If RegistryKey.GetValue("NotesVisible") IsNot Nothing Then btnNotes.Pushed = RegistryKey.GetValue("NotesVisible")
-        If RegistryKey.GetValue("ActiveItem") IsNot Nothing Then btnActiveItem.Pushed = RegistryKey.GetValue("ActiveItem")
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+            If objKey.GetValue("GridHeight") IsNot Nothing Then ctlGrid.Height = objKey.GetValue("GridHeight")
+            ' SetValue stores these booleans as text, and assignment converts them back to Boolean.
+            If objKey.GetValue("NotesVisible") IsNot Nothing Then btnNotes.Pushed = objKey.GetValue("NotesVisible")
+            If objKey.GetValue("ActiveItem") IsNot Nothing Then btnActiveItem.Pushed = objKey.GetValue("ActiveItem")
+        End Using
         ' Applies the restored toggles, including the all-items flag taken from the Active button.
         AdjustDisplay()
     End Sub
@@ -239,7 +247,7 @@ Public Class PatientLab
         ' is converted back to a Date when it is read into dteDate.
         mobjSortedDates = New SortedList
         For Each dteDate In objDates.Keys
-            mobjSortedDates.Add(Format(dteDate, DateFormatSorted), dteDate)
+            If Not mobjSortedDates.ContainsKey(Format(dteDate, DateFormatSorted)) Then mobjSortedDates.Add(Format(dteDate, DateFormatSorted), dteDate)
         Next
 
         strText = "".PadRight(intWidthCode + intWidthRange + 1)
@@ -268,7 +276,7 @@ Public Class PatientLab
             For Each objLabItem In objResult.LabItems.Values
                 intIndex = 0
                 For Each dteDate In mobjSortedDates.Keys
-                    If objLabItem.ResultDate = dteDate Then
+                    If objLabItem.ResultDate.Date = dteDate Then
                         strResult = Mid(strResult, 1, (intWidthResult + 1) * intIndex) & objLabItem.ResultValue.PadRight(intWidthResult + 1) & Mid(strResult, (intWidthResult + 1) * (intIndex + 1) + 1)
                         Exit For
                     End If
@@ -672,6 +680,9 @@ Public Class PatientLab
                 End If
             Next
 
+            penData.Dispose()
+            sbrText.Dispose()
+            fntText.Dispose()
         End If
 
     End Sub
@@ -716,7 +727,9 @@ Public Class PatientLab
     End Sub
 
     Private Sub splHorizontal_SplitterMoved(ByVal sender As Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles splHorizontal.SplitterMoved
-        RegistryKey.SetValue("GridHeight", ctlGrid.Height)
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+            objKey.SetValue("GridHeight", ctlGrid.Height)
+        End Using
     End Sub
 
     Private Sub ctlGrid_BuildLayout() Handles ctlGrid.BuildLayout
@@ -834,6 +847,7 @@ Public Class PatientLab
                     End If
 
                     ctlGrid(intRow, ColumnIndex.Notes) = rtb.Rtf
+                    rtb.Dispose()
 
                     For Each objGroup In CType(objLabItem, DataRow).GetChildRows(objLabItemToGroup)
                         ctlGrid(intRow, ColumnIndex.Group) = objGroup.Description
@@ -916,6 +930,7 @@ Public Class PatientLab
     Private Sub objTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles objTimer.Tick
         ' Stopped first so that each start causes only one rebuild.
         objTimer.Stop()
+        If mobjDataSet Is Nothing Then Exit Sub
         InitTableAndGraph()
         DisplayTable()
     End Sub
