@@ -50,6 +50,9 @@ Public Class PatientOmdCds
     Private Sub ReportLoad()
         HeroApplication.WaitCursor(True)
 
+        If Not mobjTemplateEditor Is Nothing Then mobjTemplateEditor.Dispose()
+        If Not mobjWebBrowser Is Nothing Then mobjWebBrowser.Dispose()
+
         mobjTemplateEditor = New TemplateEditor
         mobjTemplateEditor.Dock = DockStyle.Fill
 
@@ -140,16 +143,19 @@ Public Class PatientOmdCds
                 objXmlDocument.XmlResolver = Nothing
                 objXmlDocument.LoadXml(strXml)
 
-                ' Save is repeated until it does not throw, and nothing else ends this loop. The
+                ' Save is repeated while it throws and the user chooses to retry. The
                 ' browser below opens this same file.
                 Do : blnRetry = False
                     Try
                         objXmlDocument.Save(strFileName)
-                    Catch
-                        blnRetry = True
+                    Catch ex As Exception
+                        blnRetry = (MsgBox(ex.Message, MsgBoxStyle.RetryCancel Or MsgBoxStyle.Critical, Text) = MsgBoxResult.Retry)
                     End Try : Loop While blnRetry
 
                 Call HeroApplication.WaitCursor(True)
+                If Not mobjRichTextBox Is Nothing Then mobjRichTextBox.Dispose()
+                If Not mobjFontNormal Is Nothing Then mobjFontNormal.Dispose()
+                If Not mobjFontHeader Is Nothing Then mobjFontHeader.Dispose()
                 mobjRichTextBox = New RichTextBox
                 ' This box is never added to a panel. It only builds the RTF handed to the editor.
                 mobjRichTextBox.Visible = False
