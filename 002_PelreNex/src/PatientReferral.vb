@@ -287,6 +287,8 @@ Partial Public Class PatientReferral
         Dim dtrType As CdsDataSet.ReferralRoleType
         For Each dtrReferralX As CdsDataSet.ReferralRole In dtrReferral.GetChildRows(datReferralX)
 
+          strRole = Nothing
+
           For Each dtrChildRow As DataRow In dtrReferralX.GetChildRows(datName)
             dtrName = DirectCast(dtrChildRow, CdsDataSet.ReferralRoleName)
             ' The name is computed before the type loop, which files it under a column. It is last
