@@ -271,6 +271,7 @@ Public Class PatientRx
 		Dim intLoadItemRowOpen As Integer
 		Dim intLoadItemSequenceNo As Integer
 		Dim lngRowOpen As Integer
+		Dim objRenumber As New Hashtable
 
 		For intRowOrg = 0 To ctlGrid.RowCount - 1
 			blnReorg = blnReorg Or (intRowOrg <> ctlGrid.RowOrg(intRowOrg))
@@ -353,10 +354,10 @@ Public Class PatientRx
 							lngRowOpen = lngRowOpen + 1
 						End If
 
-						' Quantity holds the new number for now because the walk reads
+						' The new number is held aside for now because the walk reads
 						' SequenceNoCds. Writing SequenceNoCds here would change which item
 						' later rows find.
-						objNextLoadItemRecord.Quantity = lngRowOpen
+						objRenumber(objNextLoadItemRecord) = lngRowOpen
 
 						lngRowOpen = lngRowOpen + 1
 
@@ -367,10 +368,10 @@ Public Class PatientRx
 				Loop
 			Next intRowOrg
 
-			' Runs for every item, hidden ones too, and only after all rows have been
+			' Runs for every numbered item, and only after all rows have been
 			' numbered.
-			For Each objLoadItemRecord In objLoadDataSet.RxItems
-				objLoadItemRecord.SequenceNoCds = objLoadItemRecord.Quantity
+			For Each objLoadItemRecord In objRenumber.Keys
+				objLoadItemRecord.SequenceNoCds = objRenumber(objLoadItemRecord)
 			Next objLoadItemRecord
 		End If
 	End Sub
