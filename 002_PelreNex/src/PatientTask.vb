@@ -169,6 +169,9 @@ Public Class PatientTask
 
             If Me(objTask) Then
 
+                strPriority = Nothing
+                strColor = Nothing
+
                 ' With several priority rows, the last one decides the color.
                 For Each dtaRow1 As DataRow In objTask.GetChildRows(dtrTaskPriority)
 
