@@ -103,7 +103,9 @@ Public Class Patients
         objSite = objDataSet.Sites.NewSite
         objSite.SetParentRow(objStatusNSite)
         objDataSet.Sites.AddSite(objSite)
-        objSite._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+        Using objKey As RegistryKey = RegistryKeyLocalMachine
+            objSite._NameSpace = CStr(objKey.GetValue("SiteNo"))
+        End Using
 
         Return objDataSet
     End Function
@@ -149,7 +151,9 @@ Public Class Patients
         objPatientSite = objDataSet.PatientSites.NewPatientSite
         objPatientSite.SetParentRow(objPatientID)
         objDataSet.PatientSites.AddPatientSite(objPatientSite)
-        objPatientSite._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+        Using objKey As RegistryKey = RegistryKeyLocalMachine
+            objPatientSite._NameSpace = CStr(objKey.GetValue("SiteNo"))
+        End Using
         objPatientSite.Universe = "SITENO"
 
         'List
@@ -354,7 +358,10 @@ Public Class Patients
     (ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdMore.Click
         ' The next page continues from this last name: Datas sends it as the status code on the
         ' following paged read.
-        mstrMore = mobjDataSet.Names(mobjDataSet.Patients.Count - 1).LastName
+        Dim objName As PatientsDataSet.Name
+        For Each objName In mobjDataSet.Patients(mobjDataSet.Patients.Count - 1).GetChildRows(mobjDataSet.Patients.ChildRelations(1))
+            mstrMore = objName.LastName
+        Next
         objTimer.Start()
     End Sub
 
@@ -580,8 +587,11 @@ Public Class Patients
         Dim intDataSetType As Integer
         Dim objDataSet As DataSet
 
-        strModify = CType(objDataRow, ReportsDataSet.Report).Override
-        intDataSetType = CType(objDataRow, ReportsDataSet.Report).DataSetType
+        intDataSetType = 1001
+        If Not (objDataRow Is Nothing) Then
+            strModify = CType(objDataRow, ReportsDataSet.Report).Override
+            intDataSetType = CType(objDataRow, ReportsDataSet.Report).DataSetType
+        End If
         objDataSet = mobjDataSet
 
         ' The loaded dataset is reused unless an override is given or a different dataset type is
