@@ -41,7 +41,9 @@ Partial Public Class Payments : Inherits System.Windows.Forms.Form : Implements 
       objSiteNo.SetParentRow(objPayment)
       .SiteNos.AddSiteNo(objSiteNo)
       ' The subkey must exist, because OpenSubKey returns Nothing when it is absent.
-      objSiteNo._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+      Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+        objSiteNo._NameSpace = CStr(objKey.GetValue("SiteNo"))
+      End Using
 
       ' Relation 0 of Roles must lead to RoleID rows.
       Dim objRelationProviderRoleID As DataRelation = objProviderDataSet.Roles.ChildRelations(0)
@@ -163,7 +165,7 @@ Partial Public Class Payments : Inherits System.Windows.Forms.Form : Implements 
 
   ''' <summary>
   ''' A missing dataset counts as covered. Otherwise the last RoleID decides, compared with the
-  ''' provider's first RoleID. Without a provider, the result is False.
+  ''' provider's last RoleID, which the request sends. Without a provider, the result is False.
   ''' </summary>
   Private Function IsCovered(ByVal objDataSet As DataSet) As Boolean
 
@@ -172,7 +174,7 @@ Partial Public Class Payments : Inherits System.Windows.Forms.Form : Implements 
         IsCovered = True
       Else
         For Each objRoleID As HeroClass.PaymentDataSet.RoleID In CType(objDataSet, HeroClass.PaymentDataSet).RoleIDs
-          IsCovered = (mobjProviderDataSet.RoleIDs(0).Identifier = objRoleID.Identifier)
+          IsCovered = (mobjProviderDataSet.RoleIDs(mobjProviderDataSet.RoleIDs.Count - 1).Identifier = objRoleID.Identifier)
         Next
       End If
     End If
