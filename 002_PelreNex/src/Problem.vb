@@ -347,8 +347,8 @@ Public Class Problem
                 Dim objProblemStatus As HeroClass.CdsDataSet.ProblemStatus
                 Dim objProblemType As HeroClass.CdsDataSet.ProblemType
                 Dim objProblemUser As HeroClass.CdsDataSet.ProblemUser
-                Dim strClass As String
-                Dim strStatus As String
+                Dim strClass As String = Nothing
+                Dim strStatus As String = Nothing
                 ' The last type child gives the class. With none, strClass stays Nothing and the
                 ' generic colours apply.
                 For Each objProblemType In objProblem.GetChildRows(dprProblemProblemType)
