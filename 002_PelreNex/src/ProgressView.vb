@@ -174,47 +174,61 @@ Public Class ProgressView
             Dim objDataRow As DataRow
             If TypeOf objInDataSet Is AppointmentsDataSet And objRetDataSet.Tables("AppointmentNo") IsNot Nothing Then
                 For Each objAppointmentNo As AppointmentsDataSet.AppointmentNo In CType(objInDataSet, AppointmentsDataSet).AppointmentNos
+                    ReadMatch = False
                     For Each objDataRow In objRetDataSet.Tables("AppointmentNo").Rows
-                        ' Each pass overwrites the result, so the value returned is the comparison
-                        ' of the last pair visited.
-                        ReadMatch = (objAppointmentNo.Identifier = CStr(objDataRow(ColumnIdentifier)))
+                        ' A chosen identifier matches when any returned row carries it, and every
+                        ' chosen identifier must match.
+                        If objAppointmentNo.Identifier = CStr(objDataRow(ColumnIdentifier)) Then ReadMatch = True
                     Next
+                    If Not ReadMatch Then Exit Function
                 Next
             ElseIf TypeOf objInDataSet Is EncounterDataSet And objRetDataSet.Tables("EncounterNo") IsNot Nothing Then
                 For Each objEncounterNo As EncounterDataSet.EncounterNo In CType(objInDataSet, EncounterDataSet).EncounterNos
+                    ReadMatch = False
                     For Each objDataRow In objRetDataSet.Tables("EncounterNo").Rows
-                        ReadMatch = (objEncounterNo.Identifier = CStr(objDataRow(ColumnIdentifier)))
+                        If objEncounterNo.Identifier = CStr(objDataRow(ColumnIdentifier)) Then ReadMatch = True
                     Next
+                    If Not ReadMatch Then Exit Function
                 Next
             ElseIf TypeOf objInDataSet Is RxDataSet And objRetDataSet.Tables("RxNo") IsNot Nothing Then
                 For Each objRxNo As RxDataSet.RxNo In CType(objInDataSet, RxDataSet).RxNos
+                    ReadMatch = False
                     For Each objDataRow In objRetDataSet.Tables("RxNo").Rows
-                        ReadMatch = (objRxNo.Identifier = CStr(objDataRow(ColumnIdentifier)))
+                        If objRxNo.Identifier = CStr(objDataRow(ColumnIdentifier)) Then ReadMatch = True
                     Next
+                    If Not ReadMatch Then Exit Function
                 Next
             ElseIf TypeOf objInDataSet Is RequisitionDataSet And objRetDataSet.Tables("RequisitionNo") IsNot Nothing Then
                 For Each objRequisitionNo As RequisitionDataSet.RequisitionNo In CType(objInDataSet, RequisitionDataSet).RequisitionNos
+                    ReadMatch = False
                     For Each objDataRow In objRetDataSet.Tables("RequisitionNo").Rows
-                        ReadMatch = (objRequisitionNo.Identifier = CStr(objDataRow(ColumnIdentifier)))
+                        If objRequisitionNo.Identifier = CStr(objDataRow(ColumnIdentifier)) Then ReadMatch = True
                     Next
+                    If Not ReadMatch Then Exit Function
                 Next
             ElseIf TypeOf objInDataSet Is LabsDataSet And objRetDataSet.Tables("LabNo") IsNot Nothing Then
                 For Each objLabNo As LabsDataSet.LabNo In CType(objInDataSet, LabsDataSet).LabNos
+                    ReadMatch = False
                     For Each objDataRow In objRetDataSet.Tables("LabNo").Rows
-                        ReadMatch = (objLabNo.Identifier = CStr(objDataRow(ColumnIdentifier)))
+                        If objLabNo.Identifier = CStr(objDataRow(ColumnIdentifier)) Then ReadMatch = True
                     Next
+                    If Not ReadMatch Then Exit Function
                 Next
             ElseIf TypeOf objInDataSet Is TasksDataSet And objRetDataSet.Tables("TaskNo") IsNot Nothing Then
                 For Each objTaskNo As TasksDataSet.TaskNo In CType(objInDataSet, TasksDataSet).TaskNos
+                    ReadMatch = False
                     For Each objDataRow In objRetDataSet.Tables("TaskNo").Rows
-                        ReadMatch = (objTaskNo.Identifier = CStr(objDataRow(ColumnIdentifier)))
+                        If objTaskNo.Identifier = CStr(objDataRow(ColumnIdentifier)) Then ReadMatch = True
                     Next
+                    If Not ReadMatch Then Exit Function
                 Next
             ElseIf TypeOf objInDataSet Is ReferralDataSet And objRetDataSet.Tables("ReferralNo") IsNot Nothing Then
                 For Each objReferralNo As ReferralDataSet.ReferralNo In CType(objInDataSet, ReferralDataSet).ReferralNos
+                    ReadMatch = False
                     For Each objDataRow In objRetDataSet.Tables("ReferralNo").Rows
-                        ReadMatch = (objReferralNo.Identifier = CStr(objDataRow(ColumnIdentifier)))
+                        If objReferralNo.Identifier = CStr(objDataRow(ColumnIdentifier)) Then ReadMatch = True
                     Next
+                    If Not ReadMatch Then Exit Function
                 Next
             End If
         End If
@@ -268,8 +282,10 @@ Public Class ProgressView
                     TemplateEditor.PasteData(objRichTextBox, objAppointment.Location & vbCrLf & vbCrLf, False, objFont)
                     TemplateEditor.PasteData(objRichTextBox, objAppointment.Notes, False, Nothing)
                 Next
+                objFont.Dispose()
             End If
             tpeNotes.Data = objRichTextBox.Rtf
+            objRichTextBox.Dispose()
         End Set
     End Property
 
@@ -317,9 +333,12 @@ Public Class ProgressView
                 End If
                 ' The body uses a fixed-width font, while the header is pasted with Nothing for
                 ' the font.
-                TemplateEditor.PasteData(objRichTextBox, strLabReportBody, False, New Font("Lucida Console", 9))
+                Dim objFont As New Font("Lucida Console", 9)
+                TemplateEditor.PasteData(objRichTextBox, strLabReportBody, False, objFont)
+                objFont.Dispose()
             End If
             tpeNotes.Data = objRichTextBox.Rtf
+            objRichTextBox.Dispose()
         End Set
     End Property
 
@@ -358,6 +377,7 @@ Public Class ProgressView
             ' Attachments are shown at once by AttachmentView and never go through the timer or a
             ' server fetch.
             If TypeOf mobjInDataSet Is AttachmentsDataSet Then
+                objTimer.Stop()
                 tpeNotes.Visible = False
                 Me.AttachmentView.Visible = True
                 CType(Me.AttachmentView, HeroClass._Interface.IData).DataSet = Value
