@@ -901,7 +901,9 @@ Public Class ProviderDemographic
 
                         ' Only a newly added role gets a site row, and its namespace comes from
                         ' the SiteNo value in the registry.
-                        objRoleSite._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+                        Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                            objRoleSite._NameSpace = CStr(objKey.GetValue("SiteNo"))
+                        End Using
                         objRoleSite.Universe = "SITENO"
                     End If
 
