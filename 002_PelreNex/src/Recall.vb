@@ -570,7 +570,7 @@ Partial Public Class Recall
     End Sub
 
     Private Sub ctlGrid_ReLoad() Handles ctlGrid.ReLoad
-        ctlGrid.LoadData(mobjDataSet.Recalls.Count)
+        ctlGrid.LoadData(RowCount)
     End Sub
 
     Private Sub ctlGrid_RowChange(ByVal intRow As Integer) Handles ctlGrid.RowChange
