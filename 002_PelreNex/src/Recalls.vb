@@ -80,7 +80,9 @@ Public Class Recalls
 		Dim objSiteNo As RecallsDataSet.SiteNo = objDataSet.SiteNos.NewSiteNo
 		objSiteNo.SetParentRow(objRecallList)
 		objDataSet.SiteNos.AddSiteNo(objSiteNo)
-		objSiteNo._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+		Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+			objSiteNo._NameSpace = CStr(objKey.GetValue("SiteNo"))
+		End Using
 
 		' The relation indexes follow the order of relations in the ProviderDataSet schema: 0
 		' yields RoleID rows and 1 yields RoleType rows. Reordering the schema changes what is
@@ -243,7 +245,7 @@ Public Class Recalls
 #Region " IsCovered Data Integrity Check "
 
     ''' <summary>
-    ''' Returns True when any role ID in objDataSet equals the first role ID of the selected
+    ''' Returns True when any role ID in objDataSet equals the last role ID of the selected
     ''' provider. It is False when no provider is selected. objDataSet must be a CdsDataSet, or the
     ''' cast throws.
     ''' </summary>
@@ -251,7 +253,7 @@ Public Class Recalls
 
         If Not mobjProviderDataSet Is Nothing Then
             For Each objCdsRoleID As CdsDataSet.RoleID In CType(objDataSet, CdsDataSet).RoleIDs
-                IsCovered = IsCovered Or (mobjProviderDataSet.RoleIDs(0).Identifier = objCdsRoleID.Identifier)
+                IsCovered = IsCovered Or (mobjProviderDataSet.RoleIDs(mobjProviderDataSet.RoleIDs.Count - 1).Identifier = objCdsRoleID.Identifier)
             Next
         End If
 
@@ -596,7 +598,9 @@ Public Class Recalls
         Dim objPatientIDSite As PatientsDataSet.PatientIDSite = objPatientsDataSet.PatientIDSites.NewPatientIDSite
         objPatientIDSite.SetParentRow(objPatientID)
         objPatientsDataSet.PatientIDSites.AddPatientIDSite(objPatientIDSite)
-        objPatientIDSite._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+            objPatientIDSite._NameSpace = CStr(objKey.GetValue("SiteNo"))
+        End Using
         objPatientIDSite.Universe = "SITENO"
 
         Dim objRecallPatientRelation As DataRelation = mobjDataSet.Recalls.ChildRelations(4)
