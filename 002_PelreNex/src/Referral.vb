@@ -100,7 +100,8 @@ Public Class Referral
     ''' asynchronous, and ProxyCallback fills in the referred provider.
     ''' </summary>
     Private Sub DefaultFromPatient()
-        If CBool(RegistryKeyDefault.GetValue(cmdReferred.Name & "FromPatient")) Then
+        Dim objKeyDefault As RegistryKey = RegistryKeyDefault
+        If CBool(objKeyDefault.GetValue(cmdReferred.Name & "FromPatient")) Then
             Dim objHeroMessage As New HeroClass.HeroMessage
             ' Sends a copy, so edits to mobjPatientDataSet made while the request is pending do
             ' not reach the message.
@@ -113,6 +114,7 @@ Public Class Referral
             ' instance.
             objProxy.BeginExecute(objHeroMessage, New AsyncCallback(AddressOf ProxyCallback), objProxy)
         End If
+        objKeyDefault.Close()
     End Sub
     Private Sub txtDuration_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtDuration.KeyPress
         ' Only digits and backspace (ChrW(8)) reach the box; every other typed character is
@@ -216,7 +218,8 @@ Public Class Referral
             Return
         End Try
         ' The setting is read again because it can change while the request is pending.
-        If CBool(RegistryKeyDefault.GetValue(cmdReferred.Name & "FromPatient")) Then
+        Dim objKeyDefault As RegistryKey = RegistryKeyDefault
+        If CBool(objKeyDefault.GetValue(cmdReferred.Name & "FromPatient")) Then
             mobjReferredDataSet = Nothing
             ' A new dataset is built for each role name, so with several names only the last is
             ' kept. With none, mobjReferredDataSet stays Nothing and the referred label is
@@ -232,7 +235,9 @@ Public Class Referral
                 Dim objSite As HeroClass.ProviderDataSet.RoleSite = mobjReferredDataSet.RoleSites.NewRoleSite
                 objSite.SetParentRow(objRole)
                 mobjReferredDataSet.RoleSites.AddRoleSite(objSite)
-                objSite._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+                Using objKey As RegistryKey = RegistryKeyLocalMachine
+                    objSite._NameSpace = CStr(objKey.GetValue("SiteNo"))
+                End Using
                 Dim objID As HeroClass.ProviderDataSet.RoleID = mobjReferredDataSet.RoleIDs.NewRoleID
                 objID.SetParentRow(objRole)
                 mobjReferredDataSet.RoleIDs.AddRoleID(objID)
@@ -256,6 +261,7 @@ Public Class Referral
             Next
             DisplayProvider(mobjReferredDataSet, True)
         End If
+        objKeyDefault.Close()
     End Sub
     ''' <summary>
     ''' The label shows "Last, First", then the birth date unless it is the empty marker, then each
@@ -401,69 +407,71 @@ Public Class Referral
             ToolsEnable(False)
             ' Saved defaults are read from the per-user key. A missing or empty value falls back
             ' to today or unchecked. Stored referral values further down overwrite these defaults.
-            If RegistryKeyDefault.GetValue(dtpDate.Name) IsNot Nothing AndAlso Len(CStr(RegistryKeyDefault.GetValue(dtpDate.Name))) Then
-                dtpDate.Value = CDate(RegistryKeyDefault.GetValue(dtpDate.Name)).Date
+            Dim objKeyDefault As RegistryKey = RegistryKeyDefault
+            If objKeyDefault.GetValue(dtpDate.Name) IsNot Nothing AndAlso Len(CStr(objKeyDefault.GetValue(dtpDate.Name))) Then
+                dtpDate.Value = CDate(objKeyDefault.GetValue(dtpDate.Name)).Date
             Else
                 dtpDate.Value = Today
             End If
             txtRe.Text = ""
-            If RegistryKeyDefault.GetValue(chkAllItems.Name) IsNot Nothing AndAlso Len(CStr(RegistryKeyDefault.GetValue(chkAllItems.Name))) Then
-                chkAllItems.Checked = CBool(RegistryKeyDefault.GetValue(chkAllItems.Name))
+            If objKeyDefault.GetValue(chkAllItems.Name) IsNot Nothing AndAlso Len(CStr(objKeyDefault.GetValue(chkAllItems.Name))) Then
+                chkAllItems.Checked = CBool(objKeyDefault.GetValue(chkAllItems.Name))
             Else
                 chkAllItems.Checked = False
             End If
-            If RegistryKeyDefault.GetValue(dtpBegDate.Name) IsNot Nothing AndAlso Len(CStr(RegistryKeyDefault.GetValue(dtpBegDate.Name))) Then
-                dtpBegDate.Value = CDate(RegistryKeyDefault.GetValue(dtpBegDate.Name)).Date
+            If objKeyDefault.GetValue(dtpBegDate.Name) IsNot Nothing AndAlso Len(CStr(objKeyDefault.GetValue(dtpBegDate.Name))) Then
+                dtpBegDate.Value = CDate(objKeyDefault.GetValue(dtpBegDate.Name)).Date
             Else
                 dtpBegDate.Value = Today
             End If
             ' The end date has no saved default and always starts as today.
             dtpEndDate.Value = Today
-            If RegistryKeyDefault.GetValue(chkEncounter.Name) IsNot Nothing AndAlso Len(CStr(RegistryKeyDefault.GetValue(chkEncounter.Name))) Then
-                chkEncounter.Checked = CBool(RegistryKeyDefault.GetValue(chkEncounter.Name))
+            If objKeyDefault.GetValue(chkEncounter.Name) IsNot Nothing AndAlso Len(CStr(objKeyDefault.GetValue(chkEncounter.Name))) Then
+                chkEncounter.Checked = CBool(objKeyDefault.GetValue(chkEncounter.Name))
             Else
                 chkEncounter.Checked = False
             End If
-            If RegistryKeyDefault.GetValue(chkProblem.Name) IsNot Nothing AndAlso Len(CStr(RegistryKeyDefault.GetValue(chkProblem.Name))) Then
-                chkProblem.Checked = CBool(RegistryKeyDefault.GetValue(chkProblem.Name))
+            If objKeyDefault.GetValue(chkProblem.Name) IsNot Nothing AndAlso Len(CStr(objKeyDefault.GetValue(chkProblem.Name))) Then
+                chkProblem.Checked = CBool(objKeyDefault.GetValue(chkProblem.Name))
             Else
                 chkProblem.Checked = False
             End If
-            If RegistryKeyDefault.GetValue(chkRx.Name) IsNot Nothing AndAlso Len(CStr(RegistryKeyDefault.GetValue(chkRx.Name))) Then
-                chkRx.Checked = CBool(RegistryKeyDefault.GetValue(chkRx.Name))
+            If objKeyDefault.GetValue(chkRx.Name) IsNot Nothing AndAlso Len(CStr(objKeyDefault.GetValue(chkRx.Name))) Then
+                chkRx.Checked = CBool(objKeyDefault.GetValue(chkRx.Name))
             Else
                 chkRx.Checked = False
             End If
-            If RegistryKeyDefault.GetValue(chkLab.Name) IsNot Nothing AndAlso Len(CStr(RegistryKeyDefault.GetValue(chkLab.Name))) Then
-                chkLab.Checked = CBool(RegistryKeyDefault.GetValue(chkLab.Name))
+            If objKeyDefault.GetValue(chkLab.Name) IsNot Nothing AndAlso Len(CStr(objKeyDefault.GetValue(chkLab.Name))) Then
+                chkLab.Checked = CBool(objKeyDefault.GetValue(chkLab.Name))
             Else
                 chkLab.Checked = False
             End If
-            If RegistryKeyDefault.GetValue(chkImmunize.Name) IsNot Nothing AndAlso Len(CStr(RegistryKeyDefault.GetValue(chkImmunize.Name))) Then
-                chkImmunize.Checked = CBool(RegistryKeyDefault.GetValue(chkImmunize.Name))
+            If objKeyDefault.GetValue(chkImmunize.Name) IsNot Nothing AndAlso Len(CStr(objKeyDefault.GetValue(chkImmunize.Name))) Then
+                chkImmunize.Checked = CBool(objKeyDefault.GetValue(chkImmunize.Name))
             Else
                 chkImmunize.Checked = False
             End If
-            If RegistryKeyDefault.GetValue(chkAllergy.Name) IsNot Nothing AndAlso Len(CStr(RegistryKeyDefault.GetValue(chkAllergy.Name))) Then
-                chkAllergy.Checked = CBool(RegistryKeyDefault.GetValue(chkAllergy.Name))
+            If objKeyDefault.GetValue(chkAllergy.Name) IsNot Nothing AndAlso Len(CStr(objKeyDefault.GetValue(chkAllergy.Name))) Then
+                chkAllergy.Checked = CBool(objKeyDefault.GetValue(chkAllergy.Name))
             Else
                 chkAllergy.Checked = False
             End If
-            If RegistryKeyDefault.GetValue(chkRisk.Name) IsNot Nothing AndAlso Len(CStr(RegistryKeyDefault.GetValue(chkRisk.Name))) Then
-                chkRisk.Checked = CBool(RegistryKeyDefault.GetValue(chkRisk.Name))
+            If objKeyDefault.GetValue(chkRisk.Name) IsNot Nothing AndAlso Len(CStr(objKeyDefault.GetValue(chkRisk.Name))) Then
+                chkRisk.Checked = CBool(objKeyDefault.GetValue(chkRisk.Name))
             Else
                 chkRisk.Checked = False
             End If
-            If RegistryKeyDefault.GetValue(chkAlert.Name) IsNot Nothing AndAlso Len(CStr(RegistryKeyDefault.GetValue(chkAlert.Name))) Then
-                chkAlert.Checked = CBool(RegistryKeyDefault.GetValue(chkAlert.Name))
+            If objKeyDefault.GetValue(chkAlert.Name) IsNot Nothing AndAlso Len(CStr(objKeyDefault.GetValue(chkAlert.Name))) Then
+                chkAlert.Checked = CBool(objKeyDefault.GetValue(chkAlert.Name))
             Else
                 chkAlert.Checked = False
             End If
-            If RegistryKeyDefault.GetValue(chkFamily.Name) IsNot Nothing AndAlso Len(CStr(RegistryKeyDefault.GetValue(chkFamily.Name))) Then
-                chkFamily.Checked = CBool(RegistryKeyDefault.GetValue(chkFamily.Name))
+            If objKeyDefault.GetValue(chkFamily.Name) IsNot Nothing AndAlso Len(CStr(objKeyDefault.GetValue(chkFamily.Name))) Then
+                chkFamily.Checked = CBool(objKeyDefault.GetValue(chkFamily.Name))
             Else
                 chkFamily.Checked = False
             End If
+            objKeyDefault.Close()
             txtDuration.Text = ""
             ' #12/30/1899# is the empty-date marker on this form. The change check in
             ' IData_LoadDataSet and the birth date test in DisplayPatient both compare against it.
@@ -618,7 +626,9 @@ Public Class Referral
         Dim objSite As HeroClass.ProviderDataSet.RoleSite = objProviderDataSet.RoleSites.NewRoleSite()
         objSite.SetParentRow(objRole)
         objProviderDataSet.RoleSites.AddRoleSite(objSite)
-        objSite._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+        Using objKey As RegistryKey = RegistryKeyLocalMachine
+            objSite._NameSpace = CStr(objKey.GetValue("SiteNo"))
+        End Using
         Dim objRoleID As HeroClass.ProviderDataSet.RoleID = objProviderDataSet.RoleIDs.NewRoleID
         objRoleID.SetParentRow(objRole)
         objProviderDataSet.RoleIDs.AddRoleID(objRoleID)
@@ -728,7 +738,9 @@ Public Class Referral
             Dim objSite As HeroClass.ReferralDataSet.Site = objLoadDataSet.Sites.NewSite
             objSite.SetParentRow(objReferralNo)
             objLoadDataSet.Sites.AddSite(objSite)
-            objSite._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+            Using objKey As RegistryKey = RegistryKeyLocalMachine
+                objSite._NameSpace = CStr(objKey.GetValue("SiteNo"))
+            End Using
             objSite.Universe = "SITENO"
             objStatus = objLoadDataSet.Statuses.NewStatus
             objStatus.SetParentRow(objLoadReferral)
@@ -788,16 +800,18 @@ Public Class Referral
         ' patient row is flagged Deleted.
         For Each objLoadPatient In objLoadDataSet.Patients
             blnChange = True
+            Dim blnRowFound As Boolean = False
             For Each objLoadPatientID In objLoadPatient.GetChildRows(objRelationshipPatientPatientID)
                 For Each objLoadPatientIDType In objLoadPatientID.GetChildRows(objRelationshipPatientIDPatientIDType)
                     If (objLoadPatientIDType.Code = "LocalGuid") And (strGuid = objLoadPatientID.Identifier) Then
-                        blnFound = True
+                        blnRowFound = True
                         Exit For
                     End If
                 Next
-                If blnFound Then Exit For
+                If blnRowFound Then Exit For
             Next
-            objLoadPatient.Deleted = Not blnFound
+            objLoadPatient.Deleted = Not blnRowFound
+            If blnRowFound Then blnFound = True
         Next
         ' No existing row matched, so the selected patient is added with its LocalGuid, site and
         ' name.
@@ -972,7 +986,9 @@ Public Class Referral
             objRoleSite = objLoadDataSet.RoleSites.NewRoleSite
             objRoleSite.SetParentRow(objLoadRole)
             objLoadDataSet.RoleSites.AddRoleSite(objRoleSite)
-            objRoleSite._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+            Using objKey As RegistryKey = RegistryKeyLocalMachine
+                objRoleSite._NameSpace = CStr(objKey.GetValue("SiteNo"))
+            End Using
         End If
     End Sub
     ''' <summary>
@@ -1143,6 +1159,8 @@ Public Class Referral
         ' ClosingForm returning True cancels, the same as in the Closing handler.
         If Not HeroApplication.ClosingForm(Me) Then
             IData_Clear()
+            mobjDataSet = New HeroClass.ReferralDataSet
+            mobjDataSet.EnforceConstraints = False
             DataSet = Nothing
         End If
     End Sub
