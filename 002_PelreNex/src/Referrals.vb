@@ -55,7 +55,9 @@ Public Class Referrals
         objSiteNoRow = objDataSet.SiteNos.NewSiteNo
         objSiteNoRow.SetParentRow(objReferralRow)
         objDataSet.SiteNos.AddSiteNo(objSiteNoRow)
-        objSiteNoRow._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+            objSiteNoRow._NameSpace = objKey.GetValue("SiteNo")
+        End Using
 
         objStatusRow = objDataSet.Statuses.NewStatus
         objStatusRow.SetParentRow(objReferralRow)
@@ -137,9 +139,9 @@ Public Class Referrals
             Else
                 objReferralDataSet = objDataSet
                 For Each objRoleIDRow In objReferralDataSet.RoleIDs
-                    ' Only the provider's first role ID is compared. Any match among the changed
-                    ' referral's role IDs counts as covered.
-                    IsCovered = IsCovered Or mobjProviderDataSet.RoleIDs(0).Identifier = objRoleIDRow.Identifier
+                    ' Only the provider's last role ID is compared, as in the request. Any match
+                    ' among the changed referral's role IDs counts as covered.
+                    IsCovered = IsCovered Or mobjProviderDataSet.RoleIDs(mobjProviderDataSet.RoleIDs.Count - 1).Identifier = objRoleIDRow.Identifier
                 Next
             End If
         End If
