@@ -144,7 +144,9 @@ Public Class Requisition
             Case ToolBarIndex.DeleteItem : ctlGrid.DeleteItem()
             Case ToolBarIndex.Notes
                 ' Load reads this value back to restore the notes toggle.
-                RegistryKey.SetValue("NotesVisible", btnNotes.Pushed)
+                Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+                    objKey.SetValue("NotesVisible", btnNotes.Pushed)
+                End Using
                 AdjustDisplay()
         End Select
     End Sub
@@ -226,7 +228,9 @@ Public Class Requisition
         mnuPatient_Click(Me, Nothing)
     End Sub
     Private Sub splHorizontal_SplitterMoved(ByVal sender As Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles splHorizontal.SplitterMoved
-        RegistryKey.SetValue("GridHeight", ctlGrid.Height)
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+            objKey.SetValue("GridHeight", ctlGrid.Height)
+        End Using
     End Sub
 
     Private Sub Requisition_Closed(ByVal sender As Object, ByVal e As System.EventArgs) _
@@ -251,23 +255,25 @@ Public Class Requisition
 
         btnNew.DropDownMenu = New ContextMenu()
         objMenuItem = New MenuItem("Requisition", AddressOf Me.mnuNewRequisition_Click, Shortcut.CtrlN)
-        Me.ContextMenu.MenuItems.Add(objMenuItem)
+        Me.ContextMenu.MenuItems.Add(objMenuItem.CloneMenu())
         btnNew.DropDownMenu.MenuItems.Add(objMenuItem)
         objMenuItem = New MenuItem("-")
-        Me.ContextMenu.MenuItems.Add(objMenuItem)
+        Me.ContextMenu.MenuItems.Add(objMenuItem.CloneMenu())
         btnNew.DropDownMenu.MenuItems.Add(objMenuItem)
         objMenuItem = New MenuItem("Test", AddressOf Me.mnuNewTest_Click)
-        Me.ContextMenu.MenuItems.Add(objMenuItem)
+        Me.ContextMenu.MenuItems.Add(objMenuItem.CloneMenu())
         btnNew.DropDownMenu.MenuItems.Add(objMenuItem)
 
         btnOpen.DropDownMenu = New ContextMenu()
         objMenuItem = New MenuItem("Test", AddressOf Me.mnuOpenTest_Click)
-        Me.ContextMenu.MenuItems.Add(objMenuItem)
+        Me.ContextMenu.MenuItems.Add(objMenuItem.CloneMenu())
         btnOpen.DropDownMenu.MenuItems.Add(objMenuItem)
 
         ' The saved layout is restored before AdjustDisplay applies the notes toggle.
-        If Not RegistryKey.GetValue("GridHeight") Is Nothing Then ctlGrid.Height = RegistryKey.GetValue("GridHeight")
-        If Not RegistryKey.GetValue("NotesVisible") Is Nothing Then btnNotes.Pushed = RegistryKey.GetValue("NotesVisible")
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+            If Not objKey.GetValue("GridHeight") Is Nothing Then ctlGrid.Height = objKey.GetValue("GridHeight")
+            If Not objKey.GetValue("NotesVisible") Is Nothing Then btnNotes.Pushed = objKey.GetValue("NotesVisible")
+        End Using
         AdjustDisplay()
 
         mobjLookUpInfo = New LookUpInfo()
@@ -306,11 +312,13 @@ Public Class Requisition
 
             ' A saved default date applies only when it is non-empty, and it is cut to its date
             ' part. The record's own date then overrides it.
-            If Not RegistryKeyDefault.GetValue(dtpDate.Name) Is Nothing AndAlso Len(CStr(RegistryKeyDefault.GetValue(dtpDate.Name))) <> 0 Then
-                dtpDate.Value = CDate(RegistryKeyDefault.GetValue(dtpDate.Name)).Date
-            Else
-                dtpDate.Value = Today
-            End If
+            Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyDefault
+                If Not objKey.GetValue(dtpDate.Name) Is Nothing AndAlso Len(CStr(objKey.GetValue(dtpDate.Name))) <> 0 Then
+                    dtpDate.Value = CDate(objKey.GetValue(dtpDate.Name)).Date
+                Else
+                    dtpDate.Value = Today
+                End If
+            End Using
             tpeNotes.Data = ""
             For Each objRequisition In mobjDataSet.Requisitions
                 dtpDate.Value = objRequisition.RequisitionDate
@@ -405,11 +413,13 @@ Public Class Requisition
 
             ' The lab follows the same order: the user default or the first entry, then the
             ' record's lab if it has one.
-            If Not RegistryKeyDefault.GetValue(cboLab.Name) Is Nothing AndAlso Len(CStr(RegistryKeyDefault.GetValue(cboLab.Name))) <> 0 Then
-                cboLab.Text = CStr(RegistryKeyDefault.GetValue(cboLab.Name))
-            Else
-                cboLab.SelectedIndex = 0
-            End If
+            Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyDefault
+                If Not objKey.GetValue(cboLab.Name) Is Nothing AndAlso Len(CStr(objKey.GetValue(cboLab.Name))) <> 0 Then
+                    cboLab.Text = CStr(objKey.GetValue(cboLab.Name))
+                Else
+                    cboLab.SelectedIndex = 0
+                End If
+            End Using
             For Each objLab In mobjDataSet.Labs
                 cboLab.Text = objLab.Code
             Next
@@ -599,7 +609,9 @@ Public Class Requisition
             Dim objNewSite As RequisitionDataSet.Site = objLoadDataSet.Sites.NewSite()
             objNewSite.SetParentRow(objRequisitionNo)
             objLoadDataSet.Sites.AddSite(objNewSite)
-            objNewSite._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
+            Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                objNewSite._NameSpace = objKey.GetValue("SiteNo")
+            End Using
             objNewSite.Universe = "SITENO"
             objLab = objLoadDataSet.Labs.NewLab()
             objLab.SetParentRow(objRequisition)
@@ -644,7 +656,7 @@ Public Class Requisition
             Next
         End If
 
-        Dim blnComplete As Boolean
+        Dim blnComplete, blnFound As Boolean
         Dim objRelationPatient, objRelationPatientID As DataRelation
         Dim objPatient As RequisitionDataSet.Patient
         Dim objPatientID As RequisitionDataSet.PatientID
@@ -656,6 +668,7 @@ Public Class Requisition
         ' chosen patient's. When none matches, a new patient row is built below.
         For Each objPatient In objLoadDataSet.Patients
             blnChanges = True
+            blnComplete = False
             For Each objPatientID In objPatient.GetChildRows(objRelationPatient)
                 For Each objPatientIDType In objPatientID.GetChildRows(objRelationPatientID)
                     If objPatientIDType.Code = "LocalGuid" And strPatientId = objPatientID.Identifier Then
@@ -666,8 +679,9 @@ Public Class Requisition
                 If blnComplete Then Exit For
             Next
             objPatient.Deleted = Not blnComplete
+            blnFound = blnFound Or blnComplete
         Next
-        If Not mobjPatientDataSet Is Nothing AndAlso Not blnComplete Then
+        If Not mobjPatientDataSet Is Nothing AndAlso Not blnFound Then
             Dim objPatientAssignor As RequisitionDataSet.PatientAssignor
             Dim objPatientName As RequisitionDataSet.PatientName
             Dim objPatientSite As RequisitionDataSet.PatientSite
@@ -774,7 +788,9 @@ Public Class Requisition
             objRoleSite = objLoadDataSet.RoleSites.NewRoleSite()
             objRoleSite.SetParentRow(objRole)
             objLoadDataSet.RoleSites.AddRoleSite(objRoleSite)
-            objRoleSite._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
+            Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                objRoleSite._NameSpace = objKey.GetValue("SiteNo")
+            End Using
         End If
 
         Dim objRequisitionItem As RequisitionDataSet.RequisitionItem
@@ -1005,6 +1021,8 @@ Public Class Requisition
     Private Sub mnuNewRequisition_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         If Not ClosingForm(Me) Then
             IData_Clear()
+            mobjDataSet = New RequisitionDataSet()
+            mobjDataSet.EnforceConstraints = False
             DataSet = Nothing
         End If
     End Sub
