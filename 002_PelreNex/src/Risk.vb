@@ -151,7 +151,7 @@ Public Class Risk
                     objRisk.Deleted = objRisk.Deleted Or DisplayRow(objRisk)
                 Next
 
-                For intRow = 0 To ctlGrid.RowCount
+                For intRow = 0 To ctlGrid.RowCount - 1
                     If ValidRow(intRow) Then
                         blnFound = False
                         For Each objRisk In .Risks
