@@ -69,7 +69,9 @@ Partial Public Class Rxs
         objPatientSiteNo.SetParentRow(objRx)
         objDataSet.SiteNos.AddSiteNo(objPatientSiteNo)
         ' The key must exist, since OpenSubKey returns Nothing for a missing key.
-        objPatientSiteNo._NameSpace = CType(RegistryKeyLocalMachine.GetValue("SiteNo"), String)
+        Using objRegistryKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+            objPatientSiteNo._NameSpace = CType(objRegistryKey.GetValue("SiteNo"), String)
+        End Using
         ' Temp Patch - Remove if syncronization is used
 
         objDateRange = objDataSet.DateRanges.NewDateRange
@@ -130,9 +132,9 @@ Partial Public Class Rxs
             Else
                 For Each objRoleID In CType(objDataSet, RxDataSet).RoleIDs
                     ' Only the last RoleID row of the notice decides the result, and it is
-                    ' compared with the provider's first role only. With no RoleID rows the
+                    ' compared with the provider's last role, as the request sends it. With no RoleID rows the
                     ' result stays False.
-                    IsCovered = mobjProviderDataSet.RoleIDs(0).Identifier = objRoleID.Identifier
+                    IsCovered = mobjProviderDataSet.RoleIDs(mobjProviderDataSet.RoleIDs.Count - 1).Identifier = objRoleID.Identifier
                 Next
             End If
         End If
