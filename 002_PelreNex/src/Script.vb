@@ -191,7 +191,9 @@ Public Class Script
             Case ToolBarIndex.Notes
                 ' The toggle has already flipped when ButtonClick fires, so the new state is what
                 ' gets saved.
-                RegistryKey.SetValue("NotesVisible", btnNotes.Pushed)
+                Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+                    objKey.SetValue("NotesVisible", btnNotes.Pushed)
+                End Using
                 AdjustDisplay()
         End Select
     End Sub
@@ -229,7 +231,9 @@ Public Class Script
     End Sub
 
     Private Sub splHorizontal_SplitterMoved(ByVal sender As Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles splHorizontal.SplitterMoved
-        RegistryKey.SetValue("GridHeight", ctlGrid.Height)
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+            objKey.SetValue("GridHeight", ctlGrid.Height)
+        End Using
     End Sub
 
     Private Sub Script_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -245,34 +249,36 @@ Public Class Script
 
         btnNew.DropDownMenu = New ContextMenu()
         objMenuItem = New MenuItem("Rx", AddressOf mnuNewRx_Click, Shortcut.CtrlN)
-        ContextMenu.MenuItems.Add(objMenuItem)
+        ContextMenu.MenuItems.Add(objMenuItem.CloneMenu())
         btnNew.DropDownMenu.MenuItems.Add(objMenuItem)
         objMenuItem = New MenuItem("-")
-        ContextMenu.MenuItems.Add(objMenuItem)
+        ContextMenu.MenuItems.Add(objMenuItem.CloneMenu())
         btnNew.DropDownMenu.MenuItems.Add(objMenuItem)
         objMenuItem = New MenuItem("Drug", AddressOf mnuNewDrug_Click)
-        ContextMenu.MenuItems.Add(objMenuItem)
+        ContextMenu.MenuItems.Add(objMenuItem.CloneMenu())
         btnNew.DropDownMenu.MenuItems.Add(objMenuItem)
         objMenuItem = New MenuItem("SIG", AddressOf mnuNewSig_Click)
-        ContextMenu.MenuItems.Add(objMenuItem)
+        ContextMenu.MenuItems.Add(objMenuItem.CloneMenu())
         btnNew.DropDownMenu.MenuItems.Add(objMenuItem)
 
         btnOpen.DropDownMenu = New ContextMenu()
         objMenuItem = New MenuItem("Drug", AddressOf mnuOpenDrug_Click)
-        ContextMenu.MenuItems.Add(objMenuItem)
+        ContextMenu.MenuItems.Add(objMenuItem.CloneMenu())
         btnOpen.DropDownMenu.MenuItems.Add(objMenuItem)
         objMenuItem = New MenuItem("SIG", AddressOf mnuOpenSig_Click)
-        ContextMenu.MenuItems.Add(objMenuItem)
+        ContextMenu.MenuItems.Add(objMenuItem.CloneMenu())
         btnOpen.DropDownMenu.MenuItems.Add(objMenuItem)
 
         ' On first use neither value exists and the designer defaults stand, with notes shown.
         ' SetValue stored the Boolean as the text "True" or "False", which CType converts back.
-        If Not RegistryKey.GetValue("GridHeight") Is Nothing Then
-            ctlGrid.Height = CInt(RegistryKey.GetValue("GridHeight"))
-        End If
-        If Not RegistryKey.GetValue("NotesVisible") Is Nothing Then
-            btnNotes.Pushed = CType(RegistryKey.GetValue("NotesVisible"), Boolean)
-        End If
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+            If Not objKey.GetValue("GridHeight") Is Nothing Then
+                ctlGrid.Height = CInt(objKey.GetValue("GridHeight"))
+            End If
+            If Not objKey.GetValue("NotesVisible") Is Nothing Then
+                btnNotes.Pushed = CType(objKey.GetValue("NotesVisible"), Boolean)
+            End If
+        End Using
         ' This must follow restoring btnNotes.Pushed.
         AdjustDisplay()
     End Sub
@@ -805,6 +811,7 @@ Public Class Script
         Dim strProviderType As String
         Dim intSequenceNo As Integer
         Dim blnMatch As Boolean
+        Dim blnPatientMatch As Boolean
         Dim intRowIndex As Integer
 
         objRxDataSet = CType(objDataSet, RxDataSet)
@@ -824,7 +831,9 @@ Public Class Script
             objRxSiteData = objRxDataSet.Sites.NewSite()
             objRxSiteData.SetParentRow(objRxRxNoData)
             objRxDataSet.Sites.AddSite(objRxSiteData)
-            objRxSiteData._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+            Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                objRxSiteData._NameSpace = CStr(objKey.GetValue("SiteNo"))
+            End Using
             objRxSiteData.Universe = "SITENO"
         End If
 
@@ -863,16 +872,18 @@ Public Class Script
         objRxPatientIDTypeRelation = objRxDataSet.PatientIDs.ChildRelations()(1)
         For Each objRxPatientData In objRxDataSet.Patients
             blnSelect = True
+            blnPatientMatch = False
             For Each objRxPatientRxNoData In objRxPatientData.GetChildRows(objRxPatientRxNoRelation)
                 For Each objRxPatientRxNoTypeData In objRxPatientRxNoData.GetChildRows(objRxPatientIDTypeRelation)
                     If objRxPatientRxNoTypeData.Code = "LocalGuid" And strPatientNo = objRxPatientRxNoData.Identifier Then
+                        blnPatientMatch = True
                         blnMatch = True
                         Exit For
                     End If
                 Next
-                If blnMatch Then Exit For
+                If blnPatientMatch Then Exit For
             Next
-            objRxPatientData.Deleted = Not blnMatch
+            objRxPatientData.Deleted = Not blnPatientMatch
         Next
 
         'ADD PATIENT INFORMATION IF NOT PRESENT LOADED and IDENTIFIER NOT FOUND
@@ -985,7 +996,9 @@ Public Class Script
             objRxRoleSiteData = objRxDataSet.RoleSites.NewRoleSite()
             objRxRoleSiteData.SetParentRow(objRxRoleData)
             objRxDataSet.RoleSites.AddRoleSite(objRxRoleSiteData)
-            objRxRoleSiteData._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+            Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                objRxRoleSiteData._NameSpace = CStr(objKey.GetValue("SiteNo"))
+            End Using
         End If
 
         objRxGenericRelation = objRxDataSet.RxItems.ChildRelations()(0)
