@@ -320,6 +320,7 @@ Public Class Task
             Dim objPatientIDTypeRow2 As HeroClass.PatientsDataSet.PatientIDType
             Dim objAudioItemRow As HeroClass.TaskDataSet.AudioItem
 
+            AudioRecord(True)
             mintBlock = 0
             mobjWaves = Nothing
             btnRewind.Enabled = False
@@ -327,9 +328,10 @@ Public Class Task
             ' Registry defaults are applied first and then overwritten by any rows of a loaded
             ' task, so they only show on a new task. The value names are the control names stored
             ' through IDefault_SetDefault.
-            If RegistryKeyDefault.GetValue(dtpDueDate.Name) IsNot Nothing _
-             AndAlso Len(CStr(RegistryKeyDefault.GetValue(dtpDueDate.Name))) Then
-                dtpDueDate.Value = CDate(RegistryKeyDefault.GetValue(dtpDueDate.Name)).Date
+            Dim objKeyDefault As Microsoft.Win32.RegistryKey = RegistryKeyDefault
+            If objKeyDefault.GetValue(dtpDueDate.Name) IsNot Nothing _
+             AndAlso Len(CStr(objKeyDefault.GetValue(dtpDueDate.Name))) Then
+                dtpDueDate.Value = CDate(objKeyDefault.GetValue(dtpDueDate.Name)).Date
             Else
                 dtpDueDate.Value = Today
             End If
@@ -404,9 +406,9 @@ Public Class Task
                 Next
             End If
             DisplayPatient()
-            If RegistryKeyDefault.GetValue(lblAssignee.Name) IsNot Nothing _
-             AndAlso Len(CStr(RegistryKeyDefault.GetValue(lblAssignee.Name))) Then
-                lblAssignee.Text = CStr(RegistryKeyDefault.GetValue(lblAssignee.Name))
+            If objKeyDefault.GetValue(lblAssignee.Name) IsNot Nothing _
+             AndAlso Len(CStr(objKeyDefault.GetValue(lblAssignee.Name))) Then
+                lblAssignee.Text = CStr(objKeyDefault.GetValue(lblAssignee.Name))
             Else
                 lblAssignee.Text = ""
             End If
@@ -419,18 +421,18 @@ Public Class Task
                 lblAssignor.Text = objAssignorUserRow.Code
             Next
 
-            If RegistryKeyDefault.GetValue(cboPriority.Name) IsNot Nothing _
-             AndAlso Len(CStr(RegistryKeyDefault.GetValue(cboPriority.Name))) Then
-                cboPriority.Text = CStr(RegistryKeyDefault.GetValue(cboPriority.Name))
+            If objKeyDefault.GetValue(cboPriority.Name) IsNot Nothing _
+             AndAlso Len(CStr(objKeyDefault.GetValue(cboPriority.Name))) Then
+                cboPriority.Text = CStr(objKeyDefault.GetValue(cboPriority.Name))
             Else
                 cboPriority.SelectedIndex = DefaultIndexPriority
             End If
             For Each objPriorityRow In mobjDataSet.Priorities
                 cboPriority.Text = objPriorityRow.Code
             Next
-            If RegistryKeyDefault.GetValue(cboStatus.Name) IsNot Nothing _
-             AndAlso Len(CStr(RegistryKeyDefault.GetValue(cboStatus.Name))) Then
-                cboStatus.Text = CStr(RegistryKeyDefault.GetValue(cboStatus.Name))
+            If objKeyDefault.GetValue(cboStatus.Name) IsNot Nothing _
+             AndAlso Len(CStr(objKeyDefault.GetValue(cboStatus.Name))) Then
+                cboStatus.Text = CStr(objKeyDefault.GetValue(cboStatus.Name))
             Else
                 cboStatus.SelectedIndex = DefaultIndexStatus
             End If
@@ -447,6 +449,7 @@ Public Class Task
                 Next
                 ToolsEnable(True)
             End If
+            objKeyDefault.Close()
         End Set
     End Property
 
@@ -518,7 +521,9 @@ Public Class Task
             objSiteRow = objReadDataSet.Sites.NewSite
             objSiteRow.SetParentRow(objTaskNoRow)
             objReadDataSet.Sites.AddSite(objSiteRow)
-            objSiteRow._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+            Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                objSiteRow._NameSpace = CStr(objKey.GetValue("SiteNo"))
+            End Using
             objSiteRow.Universe = "SITENO"
             objPriorityRow = objReadDataSet.Priorities.NewPriority
             objPriorityRow.SetParentRow(objTaskRow)
@@ -831,6 +836,8 @@ Public Class Task
             ' Clearing mstrGuid stops a new task from reusing a lab or attachment identifier.
             mstrGuid = ""
             Call IData_Clear()
+            mobjDataSet = New HeroClass.TaskDataSet
+            mobjDataSet.EnforceConstraints = False
             MyClass.DataSet = Nothing
         End If
     End Sub
@@ -955,7 +962,7 @@ Public Class Task
         ' because mobjWaves is then Nothing.
         If MsgBoxResult.Yes = MsgBox( _
          "Delete recording.  Are you sure?", _
-         MsgBoxStyle.YesNo Or MsgBoxStyle.Critical Or MsgBoxStyle.Question, _
+         MsgBoxStyle.YesNo Or MsgBoxStyle.Question, _
          Me.Text) Then mobjWaveOut_Done() : mobjWaves = Nothing : ToolsEnable(False)
     End Sub
 
