@@ -41,7 +41,9 @@ Public Class Tasks
         objSiteNo = objDataSet.SiteNos.NewSiteNo
         objSiteNo.SetParentRow(objTask)
         objDataSet.SiteNos.AddSiteNo(objSiteNo)
-        objSiteNo._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+            objSiteNo._NameSpace = objKey.GetValue("SiteNo")
+        End Using
 
         objDateRange = objDataSet.DateRanges.NewDateRange
         objDateRange.SetParentRow(objTask)
@@ -208,7 +210,9 @@ Public Class Tasks
         objTaskDataSet.Sites.AddSite(objSite)
         ' The write is addressed to this machine's site number and universe, not to the site
         ' number stored on the row.
-        objSite._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+            objSite._NameSpace = objKey.GetValue("SiteNo")
+        End Using
         objSite.Universe = HeroBase.Universe
 
         objStatus = objTaskDataSet.Statuses.NewStatus
@@ -259,7 +263,9 @@ Public Class Tasks
 
     Private Sub splHorizontal_SplitterMoved(ByVal sender As System.Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles splHorizontal.SplitterMoved
         ' The height is saved per user and form. IRecord_Undo reads it back.
-        RegistryKey.SetValue("GridHeight", ctlGrid.Height)
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+            objKey.SetValue("GridHeight", ctlGrid.Height)
+        End Using
     End Sub
 
     Private Sub txt_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
@@ -517,7 +523,9 @@ Public Class Tasks
         cboStatus.SelectedIndex = DefaultIndexStatus
 
         ' Restores the grid height that the splitter saved for this user and form.
-        If RegistryKey.GetValue("GridHeight") IsNot Nothing Then ctlGrid.Height = RegistryKey.GetValue("GridHeight")
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+            If objKey.GetValue("GridHeight") IsNot Nothing Then ctlGrid.Height = objKey.GetValue("GridHeight")
+        End Using
 
         objTimer.Start()
     End Sub
