@@ -348,7 +348,10 @@ Public Class Template
         If ClosingForm(Me) Then
         Else
             IData_Clear()
+            mobjDataSet = New TemplateDataSet
+            mobjDataSet.EnforceConstraints = False
             DataSet = Nothing
+            DisplayAdjust()
         End If
     End Sub
 
@@ -363,7 +366,7 @@ Public Class Template
                 System.Windows.Forms.Application.DoEvents()
                 WaitCursor(True)
                 IData_Clear()
-                DataSet = CType(objForm, HeroClass._Interface.IData).DataSet
+                IData_DataSet = CType(objForm, HeroClass._Interface.IData).DataSet
                 WaitCursor(False)
             End If
         End If
