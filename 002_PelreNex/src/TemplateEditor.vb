@@ -250,7 +250,8 @@ Partial Public Class TemplateEditor
         Catch
         End Try
 
-        Return Len(objRichTextBoxDes.Text)
+        PasteData = Len(objRichTextBoxDes.Text)
+        objRichTextBoxDes.Dispose()
     End Function
 
     ''' <summary>
@@ -936,6 +937,7 @@ Partial Public Class TemplateEditor
 
                 'search for prior field from cursor position
                 intPositionStart = Me.SelectionStart - 1
+                If intPositionStart < 1 Then Exit Function
                 intPositionEnter = InStrRev(Text, ": ", intPositionStart)
                 If intPositionEnter > 0 Then intPositionEnter += Len(": ")
                 intPositionEnterCrLf = InStrRev(Text, ":" + vbLf, intPositionStart)
@@ -1281,7 +1283,7 @@ Partial Public Class TemplateEditor
                             ' does nothing.
                             e.Handled = True
                             Dim currentfont As Font = SelectionFont
-                            If currentfont.FontFamily.Name = "Lucida Console" Or currentfont.FontFamily.Name = "Courier New" Then
+                            If Me.SelectionStart > 0 AndAlso (currentfont.FontFamily.Name = "Lucida Console" Or currentfont.FontFamily.Name = "Courier New") Then
                                 Me.SelectionStart -= 1
                                 SelectionLength = 1
                                 DoCut()
@@ -1581,9 +1583,9 @@ Partial Public Class TemplateEditor
                     ' carrying a time matches no task.
                     If Date.Compare(cluTask.EditDate.Date, datEncounter) = 0 Then
                         Dim strText As String
-                        Dim strUser As String
-                        Dim strPriority As String
-                        Dim strStatus As String
+                        Dim strUser As String = ""
+                        Dim strPriority As String = ""
+                        Dim strStatus As String = ""
 
                         strText = Format(cluTask.DueDate, "dd/MM/yyyy")
                         Dim cluTaskStatus As CdsDataSet.TaskStatus
@@ -1697,6 +1699,7 @@ Partial Public Class TemplateEditor
 
         ' Toggles bold and keeps italic and underline as they are; the two handlers below do the
         ' same for their own style.
+        If SelectionFont Is Nothing Then Exit Sub
         catFontStyle = IIf(SelectionFont.Bold, FontStyle.Regular, FontStyle.Bold)
         If SelectionFont.Italic Then catFontStyle = catFontStyle Or FontStyle.Italic
         If SelectionFont.Underline Then catFontStyle = catFontStyle Or FontStyle.Underline
@@ -1706,6 +1709,7 @@ Partial Public Class TemplateEditor
     Private Sub mnuItalic(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim catFontStyle As FontStyle
 
+        If SelectionFont Is Nothing Then Exit Sub
         catFontStyle = IIf(SelectionFont.Italic, FontStyle.Regular, FontStyle.Italic)
         If SelectionFont.Bold Then catFontStyle = catFontStyle Or FontStyle.Bold
         If SelectionFont.Underline Then catFontStyle = catFontStyle Or FontStyle.Underline
@@ -1716,6 +1720,7 @@ Partial Public Class TemplateEditor
     Private Sub mnuUnderline(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim catFontStyle As FontStyle
 
+        If SelectionFont Is Nothing Then Exit Sub
         catFontStyle = IIf(SelectionFont.Underline, FontStyle.Regular, FontStyle.Underline)
         If SelectionFont.Bold Then catFontStyle = catFontStyle Or FontStyle.Bold
         If SelectionFont.Italic Then catFontStyle = catFontStyle Or FontStyle.Italic
