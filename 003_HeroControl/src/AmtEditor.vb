@@ -57,14 +57,16 @@ Public Class AmtEditor
 
             '*** Remove commas and non-numeric characters
             decNew = CDec("0" + Trim(Format(CDec("0" + txtMain.Text), ConvertFormat)))
-            txtMain.Text = Format(decNew, AmtFormat)
+            Me.Value = decNew
             Return decNew
 
         End Get
 
         Set(ByVal decValue As Decimal)
 
-            txtMain.Text = Format(decValue, AmtFormat)
+            mstrEditText = Format(decValue, AmtFormat)
+            txtMain.Text = mstrEditText
+            mstrEditText = Nothing
 
         End Set
 
@@ -141,7 +143,7 @@ Public Class AmtEditor
 
         ' A parse failure, e.g. "1.2.3", counts as over the limit and the change is reverted.
         Try
-            lngTest = CLng("0" + strStart)
+            lngTest = CLng(Fix(CDec("0" + strStart)))
         Catch
             lngTest = Constant.MaxDecimal + 1
         End Try
