@@ -111,7 +111,8 @@ Public Class DatePicker
                                       ByVal e As System.Windows.Forms.MouseEventArgs) Handles pnlMain.MouseDown
 
         ' A click on the blank panel must uncover the picker just as entering the control does.
-        DatePicker_Enter(Me, Nothing)
+        pnlMain.Visible = False
+        dtpMain.Focus()
 
     End Sub
 
