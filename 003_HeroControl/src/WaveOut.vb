@@ -106,10 +106,10 @@ Public Class WaveOut
                     ' Read and enqueue next part.
                     If m_readBlock < m_numBlocks Then
                         ReadBuffer(i)
-                    End If
 
-                    ' Add the block back to the driver
-                    waveOutWrite(m_hwo, m_whdr(i), Marshal.SizeOf(m_whdr(i)))
+                        ' Add the block back to the driver
+                        waveOutWrite(m_hwo, m_whdr(i), Marshal.SizeOf(m_whdr(i)))
+                    End If
                 End SyncLock
             End If
 
