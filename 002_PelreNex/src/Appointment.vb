@@ -144,7 +144,8 @@ Partial Public Class Appointment
     ''' state so the reply can be ended on it.
     ''' </summary>
     Private Sub DefaultFromPatient()
-        If CBool(Me.RegistryKeyDefault.GetValue(Me.cmdRefering.Name & "FromPatient")) Then
+        Dim objKey As Microsoft.Win32.RegistryKey = Me.RegistryKeyDefault
+        If CBool(objKey.GetValue(Me.cmdRefering.Name & "FromPatient")) Then
             Dim objHeroMessage As New HeroClass.HeroMessage
 
             objHeroMessage.Data = New System.Xml.XmlDataDocument(Me.mobjPatientDataSet.Copy)
@@ -156,6 +157,7 @@ Partial Public Class Appointment
 
             objProxy.BeginExecute(objHeroMessage, AddressOf ProxyCallback, objProxy)
         End If
+        objKey.Close()
     End Sub
 
     Private Sub cmdPatient_Click(ByVal sender As Object, _
@@ -354,7 +356,8 @@ Partial Public Class Appointment
         Dim objReferingRoleType As ProviderDataSet.RoleType
 
         ' The flag is checked again on arrival, since the reply comes later than the request.
-        If CBool(Me.RegistryKeyDefault.GetValue(Me.cmdRefering.Name & "FromPatient")) Then
+        Dim objKey As Microsoft.Win32.RegistryKey = Me.RegistryKeyDefault
+        If CBool(objKey.GetValue(Me.cmdRefering.Name & "FromPatient")) Then
 
             ' If the reply has no RoleName rows, the referring doctor becomes Nothing and its
             ' label is cleared. If it has several, the last one wins. Each doctor is built
@@ -388,6 +391,7 @@ Partial Public Class Appointment
             Next
             DisplayProvider(Me.mobjReferingDataSet, True)
         End If
+        objKey.Close()
     End Sub
 #End Region
 
@@ -523,46 +527,46 @@ Partial Public Class Appointment
         Me.btnNew.DropDownMenu = New ContextMenu
         menuItem = New MenuItem("Patient", AddressOf Me.mnuNewPatient_Click, Shortcut.CtrlT)
         Me.ContextMenu.MenuItems.Add(menuItem)
-        Me.btnNew.DropDownMenu.MenuItems.Add(menuItem)
+        Me.btnNew.DropDownMenu.MenuItems.Add(menuItem.CloneMenu())
         menuItem = New MenuItem("-")
         Me.ContextMenu.MenuItems.Add(menuItem)
-        Me.btnNew.DropDownMenu.MenuItems.Add(menuItem)
+        Me.btnNew.DropDownMenu.MenuItems.Add(menuItem.CloneMenu())
         menuItem = New MenuItem("Appointment", AddressOf Me.mnuNewAppointment_Click, Shortcut.CtrlN)
         Me.ContextMenu.MenuItems.Add(menuItem)
-        Me.btnNew.DropDownMenu.MenuItems.Add(menuItem)
+        Me.btnNew.DropDownMenu.MenuItems.Add(menuItem.CloneMenu())
         menuItem = New MenuItem("-")
         Me.ContextMenu.MenuItems.Add(menuItem)
-        Me.btnNew.DropDownMenu.MenuItems.Add(menuItem)
+        Me.btnNew.DropDownMenu.MenuItems.Add(menuItem.CloneMenu())
 
         menuItem = New MenuItem("Type", AddressOf Me.mnuNewType_Click)
         Me.ContextMenu.MenuItems.Add(menuItem)
-        Me.btnNew.DropDownMenu.MenuItems.Add(menuItem)
+        Me.btnNew.DropDownMenu.MenuItems.Add(menuItem.CloneMenu())
 
         menuItem = New MenuItem("Re", AddressOf Me.mnuNewRe_Click)
         Me.ContextMenu.MenuItems.Add(menuItem)
-        Me.btnNew.DropDownMenu.MenuItems.Add(menuItem)
+        Me.btnNew.DropDownMenu.MenuItems.Add(menuItem.CloneMenu())
 
         menuItem = New MenuItem("Location", AddressOf Me.mnuNewLocation_Click)
         Me.ContextMenu.MenuItems.Add(menuItem)
-        Me.btnNew.DropDownMenu.MenuItems.Add(menuItem)
+        Me.btnNew.DropDownMenu.MenuItems.Add(menuItem.CloneMenu())
 
         'Open
         Me.btnOpen.DropDownMenu = New ContextMenu
         menuItem = New MenuItem("Appointment", AddressOf Me.mnuOpenAppointment_Click, Shortcut.CtrlO)
         Me.ContextMenu.MenuItems.Add(menuItem)
-        Me.btnOpen.DropDownMenu.MenuItems.Add(menuItem)
+        Me.btnOpen.DropDownMenu.MenuItems.Add(menuItem.CloneMenu())
 
         menuItem = New MenuItem("Type", AddressOf Me.mnuOpenType_Click)
         Me.ContextMenu.MenuItems.Add(menuItem)
-        Me.btnOpen.DropDownMenu.MenuItems.Add(menuItem)
+        Me.btnOpen.DropDownMenu.MenuItems.Add(menuItem.CloneMenu())
 
         menuItem = New MenuItem("Re", AddressOf Me.mnuOpenRe_Click)
         Me.ContextMenu.MenuItems.Add(menuItem)
-        Me.btnOpen.DropDownMenu.MenuItems.Add(menuItem)
+        Me.btnOpen.DropDownMenu.MenuItems.Add(menuItem.CloneMenu())
 
         menuItem = New MenuItem("Location", AddressOf Me.mnuOpenLocation_Click)
         Me.ContextMenu.MenuItems.Add(menuItem)
-        Me.btnOpen.DropDownMenu.MenuItems.Add(menuItem)
+        Me.btnOpen.DropDownMenu.MenuItems.Add(menuItem.CloneMenu())
 
         Me.mobjTypeLookUpInfo = New HeroControl.LookUpInfo
         Me.mobjTypeLookUpInfo.Name = "Type"
@@ -607,11 +611,13 @@ Partial Public Class Appointment
 
             ' A per-user default date from the registry is used only when present and
             ' non-empty. Otherwise today is used. A loaded appointment overrides both below.
-            If Not Me.RegistryKeyDefault.GetValue(Me.dtpDate.Name) Is Nothing AndAlso Len(CType(Me.RegistryKeyDefault.GetValue(Me.dtpDate.Name), String)) <> 0 Then
-                Me.dtpDate.Value = CType(Me.RegistryKeyDefault.GetValue(Me.dtpDate.Name), Date).Date
-            Else
-                Me.dtpDate.Value = Today
-            End If
+            Using objKey As Microsoft.Win32.RegistryKey = Me.RegistryKeyDefault
+                If Not objKey.GetValue(Me.dtpDate.Name) Is Nothing AndAlso Len(CType(objKey.GetValue(Me.dtpDate.Name), String)) <> 0 Then
+                    Me.dtpDate.Value = CType(objKey.GetValue(Me.dtpDate.Name), Date).Date
+                Else
+                    Me.dtpDate.Value = Today
+                End If
+            End Using
             ' 12/30/1899 at midnight is the zero value the form uses for "no time". The same
             ' value is treated as "no birth date" in DisplayPatient.
             Me.dtpTime.Value = #12/30/1899#
@@ -729,12 +735,14 @@ Partial Public Class Appointment
             Next
             Me.DisplayType()
             ' The per-user status default applies first. A saved status below replaces it.
-            If Not Me.RegistryKeyDefault.GetValue(Me.cboStatus.Name) Is Nothing AndAlso Len(CType(Me.RegistryKeyDefault.GetValue(Me.cboStatus.Name), String)) <> 0 Then
-                Me.cboStatus.Text = CType(Me.RegistryKeyDefault.GetValue(Me.cboStatus.Name), String)
-            Else
-                ' Index 5 is "Confirmed" in cboStatus's designer list.
-                Me.cboStatus.SelectedIndex = DefaultIndexStatus
-            End If
+            Using objKey As Microsoft.Win32.RegistryKey = Me.RegistryKeyDefault
+                If Not objKey.GetValue(Me.cboStatus.Name) Is Nothing AndAlso Len(CType(objKey.GetValue(Me.cboStatus.Name), String)) <> 0 Then
+                    Me.cboStatus.Text = CType(objKey.GetValue(Me.cboStatus.Name), String)
+                Else
+                    ' Index 5 is "Confirmed" in cboStatus's designer list.
+                    Me.cboStatus.SelectedIndex = DefaultIndexStatus
+                End If
+            End Using
             Dim objStatus As HeroClass.AppointmentDataSet.Status
             For Each objStatus In Me.mobjDataSet.Statuses
                 Me.cboStatus.Text = objStatus.Code
@@ -774,7 +782,9 @@ Partial Public Class Appointment
         objProviderDataSet.RoleSites.AddRoleSite(objRoleSites)
         ' The site number comes from the machine-wide key. That key must exist, because
         ' OpenSubKey returns Nothing for a missing key.
-        objRoleSites._NameSpace = CType(Me.RegistryKeyLocalMachine.GetValue("SiteNo"), String)
+        Using objKey As Microsoft.Win32.RegistryKey = Me.RegistryKeyLocalMachine
+            objRoleSites._NameSpace = CType(objKey.GetValue("SiteNo"), String)
+        End Using
         Dim objRoleIDs As HeroClass.ProviderDataSet.RoleID = objProviderDataSet.RoleIDs.NewRoleID
         objRoleIDs.SetParentRow(objRoles)
         objProviderDataSet.RoleIDs.AddRoleID(objRoleIDs)
@@ -853,6 +863,7 @@ Partial Public Class Appointment
 
         Dim blnChange As Boolean
         Dim blnDelete As Boolean
+        Dim blnPatientMatch As Boolean
         Dim objAppointment As HeroClass.AppointmentDataSet.Appointment
         If objLoadDataSet.Appointments.Count <> 0 Then
             objAppointment = objLoadDataSet.Appointments(0)
@@ -866,7 +877,9 @@ Partial Public Class Appointment
             Dim objSite As HeroClass.AppointmentDataSet.Site = objLoadDataSet.Sites.NewSite
             objSite.SetParentRow(objAppointmentNo)
             objLoadDataSet.Sites.AddSite(objSite)
-            objSite._NameSpace = CType(Me.RegistryKeyLocalMachine.GetValue("SiteNo"), String)
+            Using objKey As Microsoft.Win32.RegistryKey = Me.RegistryKeyLocalMachine
+                objSite._NameSpace = CType(objKey.GetValue("SiteNo"), String)
+            End Using
             objSite.Universe = "SITENO"
             Dim objStatus As HeroClass.AppointmentDataSet.Status = objLoadDataSet.Statuses.NewStatus
             objStatus.SetParentRow(objAppointment)
@@ -929,18 +942,20 @@ Partial Public Class Appointment
         ' match is found.
         For Each objPatient1 As HeroClass.AppointmentDataSet.Patient In objLoadDataSet.Patients
             blnChange = True
+            blnPatientMatch = False
             For Each objPatientID1 In objPatient1.GetChildRows(objRelation2)
                 For Each objPatientIDType1 In objPatientID1.GetChildRows(objAllRelation)
                     If objPatientIDType1.Code = "LocalGuid" And strIdentifier = objPatientID1.Identifier Then
+                        blnPatientMatch = True
                         blnDelete = True
                         Exit For
                     End If
                 Next
-                If blnDelete Then
+                If blnPatientMatch Then
                     Exit For
                 End If
             Next
-            objPatient1.Deleted = Not blnDelete
+            objPatient1.Deleted = Not blnPatientMatch
         Next
         ' A patient row is added only when no existing row matched. Reselecting the same
         ' patient therefore leaves the saved row in place instead of duplicating it.
@@ -1097,7 +1112,9 @@ Partial Public Class Appointment
             Dim objRoleSite As HeroClass.AppointmentDataSet.RoleSite = objLoadDataSet.RoleSites.NewRoleSite
             objRoleSite.SetParentRow(objRole)
             objLoadDataSet.RoleSites.AddRoleSite(objRoleSite)
-            objRoleSite._NameSpace = CType(Me.RegistryKeyLocalMachine.GetValue("SiteNo"), String)
+            Using objKey As Microsoft.Win32.RegistryKey = Me.RegistryKeyLocalMachine
+                objRoleSite._NameSpace = CType(objKey.GetValue("SiteNo"), String)
+            End Using
         End If
     End Sub
 #End Region
