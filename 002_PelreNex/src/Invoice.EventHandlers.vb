@@ -121,7 +121,9 @@ Partial Public Class Invoice
 
         ' Saved on every splitter move, so the height survives between sessions without a separate
         ' save on close.
-        RegistryKey.SetValue("GridHeight", ctlGrid.Height)
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+            objKey.SetValue("GridHeight", ctlGrid.Height)
+        End Using
 
     End Sub
 
@@ -147,77 +149,81 @@ Partial Public Class Invoice
         btnNew.DropDownMenu = New ContextMenu
         objMenuItem = New MenuItem("Patient", New EventHandler(AddressOf mnuNewPatient_Click), Windows.Forms.Shortcut.CtrlT)
         ContextMenu.MenuItems.Add(objMenuItem)
-        btnNew.DropDownMenu.MenuItems.Add(objMenuItem)
+        btnNew.DropDownMenu.MenuItems.Add(objMenuItem.CloneMenu())
         objMenuItem = New MenuItem("-")
         ContextMenu.MenuItems.Add(objMenuItem)
-        btnNew.DropDownMenu.MenuItems.Add(objMenuItem)
+        btnNew.DropDownMenu.MenuItems.Add(objMenuItem.CloneMenu())
         objMenuItem = New MenuItem("Bill", New EventHandler(AddressOf mnuNewBill_Click), Windows.Forms.Shortcut.CtrlN)
         ContextMenu.MenuItems.Add(objMenuItem)
-        btnNew.DropDownMenu.MenuItems.Add(objMenuItem)
+        btnNew.DropDownMenu.MenuItems.Add(objMenuItem.CloneMenu())
         objMenuItem = New MenuItem("-")
         ContextMenu.MenuItems.Add(objMenuItem)
-        btnNew.DropDownMenu.MenuItems.Add(objMenuItem)
+        btnNew.DropDownMenu.MenuItems.Add(objMenuItem.CloneMenu())
         objMenuItem = New MenuItem("Payment", New EventHandler(AddressOf mnuNewPayment_Click), Windows.Forms.Shortcut.CtrlY)
         ContextMenu.MenuItems.Add(objMenuItem)
-        btnNew.DropDownMenu.MenuItems.Add(objMenuItem)
+        btnNew.DropDownMenu.MenuItems.Add(objMenuItem.CloneMenu())
         objMenuItem = New MenuItem("-")
         ContextMenu.MenuItems.Add(objMenuItem)
-        btnNew.DropDownMenu.MenuItems.Add(objMenuItem)
+        btnNew.DropDownMenu.MenuItems.Add(objMenuItem.CloneMenu())
         objMenuItem = New MenuItem("Facility", New EventHandler(AddressOf mnuNewFacility_Click))
         ContextMenu.MenuItems.Add(objMenuItem)
-        btnNew.DropDownMenu.MenuItems.Add(objMenuItem)
+        btnNew.DropDownMenu.MenuItems.Add(objMenuItem.CloneMenu())
         objMenuItem = New MenuItem("Procedure", New EventHandler(AddressOf mnuNewProcedure_Click))
         ContextMenu.MenuItems.Add(objMenuItem)
-        btnNew.DropDownMenu.MenuItems.Add(objMenuItem)
+        btnNew.DropDownMenu.MenuItems.Add(objMenuItem.CloneMenu())
         objMenuItem = New MenuItem("Diagnosis", New EventHandler(AddressOf mnuNewDiagnosis_Click))
         ContextMenu.MenuItems.Add(objMenuItem)
-        btnNew.DropDownMenu.MenuItems.Add(objMenuItem)
+        btnNew.DropDownMenu.MenuItems.Add(objMenuItem.CloneMenu())
         objMenuItem = New MenuItem("-")
         ContextMenu.MenuItems.Add(objMenuItem)
-        btnNew.DropDownMenu.MenuItems.Add(objMenuItem)
+        btnNew.DropDownMenu.MenuItems.Add(objMenuItem.CloneMenu())
         objMenuItem = New MenuItem("SuperCode", New EventHandler(AddressOf mnuNewSuperCode_Click))
         ContextMenu.MenuItems.Add(objMenuItem)
-        btnNew.DropDownMenu.MenuItems.Add(objMenuItem)
+        btnNew.DropDownMenu.MenuItems.Add(objMenuItem.CloneMenu())
 
         btnOpen.DropDownMenu = New ContextMenu
         objMenuItem = New MenuItem("Bill", New EventHandler(AddressOf mnuOpenBill_Click), Windows.Forms.Shortcut.CtrlO)
         ContextMenu.MenuItems.Add(objMenuItem)
-        btnOpen.DropDownMenu.MenuItems.Add(objMenuItem)
+        btnOpen.DropDownMenu.MenuItems.Add(objMenuItem.CloneMenu())
         objMenuItem = New MenuItem("-")
         ContextMenu.MenuItems.Add(objMenuItem)
-        btnOpen.DropDownMenu.MenuItems.Add(objMenuItem)
+        btnOpen.DropDownMenu.MenuItems.Add(objMenuItem.CloneMenu())
         objMenuItem = New MenuItem("Payment", New EventHandler(AddressOf mnuOpenPayment_Click), Windows.Forms.Shortcut.CtrlShiftY)
         ContextMenu.MenuItems.Add(objMenuItem)
-        btnOpen.DropDownMenu.MenuItems.Add(objMenuItem)
+        btnOpen.DropDownMenu.MenuItems.Add(objMenuItem.CloneMenu())
         objMenuItem = New MenuItem("-")
         ContextMenu.MenuItems.Add(objMenuItem)
-        btnOpen.DropDownMenu.MenuItems.Add(objMenuItem)
+        btnOpen.DropDownMenu.MenuItems.Add(objMenuItem.CloneMenu())
         objMenuItem = New MenuItem("Facility", New EventHandler(AddressOf mnuOpenFacility_Click))
         ContextMenu.MenuItems.Add(objMenuItem)
-        btnOpen.DropDownMenu.MenuItems.Add(objMenuItem)
+        btnOpen.DropDownMenu.MenuItems.Add(objMenuItem.CloneMenu())
         objMenuItem = New MenuItem("Procedure", New EventHandler(AddressOf mnuOpenProcedure_Click))
         ContextMenu.MenuItems.Add(objMenuItem)
-        btnOpen.DropDownMenu.MenuItems.Add(objMenuItem)
+        btnOpen.DropDownMenu.MenuItems.Add(objMenuItem.CloneMenu())
         objMenuItem = New MenuItem("Diagnosis", New EventHandler(AddressOf mnuOpenDiagnosis_Click))
         ContextMenu.MenuItems.Add(objMenuItem)
-        btnOpen.DropDownMenu.MenuItems.Add(objMenuItem)
+        btnOpen.DropDownMenu.MenuItems.Add(objMenuItem.CloneMenu())
         objMenuItem = New MenuItem("-")
         ContextMenu.MenuItems.Add(objMenuItem)
-        btnOpen.DropDownMenu.MenuItems.Add(objMenuItem)
+        btnOpen.DropDownMenu.MenuItems.Add(objMenuItem.CloneMenu())
         objMenuItem = New MenuItem("SuperCode", New EventHandler(AddressOf mnuOpenSuperCode_Click))
         ContextMenu.MenuItems.Add(objMenuItem)
-        btnOpen.DropDownMenu.MenuItems.Add(objMenuItem)
+        btnOpen.DropDownMenu.MenuItems.Add(objMenuItem.CloneMenu())
 
         ' GetValue returns Nothing when the value has never been saved, so the designer height is
         ' kept on first use. The value is stored as a number by the splitter handler and converted
         ' back implicitly here.
-        If Not RegistryKey.GetValue("GridHeight") Is Nothing Then
-            ctlGrid.Height = RegistryKey.GetValue("GridHeight")
-        End If
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+            If Not objKey.GetValue("GridHeight") Is Nothing Then
+                ctlGrid.Height = objKey.GetValue("GridHeight")
+            End If
+        End Using
 
-        If Not RegistryKey.GetValue("NotesVisible") Is Nothing Then
-            btnNotes.Pushed = RegistryKey.GetValue("NotesVisible")
-        End If
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+            If Not objKey.GetValue("NotesVisible") Is Nothing Then
+                btnNotes.Pushed = objKey.GetValue("NotesVisible")
+            End If
+        End Using
 
         ' Runs after the grid height and notes button have been restored, so the layout is built
         ' from the saved settings.
