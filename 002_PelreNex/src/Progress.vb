@@ -336,12 +336,16 @@ Public Class Progress
       Case ToolBarIndex.ActiveItem
         btnAllItem.Pushed = Not btnActiveItem.Pushed
         mblnAllItem = btnAllItem.Pushed
-        RegistryKey.SetValue("ActiveItem", True)
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+          objKey.SetValue("ActiveItem", btnActiveItem.Pushed)
+        End Using
         CType(Me, HeroClass._Interface.IData).DataSet = Nothing
       Case ToolBarIndex.AllItem
         btnActiveItem.Pushed = Not btnAllItem.Pushed
         mblnAllItem = btnAllItem.Pushed
-        RegistryKey.SetValue("ActiveItem", False)
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+          objKey.SetValue("ActiveItem", btnActiveItem.Pushed)
+        End Using
         CType(Me, HeroClass._Interface.IData).DataSet = Nothing
     End Select
   End Sub
@@ -362,93 +366,95 @@ Public Class Progress
       mnuMenuItem.Visible = False
     Next
 
-    ' A MenuItem has only one parent menu, so each captioned item added to ContextMenu and then
-    ' to a drop-down ends up in the drop-down only.
     btnNew.DropDownMenu = New ContextMenu
     mnuMenuItem = New MenuItem("Appointment", AddressOf mnuNewAppointment_Click, Shortcut.CtrlA)
     ContextMenu.MenuItems.Add(mnuMenuItem)
-    btnNew.DropDownMenu.MenuItems.Add(mnuMenuItem)
+    btnNew.DropDownMenu.MenuItems.Add(mnuMenuItem.CloneMenu())
     mnuMenuItem = New MenuItem("-")
     ContextMenu.MenuItems.Add(mnuMenuItem)
-    btnNew.DropDownMenu.MenuItems.Add(mnuMenuItem)
+    btnNew.DropDownMenu.MenuItems.Add(mnuMenuItem.CloneMenu())
     mnuMenuItem = New MenuItem("Encounter", AddressOf mnuNewEncounter_Click, Shortcut.CtrlE)
     ' Appointment is always enabled; the other new-item types are enabled only when
     ' HeroApplication.IsCms.
     mnuMenuItem.Enabled = HeroApplication.IsCms
     ContextMenu.MenuItems.Add(mnuMenuItem)
-    btnNew.DropDownMenu.MenuItems.Add(mnuMenuItem)
+    btnNew.DropDownMenu.MenuItems.Add(mnuMenuItem.CloneMenu())
     mnuMenuItem = New MenuItem("-")
     ContextMenu.MenuItems.Add(mnuMenuItem)
-    btnNew.DropDownMenu.MenuItems.Add(mnuMenuItem)
+    btnNew.DropDownMenu.MenuItems.Add(mnuMenuItem.CloneMenu())
     mnuMenuItem = New MenuItem("Rx", AddressOf mnuNewRx_Click, Shortcut.CtrlR)
     mnuMenuItem.Enabled = HeroApplication.IsCms
     ContextMenu.MenuItems.Add(mnuMenuItem)
-    btnNew.DropDownMenu.MenuItems.Add(mnuMenuItem)
+    btnNew.DropDownMenu.MenuItems.Add(mnuMenuItem.CloneMenu())
     mnuMenuItem = New MenuItem("-")
     ContextMenu.MenuItems.Add(mnuMenuItem)
     mnuMenuItem = New MenuItem("Requisition", AddressOf mnuNewRequisition_Click, Shortcut.CtrlQ)
     mnuMenuItem.Enabled = HeroApplication.IsCms
     ContextMenu.MenuItems.Add(mnuMenuItem)
-    btnNew.DropDownMenu.MenuItems.Add(mnuMenuItem)
+    btnNew.DropDownMenu.MenuItems.Add(mnuMenuItem.CloneMenu())
     mnuMenuItem = New MenuItem("-")
     ContextMenu.MenuItems.Add(mnuMenuItem)
-    btnNew.DropDownMenu.MenuItems.Add(mnuMenuItem)
+    btnNew.DropDownMenu.MenuItems.Add(mnuMenuItem.CloneMenu())
     mnuMenuItem = New MenuItem("Task", AddressOf mnuNewTask_Click, Shortcut.CtrlK)
     mnuMenuItem.Enabled = HeroApplication.IsCms
     ContextMenu.MenuItems.Add(mnuMenuItem)
-    btnNew.DropDownMenu.MenuItems.Add(mnuMenuItem)
+    btnNew.DropDownMenu.MenuItems.Add(mnuMenuItem.CloneMenu())
     mnuMenuItem = New MenuItem("Referral", AddressOf mnuNewReferral_Click, Shortcut.CtrlF)
     mnuMenuItem.Enabled = HeroApplication.IsCms
     ContextMenu.MenuItems.Add(mnuMenuItem)
-    btnNew.DropDownMenu.MenuItems.Add(mnuMenuItem)
+    btnNew.DropDownMenu.MenuItems.Add(mnuMenuItem.CloneMenu())
     mnuMenuItem = New MenuItem("-")
     ContextMenu.MenuItems.Add(mnuMenuItem)
-    btnNew.DropDownMenu.MenuItems.Add(mnuMenuItem)
+    btnNew.DropDownMenu.MenuItems.Add(mnuMenuItem.CloneMenu())
     mnuMenuItem = New MenuItem("Attachment", AddressOf mnuNewAttachment_Click, Shortcut.CtrlH)
     mnuMenuItem.Enabled = HeroApplication.IsCms
     ContextMenu.MenuItems.Add(mnuMenuItem)
-    btnNew.DropDownMenu.MenuItems.Add(mnuMenuItem)
+    btnNew.DropDownMenu.MenuItems.Add(mnuMenuItem.CloneMenu())
 
     btnOpen.DropDownMenu = New ContextMenu
     mnuMenuItem = New MenuItem("Source", AddressOf mnuOpenSource_Click, Shortcut.CtrlO)
     ContextMenu.MenuItems.Add(mnuMenuItem)
-    btnOpen.DropDownMenu.MenuItems.Add(mnuMenuItem)
+    btnOpen.DropDownMenu.MenuItems.Add(mnuMenuItem.CloneMenu())
 
     ' A saved value overrides the designer default only if it exists. With no saved values, all
     ' type boxes stay checked and All Items stays pushed. GridHeight is saved from an Integer
     ' and read back with CInt.
-    If Not RegistryKey.GetValue("GridHeight") Is Nothing Then
-      ctlGrid.Height = CInt(RegistryKey.GetValue("GridHeight"))
-    End If
+    Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+      If Not objKey.GetValue("GridHeight") Is Nothing Then
+        ctlGrid.Height = CInt(objKey.GetValue("GridHeight"))
+      End If
+    End Using
     ' ActiveItem and the type flags are saved from Booleans, which SetValue writes as the
     ' strings "True" or "False"; CBool reads them back.
-    If Not RegistryKey.GetValue("ActiveItem") Is Nothing Then
-      btnActiveItem.Pushed = CBool(RegistryKey.GetValue("ActiveItem"))
-    End If
-    If Not RegistryKey.GetValue("Appointment") Is Nothing Then
-      chkAppointment.Checked = CBool(RegistryKey.GetValue("Appointment"))
-    End If
-    If Not RegistryKey.GetValue("Encounter") Is Nothing Then
-      chkEncounter.Checked = CBool(RegistryKey.GetValue("Encounter"))
-    End If
-    If Not RegistryKey.GetValue("Rx") Is Nothing Then
-      chkRx.Checked = CBool(RegistryKey.GetValue("Rx"))
-    End If
-    If Not RegistryKey.GetValue("Requisition") Is Nothing Then
-      chkRequisition.Checked = CBool(RegistryKey.GetValue("Requisition"))
-    End If
-    If Not RegistryKey.GetValue("Lab") Is Nothing Then
-      chkLab.Checked = CBool(RegistryKey.GetValue("Lab"))
-    End If
-    If Not RegistryKey.GetValue("Task") Is Nothing Then
-      chkTask.Checked = CBool(RegistryKey.GetValue("Task"))
-    End If
-    If Not RegistryKey.GetValue("Referral") Is Nothing Then
-      chkReferral.Checked = CBool(RegistryKey.GetValue("Referral"))
-    End If
-    If Not RegistryKey.GetValue("Attachment") Is Nothing Then
-      chkAttachment.Checked = CBool(RegistryKey.GetValue("Attachment"))
-    End If
+    Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+      If Not objKey.GetValue("ActiveItem") Is Nothing Then
+        btnActiveItem.Pushed = CBool(objKey.GetValue("ActiveItem"))
+      End If
+      If Not objKey.GetValue("Appointment") Is Nothing Then
+        chkAppointment.Checked = CBool(objKey.GetValue("Appointment"))
+      End If
+      If Not objKey.GetValue("Encounter") Is Nothing Then
+        chkEncounter.Checked = CBool(objKey.GetValue("Encounter"))
+      End If
+      If Not objKey.GetValue("Rx") Is Nothing Then
+        chkRx.Checked = CBool(objKey.GetValue("Rx"))
+      End If
+      If Not objKey.GetValue("Requisition") Is Nothing Then
+        chkRequisition.Checked = CBool(objKey.GetValue("Requisition"))
+      End If
+      If Not objKey.GetValue("Lab") Is Nothing Then
+        chkLab.Checked = CBool(objKey.GetValue("Lab"))
+      End If
+      If Not objKey.GetValue("Task") Is Nothing Then
+        chkTask.Checked = CBool(objKey.GetValue("Task"))
+      End If
+      If Not objKey.GetValue("Referral") Is Nothing Then
+        chkReferral.Checked = CBool(objKey.GetValue("Referral"))
+      End If
+      If Not objKey.GetValue("Attachment") Is Nothing Then
+        chkAttachment.Checked = CBool(objKey.GetValue("Attachment"))
+      End If
+    End Using
     ' Must run after ActiveItem is restored so mblnAllItem and the All Items button follow it.
     ' Until then mblnAllItem is False and only active rows pass the filter.
     AdjustDisplay()
@@ -471,42 +477,58 @@ Public Class Progress
   ''' required.
   ''' </summary>
   Private Sub chkAppointment_Click(sender As Object, e As System.EventArgs) Handles chkAppointment.Click
-    RegistryKey.SetValue("Appointment", chkAppointment.Checked)
+    Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+      objKey.SetValue("Appointment", chkAppointment.Checked)
+    End Using
     ctlGrid.LoadData(RowCount)
   End Sub
 
   Private Sub chkEncounter_Click(sender As Object, e As System.EventArgs) Handles chkEncounter.Click
-    RegistryKey.SetValue("Encounter", chkEncounter.Checked)
+    Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+      objKey.SetValue("Encounter", chkEncounter.Checked)
+    End Using
     ctlGrid.LoadData(RowCount)
   End Sub
 
   Private Sub chkRx_Click(sender As Object, e As System.EventArgs) Handles chkRx.Click
-    RegistryKey.SetValue("Rx", chkRx.Checked)
+    Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+      objKey.SetValue("Rx", chkRx.Checked)
+    End Using
     ctlGrid.LoadData(RowCount)
   End Sub
 
   Private Sub chkRequisition_Click(sender As Object, e As System.EventArgs) Handles chkRequisition.Click
-    RegistryKey.SetValue("Requisition", chkRequisition.Checked)
+    Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+      objKey.SetValue("Requisition", chkRequisition.Checked)
+    End Using
     ctlGrid.LoadData(RowCount)
   End Sub
 
   Private Sub chkLab_Click(sender As Object, e As System.EventArgs) Handles chkLab.Click
-    RegistryKey.SetValue("Lab", chkLab.Checked)
+    Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+      objKey.SetValue("Lab", chkLab.Checked)
+    End Using
     ctlGrid.LoadData(RowCount)
   End Sub
 
   Private Sub chkTask_Click(sender As Object, e As System.EventArgs) Handles chkTask.Click
-    RegistryKey.SetValue("Task", chkTask.Checked)
+    Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+      objKey.SetValue("Task", chkTask.Checked)
+    End Using
     ctlGrid.LoadData(RowCount)
   End Sub
 
   Private Sub chkReferral_Click(sender As Object, e As System.EventArgs) Handles chkReferral.Click
-    RegistryKey.SetValue("Referral", chkReferral.Checked)
+    Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+      objKey.SetValue("Referral", chkReferral.Checked)
+    End Using
     ctlGrid.LoadData(RowCount)
   End Sub
 
   Private Sub chkAttachment_Click(sender As Object, e As System.EventArgs) Handles chkAttachment.Click
-    RegistryKey.SetValue("Attachment", chkAttachment.Checked)
+    Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+      objKey.SetValue("Attachment", chkAttachment.Checked)
+    End Using
     ctlGrid.LoadData(RowCount)
   End Sub
 
@@ -514,7 +536,9 @@ Public Class Progress
   ''' Saves the height that Load restores.
   ''' </summary>
   Private Sub splHorizontal_SplitterMoved(ByVal sender As System.Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles splHorizontal.SplitterMoved
-    RegistryKey.SetValue("GridHeight", ctlGrid.Height)
+    Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+      objKey.SetValue("GridHeight", ctlGrid.Height)
+    End Using
   End Sub
 
   Private Sub ctlGrid_BuildLayout() Handles ctlGrid.BuildLayout
