@@ -97,7 +97,11 @@ Public Class Payment
             Case ToolBarIndex.SaveAndClose : HeroApplication.SaveAndClose()
             Case ToolBarIndex.LookUp : ctlGrid.LookUpCode()
             Case ToolBarIndex.DeleteItem : ctlGrid.DeleteItem()
-            Case ToolBarIndex.Notes : RegistryKey.SetValue("NotesVisible", btnNotes.Pushed) : AdjustDisplay()
+            Case ToolBarIndex.Notes
+                Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+                    objKey.SetValue("NotesVisible", btnNotes.Pushed)
+                End Using
+                AdjustDisplay()
         End Select
     End Sub
 
@@ -251,8 +255,10 @@ Public Class Payment
 
         ' Stored values are applied only when present. Otherwise the designer defaults stay, with
         ' notes shown.
-        If Not RegistryKey.GetValue("GridHeight") Is Nothing Then ctlGrid.Height = RegistryKey.GetValue("GridHeight")
-        If Not RegistryKey.GetValue("NotesVisible") Is Nothing Then btnNotes.Pushed = RegistryKey.GetValue("NotesVisible")
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+            If Not objKey.GetValue("GridHeight") Is Nothing Then ctlGrid.Height = objKey.GetValue("GridHeight")
+            If Not objKey.GetValue("NotesVisible") Is Nothing Then btnNotes.Pushed = objKey.GetValue("NotesVisible")
+        End Using
         AdjustDisplay()
     End Sub
 
@@ -267,7 +273,9 @@ Public Class Payment
 
     Private Sub splHorizontal_SplitterMoved(ByVal sender As Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles splHorizontal.SplitterMoved
         ' Saves the grid height per user, so the next load restores it.
-        RegistryKey.SetValue("GridHeight", ctlGrid.Height)
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+            objKey.SetValue("GridHeight", ctlGrid.Height)
+        End Using
     End Sub
 
     ''' <summary>
@@ -754,7 +762,9 @@ Public Class Payment
             objSite = objNewDataSet.Sites.NewSite
             objSite.SetParentRow(objPaymentNo)
             objNewDataSet.Sites.AddSite(objSite)
-            objSite._Namespace = CType(RegistryKeyLocalMachine.GetValue("SiteNo"), String)
+            Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                objSite._Namespace = CType(objKey.GetValue("SiteNo"), String)
+            End Using
             objSite.Universe = "SITENO"
         End If
 
@@ -778,6 +788,7 @@ Public Class Payment
         Dim strRoleTypeCode As String
         Dim blnPayorGuidFound As Boolean
         Dim blnInsurerGuidFound As Boolean
+        Dim blnRowFound As Boolean
 
         If Not mobjPatientDataSet Is Nothing Then
             blnDataChanged = True
@@ -819,19 +830,21 @@ Public Class Payment
 
         For Each objPaymentPatient In objNewDataSet.Patients
             blnDataChanged = True
+            blnRowFound = False
             For Each objPaymentPatientID In objPaymentPatient.GetChildRows(objPaymentPatientRelation)
                 For Each objPaymentPatientIDType In objPaymentPatientID.GetChildRows(objPaymentPatientIDRelation)
                     ' The patient is matched only through its LocalGuid identifier. If the payor
                     ' changed, the old patient row stays flagged deleted and a new one is added
                     ' below.
                     If objPaymentPatientIDType.Code = "LocalGuid" And strPayorGuid = objPaymentPatientID.Identifier Then
+                        blnRowFound = True
                         blnPayorGuidFound = True
                         Exit For
                     End If
                 Next
-                If blnPayorGuidFound Then Exit For
+                If blnRowFound Then Exit For
             Next
-            objPaymentPatient.Deleted = Not blnPayorGuidFound
+            objPaymentPatient.Deleted = Not blnRowFound
         Next
 
         If Not mobjPatientDataSet Is Nothing Then
@@ -889,13 +902,15 @@ Public Class Payment
 
         For Each objInsurer In objNewDataSet.Insurers
             blnDataChanged = True
+            blnRowFound = False
             For Each objInsurerID In objInsurer.GetChildRows(objInsurerRelation)
                 If strPayorGuid = objInsurerID.Identifier Then
+                    blnRowFound = True
                     blnInsurerGuidFound = True
                     Exit For
                 End If
             Next
-            objInsurer.Deleted = Not blnInsurerGuidFound
+            objInsurer.Deleted = Not blnRowFound
         Next
 
         If Not mobjInsurerDataSet Is Nothing Then
@@ -981,7 +996,9 @@ Public Class Payment
                 objSite4 = objNewDataSet.RoleSites.NewRoleSite
                 objSite4.SetParentRow(objRole)
                 objNewDataSet.RoleSites.AddRoleSite(objSite4)
-                objSite4._Namespace = CType(RegistryKeyLocalMachine.GetValue("SiteNo"), String)
+                Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                    objSite4._Namespace = CType(objKey.GetValue("SiteNo"), String)
+                End Using
             End If
         End If
 
@@ -1077,7 +1094,9 @@ Public Class Payment
                         objInvoiceNo.SiteInvoiceNo = CStr(ctlGrid(intRow, ColumnIndex.InvoiceNo, False))
                     Next
                     For Each objSiteNo In objInvoiceItemResult.GetChildRows(objSiteRelation)
-                        objSiteNo._Namespace = CType(RegistryKeyLocalMachine.GetValue("SiteNo"), String)
+                        Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                            objSiteNo._Namespace = CType(objKey.GetValue("SiteNo"), String)
+                        End Using
                     Next
                     For Each objInvoiceItem In objInvoiceItemResult.GetChildRows(objItemDateRelation)
                         objInvoiceItem.ItemDate = CDate(ctlGrid(intRow, ColumnIndex.ItemDate, False))
