@@ -89,7 +89,9 @@ Public Class Labs
         Dim objSiteNo As LabsDataSet.SiteNo = objDataSet.SiteNos.NewSiteNo
         objSiteNo.SetParentRow(objLab)
         objDataSet.SiteNos.AddSiteNo(objSiteNo)
-        objSiteNo._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+        Using objKey As RegistryKey = RegistryKeyLocalMachine
+            objSiteNo._NameSpace = CStr(objKey.GetValue("SiteNo"))
+        End Using
 
         ' role id
         Dim dtrRelation As DataRelation
@@ -325,7 +327,9 @@ Public Class Labs
             Dim objPatientIDSite As PatientsDataSet.PatientIDSite = objDataSet.PatientIDSites.NewPatientIDSite
             objPatientIDSite.SetParentRow(objPatientID)
             objDataSet.PatientIDSites.AddPatientIDSite(objPatientIDSite)
-            objPatientIDSite._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+            Using objKey As RegistryKey = RegistryKeyLocalMachine
+                objPatientIDSite._NameSpace = CStr(objKey.GetValue("SiteNo"))
+            End Using
             objPatientIDSite.Universe = "SITENO"
 
             ' patient of the selected lab
@@ -437,7 +441,9 @@ Public Class Labs
         Dim objSite As LabDataSet.Site = objWriteDataSet.Sites.NewSite
         objSite.SetParentRow(objLabNo)
         objWriteDataSet.Sites.AddSite(objSite)
-        objSite._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+        Using objKey As RegistryKey = RegistryKeyLocalMachine
+            objSite._NameSpace = CStr(objKey.GetValue("SiteNo"))
+        End Using
         objSite.Universe = "SITENO"
 
         ' review
@@ -508,8 +514,7 @@ Public Class Labs
 
     ''' <summary>
     ''' Compares the LabNo identifiers of the request and the returned report. False when either
-    ''' set is Nothing. With the single LabNo that LabsDataSet builds, this is one comparison
-    ''' against the report's LabNo.
+    ''' set is Nothing. Each requested LabNo must be among the report's LabNos.
     ''' </summary>
     Private Function ReadMatch( _
         ByVal objInDataSet As LabsDataSet, _
@@ -518,9 +523,14 @@ Public Class Labs
 
         If Not objInDataSet Is Nothing And Not (objRetDataSet Is Nothing) Then
             For Each objWhereLabsLabNo As LabsDataSet.LabNo In objInDataSet.LabNos
+                ReadMatch = False
                 For Each objSelectLabNo As LabDataSet.LabNo In objRetDataSet.LabNos
-                    ReadMatch = objWhereLabsLabNo.Identifier = objSelectLabNo.Identifier
+                    If objWhereLabsLabNo.Identifier = objSelectLabNo.Identifier Then
+                        ReadMatch = True
+                        Exit For
+                    End If
                 Next
+                If Not ReadMatch Then Exit Function
             Next
         End If
     End Function
@@ -612,7 +622,9 @@ Public Class Labs
                                 Dim objPatientSite As LabDataSet.PatientSite = objDataSetNarrative.PatientSites.NewPatientSite
                                 objPatientSite.SetParentRow(objPatientID)
                                 objDataSetNarrative.PatientSites.AddPatientSite(objPatientSite)
-                                objPatientSite._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+                                Using objKey As RegistryKey = RegistryKeyLocalMachine
+                                    objPatientSite._NameSpace = CStr(objKey.GetValue("SiteNo"))
+                                End Using
                                 objPatientSite.Universe = "SITENO"
                             End If
                         Next
@@ -645,7 +657,9 @@ Public Class Labs
                             Dim objDeletedSite As LabDataSet.PatientSite = objDataSetNarrative.PatientSites.NewPatientSite
                             objDeletedSite.SetParentRow(objDeletedPatientID)
                             objDataSetNarrative.PatientSites.AddPatientSite(objDeletedSite)
-                            objDeletedSite._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+                            Using objKey As RegistryKey = RegistryKeyLocalMachine
+                                objDeletedSite._NameSpace = CStr(objKey.GetValue("SiteNo"))
+                            End Using
                             objDeletedSite.Universe = "SITENO"
                         End If
                     Next
@@ -667,7 +681,9 @@ Public Class Labs
                 Dim objSite As LabDataSet.Site = objDataSetNarrative.Sites.NewSite
                 objSite.SetParentRow(objLabNo)
                 objDataSetNarrative.Sites.AddSite(objSite)
-                objSite._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+                Using objKey As RegistryKey = RegistryKeyLocalMachine
+                    objSite._NameSpace = CStr(objKey.GetValue("SiteNo"))
+                End Using
                 objSite.Universe = "SITENO"
 
                 ' review
@@ -769,14 +785,18 @@ Public Class Labs
     Private Sub splHorizontal_SplitterMoved(ByVal sender As Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles splHorizontal.SplitterMoved
 
         ' Heights are saved per user and form name, and IRecord_Undo reads them back.
-        RegistryKey.SetValue("GridHeight", ctlGrid.Height)
+        Using objKey As RegistryKey = RegistryKey
+            objKey.SetValue("GridHeight", ctlGrid.Height)
+        End Using
         AdjustReport()
 
     End Sub
 
     Private Sub splNotes_SplitterMoved(ByVal sender As Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles splNotes.SplitterMoved
 
-        RegistryKey.SetValue("NotesHeight", tpeNotes.Height)
+        Using objKey As RegistryKey = RegistryKey
+            objKey.SetValue("NotesHeight", tpeNotes.Height)
+        End Using
         AdjustReport()
 
     End Sub
@@ -1001,8 +1021,10 @@ Public Class Labs
         cboType.SelectedIndex = DefaultIndexType
 
         ' layout
-        If Not RegistryKey.GetValue("GridHeight") Is Nothing Then ctlGrid.Height = CInt(RegistryKey.GetValue("GridHeight"))
-        If Not RegistryKey.GetValue("NotesHeight") Is Nothing Then tpeNotes.Height = CInt(RegistryKey.GetValue("NotesHeight"))
+        Using objKey As RegistryKey = RegistryKey
+            If Not objKey.GetValue("GridHeight") Is Nothing Then ctlGrid.Height = CInt(objKey.GetValue("GridHeight"))
+            If Not objKey.GetValue("NotesHeight") Is Nothing Then tpeNotes.Height = CInt(objKey.GetValue("NotesHeight"))
+        End Using
         AdjustReport()
 
         objTimer.Start()
