@@ -105,7 +105,9 @@ Public Class Attachment
     End Sub
 
     Private Sub chkInterface_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkInterface.Click
-        RegistryKey.SetValue(UserInterface, chkInterface.Checked)
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+            objKey.SetValue(UserInterface, chkInterface.Checked)
+        End Using
     End Sub
 
     Private Sub cmdClear_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdClear.Click
@@ -122,7 +124,9 @@ Public Class Attachment
 
         Call ResolutionAndPixel()
 
-        If Not (RegistryKey.GetValue(UserInterface) Is Nothing) Then chkInterface.Checked = RegistryKey.GetValue(UserInterface)
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+            If Not (objKey.GetValue(UserInterface) Is Nothing) Then chkInterface.Checked = objKey.GetValue(UserInterface)
+        End Using
 
         mstrBase64Data = ""
         lblFileName.Text = ""
@@ -167,7 +171,9 @@ Public Class Attachment
         picMain.Height = picMain.Height * 90 / 100
 
         If (picMain.Width <> 0) Then
-            RegistryKey.SetValue(mintImageWidth, picMain.Width)
+            Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+                objKey.SetValue(mintImageWidth, picMain.Width)
+            End Using
         End If
     End Sub
 
@@ -199,7 +205,9 @@ Public Class Attachment
         picMain.Height = picMain.Height * 100 / 90
 
         If (picMain.Width <> 0) Then
-            RegistryKey.SetValue(mintImageWidth, picMain.Width)
+            Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+                objKey.SetValue(mintImageWidth, picMain.Width)
+            End Using
         End If
     End Sub
 
@@ -322,7 +330,9 @@ Public Class Attachment
 
 
     Private Sub splHorizontal_SplitterMoved(ByVal sender As Object, ByVal e As SplitterEventArgs) Handles splHorizontal.SplitterMoved
-        RegistryKey.SetValue("NotesHeight", tpeNotes.Height)
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+            objKey.SetValue("NotesHeight", tpeNotes.Height)
+        End Using
     End Sub
 
 
@@ -376,7 +386,9 @@ Public Class Attachment
                 mintImageWidth = objImage.Width
                 intWidth = DefaultImageWidth
 
-                If Not (RegistryKey.GetValue(mintImageWidth) Is Nothing) Then intWidth = RegistryKey.GetValue(mintImageWidth)
+                Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+                    If Not (objKey.GetValue(mintImageWidth) Is Nothing) Then intWidth = objKey.GetValue(mintImageWidth)
+                End Using
 
                 picMain.Width = intWidth
                 picMain.Height = (intWidth * objImage.Height) / objImage.Width
@@ -571,8 +583,12 @@ Public Class Attachment
     End Function
 
     Private Sub ResolutionAndPixel()
-        cboResolution.SelectedIndex = RegistryKey.GetValue(IndexResolution, DefaultIndexResolution)
-        cboPixel.SelectedIndex = RegistryKey.GetValue(IndexPixel, DefaultIndexPixel)
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+            cboResolution.SelectedIndex = objKey.GetValue(IndexResolution, DefaultIndexResolution)
+        End Using
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+            cboPixel.SelectedIndex = objKey.GetValue(IndexPixel, DefaultIndexPixel)
+        End Using
     End Sub
 
     Private Function SetResolution(ByVal blnOpenSession As Boolean) As Boolean
@@ -584,7 +600,9 @@ Public Class Attachment
 
                 If blnOpenSession Then HeroApplication.Twain.OpenSession()
 
-                RegistryKey.SetValue(IndexResolution, cboResolution.SelectedIndex)
+                Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+                    objKey.SetValue(IndexResolution, cboResolution.SelectedIndex)
+                End Using
 
                 Twain.Capability = tagenumCapability.ICAP_XRESOLUTION
                 If Twain.CapSupported Then
@@ -622,7 +640,9 @@ Public Class Attachment
 
                 If blnOpenSession Then HeroApplication.Twain.OpenSession()
 
-                RegistryKey.SetValue(IndexPixel, cboPixel.SelectedIndex)
+                Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+                    objKey.SetValue(IndexPixel, cboPixel.SelectedIndex)
+                End Using
 
                 Twain.Capability = tagenumCapability.ICAP_PIXELTYPE
                 If Twain.CapSupported Then
@@ -924,9 +944,11 @@ Public Class Attachment
         CType(Me.btnNew, ToolBarButton).DropDownMenu.MenuItems.Add(objMenuItem)
 
 
-        If Not (RegistryKey.GetValue("NotesHeight") Is Nothing) Then
-            tpeNotes.Height = RegistryKey.GetValue("NotesHeight")
-        End If
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+            If Not (objKey.GetValue("NotesHeight") Is Nothing) Then
+                tpeNotes.Height = objKey.GetValue("NotesHeight")
+            End If
+        End Using
 
         mobjTypeLookUpInfo = New HeroControl.LookUpInfo
         mobjTypeLookUpInfo.Name = "Type"
@@ -1018,7 +1040,9 @@ Public Class Attachment
             objLoadSite.SetParentRow(objLoadAttachmentNo)
             objDataSetAttachment.Sites.AddSite(objLoadSite)
 
-            objLoadSite._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
+            Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                objLoadSite._NameSpace = objKey.GetValue("SiteNo")
+            End Using
             objLoadSite.Universe = "SITENO"
 
             Dim objNewStatus As AttachmentDataSet.Status
@@ -1217,7 +1241,9 @@ Public Class Attachment
             objLoadRoleSite.SetParentRow(objLoadRole)
             objDataSetAttachment.RoleSites.AddRoleSite(objLoadRoleSite)
 
-            objLoadRoleSite._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
+            Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                objLoadRoleSite._NameSpace = objKey.GetValue("SiteNo")
+            End Using
         End If
 
         For Each objLoadStatus As AttachmentDataSet.Status In objDataSetAttachment.Statuses
