@@ -150,7 +150,9 @@ Public Class Attachments
            Dim objAttachmentSiteNoDataRow As AttachmentsDataSet.SiteNo = objDataSet.SiteNos.NewSiteNo
            objAttachmentSiteNoDataRow.SetParentRow(objAttachmentDataRow)
            objDataSet.SiteNos.AddSiteNo(objAttachmentSiteNoDataRow)
-           objAttachmentSiteNoDataRow._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
+           Using objKey As RegistryKey = RegistryKeyLocalMachine
+               objAttachmentSiteNoDataRow._NameSpace = objKey.GetValue("SiteNo")
+           End Using
            '============================================
            ' Attachment - Date
            '============================================
@@ -227,7 +229,9 @@ Public Class Attachments
                Dim objPatientIDSiteDataRow As PatientsDataSet.PatientIDSite = objDataSet.PatientIDSites.NewPatientIDSite
                objPatientIDSiteDataRow.SetParentRow(objPatientIDDataRow)
                objDataSet.PatientIDSites.AddPatientIDSite(objPatientIDSiteDataRow)
-               objPatientIDSiteDataRow._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
+               Using objKey As RegistryKey = RegistryKeyLocalMachine
+                   objPatientIDSiteDataRow._NameSpace = objKey.GetValue("SiteNo")
+               End Using
                objPatientIDSiteDataRow.Universe = "SITENO"
                '============================================
                ' Find Identifier
@@ -304,7 +308,8 @@ Public Class Attachments
        End Sub
        ''' <summary>
        ''' False when no provider is chosen. True when the data set is Nothing. Otherwise the
-       ''' result comes from the last role row compared with the provider's first role, and a data
+       ''' result comes from the last role row compared with the provider's last role, as the request
+       ''' sends it, and a data
        ''' set with no role rows gives False.
        ''' </summary>
        Private Function IsCovered(ByVal objDataSet As DataSet) As Boolean
@@ -314,7 +319,7 @@ Public Class Attachments
                Else
                    Dim objRoleRow As AttachmentDataSet.RoleID
                    For Each objRoleRow In DirectCast(objDataSet, AttachmentDataSet).RoleIDs
-                       IsCovered = mobjProviderDataSet.RoleIDs(0).Identifier = objRoleRow.Identifier
+                       IsCovered = mobjProviderDataSet.RoleIDs(mobjProviderDataSet.RoleIDs.Count - 1).Identifier = objRoleRow.Identifier
                    Next
                End If
            End If
@@ -354,7 +359,9 @@ Public Class Attachments
            Dim objSiteDataRow As AttachmentDataSet.Site = objAttachmentDataSet.Sites.NewSite
            objSiteDataRow.SetParentRow(objAttachmentNoDataRow)
            objAttachmentDataSet.Sites.AddSite(objSiteDataRow)
-           objSiteDataRow._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
+           Using objKey As RegistryKey = RegistryKeyLocalMachine
+               objSiteDataRow._NameSpace = objKey.GetValue("SiteNo")
+           End Using
            objSiteDataRow.Universe = "SITENO"
 
            Dim objStatusDataRow As AttachmentDataSet.Status = objAttachmentDataSet.Statuses.NewStatus
@@ -528,7 +535,9 @@ Public Class Attachments
        '============================================
        Private Sub splHorizontal_SplitterMoved(ByVal sender As Object, ByVal e As SplitterEventArgs) Handles splHorizontal.SplitterMoved
            ' Stored per user and restored by Undo.
-           RegistryKey.SetValue("GridHeight", ctlGrid.Height)
+           Using objKey As RegistryKey = RegistryKey
+               objKey.SetValue("GridHeight", ctlGrid.Height)
+           End Using
        End Sub
        '============================================
        ' Private Functions - AttachmentView
@@ -715,9 +724,11 @@ Public Class Attachments
            cboPriority.SelectedIndex = DefaultIndexPriority
 
            ' The value exists only after the splitter has been moved once for this user and form.
-           If Not RegistryKey.GetValue("GridHeight") Is Nothing Then
-               ctlGrid.Height = CType(RegistryKey.GetValue("GridHeight"), Integer)
-           End If
+           Using objKey As RegistryKey = RegistryKey
+               If Not objKey.GetValue("GridHeight") Is Nothing Then
+                   ctlGrid.Height = CType(objKey.GetValue("GridHeight"), Integer)
+               End If
+           End Using
 
            ' The property changes above also start the timer, but only one reload follows.
            objTimer.Start()
