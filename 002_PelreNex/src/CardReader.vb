@@ -182,8 +182,10 @@ Public Class CardReader
 			mobjDataSet.PatientIDTypes.AddPatientIDType(objPatientIDType)
 			objPatientIDType.Code = "HealthNo"
 			
-			strCity = CStr(RegistryKeyDefault.GetValue("txtCity"))
-			strPostal = CStr(RegistryKeyDefault.GetValue("txtPostal"))
+			Using objKey As RegistryKey = RegistryKeyDefault
+				strCity = CStr(objKey.GetValue("txtCity"))
+				strPostal = CStr(objKey.GetValue("txtPostal"))
+			End Using
 			' An address row is added only if the user's default city or postal code is set.
 			If Len(strCity) <> 0 Or Len(strPostal) <> 0 Then
 				objAddress = mobjDataSet.Addresses.NewAddress
@@ -199,8 +201,10 @@ Public Class CardReader
 				objAddressType.CodeTable = "ADDRESSTYPE"
 			End If
 			
-			strAreaCode = CStr(RegistryKeyDefault.GetValue("txtArea1"))
-			strPhoneNo = CStr(RegistryKeyDefault.GetValue("txtPrefix1"))
+			Using objKey As RegistryKey = RegistryKeyDefault
+				strAreaCode = CStr(objKey.GetValue("txtArea1"))
+				strPhoneNo = CStr(objKey.GetValue("txtPrefix1"))
+			End Using
 			If Len(strAreaCode) <> 0 Or Len(strPhoneNo) <> 0 Then
 				objPhoneNo = mobjDataSet.PhoneNos.NewPhoneNo
 				objPhoneNo.SetParentRow(objPatient)
@@ -327,7 +331,9 @@ Public Class CardReader
 			objPatientIDSite = objPatientsDataSet.PatientIDSites.NewPatientIDSite
 			objPatientIDSite.SetParentRow(objPatientID)
 			objPatientsDataSet.PatientIDSites.AddPatientIDSite(objPatientIDSite)
-			objPatientIDSite._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+			Using objKey As RegistryKey = RegistryKeyLocalMachine
+				objPatientIDSite._NameSpace = CStr(objKey.GetValue("SiteNo"))
+			End Using
 			
 			objPatientIDAssignor = objPatientsDataSet.PatientIDAssignors.NewPatientIDAssignor
 			objPatientIDAssignor.SetParentRow(objPatientID)
