@@ -310,7 +310,9 @@ Partial Public Class DayView
                     objInvoiceDataSet.Sites.AddSite(objRetNameSpace)
                     ' The site number is read from the local-machine key again for each row that
                     ' needs it.
-                    objRetNameSpace._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+                    Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                        objRetNameSpace._NameSpace = CStr(objKey.GetValue("SiteNo"))
+                    End Using
                     objRetNameSpace.Universe = "SITENO"
 
                     objRetPatient = objInvoiceDataSet.Patients.NewPatient
@@ -353,7 +355,9 @@ Partial Public Class DayView
                     objRetPatientIDNameSpace = objInvoiceDataSet.PatientSites.NewPatientSite
                     objRetPatientIDNameSpace.SetParentRow(objRetPatientID)
                     objInvoiceDataSet.PatientSites.AddPatientSite(objRetPatientIDNameSpace)
-                    objRetPatientIDNameSpace._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+                    Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                        objRetPatientIDNameSpace._NameSpace = CStr(objKey.GetValue("SiteNo"))
+                    End Using
 
                     objRetRole = objInvoiceDataSet.Roles.NewRole
                     objRetRole.SetParentRow(objRetInvoice)
@@ -386,7 +390,9 @@ Partial Public Class DayView
                     objRetRoleIDNameSpace = objInvoiceDataSet.RoleSites.NewRoleSite
                     objRetRoleIDNameSpace.SetParentRow(objRetRole)
                     objInvoiceDataSet.RoleSites.AddRoleSite(objRetRoleIDNameSpace)
-                    objRetRoleIDNameSpace._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+                    Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                        objRetRoleIDNameSpace._NameSpace = CStr(objKey.GetValue("SiteNo"))
+                    End Using
 
                     objRetType = objInvoiceDataSet.Types.NewType
                     objRetType.SetParentRow(objRetInvoice)
@@ -419,9 +425,11 @@ Partial Public Class DayView
     Private Shared ReadOnly Property NoSlot() As Boolean
         Get
             'Record existance without default
-            If Not RegistryKey.GetValue("NoSlot") Is Nothing Then
-                NoSlot = CBool(RegistryKey.GetValue("NoSlot"))
-            End If
+            Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+                If Not objKey.GetValue("NoSlot") Is Nothing Then
+                    NoSlot = CBool(objKey.GetValue("NoSlot"))
+                End If
+            End Using
         End Get
     End Property
 
@@ -509,7 +517,9 @@ Partial Public Class DayView
                 objAppointmentsDataSetSite = .Sites.NewSite
                 objAppointmentsDataSetSite.SetParentRow(objAppointmentsDataSetAppointmentNo)
                 .Sites.AddSite(objAppointmentsDataSetSite)
-                objAppointmentsDataSetSite._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+                Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                    objAppointmentsDataSetSite._NameSpace = CStr(objKey.GetValue("SiteNo"))
+                End Using
                 objAppointmentsDataSetSite.Universe = "SITENO"
             End With
             Dim blnNoShowCancelled As Boolean
@@ -835,11 +845,13 @@ Partial Public Class DayView
 
     Private ReadOnly Property NoPersonal() As Boolean
         Get
-            If RegistryKey.GetValue("NoPersonal") Is Nothing Then
-                NoPersonal = False
-            Else
-                NoPersonal = CBool(RegistryKey.GetValue("NoPersonal"))
-            End If
+            Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
+                If objKey.GetValue("NoPersonal") Is Nothing Then
+                    NoPersonal = False
+                Else
+                    NoPersonal = CBool(objKey.GetValue("NoPersonal"))
+                End If
+            End Using
         End Get
     End Property
 
@@ -1217,7 +1229,9 @@ Partial Public Class DayView
                                     objRetPatientsDataSetPatientIDSite = .PatientIDSites.NewPatientIDSite
                                     objRetPatientsDataSetPatientIDSite.SetParentRow(objRetPatientsDataSetPatientID)
                                     .PatientIDSites.AddPatientIDSite(objRetPatientsDataSetPatientIDSite)
-                                    objRetPatientsDataSetPatientIDSite._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+                                    Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                                        objRetPatientsDataSetPatientIDSite._NameSpace = CStr(objKey.GetValue("SiteNo"))
+                                    End Using
                                     objRetPatientsDataSetPatientIDSite.Universe = "SITENO"
                                 End With
                                 objRetPatientsDataSetPatientID.Identifier = objPatientID.Identifier
@@ -1360,7 +1374,9 @@ Partial Public Class DayView
                     objRetPatientsDataSetPatientIDSite = objRetPatientDataSet.PatientIDSites.NewPatientIDSite
                     objRetPatientsDataSetPatientIDSite.SetParentRow(objRetPatientsDataSetPatientID)
                     objRetPatientDataSet.PatientIDSites.AddPatientIDSite(objRetPatientsDataSetPatientIDSite)
-                    objRetPatientsDataSetPatientIDSite._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+                    Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                        objRetPatientsDataSetPatientIDSite._NameSpace = CStr(objKey.GetValue("SiteNo"))
+                    End Using
                     objRetPatientsDataSetPatientIDSite.Universe = "SITENO"
                 End If
                 For Each objAppointmentsDataSetPatientType In objPatientID.GetChildRows(objChildRelationPatientType)
@@ -1431,7 +1447,9 @@ Partial Public Class DayView
                 objAppointmentDataSetSite = .Sites.NewSite
                 objAppointmentDataSetSite.SetParentRow(objAppointmentDataSetAppointmentNo)
                 .Sites.AddSite(objAppointmentDataSetSite)
-                objAppointmentDataSetSite._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+                Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                    objAppointmentDataSetSite._NameSpace = CStr(objKey.GetValue("SiteNo"))
+                End Using
                 objAppointmentDataSetSite.Universe = "SITENO"
             End With
 
