@@ -198,7 +198,9 @@ Public Class FindProvider
 
                 ' The registry key must exist. OpenSubKey returns Nothing for a missing key, and
                 ' GetValue would then throw.
-                objNameSiteDataRow._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
+                Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                    objNameSiteDataRow._NameSpace = objKey.GetValue("SiteNo")
+                End Using
 
             End If
 
@@ -219,7 +221,9 @@ Public Class FindProvider
                 objRoleSiteDataRow.SetParentRow(objRoleDataRow)
                 objDataSet.RoleSites.AddRoleSite(objRoleSiteDataRow)
 
-                objRoleSiteDataRow._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
+                Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                    objRoleSiteDataRow._NameSpace = objKey.GetValue("SiteNo")
+                End Using
 
             End If
 
@@ -678,7 +682,9 @@ Public Class FindProvider
                     objRoleSiteDataRow.SetParentRow(objRoleDataRow)
                     objNewDataSet.RoleSites.AddRoleSite(objRoleSiteDataRow)
 
-                    objRoleSiteDataRow._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
+                    Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                        objRoleSiteDataRow._NameSpace = objKey.GetValue("SiteNo")
+                    End Using
 
                     'Name
                     objNameDataRow = objNewDataSet.Names.NewName
