@@ -83,7 +83,9 @@ Partial Public Class Invoice
             objSiteDataRow.SetParentRow(objInvoiceNoDataRow)
             objInvoiceDataSet.Sites.AddSite(objSiteDataRow)
             ' The site namespace comes from the SiteNo registry value on this machine.
-            objSiteDataRow._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
+            Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                objSiteDataRow._NameSpace = objKey.GetValue("SiteNo")
+            End Using
             objSiteDataRow.Universe = "SITENO"
         End If
         ' An admit date other than #12/30/1899#, the OLE Automation zero date, or any notes text
