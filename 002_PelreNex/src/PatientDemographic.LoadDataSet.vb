@@ -79,7 +79,9 @@ Partial Public Class PatientDemographic
             drcPatientSite = objDataSet_Demographic.PatientSites.NewPatientSite()               'Site Number
             drcPatientSite.SetParentRow(drcPatientID)
             objDataSet_Demographic.PatientSites.AddPatientSite(drcPatientSite)
-            drcPatientSite._NameSpace = CType(RegistryKeyLocalMachine.GetValue("SiteNo"), String)
+            Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                drcPatientSite._NameSpace = CType(objKey.GetValue("SiteNo"), String)
+            End Using
             drcPatientSite.Universe = "SITENO"
         End If
 
@@ -202,7 +204,9 @@ Partial Public Class PatientDemographic
             ' Every site row of this identifier takes the machine's current SiteNo value, even on
             ' an existing row.
             For Each drcPatientSite In drcPatientID.GetChildRows(drcrPatientSites)
-                drcPatientSite._NameSpace = CType(RegistryKeyLocalMachine.GetValue("SiteNo"), String)
+                Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                    drcPatientSite._NameSpace = CType(objKey.GetValue("SiteNo"), String)
+                End Using
                 drcPatientSite.Universe = "SITENO"
             Next
         End If
