@@ -110,12 +110,16 @@ Partial Public Class PatientDemographic
             If blnNew Then
                 ' For new patients the registry value name is the control's Name, so renaming the
                 ' text box changes which default is read.
-                txtCity.Text = RegistryKeyDefault.GetValue(txtCity.Name)
+                Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyDefault
+                    txtCity.Text = objKey.GetValue(txtCity.Name)
+                End Using
             Else
                 txtCity.Text = Nothing
             End If
             If blnNew Then
-                txtPostal.Text = RegistryKeyDefault.GetValue(txtPostal.Name)
+                Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyDefault
+                    txtPostal.Text = objKey.GetValue(txtPostal.Name)
+                End Using
             Else
                 txtPostal.Text = Nothing
             End If
@@ -147,12 +151,16 @@ Partial Public Class PatientDemographic
 
             ' Clear All PhoneNos
             If blnNew Then
-                txtArea1.Text = RegistryKeyDefault.GetValue(txtArea1.Name)
+                Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyDefault
+                    txtArea1.Text = objKey.GetValue(txtArea1.Name)
+                End Using
             Else
                 txtArea1.Text = Nothing
             End If
             If blnNew Then
-                txtPrefix1.Text = RegistryKeyDefault.GetValue(txtPrefix1.Name)
+                Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyDefault
+                    txtPrefix1.Text = objKey.GetValue(txtPrefix1.Name)
+                End Using
             Else
                 txtPrefix1.Text = Nothing
             End If
@@ -160,12 +168,16 @@ Partial Public Class PatientDemographic
             txtExt1.Text = Nothing
             txtMemo1.Text = Nothing
             If blnNew Then
-                txtArea2.Text = RegistryKeyDefault.GetValue(txtArea2.Name)
+                Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyDefault
+                    txtArea2.Text = objKey.GetValue(txtArea2.Name)
+                End Using
             Else
                 txtArea2.Text = Nothing
             End If
             If blnNew Then
-                txtPrefix2.Text = RegistryKeyDefault.GetValue(txtPrefix2.Name)
+                Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyDefault
+                    txtPrefix2.Text = objKey.GetValue(txtPrefix2.Name)
+                End Using
             Else
                 txtPrefix2.Text = Nothing
             End If
@@ -268,7 +280,9 @@ Partial Public Class PatientDemographic
         objRoleSite = objProviderDataSet.RoleSites.NewRoleSite
         objRoleSite.SetParentRow(objRole)
         objProviderDataSet.RoleSites.AddRoleSite(objRoleSite)
-        objRoleSite._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+            objRoleSite._NameSpace = objKey.GetValue("SiteNo")
+        End Using
         For Each objFindRoleType As CdsDataSet.RoleType In objFindRole.GetChildRows(mobjDataSet.Roles.ChildRelations(1))
             objRoleType.Code = objFindRoleType.Code
             ' "REF" sends the set to the referring doctor, and any other code replaces the
