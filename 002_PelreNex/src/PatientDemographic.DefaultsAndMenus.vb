@@ -145,7 +145,9 @@ Partial Public Class PatientDemographic
                 _RoleSite = objLoadDataSet.RoleSites.NewRoleSite
                 _RoleSite.SetParentRow(_Role)
                 objLoadDataSet.RoleSites.AddRoleSite(_RoleSite)
-                _RoleSite._NameSpace = CStr(RegistryKeyLocalMachine.GetValue("SiteNo"))
+                Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                    _RoleSite._NameSpace = CStr(objKey.GetValue("SiteNo"))
+                End Using
             End If
 
         End If
