@@ -506,7 +506,9 @@ Partial Public Class HeroApplication
         frmF.MdiParent = mobjHeroApplication
         ' the kept size is read before Show, whose Resize keeps the designer's size, and goes on after it, which scales
         ' the designer's size to the screen's font
-        Dim objWidth As Object = RegistryKey(frmF).GetValue(FormWidth), objHeight As Object = RegistryKey(frmF).GetValue(FormHeight)
+        Dim objKey As Microsoft.Win32.RegistryKey = RegistryKey(frmF)
+        Dim objWidth As Object = objKey.GetValue(FormWidth), objHeight As Object = objKey.GetValue(FormHeight)
+        objKey.Close()
         frmF.Show()
         If Not objWidth Is Nothing Then frmF.Size = New Size(CInt(objWidth), CInt(objHeight))
         If TypeOf frmF Is HeroClass._Interface.IData Then CType(frmF, HeroClass._Interface.IData).DataSet = objDataSet
@@ -549,8 +551,10 @@ Partial Public Class HeroApplication
     ''' </summary>
     Public Shared Sub ResizeForm(ByVal frmF As Form)
         If frmF.WindowState = FormWindowState.Normal Then
-            RegistryKey(frmF).SetValue(FormWidth, frmF.Width)
-            RegistryKey(frmF).SetValue(FormHeight, frmF.Height)
+            Using objKey As Microsoft.Win32.RegistryKey = RegistryKey(frmF)
+                objKey.SetValue(FormWidth, frmF.Width)
+                objKey.SetValue(FormHeight, frmF.Height)
+            End Using
         End If
     End Sub
 
@@ -1033,7 +1037,9 @@ Partial Public Class HeroApplication
             objHeroMessage.User = HeroClass.Proxy.User
             objHeroMessage.Domain = HeroClass.Proxy.Domain
             objHeroMessage.RoleNos = HeroClass.Proxy.RoleNos
-            objHeroMessage.SiteNo = RegistryKeyLocalMachine.GetValue("SiteNo")
+            Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                objHeroMessage.SiteNo = objKey.GetValue("SiteNo")
+            End Using
             mstrProcessID = Guid.NewGuid.ToString
             objHeroMessage.ProcessID = mstrProcessID
             objHeroMessage.ReplicateID = mstrReplicateID
