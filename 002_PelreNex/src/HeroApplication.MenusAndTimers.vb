@@ -214,13 +214,19 @@ Partial Public Class HeroApplication
         If blnSet Then
           ' From-patient defaults are stored under the column name plus FromPatient, e.g.
           ' Provider becomes ProviderFromPatient.
-          Me.RegistryKeySite(strTableName, MyBase.ActiveMdiChild).SetValue(strColumnName & IIf(blnFromPatientIn, "FromPatient", ""), objValue)
+          Using objKey As Microsoft.Win32.RegistryKey = Me.RegistryKeySite(strTableName, MyBase.ActiveMdiChild)
+            objKey.SetValue(strColumnName & IIf(blnFromPatientIn, "FromPatient", ""), objValue)
+          End Using
         Else
           ' Clearing blanks the plain value and also resets the FromPatient flag when the flag
           ' came back set.
-          Me.RegistryKeySite(strTableName, MyBase.ActiveMdiChild).SetValue(strColumnName, "")
+          Using objKey As Microsoft.Win32.RegistryKey = Me.RegistryKeySite(strTableName, MyBase.ActiveMdiChild)
+            objKey.SetValue(strColumnName, "")
+          End Using
           If blnFromPatient Then
-            Me.RegistryKeySite(strTableName, MyBase.ActiveMdiChild).SetValue(strColumnName & "FromPatient", False)
+            Using objKey As Microsoft.Win32.RegistryKey = Me.RegistryKeySite(strTableName, MyBase.ActiveMdiChild)
+              objKey.SetValue(strColumnName & "FromPatient", False)
+            End Using
           End If
         End If
       Else
@@ -251,7 +257,9 @@ Partial Public Class HeroApplication
     ' saved per form under the constant name, and AdjustDisplay then applies it.
     btnViewTreeView.Pushed = Not btnViewTreeView.Pushed
     mnuViewTreeView.Checked = btnViewTreeView.Pushed
-    RegistryKey(Me).SetValue(TreeViewVisible, btnViewTreeView.Pushed)
+    Using objKey As Microsoft.Win32.RegistryKey = RegistryKey(Me)
+      objKey.SetValue(TreeViewVisible, btnViewTreeView.Pushed)
+    End Using
     AdjustDisplay()
 
   End Sub
@@ -260,7 +268,9 @@ Partial Public Class HeroApplication
 
     btnViewAction.Pushed = Not btnViewAction.Pushed
     mnuViewAction.Checked = btnViewAction.Pushed
-    RegistryKey(Me).SetValue(ActionVisible, btnViewAction.Pushed)
+    Using objKey As Microsoft.Win32.RegistryKey = RegistryKey(Me)
+      objKey.SetValue(ActionVisible, btnViewAction.Pushed)
+    End Using
     AdjustDisplay()
 
   End Sub
@@ -269,7 +279,9 @@ Partial Public Class HeroApplication
 
     btnViewStatus.Pushed = Not btnViewStatus.Pushed
     mnuViewStatus.Checked = btnViewStatus.Pushed
-    RegistryKey(Me).SetValue(StatusVisible, btnViewStatus.Pushed)
+    Using objKey As Microsoft.Win32.RegistryKey = RegistryKey(Me)
+      objKey.SetValue(StatusVisible, btnViewStatus.Pushed)
+    End Using
     AdjustDisplay()
 
   End Sub
@@ -278,7 +290,9 @@ Partial Public Class HeroApplication
 
     btnViewColorAllItems.Pushed = Not btnViewColorAllItems.Pushed
     mnuViewColorAllItems.Checked = btnViewColorAllItems.Pushed
-    RegistryKey(Me).SetValue(ColorAllItems, btnViewColorAllItems.Pushed)
+    Using objKey As Microsoft.Win32.RegistryKey = RegistryKey(Me)
+      objKey.SetValue(ColorAllItems, btnViewColorAllItems.Pushed)
+    End Using
 
     ' Active-item colouring depends on all-item colouring. Turning all-item colouring off
     ' disables and unchecks the active option but leaves its stored value as it was.
@@ -294,7 +308,9 @@ Partial Public Class HeroApplication
 
     btnViewColorActiveItems.Pushed = Not btnViewColorActiveItems.Pushed
     mnuViewColorActiveItems.Checked = btnViewColorActiveItems.Pushed
-    RegistryKey(Me).SetValue(ColorActiveItems, btnViewColorActiveItems.Pushed)
+    Using objKey As Microsoft.Win32.RegistryKey = RegistryKey(Me)
+      objKey.SetValue(ColorActiveItems, btnViewColorActiveItems.Pushed)
+    End Using
 
   End Sub
 
