@@ -161,7 +161,9 @@ Friend Module Utility
                                 Loop Until Len(mstrFaxToList) = 0
                                 objFaxDocument.Subject = mstrFaxSubject
                                 objFaxDocument.Note = mstrFaxNote
-                                strCover = RegistryKeyLocalMachine.GetValue("Cover")
+                                Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                                    strCover = objKey.GetValue("Cover")
+                                End Using
                                 ' A cover page is set, as a server cover page, only when the
                                 ' Cover value is non-empty.
                                 If Len(strCover) Then
@@ -171,7 +173,9 @@ Friend Module Utility
                                 objFaxDocument.Sender.LoadDefaultSender()
                                 objFaxDocument.Body = mstrPathNFile
                                 objFaxServer = New FaxServer
-                                objFaxServer.Connect(RegistryKeyLocalMachine.GetValue("FaxServer"))
+                                Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                                    objFaxServer.Connect(objKey.GetValue("FaxServer"))
+                                End Using
                                 objFaxDocument.ConnectedSubmit(objFaxServer)
                             Catch objException As Exception
                                 MsgBox(objException.Message, MsgBoxStyle.Critical)
@@ -252,7 +256,9 @@ Friend Module Utility
                     Dim objInPatientIDSite As PatientsDataSet.PatientIDSite = objPatientDataSet2.PatientIDSites.NewPatientIDSite
                     objInPatientIDSite.SetParentRow(objInPatientIDRow)
                     objPatientDataSet2.PatientIDSites.AddPatientIDSite(objInPatientIDSite)
-                    objInPatientIDSite._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
+                    Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                        objInPatientIDSite._NameSpace = objKey.GetValue("SiteNo")
+                    End Using
 
                     Dim objOmdCdsDataSet As CdsDataSet = ReadExecute(True, DataSetEnum.TempContact9002, objPatientDataSet2, DataSetEnum.Cds, OperationEnum.All, frmMain.Text)
 
@@ -431,7 +437,9 @@ Friend Module Utility
                     Dim objInPatientIDSite As PatientsDataSet.PatientIDSite = objPatientDataSet2.PatientIDSites.NewPatientIDSite
                     objInPatientIDSite.SetParentRow(objInPatientIDRow)
                     objPatientDataSet2.PatientIDSites.AddPatientIDSite(objInPatientIDSite)
-                    objInPatientIDSite._NameSpace = RegistryKeyLocalMachine.GetValue("SiteNo")
+                    Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+                        objInPatientIDSite._NameSpace = objKey.GetValue("SiteNo")
+                    End Using
 
                     Dim objOmdCdsDataSet2 As CdsDataSet = ReadExecute(True, DataSetEnum.TempContact9002, objPatientDataSet2, DataSetEnum.Cds, OperationEnum.All, frmMain.Text)
 
@@ -620,7 +628,9 @@ Friend Module Utility
 
         Dim intFileHandle As Integer = FreeFile()
         FileOpen(intFileHandle, strPath & "ReadMe.txt", OpenMode.Output)
-        PrintLine(intFileHandle, "Physician Group: " & RegistryKeyLocalMachine.GetValue("SiteNo"))
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+            PrintLine(intFileHandle, "Physician Group: " & objKey.GetValue("SiteNo"))
+        End Using
         PrintLine(intFileHandle, "CMS Vendor, Product & Version: SOLDEVO Inc., HERO CMS for LORVAVEL (Version 3.0)")
         PrintLine(intFileHandle, "Application Support Contact: SOLDEVO Inc. Support, (555) 010-0199")
         PrintLine(intFileHandle, "Media type: Disk")
@@ -1060,11 +1070,15 @@ Friend Module Utility
                         ' Printer name and copies come from the per-user, per-report key
                         ' first. Both fall back to the application-wide values only when no
                         ' printer name is stored for the report.
-                        strPrinterName = RegistryKey(objReportRow.Context, objReportRow.Code).GetValue("PrinterName")
-                        intPrintCopies = RegistryKey(objReportRow.Context, objReportRow.Code).GetValue("PrintCopies")
+                        Using objKey As Microsoft.Win32.RegistryKey = RegistryKey(objReportRow.Context, objReportRow.Code)
+                            strPrinterName = objKey.GetValue("PrinterName")
+                            intPrintCopies = objKey.GetValue("PrintCopies")
+                        End Using
                         If Len(strPrinterName) = 0 Then
-                            strPrinterName = HeroApplication.RegistryKey.GetValue("PrinterName")
-                            intPrintCopies = HeroApplication.RegistryKey.GetValue("PrintCopies")
+                            Using objKey As Microsoft.Win32.RegistryKey = HeroApplication.RegistryKey
+                                strPrinterName = objKey.GetValue("PrinterName")
+                                intPrintCopies = objKey.GetValue("PrintCopies")
+                            End Using
                         End If
 
                     Case HERONote.PdfAttachment, HERONote.RtfAttachment
@@ -1260,7 +1274,9 @@ Friend Module Utility
         objHeroMessage.User = Proxy.User
         objHeroMessage.Domain = Proxy.Domain
         objHeroMessage.RoleNos = Proxy.RoleNos
-        objHeroMessage.SiteNo = RegistryKeyLocalMachine.GetValue("SiteNo")
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+            objHeroMessage.SiteNo = objKey.GetValue("SiteNo")
+        End Using
         objHeroMessage.Data = New XmlDataDocument(objDataProcess.Compact(objInDataSet))
         objHeroMessage.InDataSet = intInDataSet
         objHeroMessage.RetDataSet = intRetDataSet
@@ -1326,7 +1342,9 @@ Friend Module Utility
         objHeroMessage.User = Proxy.User
         objHeroMessage.Domain = Proxy.Domain
         objHeroMessage.RoleNos = Proxy.RoleNos
-        objHeroMessage.SiteNo = RegistryKeyLocalMachine.GetValue("SiteNo")
+        Using objKey As Microsoft.Win32.RegistryKey = RegistryKeyLocalMachine
+            objHeroMessage.SiteNo = objKey.GetValue("SiteNo")
+        End Using
         If blnNoCompact Then
             objHeroMessage.Data = New XmlDataDocument(objLoadDataSet)
         Else
