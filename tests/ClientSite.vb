@@ -10,8 +10,18 @@ Imports Microsoft.Win32
 Public Class ClientSite
     Implements IDisposable
 
-    Public ReadOnly Site As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\Soldevo\HEROCMS\")
-    Private ReadOnly mobjUser As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\" & HeroClass.Proxy.User)
+    ''' <summary>Opened at each use: under Mono, a key that the client closes ends the other open keys of its path.</summary>
+    Public ReadOnly Property Site() As RegistryKey
+        Get
+            Return Registry.LocalMachine.CreateSubKey("Software\Soldevo\HEROCMS\")
+        End Get
+    End Property
+
+    Private ReadOnly Property mobjUser() As RegistryKey
+        Get
+            Return Registry.CurrentUser.CreateSubKey("Software\Soldevo\HEROCMS\" & HeroClass.Proxy.User)
+        End Get
+    End Property
     Private ReadOnly mobjOldWebService As Object = mobjUser.GetValue("SiteWebService")
     Private ReadOnly mobjOld As New Dictionary(Of String, Object)
 

@@ -430,6 +430,8 @@ Public Class OutputTests
             Output(objRecord.Item1, "mnuFilePrint")
             Assert.Contains(mstrLastName, PostScriptText(WaitForFile(strPrinter(1))))
         Finally
+            ' opened anew: the key that the client closed after printing ends this one under Mono
+            objKey = PelreNex.HeroApplication.RegistryKey(mfrmMain)
             If objOld(0) IsNot Nothing Then objKey.SetValue("PrinterName", objOld(0))
             If objOld(1) IsNot Nothing Then objKey.SetValue("PrintCopies", objOld(1))
         End Try
@@ -466,6 +468,7 @@ Public Class OutputTests
                 Assert.Equal(2, Text.RegularExpressions.Regex.Matches(strText, objRecord.Item2(0)).Count)
             Next
         Finally
+            objKey = PelreNex.HeroApplication.RegistryKey(mfrmMain)
             If objOld(0) Is Nothing Then objKey.DeleteValue("PrinterName", False) Else objKey.SetValue("PrinterName", objOld(0))
             If objOld(1) Is Nothing Then objKey.DeleteValue("PrintCopies", False) Else objKey.SetValue("PrintCopies", objOld(1))
         End Try
