@@ -175,6 +175,14 @@ Public Class BillingTests
                 Member(Of TabControl)(frmOpen, "tabControl").SelectedTab = Member(Of TabPage)(frmOpen, "tabInvoiceStatus")
                 Dim lvwStatus As ListView = Member(Of ListView)(Member(Of InvoiceStatus)(frmOpen, "InvoiceStatus"), "lvwStatus")
                 Assert.Equal(New String() {strInvoiceNo, "Open"}, New String() {lvwStatus.Items(0).Text, lvwStatus.Items(0).SubItems(4).Text})
+
+                ' a percentage typed on an item of the Private bill, taxes on: the item's amount and its taxes are taken anew
+                Dim ctlGrid As Grid = Member(Of Grid)(ctlInvoice, "ctlGrid")
+                Member(Of CheckBox)(ctlInvoice, "chkPstGst").Checked = True
+                ctlGrid(0, 9) = 30D
+                ctlGrid(0, 8) = 50
+                GetType(Invoice).GetMethod("ctlGrid_PostDE", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(ctlInvoice, New Object() {0, 8, Nothing, Nothing})
+                Assert.Equal(New Decimal() {15D, 1.2D, 0.75D}, New Decimal() {CDec(ctlGrid(0, 10)), CDec(ctlGrid(0, 11)), CDec(ctlGrid(0, 12))})
             End Sub)
     End Sub
 

@@ -127,6 +127,10 @@ Public Class EditorTests
             Assert.Equal("1,234.56", txtMain.Text)
             Assert.Equal(1234.56D, objEditor.Value)
             Assert.Equal(2, intChanged)
+
+            ' An amount of a million or more that the program sets is kept.
+            objEditor.Value = 1500000D
+            Assert.Equal(1500000D, objEditor.Value)
         End Using
     End Sub
 
@@ -164,6 +168,14 @@ Public Class EditorTests
             Assert.Equal(#12/30/1899#, objPicker.Value)
             Assert.True(pnlMain.Visible)
             Assert.Equal(1, intChanged)
+
+            ' Delete, then a click on the blank panel: leave tells that the date was cleared.
+            objPicker.Value = #3/4/1970#
+            Raise(objPicker, "OnEnter", EventArgs.Empty)
+            Raise(dtpMain, "OnKeyDown", New KeyEventArgs(Keys.Delete))
+            Raise(pnlMain, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+            Raise(objPicker, "OnLeave", EventArgs.Empty)
+            Assert.Equal(2, intChanged)
         End Using
     End Sub
 

@@ -223,6 +223,10 @@ Public Class SetupTests
                 Assert.Equal(2, lstFound.Single)
                 Assert.Equal("Setup" & mstrRun & "A", Find(Of Control)(frmOpen, "txtName").Text)
                 Assert.Equal("Toronto", Find(Of Control)(frmOpen, "txtCity").Text)
+                ' the window's own Open opens the insurer picked in it
+                Pick("txtName", "Setup" & mstrRun & "B", lstFound)
+                ToolBarClick(frmOpen, "btnOpen")
+                Assert.Equal("Setup" & mstrRun & "B", Find(Of Control)(frmOpen, "txtName").Text)
                 Assert.Empty(mlstMessages)
             End Sub)
     End Sub
@@ -284,6 +288,12 @@ Public Class SetupTests
         GetType(Control).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(ctlControl, New Object() {EventArgs.Empty})
     End Sub
 
+    ''' <summary>A click on the window's toolbar button, as the user gives it.</summary>
+    Private Shared Sub ToolBarClick(ByVal frmForm As Form, ByVal strButton As String)
+        GetType(ToolBar).GetMethod("OnButtonClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Member(Of ToolBar)(frmForm, "tlbMain"), _
+            New Object() {New ToolBarButtonClickEventArgs(Member(Of ToolBarButton)(frmForm, strButton))})
+    End Sub
+
     ''' <summary>A code typed into the code editor that the menu item opened.</summary>
     Private Function NewCode(ByVal strItem As String, ByVal strCode As String) As Form
         NewCode = Menu(strItem)
@@ -303,8 +313,16 @@ Public Class SetupTests
                 ' Open›Setup›Code›Diagnosis: the code picked in the look up opens in its editor
                 Dim lstFound As New List(Of Integer)
                 Pick("txtCode", "A" & mstrRun, lstFound)
-                Assert.Equal("Setup A" & mstrRun, Find(Of Control)(Menu("mnuFileOpenSetupCodeDiagnosis"), "txtDescription").Text)
+                Dim frmCode As Form = Menu("mnuFileOpenSetupCodeDiagnosis")
+                Assert.Equal("Setup A" & mstrRun, Find(Of Control)(frmCode, "txtDescription").Text)
                 Assert.Equal(1, lstFound.Single)
+                ' the window's own Open opens the code picked in it, and its New starts a blank code
+                Pick("txtCode", "B" & mstrRun, lstFound)
+                ToolBarClick(frmCode, "btnOpen")
+                Assert.Equal("Setup B" & mstrRun, Find(Of Control)(frmCode, "txtDescription").Text)
+                ToolBarClick(frmCode, "btnNew")
+                Assert.Equal("", Find(Of Control)(frmCode, "txtDescription").Text)
+                Assert.True(Find(Of Control)(frmCode, "txtCode").Enabled)
 
                 ' a procedure with its fee (the colour look up offers no New: colours are set on codes that exist)
                 Dim frmFee As Form = NewCode("mnuFileNewSetupCodeProcedure", "P" & mstrRun)
