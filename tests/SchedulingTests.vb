@@ -594,6 +594,15 @@ Public Class SchedulingTests
         Assert.Equal("", Slots(frmList, dtmDay.AddDays(2)))
         Assert.Equal("09:00 09:15 09:30 09:45 ", Slots(frmList, dtmDay.AddDays(7)))
         Assert.Equal("09:00 09:15 09:30 09:45 ", Slots(frmList, dtmDay.AddDays(8)))
+        ' Paste from the copied week's own Sunday to the next week's Wednesday: the copied week keeps its schedules
+        frmList.SelectedIndex = 1
+        For Each intClick() As Integer In New Integer()() {({-2, 6}), ({8, 7})}
+            frmList._Date = dtmDay.AddDays(intClick(0))
+            WaitFor(Function() Not Member(Of Timer)(frmList, "objTimer").Enabled)
+            mnuMonth.MenuItems(intClick(1)).PerformClick()
+        Next
+        Assert.Equal("09:00 09:15 09:30 09:45 ", Slots(frmList, dtmDay.AddDays(1)))
+        Assert.Equal("09:00 09:15 09:30 09:45 ", Slots(frmList, dtmDay.AddDays(8)))
         ' each write wrote the provider's rows once: its name, its role with its type, the four schedules
         Assert.Equal("1 1 1 0 4", Database(ProviderRows, objProvider.RoleIDs(0).Identifier))
         Assert.Empty(mcolMessages)
