@@ -320,6 +320,19 @@ Public Class ClinicalTests
         Dim intMessages As Integer = mobjAnswers.Messages.Count
         frmRequisition.Close()
         Assert.Equal(intMessages, mobjAnswers.Messages.Count)
+
+        ' its patient changed to the other patient and back, each saved: it is the first patient's alone
+        ctlRequisition = PatientsTests.Tab(frmPatient, "Requisition")
+        ctlRequisition.Col = 0 : ctlRequisition.Row = 0
+        GetType(Grid).GetMethod("OpenExecute", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(ctlRequisition, Nothing)
+        frmRequisition = Assert.IsType(Of Requisition)(mfrmMain.ActiveMdiChild)
+        For Each strPatient As String In New String() {strOther, strLastName}
+            LookUp(Of FindPatient)("txtLastName", strPatient)
+            Member(Of Button)(frmRequisition, "cmdPatient").PerformClick()
+            Assert.True(Save(frmRequisition), String.Join(" | ", mobjAnswers.Messages))
+        Next
+        frmRequisition.Close()
+        Assert.Equal(0, PatientsTests.Tab(OpenPatient(strOther), "Requisition").RowCount)
     End Sub
 
     <Fact>
