@@ -27,7 +27,7 @@ Public Class ClientStartTests
         Return Member(Of TreeView)(frmMain, "trvMain")
     End Function
 
-    Private Shared Sub ButtonClick(ByVal tlbBar As ToolBar, ByVal btnButton As ToolBarButton)
+    Friend Shared Sub ButtonClick(ByVal tlbBar As ToolBar, ByVal btnButton As ToolBarButton)
         GetType(ToolBar).GetMethod("OnButtonClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(tlbBar, New Object() {New ToolBarButtonClickEventArgs(btnButton)})
     End Sub
 

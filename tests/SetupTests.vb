@@ -225,7 +225,7 @@ Public Class SetupTests
                 Assert.Equal("Toronto", Find(Of Control)(frmOpen, "txtCity").Text)
                 ' the window's own Open opens the insurer picked in it
                 Pick("txtName", "Setup" & mstrRun & "B", lstFound)
-                ToolBarClick(frmOpen, "btnOpen")
+                ClientStartTests.ButtonClick(Member(Of ToolBar)(frmOpen, "tlbMain"), Member(Of ToolBarButton)(frmOpen, "btnOpen"))
                 Assert.Equal("Setup" & mstrRun & "B", Find(Of Control)(frmOpen, "txtName").Text)
                 Assert.Empty(mlstMessages)
             End Sub)
@@ -288,12 +288,6 @@ Public Class SetupTests
         GetType(Control).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(ctlControl, New Object() {EventArgs.Empty})
     End Sub
 
-    ''' <summary>A click on the window's toolbar button, as the user gives it.</summary>
-    Private Shared Sub ToolBarClick(ByVal frmForm As Form, ByVal strButton As String)
-        GetType(ToolBar).GetMethod("OnButtonClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Member(Of ToolBar)(frmForm, "tlbMain"), _
-            New Object() {New ToolBarButtonClickEventArgs(Member(Of ToolBarButton)(frmForm, strButton))})
-    End Sub
-
     ''' <summary>A code typed into the code editor that the menu item opened.</summary>
     Private Function NewCode(ByVal strItem As String, ByVal strCode As String) As Form
         NewCode = Menu(strItem)
@@ -318,9 +312,9 @@ Public Class SetupTests
                 Assert.Equal(1, lstFound.Single)
                 ' the window's own Open opens the code picked in it, and its New starts a blank code
                 Pick("txtCode", "B" & mstrRun, lstFound)
-                ToolBarClick(frmCode, "btnOpen")
+                ClientStartTests.ButtonClick(Member(Of ToolBar)(frmCode, "tlbMain"), Member(Of ToolBarButton)(frmCode, "btnOpen"))
                 Assert.Equal("Setup B" & mstrRun, Find(Of Control)(frmCode, "txtDescription").Text)
-                ToolBarClick(frmCode, "btnNew")
+                ClientStartTests.ButtonClick(Member(Of ToolBar)(frmCode, "tlbMain"), Member(Of ToolBarButton)(frmCode, "btnNew"))
                 Assert.Equal("", Find(Of Control)(frmCode, "txtDescription").Text)
                 Assert.True(Find(Of Control)(frmCode, "txtCode").Enabled)
 

@@ -256,7 +256,7 @@ Public Class CdsBase
             Case ToolBarIndex.AllItem
                 btnActiveItem.Pushed = Not btnAllItem.Pushed
                 Me.ViewChange()
-                Me.SaveLayout("ActiveItem", Not btnAllItem.Pushed)
+                Me.SaveLayout("ActiveItem", btnActiveItem.Pushed)
         End Select
     End Sub
 

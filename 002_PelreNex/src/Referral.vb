@@ -1159,9 +1159,7 @@ Public Class Referral
         ' ClosingForm returning True cancels, the same as in the Closing handler.
         If Not HeroApplication.ClosingForm(Me) Then
             IData_Clear()
-            mobjDataSet = New HeroClass.ReferralDataSet
-            mobjDataSet.EnforceConstraints = False
-            DataSet = Nothing
+            CType(Me, HeroClass._Interface.IData).DataSet = Nothing
         End If
     End Sub
     Private Sub mnuPatient_Click(ByVal sender As Object, ByVal e As System.EventArgs)

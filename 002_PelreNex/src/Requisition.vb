@@ -1021,9 +1021,7 @@ Public Class Requisition
     Private Sub mnuNewRequisition_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         If Not ClosingForm(Me) Then
             IData_Clear()
-            mobjDataSet = New RequisitionDataSet()
-            mobjDataSet.EnforceConstraints = False
-            DataSet = Nothing
+            CType(Me, _Interface.IData).DataSet = Nothing
         End If
     End Sub
     Private Sub mnuNewTest_Click(ByVal sender As Object, ByVal e As System.EventArgs)

@@ -836,9 +836,7 @@ Public Class Task
             ' Clearing mstrGuid stops a new task from reusing a lab or attachment identifier.
             mstrGuid = ""
             Call IData_Clear()
-            mobjDataSet = New HeroClass.TaskDataSet
-            mobjDataSet.EnforceConstraints = False
-            MyClass.DataSet = Nothing
+            CType(Me, HeroClass._Interface.IData).DataSet = Nothing
         End If
     End Sub
 

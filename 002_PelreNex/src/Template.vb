@@ -348,10 +348,7 @@ Public Class Template
         If ClosingForm(Me) Then
         Else
             IData_Clear()
-            mobjDataSet = New TemplateDataSet
-            mobjDataSet.EnforceConstraints = False
-            DataSet = Nothing
-            DisplayAdjust()
+            IData_DataSet = Nothing
         End If
     End Sub
 
