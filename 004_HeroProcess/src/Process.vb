@@ -211,9 +211,13 @@ Public Class Process
             If Len(strProcessID) Then
               'handle client web site reentrant calls to site and site to fms during tramsmission sessions
               Dim objSortedList As SortedList = Me("ProcessIDs")
-              If Not objSortedList.Contains(strProcessID) Then
+              Dim blnFirst As Boolean
+              SyncLock objSortedList.SyncRoot
+                blnFirst = Not objSortedList.Contains(strProcessID)
+                If blnFirst Then objSortedList.Add(strProcessID, Nothing)
+              End SyncLock
+              If blnFirst Then
                 'first entry
-                objSortedList.Add(strProcessID, Nothing)
                 Try
                   objDP.Read(objInDS, objRetDS, , 0 - mintUtcOffSet)
                   objSortedList(strProcessID) = New ProcessInfo(objRetDS, Nothing)
@@ -509,7 +513,7 @@ Public Class Process
     End Get
     Set(ByVal Value As Object)
       If mobjSortedList Is Nothing Then
-        mobjSortedList = New SortedList
+        mobjSortedList = SortedList.Synchronized(New SortedList)
       End If
       mobjSortedList(mstrDataBaseName & strKey) = Value
     End Set
@@ -753,7 +757,7 @@ Public Class Process
         Next
 
         If Me("ProcessIDs") Is Nothing Then
-          Me("ProcessIDs") = New SortedList
+          Me("ProcessIDs") = SortedList.Synchronized(New SortedList)
         End If
 
         Me("StringDictionary") = New Specialized.StringDictionary
@@ -829,9 +833,13 @@ Public Class Process
         strOperation = Nothing
       End If
       Dim objSortedList As SortedList = Me("ProcessIDs")
-      If Not objSortedList.Contains(strProcessID) Then
+      Dim blnFirst As Boolean
+      SyncLock objSortedList.SyncRoot
+        blnFirst = Not objSortedList.Contains(strProcessID)
+        If blnFirst Then objSortedList.Add(strProcessID, Nothing)
+      End SyncLock
+      If blnFirst Then
         'first entry
-        objSortedList.Add(strProcessID, Nothing)
         Try
           Process.Log(strOperation, strSiteNo, "Pre Execute")
           objInterface.Execute(mstrDataBaseName, intOperation, objDS, strSiteNo)
