@@ -64,6 +64,7 @@ Public Class Report
                 ' for the life of the image.
                 streamData = New MemoryStream()
                 streamData.Write(bytData, 0, bytData.Length)
+                streamData.Position = 0
                 bmpData = New Bitmap(streamData)
             End If
         End If
