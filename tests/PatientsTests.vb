@@ -98,6 +98,9 @@ Public Class PatientsTests
         SetWorkingProvider(mfrmMain, "0" & strLastName.Substring(3))
         Dim frmPatient As Patient = NewPatient(strLastName, "Ann", CStr(1000000000L + New Random().Next(1, 99999999)))
         Assert.True(Save(frmPatient))
+        ' without the clinical module the Encounter shortcut is off as its New item is, and the Appointment shortcut on
+        Dim objShortcuts As Menu.MenuItemCollection = Member(Of PatientDemographic)(frmPatient, "Demographic").ContextMenu.MenuItems
+        Assert.Equal(New Boolean() {False, True}, New Boolean() {objShortcuts(3).Enabled, objShortcuts(1).Enabled})
         ' a second Save of the open window, after a tab has read the chart, updates the same record
         Tab(frmPatient, "Alert")
         Member(Of TextBox)(Member(Of PatientDemographic)(frmPatient, "Demographic"), "txtFirstName").Text = "Anna"
@@ -230,6 +233,14 @@ Public Class PatientsTests
         ctlAlert.Item(0, 0) = "LATEX"
         ctlAlert.Item(0, 2) = Today
         ctlAlert.Item(0, 5) = "Latex " & strLastName
+        ' rows of the same code and date are records of their own
+        ctlAlert.RowCount = 2
+        ctlAlert.Item(1, 0) = "LATEX" : ctlAlert.Item(1, 2) = Today : ctlAlert.Item(1, 5) = "Again"
+        Dim ctlImmunization As Grid = Tab(frmPatient, "Immunization")
+        ctlImmunization.RowCount = 2
+        For intRow As Integer = 0 To 1
+            ctlImmunization.Item(intRow, 0) = Today : ctlImmunization.Item(intRow, 2) = "FLU" : ctlImmunization.Item(intRow, 5) = "Dose " & intRow
+        Next
         Dim ctlContact As Grid = Tab(frmPatient, "Contact")
         ctlContact.Col = 0
         ctlContact.Row = 0
@@ -247,9 +258,10 @@ Public Class PatientsTests
 
         Assert.Equal(1, OpenPatient("txtLastName", strLastName))
         ctlAlert = Tab(CType(mfrmMain.MdiChildren(0), Patient), "Alert")
-        Assert.Equal(1, ctlAlert.RowCount)
+        Assert.Equal(New String() {"Again", "Latex " & strLastName}, New String() {CStr(ctlAlert.Item(0, 5)), CStr(ctlAlert.Item(1, 5))}.OrderBy(Function(strNotes) strNotes))
         Assert.Equal("LATEX", ctlAlert.Item(0, 0))
-        Assert.Equal("Latex " & strLastName, ctlAlert.Item(0, 5))
+        ctlImmunization = Tab(CType(mfrmMain.MdiChildren(0), Patient), "Immunization")
+        Assert.Equal(New String() {"Dose 0", "Dose 1"}, New String() {CStr(ctlImmunization.Item(0, 5)), CStr(ctlImmunization.Item(1, 5))}.OrderBy(Function(strNotes) strNotes))
         ctlContact = Tab(CType(mfrmMain.MdiChildren(0), Patient), "Contact")
         Assert.Equal(1, ctlContact.RowCount)
         Assert.Equal("Kin" & strLastName, ctlContact.Item(0, 8))
@@ -425,12 +437,31 @@ Public Class PatientsTests
     Public Sub CardSwipeCreatesThenFindsAndUpdatesThePatient()
         Dim strHealthNo As String = CStr(1000000000L + New Random().Next(1, 99999999))
         Dim strLastName As String = "Card" & Guid.NewGuid.ToString("N").Substring(0, 6)
-        Swipe(strHealthNo, UCase(strLastName) & "/JOHN PAUL", "AB")
+        ' the user's default phone prefix is set and the default area code cleared (Edit›Clear Default writes it empty)
+        Dim strDefault As String = "Software\Soldevo\HEROCMS\Default\" & Proxy.User & "\Patient"
+        Using objKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(strDefault)
+            objKey.SetValue("txtPrefix1", "555")
+            objKey.SetValue("txtArea1", "")
+        End Using
+        Try
+            Swipe(strHealthNo, UCase(strLastName) & "/JOHN PAUL", "AB")
+        Finally
+            ' opened anew: the swipe's own close of this key ends any key of it held open
+            Using objKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(strDefault)
+                objKey.DeleteValue("txtPrefix1")
+                objKey.DeleteValue("txtArea1")
+            End Using
+        End Try
         Dim frmPatient As Patient = Assert.IsType(Of Patient)(Assert.Single(mfrmMain.MdiChildren))
         Dim ctlDemographic As PatientDemographic = Member(Of PatientDemographic)(frmPatient, "Demographic")
         Assert.Equal(strLastName, Member(Of TextBox)(ctlDemographic, "txtLastName").Text)
         Assert.Equal(strHealthNo, Member(Of TextBox)(ctlDemographic, "txtHealthNo").Text)
         HeroApplication.SaveAndClose()
+        Assert.Empty(mfrmMain.MdiChildren)
+
+        ' a track that does not parse (a name without its slash) opens nothing
+        Threading.Thread.Sleep(2600)
+        Swipe(CStr(CLng(strHealthNo) + 1), UCase(strLastName), "AB")
         Assert.Empty(mfrmMain.MdiChildren)
 
         ' the card re-issued with a new version code: the same patient, its version written

@@ -210,9 +210,9 @@ Public Class CardReader
 				objPhoneNo.SetParentRow(objPatient)
 				mobjDataSet.PhoneNos.AddPhoneNo(objPhoneNo)
 				objPhoneNo.SequenceNo = 1
-				objPhoneNo.AreaCode = CInt(strAreaCode)
+				objPhoneNo.AreaCode = CInt("0" & strAreaCode)
 				' The prefix fills the upper digits and the last four are zero, so 555 gives
-				' 5550000. The leading 0 turns an empty prefix into 0.
+				' 5550000. The leading 0 turns an empty area code or prefix into 0.
 				objPhoneNo.PhoneNo = CInt("0" & strPhoneNo) * 10000
 				
 				objPhoneNoType = mobjDataSet.PhoneNoTypes.NewPhoneNoType
@@ -284,8 +284,9 @@ Public Class CardReader
 			
 			mdtmBirthDate = YYYYMMDDToDate(Mid(mstrData, intPosition + 9, 8))
 			mstrVersion = Mid(mstrData, intPosition + 17, 2)
-			' With the caret at 40, this needs at least 59 characters.
-			Parse = Len(mstrData) >= intPosition + 17 + 2
+			' The version's two characters end the track, so with the caret at 40 this needs at
+			' least 58 characters.
+			Parse = Len(mstrData) >= intPosition + 17 + 1
 			
 		Catch
 			
@@ -356,8 +357,9 @@ Public Class CardReader
 		Dim blnHealthNo As Boolean
 		Dim objPatientIDType As PatientsDataSet.PatientIDType
 		
-		' Parsed again because a read can end on Enter before Parse has succeeded.
-		Call Parse()
+		' Parsed again because a read can end on Enter before Parse has succeeded. A track that
+		' still does not parse opens nothing, as its fields may be left from an earlier swipe.
+		If Not Parse() Then Exit Sub
 		Call Read()
 		
 		blnNew = LoadNew
