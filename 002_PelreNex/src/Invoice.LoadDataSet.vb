@@ -146,6 +146,11 @@ Partial Public Class Invoice
         objInvoicePatientIDChildRelation = objInvoiceDataSet.PatientIDs.ChildRelations(1)
         For Each objInvoicePatientDataRow In objInvoiceDataSet.Patients
             mblnChanged = True
+            ' Once the patient is found, every later patient row is deleted.
+            If blnFind Then
+                objInvoicePatientDataRow.Deleted = True
+                Continue For
+            End If
             For Each objInvoicePatientIDDataRow In objInvoicePatientDataRow.GetChildRows(objInvoicePatientChildRelation)
                 For Each objInvoicePatientIDTypeDataRow In objInvoicePatientIDDataRow.GetChildRows(objInvoicePatientIDChildRelation)
                     ' With no patient selected, strLastGUID is Nothing, and VB's = treats Nothing
