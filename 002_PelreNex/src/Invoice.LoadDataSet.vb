@@ -308,6 +308,11 @@ Partial Public Class Invoice
         blnFind = False
         For Each objPatientPayorDataRow In objInvoiceDataSet.PatientPayors
             mblnChanged = True
+            ' Once the payor is found, every later payor row is deleted.
+            If blnFind Then
+                objPatientPayorDataRow.Deleted = True
+                Continue For
+            End If
             For Each objPatientPayorIDDataRow In objPatientPayorDataRow.GetChildRows(objPatientPayorLocalGuidChildRelation1)
                 For Each objPatientIDLocalGuidDataRow1 In objPatientPayorIDDataRow.GetChildRows(objPatientPayorIDChildRelation1)
                     If (objPatientIDLocalGuidDataRow1.Code = "LocalGuid") And (strLastGUID = objPatientPayorIDDataRow.Identifier) Then
