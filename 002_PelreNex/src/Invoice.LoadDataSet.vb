@@ -386,6 +386,11 @@ Partial Public Class Invoice
         blnFind = False
         For Each objInsurersRow In objInvoiceDataSet.Insurers
             mblnChanged = True
+            ' Once the insurer is found, every later insurer row is deleted.
+            If blnFind Then
+                objInsurersRow.Deleted = True
+                Continue For
+            End If
             For Each objInsurerIDRow In objInsurersRow.GetChildRows(objInsurerChildRelation)
                 ' Insurers match on Identifier alone, with no ID type check as used for patients
                 ' and payors.
