@@ -40,11 +40,11 @@ Partial Public Class DayView
 
         Public ReadOnly Property Key(Optional ByVal intOffSet As Integer = 0) As String
             Get
-                ' The key is the date text, then the start minute plus 10000, then the offset plus
-                ' 10000. This keeps the time and offset parts at five digits each, so within one
-                ' date they sort as text in time order. For 9:30 with offset 3 the tail is "10570"
-                ' followed by "10003". 23:59 gives "11439", which is still five digits.
-                Key = CStr(_Date.Date) & CStr(_Date.Hour * 60 + _Date.Minute + 10000) & CStr(10000 + intOffSet)
+                ' The key is the date as yyyyMMdd, then the start minute plus 10000, then the offset
+                ' plus 10000. This keeps the time and offset parts at five digits each, so dates and
+                ' times within a date sort as text in calendar order. For 9:30 with offset 3 the
+                ' tail is "10570" followed by "10003". 23:59 gives "11439", which is still five digits.
+                Key = _Date.ToString("yyyyMMdd", Globalization.CultureInfo.InvariantCulture) & CStr(_Date.Hour * 60 + _Date.Minute + 10000) & CStr(10000 + intOffSet)
             End Get
         End Property
 
@@ -115,7 +115,7 @@ Partial Public Class DayView
                 ' are returned.
                 If (objSlot._Date >= dtmBegDate) And (objSlot._Date < dtmEndDate) Then
                     ' dtmNext starts at the default Date, so the first slot always opens a day.
-                    ' Slots of one date are contiguous because the key begins with the date text.
+                    ' Slots of one date are contiguous because the key begins with the date as yyyyMMdd.
                     If objSlot._Date.Date <> dtmNext Then
                         dtmNext = objSlot._Date.Date
                         objRetScheduleDay = objRetDataSet.ScheduleDays.NewScheduleDay
