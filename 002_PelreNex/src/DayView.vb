@@ -746,21 +746,25 @@ Partial Public Class DayView
             objSlot = CType(objSlots.GetByIndex(intCnt), Slot)
             arySlotAppointments = objSlot.Appointments
             objSlot.Appointments = New ArrayList
-            'Load not-cancelled
+            'Load not-cancelled (as above, only the last status row counts and none is not cancelled)
             For Each objAppointment In arySlotAppointments
+                blnCanceled = False
                 For Each objAppointmentsDataSetStatus In objAppointment.GetChildRows(objChildRelationScheduleAppointment)
-                    If objAppointmentsDataSetStatus.Code <> "Cancelled" Then
-                        objSlot.Appointments.Add(objAppointment)
-                    End If
+                    blnCanceled = (objAppointmentsDataSetStatus.Code = "Cancelled")
                 Next
+                If Not blnCanceled Then
+                    objSlot.Appointments.Add(objAppointment)
+                End If
             Next
             'Load cancelled
             For Each objAppointment In arySlotAppointments
+                blnCanceled = False
                 For Each objAppointmentsDataSetStatus In objAppointment.GetChildRows(objChildRelationScheduleAppointment)
-                    If objAppointmentsDataSetStatus.Code = "Cancelled" Then
-                        objSlot.Appointments.Add(objAppointment)
-                    End If
+                    blnCanceled = (objAppointmentsDataSetStatus.Code = "Cancelled")
                 Next
+                If blnCanceled Then
+                    objSlot.Appointments.Add(objAppointment)
+                End If
             Next
         Next
 
