@@ -586,6 +586,7 @@ Public Class FindProvider
         Get
 
             Dim intRole, intGridRole As Integer
+            Dim blnFound As Boolean
             Dim objDataRow As ProviderDataSet.Provider
             Dim objRoleDataRow As ProviderDataSet.Role
             Dim objProviderRoleDataRelation As DataRelation
@@ -630,14 +631,20 @@ Public Class FindProvider
 
                             ' Exit before counting, so intRole ends on the selected role rather
                             ' than the one after it.
-                            If intGridRole = ctlGrid.Row Then Exit For
+                            If intGridRole = ctlGrid.Row Then
+                                blnFound = True
+                                Exit For
+                            End If
 
                             intGridRole += 1
                             intRole += 1
 
                         Next objRoleDataRow
 
-                        If intGridRole = ctlGrid.Row Then Exit For
+                        ' Only a role found above ends the walk. A provider whose last role is
+                        ' just before the selected row goes on, so hidden providers between it
+                        ' and the next shown one are still counted in intRole.
+                        If blnFound Then Exit For
 
                     Else
 
