@@ -220,6 +220,7 @@ Public Class Labs
                         strAbnormal = objAbnormalFlag.Code
                     Next
                     strText &= Mid(strAbnormal, 1, 4).PadRight(5)
+                    strStatus = ""
                     For Each objStatus As LabDataSet.Status In objLabItem.GetChildRows(dtrStatus)
                         strStatus = objStatus.Description.PadRight(13)
                     Next
