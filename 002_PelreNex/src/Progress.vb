@@ -310,14 +310,16 @@ Public Class Progress
   End Property
 
   ''' <summary>
-  ''' Counts the rows that pass Me(row). mobjDataSet must already be loaded.
+  ''' Counts the rows that pass Me(row). While no list is loaded it is 0.
   ''' </summary>
   Private ReadOnly Property RowCount() As Integer
     Get
       Dim objProgress As HistoryEntriesDataSet.Progress
-      For Each objProgress In mobjDataSet.Progresses
-        If Me(objProgress) Then RowCount += 1
-      Next
+      If Not mobjDataSet Is Nothing Then
+        For Each objProgress In mobjDataSet.Progresses
+          If Me(objProgress) Then RowCount += 1
+        Next
+      End If
     End Get
   End Property
 
@@ -473,8 +475,8 @@ Public Class Progress
   End Sub
 
   ''' <summary>
-  ''' Saves the box state and rebuilds the grid with the new filtered count. A loaded list is
-  ''' required.
+  ''' Saves the box state and rebuilds the grid with the new filtered count. With no list loaded
+  ''' the grid stays empty.
   ''' </summary>
   Private Sub chkAppointment_Click(sender As Object, e As System.EventArgs) Handles chkAppointment.Click
     Using objKey As Microsoft.Win32.RegistryKey = RegistryKey
