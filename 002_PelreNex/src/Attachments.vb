@@ -369,9 +369,9 @@ Public Class Attachments
            objAttachmentDataSet.Statuses.AddStatus(objStatusDataRow)
 
            ' With Unread selected, blnDoRead True writes "Read" and False writes "Unread". With
-           ' Read or Archive selected, True writes "Unread" and False writes "Read". A notes-only
-           ' save therefore leaves an Unread or Read item in the status it is listed under.
-           objStatusDataRow.Code = IIf(Not blnDoRead Xor (cboStatus.SelectedIndex = 0), "Read", "Unread")
+           ' Read or Archive selected, True writes "Unread"; False writes "Read" or "Archive". A
+           ' notes-only save therefore leaves an item in the status it is listed under.
+           objStatusDataRow.Code = IIf(Not blnDoRead And cboStatus.Text = "Archive", "Archive", IIf(Not blnDoRead Xor (cboStatus.SelectedIndex = 0), "Read", "Unread"))
            objStatusDataRow.CodeTable = "ATTACHSTATUS"
 
            WaitCursor(True)
