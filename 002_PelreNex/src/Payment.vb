@@ -1293,7 +1293,7 @@ Public Class Payment
         ' A ClosingForm result of True means stop, in the same sense the Closing handler uses.
         If Not HeroApplication.ClosingForm(Me) Then
             IData_Clear()
-            DataSet = Nothing
+            IData_DataSet = Nothing
         End If
     End Sub
 
@@ -1308,7 +1308,7 @@ Public Class Payment
                 System.Windows.Forms.Application.DoEvents()
                 HeroApplication.WaitCursor(True)
                 IData_Clear()
-                DataSet = CType(objFindPayment, IData).DataSet
+                IData_DataSet = CType(objFindPayment, IData).DataSet
                 HeroApplication.WaitCursor(False)
             End If
         End If
