@@ -313,7 +313,7 @@ Public Class Drug
     Private Sub mnuNewDrug_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         If Not ClosingForm(Me) Then
             IData_Clear()
-            DataSet = Nothing
+            IData_DataSet = Nothing
         End If
     End Sub
     Private Sub mnuOpenDrug_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -326,7 +326,7 @@ Public Class Drug
                 System.Windows.Forms.Application.DoEvents()
                 WaitCursor(True)
                 IData_Clear()
-                DataSet = CType(dlgOpenRecord, _Interface.IData).DataSet
+                IData_DataSet = CType(dlgOpenRecord, _Interface.IData).DataSet
                 WaitCursor(False)
             End If
         End If
