@@ -1030,6 +1030,7 @@ Partial Public Class Appointment
             blnChange = True
             For Each objCode In Me.mobjTypeDataSet.Codes
                 objType.Code = objCode.Code
+                objType.Description = objCode.Description
                 objType.CodeTable = objCode.CodeTable
             Next
         ElseIf Not objType Is Nothing Then
