@@ -704,6 +704,7 @@ Public Class Attachment
                                 Dim objMemoryData As New MemoryStream
 
                                 objMemoryData.Write(byteData, 0, byteData.Length)
+                                objMemoryData.Position = 0
                                 objImage = New Bitmap(objMemoryData)
 
                                 mobjDatas.Add(objImage)
