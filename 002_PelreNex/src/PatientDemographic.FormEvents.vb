@@ -292,6 +292,14 @@ Partial Public Class PatientDemographic
         objMenuItem.Enabled = HeroApplication.IsCms
         Me.ContextMenu.MenuItems.Add(objMenuItem)
         btnNew.DropDownMenu.MenuItems.Add(objMenuItem)
+        ' Each hidden item takes the Enabled state of the titled item with its shortcut, so a
+        ' shortcut runs only what the drop-down offers.
+        Dim objDropDownItem As MenuItem
+        For Each objMenuItem In Me.ContextMenu.MenuItems
+            For Each objDropDownItem In btnNew.DropDownMenu.MenuItems
+                If objDropDownItem.Shortcut = objMenuItem.Shortcut Then objMenuItem.Enabled = objDropDownItem.Enabled
+            Next
+        Next
         dtpBirthDate.Date1800 = HeroApplication.IsEarlyDate
 
     End Sub
