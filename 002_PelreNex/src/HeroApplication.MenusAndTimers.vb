@@ -524,10 +524,9 @@ Partial Public Class HeroApplication
       intFileNumber = FreeFile()
       ' OpenMode.Output replaces any existing file at this path.
       FileOpen(intFileNumber, mstrFileName, OpenMode.Output)
-      ' Only the first line of the stream is written. XmlTextWriter adds no line breaks of its
-      ' own, so the whole document fits on that line only while no value contains a line break.
+      ' The whole stream is written, line breaks inside values included.
       ' &lt; and &gt; in text come back as raw < and >, while &amp; stays escaped.
-      PrintLine(intFileNumber, Replace(Replace(objStreamReader.ReadLine(), "&lt;", "<"), "&gt;", ">"))
+      PrintLine(intFileNumber, Replace(Replace(objStreamReader.ReadToEnd(), "&lt;", "<"), "&gt;", ">"))
       FileClose(intFileNumber)
       objMemoryStream.Close()
 
