@@ -247,10 +247,11 @@ Public Class Immunization
                     If ValidRow(intRow) Then
                         Dim blnExists As Boolean = False
 
-                        ' A match needs the same date and type code. The last type child decides
+                        ' A match needs the same date and type code, on a record no earlier row
+                        ' has matched (still flagged deleted). The last type child decides
                         ' blnExists, and Exit For leaves immObject on the matched record.
                         For Each immObject In objCdsDataSet.Immunizations
-                            If immObject._Date = CDate(ctlGrid.Item(intRow, ColumnIndex._Date)) Then
+                            If immObject.Deleted AndAlso immObject._Date = CDate(ctlGrid.Item(intRow, ColumnIndex._Date)) Then
                                 For Each typObject In immObject.GetChildRows(rdrType)
                                     blnExists = (typObject.Code = CStr(ctlGrid.Item(intRow, ColumnIndex.Code)))
                                 Next typObject
