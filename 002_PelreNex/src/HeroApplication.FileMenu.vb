@@ -495,8 +495,9 @@ Partial Public Class HeroApplication
                                         objCdsDataSet.RiskDomains.AddRiskDomain(objRowRiskDomain)
                                     Else
                                         ' A matched risk takes the audited user and domain into its own rows.
-                                        objRowRiskUser = objRowRisk.GetChildRows(objCdsDataSet.Risks.ChildRelations(1))(0)
-                                        objRowRiskDomain = objRowRisk.GetChildRows(objCdsDataSet.Risks.ChildRelations(2))(0)
+                                        ' A risk imported by Data Port has none, nor have its audits.
+                                        objRowRiskUser = If(objRowRisk.GetRiskUsers().Length, objRowRisk.GetRiskUsers()(0), Nothing)
+                                        objRowRiskDomain = If(objRowRisk.GetRiskDomains().Length, objRowRisk.GetRiskDomains()(0), Nothing)
                                     End If
                                     ' The edit date becomes the audit time, so a replayed row
                                     ' shows when the change was recorded, not when it was read.
@@ -552,8 +553,9 @@ Partial Public Class HeroApplication
                                         objRowAlertDomain.SetParentRow(objRowAlert)
                                         objCdsDataSet.AlertDomains.AddAlertDomain(objRowAlertDomain)
                                     Else
-                                        objRowAlertUser = objRowAlert.GetChildRows(objCdsDataSet.Alerts.ChildRelations(1))(0)
-                                        objRowAlertDomain = objRowAlert.GetChildRows(objCdsDataSet.Alerts.ChildRelations(2))(0)
+                                        ' An alert imported by Data Port has no user or domain, nor have its audits.
+                                        objRowAlertUser = If(objRowAlert.GetAlertUsers().Length, objRowAlert.GetAlertUsers()(0), Nothing)
+                                        objRowAlertDomain = If(objRowAlert.GetAlertDomains().Length, objRowAlert.GetAlertDomains()(0), Nothing)
                                     End If
                                     objRowAlert.EditDate = objRowAudit.DateTime
                                     objRowAlert.BegDate = objRowAlertWk.BegDate
