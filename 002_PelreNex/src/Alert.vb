@@ -144,9 +144,9 @@ Public Class Alert : Inherits CdsBase : Implements HeroClass._Interface.IData, H
 
                 For Each objDataRow In objLoadDataSet.Alerts
                     ' A grid row matches a stored alert only when the begin date and the type code
-                    ' are both equal. blnFound is overwritten for each child row, so the last
-                    ' child type decides.
-                    If objDataRow.BegDate = ctlGrid.Item(intIndex, ColumnIndex.BegDate) Then
+                    ' are both equal, on an alert no earlier row has matched (still flagged deleted).
+                    ' blnFound is overwritten for each child row, so the last child type decides.
+                    If objDataRow.Deleted AndAlso objDataRow.BegDate = ctlGrid.Item(intIndex, ColumnIndex.BegDate) Then
                         Dim adrAlerts() As System.Data.DataRow = objDataRow.GetChildRows(objDataRelation)
 
                         For intIndex1 = 0 To adrAlerts.Length - 1

@@ -216,10 +216,11 @@ Partial Public Class Allergy : Inherits CdsBase : Implements HeroClass._Interfac
 
                     For Each objAllergy In .Allergies
                         ' A grid row matches an existing allergy only when both the date and the
-                        ' type-specific code agree; otherwise a new allergy is added. Changing the
+                        ' type-specific code agree, on an allergy no earlier row has matched (still
+                        ' flagged Deleted); otherwise a new allergy is added. Changing the
                         ' date of a row therefore leaves the old allergy Deleted and creates a new
                         ' one. CDate throws if the Date cell is empty or not a date.
-                        If (objAllergy._Date = CDate(ctlGrid(intAllergyRowCount, ColumnIndex._Date, False))) Then
+                        If objAllergy.Deleted AndAlso (objAllergy._Date = CDate(ctlGrid(intAllergyRowCount, ColumnIndex._Date, False))) Then
 
                             ' Flags are used only during the load process to prevent duplicate allergy 
                             ' records from being added to the DataSet.

@@ -155,9 +155,9 @@ Public Class Risk
                     If ValidRow(intRow) Then
                         blnFound = False
                         For Each objRisk In .Risks
-                            ' A risk matches on begin date and risk type code; the date part is
-                            ' not compared.
-                            If objRisk.BegDate = CDate(ctlGrid.GetItem(intRow, ColumnIndex.BegDate, intDatePart)) Then
+                            ' A risk matches on begin date and risk type code, on a risk no earlier
+                            ' row has matched (still flagged deleted); the date part is not compared.
+                            If objRisk.Deleted AndAlso objRisk.BegDate = CDate(ctlGrid.GetItem(intRow, ColumnIndex.BegDate, intDatePart)) Then
                                 For Each objRiskType In objRisk.GetChildRows(objRiskTypeRelation)
                                     blnFound = (objRiskType.Code = CStr(ctlGrid(intRow, ColumnIndex.Code, False)))
                                 Next
