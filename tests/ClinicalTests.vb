@@ -332,7 +332,17 @@ Public Class ClinicalTests
             Assert.True(Save(frmRequisition), String.Join(" | ", mobjAnswers.Messages))
         Next
         frmRequisition.Close()
-        Assert.Equal(0, PatientsTests.Tab(OpenPatient(strOther), "Requisition").RowCount)
+        Dim frmOther As Form = OpenPatient(strOther)
+        Assert.Equal(0, PatientsTests.Tab(frmOther, "Requisition").RowCount)
+
+        ' the chart's New drops its Progress list: a type box clicked then leaves the list empty, and clicked again as it was
+        Dim ctlProgressOther As Control = Member(Of Control)(frmOther, "Progress")
+        PatientsTests.Tab(frmOther, "Progress")
+        Member(Of ToolBarButton)(Member(Of Control)(frmOther, "Demographic"), "btnNew").DropDownMenu.MenuItems(0).PerformClick()
+        For intClick As Integer = 1 To 2
+            GetType(Control).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Member(Of CheckBox)(ctlProgressOther, "chkAppointment"), New Object() {EventArgs.Empty})
+            Assert.Equal(0, Member(Of Grid)(ctlProgressOther, "ctlGrid").RowCount)
+        Next
     End Sub
 
     <Fact>

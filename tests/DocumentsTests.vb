@@ -209,6 +209,12 @@ Public Class DocumentsTests
         Assert.Equal(New String() {"P" & mstrRun, "Visit " & mstrRun, "30.00", "0.00", "0.00", "0.00", "30.00", "30.00", "Doctwo" & mstrRun, "Ann"}, strPayment(0))
         Assert.Equal(strPayment(0), strPayment(1))
         Assert.Equal(strPayment(0), strPayment(2))
+        ' the payment window's own New starts a blank payment, and its own Open shows the payment picked
+        Dim frmOpenPayment As Form = mfrmMain.ActiveMdiChild
+        ClientStartTests.ButtonClick(Member(Of ToolBar)(frmOpenPayment, "tlbMain"), Member(Of ToolBarButton)(frmOpenPayment, "btnNewCode"))
+        Assert.Equal(0D, Member(Of HeroControl.AmtEditor)(frmOpenPayment, "amtPaid").Value)
+        ClientStartTests.ButtonClick(Member(Of ToolBar)(frmOpenPayment, "tlbMain"), Member(Of ToolBarButton)(frmOpenPayment, "btnOpenCode"))
+        Assert.Equal(strPayment(0), Shown(Member(Of Grid)(frmOpenPayment, "ctlGrid"), 0, 2, 11))
 
         ' a prescription of the drug, picked in FindDrug
         Dim strRx()() As String = Reopened(frmPatient, "mnuFileNewRx",

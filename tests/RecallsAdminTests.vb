@@ -72,6 +72,8 @@ Public Class RecallsAdminTests
     Public Sub AuditEditOfASavedPatientIsWrittenToTheChosenFile()
         Dim strLastName As String = "Audit" & Guid.NewGuid.ToString("N").Substring(0, 10)
         Dim frmPatient As Form = TypeNewPatient(mfrmMain, strLastName)
+        ' notes of two lines: the file holds the whole edit, not what stands before the line break
+        Member(Of PelreNex.TemplateEditor)(Member(Of Control)(frmPatient, "Demographic"), "tpeNotes").Text = "Seen" & vbCrLf & "again"
         With CType(frmPatient, _Interface.IRecord)
             Assert.True(.Compare() AndAlso .Save(), "the patient was not saved")
         End With

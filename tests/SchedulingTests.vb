@@ -282,6 +282,22 @@ Public Class SchedulingTests
 
         Dim frmAppointment As Appointment = Book(NewPatient("Booked"), objProvider, dtmDate, 15)
         frmAppointment.Duration = 20
+        ' a type made in the code editor that the type look up's New opens, then picked in the look up
+        HeroApplication.NewCode(New HeroControl.LookUpInfo With {.Name = "Type", .CodeTable = "APPTTYPE", .DataSet = 23})
+        Dim frmType As Form = mfrmMain.ActiveMdiChild
+        Member(Of TextBox)(frmType, "txtCode").Text = "T" & mstrRun
+        Member(Of TextBox)(frmType, "txtDescription").Text = "Visit " & mstrRun
+        Assert.True(Save(frmType), String.Join(" | ", mcolMessages))
+        frmType.Close()
+        mobjAnswer = Function(frmF)
+                         If Not TypeOf frmF Is LookUpCode Then Return False
+                         Member(Of TextBox)(frmF, "txtCode").Text = "T" & mstrRun
+                         Member(Of Button)(frmF, "cmdFind").PerformClick()
+                         WaitFor(Function() Member(Of Grid)(frmF, "ctlGrid").RowCount > 0)
+                         Member(Of Button)(frmF, "cmdOK").PerformClick()
+                         Return True
+                     End Function
+        GetType(Control).GetMethod("OnDoubleClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Member(Of TextBox)(frmAppointment, "txtType"), New Object() {EventArgs.Empty})
         Assert.True(Save(frmAppointment), String.Join(" | ", mcolMessages))
 
         Dim intFound As Integer
@@ -292,6 +308,7 @@ Public Class SchedulingTests
         Assert.Equal(dtmDate, objRead.Appointments(0).BegDate)
         Assert.Equal(20, frmOpen.Duration)
         Assert.Equal("Booked" & mstrRun, objRead.PatientNames(0).LastName)
+        Assert.Equal("Visit " & mstrRun, objRead.Types(0).Description)
         Assert.StartsWith("Booking" & mstrRun & ", Dr", Member(Of Label)(frmOpen, "lblProvider").Text)
         ' its patient as at booking: the birth date and health number of the patient its LocalGuid names
         Assert.Matches("^Booked" & mstrRun & ", Ann - .*1970.* - 1\d{9}$", Member(Of Label)(frmOpen, "lblPatient").Text)

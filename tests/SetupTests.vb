@@ -280,6 +280,12 @@ Public Class SetupTests
                 GetType(Script).GetMethod("ctlGrid_LookUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(ctlScript, New Object() {0, 1, False})
                 Assert.Equal(1, intFavourites)
                 Assert.Empty(mlstMessages)
+                ' the drug window's own New starts a blank drug, and its own Open shows the drug picked in it
+                ClientStartTests.ButtonClick(Member(Of ToolBar)(frmDrug, "tlbMain"), Member(Of ToolBarButton)(frmDrug, "btnNewCode"))
+                Assert.Equal("", Find(Of Control)(frmDrug, "txtStrength").Text)
+                Pick("txtGeneric", "Generic" & mstrRun, lstFound)
+                ClientStartTests.ButtonClick(Member(Of ToolBar)(frmDrug, "tlbMain"), Member(Of ToolBarButton)(frmDrug, "btnOpenCode"))
+                Assert.Equal("5 mg", Find(Of Control)(frmDrug, "txtStrength").Text)
             End Sub, "mblnIsCms", "mnuFileNewSetupCodeDrug", "mnuFileNewRx")
     End Sub
 
