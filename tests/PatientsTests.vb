@@ -366,43 +366,48 @@ Public Class PatientsTests
     <Fact>
     Public Sub ProviderChosenShowsOnTheToolbar()
         Dim strLastName As String = "Doc" & Guid.NewGuid.ToString("N").Substring(0, 8)
-        Dim strProviderNo As String = CStr(New Random().Next(100000, 999999))
-        Dim objDataSet As New ProviderDataSet
-        objDataSet.EnforceConstraints = False
-        objDataSet.Providers.AddProvider(objDataSet.Providers.NewProvider)
-        Dim objName As ProviderDataSet.Name = objDataSet.Names.NewName
-        objName.SetParentRow(objDataSet.Providers(0))
-        objDataSet.Names.AddName(objName)
-        objName.LastName = strLastName
-        objName.FirstName = "Eve"
-        Dim objNameType As ProviderDataSet.NameType = objDataSet.NameTypes.NewNameType
-        objNameType.SetParentRow(objName)
-        objDataSet.NameTypes.AddNameType(objNameType)
-        objNameType.Code = "Legal"
-        objNameType.CodeTable = "NAMETYPE"
-        Dim objRole As ProviderDataSet.Role = objDataSet.Roles.NewRole
-        objRole.SetParentRow(objDataSet.Providers(0))
-        objDataSet.Roles.AddRole(objRole)
-        Dim objRoleID As ProviderDataSet.RoleID = objDataSet.RoleIDs.NewRoleID
-        objRoleID.SetParentRow(objRole)
-        objDataSet.RoleIDs.AddRoleID(objRoleID)
-        objRoleID.Identifier = strProviderNo
-        objRoleID.SubIdentifier = "00"
-        Dim objRoleType As ProviderDataSet.RoleType = objDataSet.RoleTypes.NewRoleType
-        objRoleType.SetParentRow(objRole)
-        objDataSet.RoleTypes.AddRoleType(objRoleType)
-        objRoleType.Code = "GP"
-        Dim objMessage As New HeroMessage With {.InDataSet = 13, .Operation = Operation.Add, .Data = New Xml.XmlDataDocument(objDataSet)}
-        Assert.True(CInt(New Proxy().Execute(objMessage).RetValue) > 0)
+        Dim intProviderNo As Integer = New Random().Next(100000, 999990)
+        ' three providers found by name; the name then typed ("x") hides the middle one, and the second row shown is chosen
+        For intProvider As Integer = 0 To 2
+            Dim objDataSet As New ProviderDataSet
+            objDataSet.EnforceConstraints = False
+            objDataSet.Providers.AddProvider(objDataSet.Providers.NewProvider)
+            Dim objName As ProviderDataSet.Name = objDataSet.Names.NewName
+            objName.SetParentRow(objDataSet.Providers(0))
+            objDataSet.Names.AddName(objName)
+            objName.LastName = strLastName & New String() {"Ax", "B", "Cx"}(intProvider)
+            objName.FirstName = "Eve"
+            Dim objNameType As ProviderDataSet.NameType = objDataSet.NameTypes.NewNameType
+            objNameType.SetParentRow(objName)
+            objDataSet.NameTypes.AddNameType(objNameType)
+            objNameType.Code = "Legal"
+            objNameType.CodeTable = "NAMETYPE"
+            Dim objRole As ProviderDataSet.Role = objDataSet.Roles.NewRole
+            objRole.SetParentRow(objDataSet.Providers(0))
+            objDataSet.Roles.AddRole(objRole)
+            Dim objRoleID As ProviderDataSet.RoleID = objDataSet.RoleIDs.NewRoleID
+            objRoleID.SetParentRow(objRole)
+            objDataSet.RoleIDs.AddRoleID(objRoleID)
+            objRoleID.Identifier = CStr(intProviderNo + intProvider)
+            objRoleID.SubIdentifier = "00"
+            Dim objRoleType As ProviderDataSet.RoleType = objDataSet.RoleTypes.NewRoleType
+            objRoleType.SetParentRow(objRole)
+            objDataSet.RoleTypes.AddRoleType(objRoleType)
+            objRoleType.Code = "GP"
+            Dim objMessage As New HeroMessage With {.InDataSet = 13, .Operation = Operation.Add, .Data = New Xml.XmlDataDocument(objDataSet)}
+            Assert.True(CInt(New Proxy().Execute(objMessage).RetValue) > 0)
+        Next
 
         OnDialog(Sub(frmFind As Form)
                      Member(Of TextBox)(frmFind, "txtLastName").Text = strLastName
                      Member(Of Button)(frmFind, "cmdFind").PerformClick()
+                     Member(Of TextBox)(frmFind, "txtLastName").Text = "x"
+                     Member(Of Grid)(frmFind, "ctlGrid").Row = 1
                      Member(Of Button)(frmFind, "cmdOK").PerformClick()
                  End Sub)
         Menu("mnuFileProvider")
-        Assert.Equal(strLastName & ", Eve - " & strProviderNo & ".00 - GP", Member(Of Control)(mfrmMain, "lblProvider").Text)
-        Assert.Equal(strLastName, Assert.Single(HeroApplication.Provider.Names).LastName)
+        Assert.Equal(strLastName & "Cx, Eve - " & (intProviderNo + 2) & ".00 - GP", Member(Of Control)(mfrmMain, "lblProvider").Text)
+        Assert.Equal(strLastName & "Cx", Assert.Single(HeroApplication.Provider.Names).LastName)
     End Sub
 
     ''' <summary>A health card's track typed into the main window, as the reader sends it.</summary>
