@@ -372,6 +372,18 @@ Public Class ClinicalTests
         Dim objFlag As LabDataSet.AbnormalFlag = objLab.AbnormalFlags.NewAbnormalFlag
         objFlag.SetParentRow(objItem) : objLab.AbnormalFlags.AddAbnormalFlag(objFlag)
         objFlag.Code = "H"
+        ' its status final, and a second result that has no status
+        Dim objStatus As LabDataSet.Status = objLab.Statuses.NewStatus
+        objStatus.SetParentRow(objItem) : objLab.Statuses.AddStatus(objStatus)
+        objStatus.Description = "Final"
+        Dim objSecond As LabDataSet.LabItem = objLab.LabItems.NewLabItem
+        objSecond.SetParentRow(objLabRow) : objLab.LabItems.AddLabItem(objSecond)
+        objSecond.ResultDate = Today : objSecond.ResultValue = "5.0"
+        For Each objResultItem As LabDataSet.LabItem In New LabDataSet.LabItem() {objItem, objSecond}
+            Dim objResultType As LabDataSet.ResultType = objLab.ResultTypes.NewResultType
+            objResultType.SetParentRow(objResultItem) : objLab.ResultTypes.AddResultType(objResultType)
+            objResultType.Description = "Result " & objResultItem.ResultValue
+        Next
         Dim objMessage As New HeroMessage With {.User = Proxy.User, .InDataSet = 21, .Operation = Operation.Add, .DataBaseName = "herofms", _
             .Data = New Xml.XmlDataDocument(New DataProcess().Compact(objLab))}
         Call New Proxy().Execute(objMessage)
@@ -411,6 +423,11 @@ Public Class ClinicalTests
         Next
         objRow = objList.Labs.Select("RequistionNo = '" & strRequisitionNo & "'")(0)
         ctlGrid.Row = objList.Labs.Count - objList.Labs.Rows.IndexOf(objRow) - 1
+        ' its report: the final status on the first result's line only
+        Dim txtReport As TextBox = Member(Of TextBox)(frmLabs, "txtReport")
+        WaitFor(Function() txtReport.Text.Contains("Result 5.0"))
+        Dim strLines() As String = txtReport.Text.Split(New String() {vbCrLf}, StringSplitOptions.None)
+        Assert.Equal(New Boolean() {True, False}, {"Result 7.4", "Result 5.0"}.Select(Function(strResult) strLines.Single(Function(strLine) strLine.Contains(strResult)).Contains("Final")))
         Member(Of Button)(frmLabs, "cmdSetRead").PerformClick()
         WaitFor(Function() Member(Of LabsDataSet)(frmLabs, "mobjDataSet") IsNot objList)
         Assert.Empty(Member(Of LabsDataSet)(frmLabs, "mobjDataSet").Labs.Select("RequistionNo = '" & strRequisitionNo & "'"))
