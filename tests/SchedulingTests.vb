@@ -371,13 +371,24 @@ Public Class SchedulingTests
         Assert.True(Save(frmAppointment), String.Join(" | ", mcolMessages))
         WaitFor(Function() CStr(ctlGrid.Item(1, 9)) = "Day" & mstrRun & ", A")
         Assert.Equal("Day" & mstrRun & ", A", CStr(ctlGrid.Item(1, 9)))
+        ' read again with no status row, then with two: the appointment is listed once in its slot
+        Dim objLocalGuid As DataRow = objPatient.PatientIDTypes.Select("Code = 'LocalGuid'")(0).GetParentRow(objPatient.PatientIDs.ChildRelations(0))
+        For Each strSql As String In New String() {"DELETE FROM status WHERE appointmentid IN (SELECT appointmentid FROM patientid WHERE identifier = @value)", _
+                "INSERT INTO status (appointmentid, code, codetable) SELECT appointmentid, code, 'APPTSTATUS' FROM patientid, " & _
+                "(VALUES ('Confirmed'), ('Arrived')) AS v (code) WHERE identifier = @value"}
+            Database(strSql, CType(objLocalGuid, PatientsDataSet.PatientID).Identifier)
+            frmList._Date = dtmDay.AddDays(1)
+            WaitFor(Function() ctlGrid.RowCount = 0)
+            frmList._Date = dtmDay
+            WaitFor(Function() ctlGrid.RowCount <> 0 And Not Member(Of Timer)(frmList, "objTimer").Enabled)
+            Assert.Equal(New String() {"", "Day" & mstrRun & ", A", "", ""}, Enumerable.Range(0, ctlGrid.RowCount).Select(Function(intRow) CStr(ctlGrid.Item(intRow, 9))))
+        Next
 
         ' the status chosen in the slot is written (op 11); auto-bill makes the completed appointment's bill (op 10)
         Open(ctlGrid, 1, 12, "Completed")
         WaitFor(Function() CStr(ctlGrid.Item(1, 12)) = "Completed" And Not Member(Of Timer)(frmList, "objTimer").Enabled)
         Assert.Equal("Completed", CStr(ctlGrid.Item(1, 12)))
         Member(Of Button)(frmList, "cmdBill").PerformClick()
-        Dim objLocalGuid As DataRow = objPatient.PatientIDTypes.Select("Code = 'LocalGuid'")(0).GetParentRow(objPatient.PatientIDs.ChildRelations(0))
         Assert.Equal("1", Database(Bills, CType(objLocalGuid, PatientsDataSet.PatientID).Identifier))
         ' the bill opened (File›Open›Bill) shows its patient with the birth date, health number and version, and its
         ' provider by name; it closes asking nothing
