@@ -425,6 +425,15 @@ Public Class SchedulingTests
     End Sub
 
     <Fact>
+    Public Sub ScheduleDaysOverTheYearsEndComeInCalendarOrder()
+        ' the schedule-day report's read (Appointments' FetchData) over the last day of a year and the first of the next
+        Dim dtmDay As Date = New Date(Today.Year + 1, 12, 31)
+        Dim objProvider As ProviderDataSet = NewProvider("Range", dtmDay.AddHours(9), dtmDay.AddDays(1).AddHours(9))
+        Dim objDays As ScheduleDayDataSet = CType(DayView.ScheduleDayDataSet(objProvider, False, dtmDay, dtmDay.AddDays(1)), ScheduleDayDataSet)
+        Assert.Equal(New Date() {dtmDay, dtmDay.AddDays(1)}, objDays.ScheduleDays.Cast(Of ScheduleDayDataSet.ScheduleDay).Select(Function(objDay) objDay._Date))
+    End Sub
+
+    <Fact>
     Public Sub AClosedStatusOpensTheBillWhoseSaveClosesTheAppointmentWhenTicked()
         Dim dtmDay As Date = Today.AddDays(4)
         Dim objProvider As ProviderDataSet = NewProvider("Close", dtmDay.AddHours(9))
