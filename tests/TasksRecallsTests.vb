@@ -152,6 +152,19 @@ Public Class TasksRecallsTests
         End With
         Assert.Equal("First", Tasks())
         Assert.Equal(1L, RecallsAdminTests.Sql("herocms", "SELECT count(*) FROM task WHERE description = @p0", "Second " & mstrName))
+
+        ' archived, and its notes changed in the list of archived attachments: it stays archived
+        Const ItsStatus As String = "WHERE attachmentid = (SELECT attachmentid FROM attachment WHERE description = @p0)"
+        RecallsAdminTests.Sql("herocms", "UPDATE status SET code = 'Archive' " & ItsStatus, mstrName)
+        Dim objUnread As AttachmentsDataSet = Member(Of AttachmentsDataSet)(frmAttachments, "mobjDataSet")
+        Member(Of ComboBox)(frmAttachments, "cboStatus").Text = "Archive"
+        Assert.True(WaitFor(Function() Member(Of AttachmentsDataSet)(frmAttachments, "mobjDataSet") IsNot objUnread AndAlso _
+            Member(Of AttachmentsDataSet)(frmAttachments, "mobjDataSet").Attachments.Count = 1), "the attachment is not listed")
+        Dim ctlView As AttachmentView = Member(Of AttachmentView)(frmAttachments, "AttachmentView")
+        Assert.Contains("Seen " & mstrName, ctlView.Notes)
+        ctlView.Notes = "Archived " & mstrName
+        GetType(Attachments).GetMethod("AttachmentView_NotesLostFocus", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(frmAttachments, Nothing)
+        Assert.Equal("Archive", RecallsAdminTests.Sql("herocms", "SELECT code FROM status " & ItsStatus, mstrName))
     End Sub
 
     ''' <summary>File›New›Setup›Provider: the provider of the working provider's number, its role of group 0000, saved.</summary>
