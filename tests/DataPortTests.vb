@@ -51,7 +51,7 @@ Public Class DataPortTests
 
     <Fact>
     Public Sub ExportedPatientImportsAgainFromTheOntarioMdForm()
-        mfrmMain = ShowMainLicensed("mblnIsCms", "mnuFileDataPort")
+        mfrmMain = ShowMainLicensed("mblnIsCms", "mnuFileDataPort", "mnuFileAuditPastEmr")
         ' the FMS's answer for a site with the FHN licence too, which offers the OntarioMD form
         GetType(PelreNex.HeroApplication).GetField("mblnIsFhn", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(mfrmMain, True)
         SetWorkingProvider(mfrmMain, mstrRun)
@@ -118,6 +118,31 @@ Public Class DataPortTests
                 "AND l.notes = 'Latex gloves'", mstrLastName))
             Assert.Equal(1L, RecallsAdminTests.Sql("herocms", "SELECT count(*) FROM omdcds o JOIN name n ON n.patientid = o.patientid " & _
                 "WHERE n.lastname = @p0 AND o.xmltext LIKE '%' || @p0 || '%'", mstrLastName))
+
+            ' File›Audit›Past EMR, now, of each patient of the name (the imported one's risk and alert have no user or domain)
+            For intRow As Integer = 0 To 1
+                Dim intPatient As Integer = intRow
+                mobjAnswer = Function(frmForm)
+                                 If Not TypeOf frmForm Is PelreNex.FindPatient Then Return False
+                                 Member(Of TextBox)(frmForm, "txtLastName").Text = mstrLastName
+                                 Member(Of Button)(frmForm, "cmdFind").PerformClick()
+                                 Member(Of PelreNex.Grid)(frmForm, "ctlGrid").Row = intPatient
+                                 Member(Of Button)(frmForm, "cmdOK").PerformClick()
+                                 Return True
+                             End Function
+                ClickMenu(mfrmMain, "mnuFileOpenPatient")
+                Dim frmChart As Form = mfrmMain.ActiveMdiChild
+                mobjAnswer = Function(frmForm)
+                                 If Not TypeOf frmForm Is PelreNex.PastEmr Then Return False
+                                 Member(Of DateTimePicker)(frmForm, "dtpDateTime").Value = Now
+                                 Member(Of Button)(frmForm, "cmdOK").PerformClick()
+                                 Return True
+                             End Function
+                ClickMenu(mfrmMain, "mnuFileAuditPastEmr")
+                Assert.Empty(mobjAnswers.Messages.Where(Function(strMessage) Not strMessage.EndsWith("?")))
+                Assert.Equal("SMOKER LATEX", PatientsTests.Tab(frmChart, "Risk").Item(0, 0) & " " & PatientsTests.Tab(frmChart, "Alert").Item(0, 0))
+                frmChart.Close()
+            Next
         Finally
             IO.Directory.Delete(strFolder, True)
             Array.ForEach(strCopies, AddressOf IO.File.Delete)
