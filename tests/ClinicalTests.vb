@@ -174,6 +174,12 @@ Public Class ClinicalTests
         LookUp(Of FindAllergy)("txtAllergy", strAllergen)
         ctlGrid.LookUpCode()
         Assert.Equal("UDF", ctlGrid.Item(0, 2))
+        ' two immunizations of the same code and date
+        ctlGrid = PatientsTests.Tab(frmPatient, "Immunization")
+        ctlGrid.RowCount = 2
+        For intRow As Integer = 0 To 1
+            ctlGrid.Item(intRow, 0) = Today : ctlGrid.Item(intRow, 2) = "FLU"
+        Next
         Assert.True(Save(frmPatient), String.Join(" | ", mobjAnswers.Messages))
         HeroApplication.SaveAndClose()
 
@@ -185,6 +191,8 @@ Public Class ClinicalTests
             Assert.True(Member(Of Grid)(Member(Of Object)(Member(Of Object)(frmPatient, "Profile"), strView), "ctlGrid").RowCount = 1, strView)
         Next
         Assert.Equal("SMOKER", PatientsTests.Tab(frmPatient, "Risk").Item(0, 0))
+        ctlGrid = PatientsTests.Tab(frmPatient, "Immunization")
+        Assert.True(WaitFor(Function() Enumerable.Range(0, ctlGrid.RowCount).Count(Function(intRow) CStr(ctlGrid.Item(intRow, 2)) = "FLU") = 2), "not two immunizations")
     End Sub
 
     ''' <summary>File›New›Rx for the patient, the drug picked with FindDrug by its generic, then Save; the DUR dialog's

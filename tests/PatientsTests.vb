@@ -236,11 +236,6 @@ Public Class PatientsTests
         ' rows of the same code and date are records of their own
         ctlAlert.RowCount = 2
         ctlAlert.Item(1, 0) = "LATEX" : ctlAlert.Item(1, 2) = Today : ctlAlert.Item(1, 5) = "Again"
-        Dim ctlImmunization As Grid = Tab(frmPatient, "Immunization")
-        ctlImmunization.RowCount = 2
-        For intRow As Integer = 0 To 1
-            ctlImmunization.Item(intRow, 0) = Today : ctlImmunization.Item(intRow, 2) = "FLU" : ctlImmunization.Item(intRow, 5) = "Dose " & intRow
-        Next
         Dim ctlContact As Grid = Tab(frmPatient, "Contact")
         ctlContact.Col = 0
         ctlContact.Row = 0
@@ -260,8 +255,6 @@ Public Class PatientsTests
         ctlAlert = Tab(CType(mfrmMain.MdiChildren(0), Patient), "Alert")
         Assert.Equal(New String() {"Again", "Latex " & strLastName}, New String() {CStr(ctlAlert.Item(0, 5)), CStr(ctlAlert.Item(1, 5))}.OrderBy(Function(strNotes) strNotes))
         Assert.Equal("LATEX", ctlAlert.Item(0, 0))
-        ctlImmunization = Tab(CType(mfrmMain.MdiChildren(0), Patient), "Immunization")
-        Assert.Equal(New String() {"Dose 0", "Dose 1"}, New String() {CStr(ctlImmunization.Item(0, 5)), CStr(ctlImmunization.Item(1, 5))}.OrderBy(Function(strNotes) strNotes))
         ctlContact = Tab(CType(mfrmMain.MdiChildren(0), Patient), "Contact")
         Assert.Equal(1, ctlContact.RowCount)
         Assert.Equal("Kin" & strLastName, ctlContact.Item(0, 8))
