@@ -49,6 +49,16 @@ Public Class DataPortTests
         Return True
     End Function
 
+    ''' <summary>File›Audit›Past EMR's dialog given the time dtmThen, then OK.</summary>
+    Private Shared Function PastEmrAt(ByVal dtmThen As Date) As Func(Of Form, Boolean)
+        Return Function(frmForm)
+                   If Not TypeOf frmForm Is PelreNex.PastEmr Then Return False
+                   Member(Of DateTimePicker)(frmForm, "dtpDateTime").Value = dtmThen
+                   Member(Of Button)(frmForm, "cmdOK").PerformClick()
+                   Return True
+               End Function
+    End Function
+
     <Fact>
     Public Sub ExportedPatientImportsAgainFromTheOntarioMdForm()
         mfrmMain = ShowMainLicensed("mblnIsCms", "mnuFileDataPort", "mnuFileAuditPastEmr")
@@ -132,12 +142,7 @@ Public Class DataPortTests
                              End Function
                 ClickMenu(mfrmMain, "mnuFileOpenPatient")
                 Dim frmChart As Form = mfrmMain.ActiveMdiChild
-                mobjAnswer = Function(frmForm)
-                                 If Not TypeOf frmForm Is PelreNex.PastEmr Then Return False
-                                 Member(Of DateTimePicker)(frmForm, "dtpDateTime").Value = Now
-                                 Member(Of Button)(frmForm, "cmdOK").PerformClick()
-                                 Return True
-                             End Function
+                mobjAnswer = PastEmrAt(Now)
                 ClickMenu(mfrmMain, "mnuFileAuditPastEmr")
                 Assert.Empty(mobjAnswers.Messages.Where(Function(strMessage) Not strMessage.EndsWith("?")))
                 Assert.Equal("SMOKER LATEX", PatientsTests.Tab(frmChart, "Risk").Item(0, 0) & " " & PatientsTests.Tab(frmChart, "Alert").Item(0, 0))
@@ -169,12 +174,7 @@ Public Class DataPortTests
         Save(frmPatient)
 
         ' File›Audit›Past EMR at the time between the last two saves
-        mobjAnswer = Function(frmForm)
-                         If Not TypeOf frmForm Is PelreNex.PastEmr Then Return False
-                         Member(Of DateTimePicker)(frmForm, "dtpDateTime").Value = dtmThen
-                         Member(Of Button)(frmForm, "cmdOK").PerformClick()
-                         Return True
-                     End Function
+        mobjAnswer = PastEmrAt(dtmThen)
         ClickMenu(mfrmMain, "mnuFileAuditPastEmr")
         Assert.Empty(mobjAnswers.Messages)
         Assert.Equal("Before", PatientsTests.Tab(frmPatient, "Alert").Item(0, 5))
