@@ -211,12 +211,7 @@ Public Class Process
             If Len(strProcessID) Then
               'handle client web site reentrant calls to site and site to fms during tramsmission sessions
               Dim objSortedList As SortedList = Me("ProcessIDs")
-              Dim blnFirst As Boolean
-              SyncLock objSortedList.SyncRoot
-                blnFirst = Not objSortedList.Contains(strProcessID)
-                If blnFirst Then objSortedList.Add(strProcessID, Nothing)
-              End SyncLock
-              If blnFirst Then
+              If FirstEntry(objSortedList, strProcessID) Then
                 'first entry
                 Try
                   objDP.Read(objInDS, objRetDS, , 0 - mintUtcOffSet)
@@ -504,6 +499,13 @@ Public Class Process
       blnReturn = System.Threading.Thread.CurrentPrincipal.IsInRole(strDomainName & "\HERO Group5")
     End If
     Return blnReturn
+  End Function
+  ''' <summary>Adds the process ID to the list unless it is there, in one step; True when this call added it.</summary>
+  Private Shared Function FirstEntry(ByVal objSortedList As SortedList, ByVal strProcessID As String) As Boolean
+    SyncLock objSortedList.SyncRoot
+      FirstEntry = Not objSortedList.Contains(strProcessID)
+      If FirstEntry Then objSortedList.Add(strProcessID, Nothing)
+    End SyncLock
   End Function
   Friend Default Property ApplicationAndDataBaseName(ByVal strKey As String) As Object
     Get
@@ -833,12 +835,7 @@ Public Class Process
         strOperation = Nothing
       End If
       Dim objSortedList As SortedList = Me("ProcessIDs")
-      Dim blnFirst As Boolean
-      SyncLock objSortedList.SyncRoot
-        blnFirst = Not objSortedList.Contains(strProcessID)
-        If blnFirst Then objSortedList.Add(strProcessID, Nothing)
-      End SyncLock
-      If blnFirst Then
+      If FirstEntry(objSortedList, strProcessID) Then
         'first entry
         Try
           Process.Log(strOperation, strSiteNo, "Pre Execute")
