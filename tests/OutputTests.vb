@@ -226,6 +226,14 @@ Public Class OutputTests
     <Fact>
     Public Sub ExportXmlHoldsTheRecordsData()
         Export("mnuFileExportXml", ".xml")
+        ' a file that can't be written: the job's error is shown, and the client goes on
+        mobjAnswer = Function(frmForm) DialogAnswers.SaveAs(frmForm, "/proc/" & mstrLastName & ".xml")
+        Output(PatientRecord().Item1, "mnuFileExportXml")
+        Dim dtmEnd As Date = Now.AddSeconds(30)
+        Do Until mobjAnswers.Messages.Count > 0 Or Now > dtmEnd
+            Application.DoEvents()
+        Loop
+        Assert.Single(mobjAnswers.Messages)
     End Sub
 
     <Fact>

@@ -106,6 +106,14 @@ Public Class RecallsAdminTests
         Assert.Equal(strGuid, Assert.Single(objAudit.Criterias).Identifier)
         Assert.Equal("Demographic", objAudit.Criterias(0).Tag)
         Assert.Empty(mobjAnswers.Messages)
+        ' a file that can't be written: the export's error is shown, and the client goes on
+        mobjAnswer = Function(frmForm) DialogAnswers.SaveAs(frmForm, "/proc/" & strLastName & ".xml")
+        Menu("mnuFileAuditEdit")
+        dtmEnd = Now.AddSeconds(60)
+        Do Until mobjAnswers.Messages.Count > 0 Or Now > dtmEnd
+            Application.DoEvents()
+        Loop
+        Assert.Single(mobjAnswers.Messages)
     End Sub
 
     <Fact>

@@ -474,6 +474,19 @@ Public Class SchedulingTests
             "p.birthdate::date, v.version, h.identifier) FROM invoice v JOIN patient p USING (invoiceid) JOIN patientid l USING (patientid) " & _
             "JOIN patientid h USING (patientid) JOIN patientidtype t ON t.patientidid = h.patientidid AND t.code = 'HealthNo' " & _
             "WHERE l.identifier = @value", CType(objLocalGuid, PatientsDataSet.PatientID).Identifier))
+
+        ' read again with the first appointment High and the second with no priority and no patient id: the second's
+        ' priority is blank, and Closed on it opens a bill with no patient
+        Database("UPDATE priority SET code = 'High' WHERE appointmentid IN (SELECT appointmentid FROM patientname WHERE lastname = @value)", "Ticked" & mstrRun)
+        Database("DELETE FROM priority WHERE appointmentid IN (SELECT appointmentid FROM patientname WHERE lastname = @value); " & _
+            "DELETE FROM patientid WHERE appointmentid IN (SELECT appointmentid FROM patientname WHERE lastname = @value)", "Unticked" & mstrRun)
+        frmList._Date = dtmDay.AddDays(1)
+        WaitFor(Function() ctlGrid.RowCount = 0)
+        frmList._Date = dtmDay
+        WaitFor(Function() ctlGrid.RowCount <> 0 And Not Member(Of Timer)(frmList, "objTimer").Enabled)
+        Assert.Equal(New String() {"High", ""}, {CStr(ctlGrid.Item(0, 13)), CStr(ctlGrid.Item(1, 13))})
+        Open(ctlGrid, 1, 12, "Closed")
+        Assert.Equal("", Member(Of Label)(Member(Of Invoice)(Assert.IsType(Of Bill)(mfrmMain.ActiveMdiChild), "Invoice"), "lblPatient").Text)
     End Sub
 
     <Fact>

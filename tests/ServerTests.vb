@@ -401,6 +401,18 @@ Public Class ServerTests
     End Sub
 
     <Fact>
+    Public Sub ATransmitReadOfNoRowsReadsNone()
+        Dim objMessage As New HeroMessage
+        objMessage.Operation = Operation.TransmizeRead
+        objMessage.RetDataSet = 28
+        objMessage.ReplicateID = Guid.NewGuid.ToString
+        objMessage.ProcessID = Guid.NewGuid.ToString
+        Dim objProxy As New Proxy
+        objProxy.Url = mobjHost.Url
+        Assert.Equal(0, objProxy.Execute(objMessage).ReplicateCnt)
+    End Sub
+
+    <Fact>
     Public Sub ResponseFilesGoIntoTheBillsAndAFileThatFailsIsLogged()
         Dim strSiteNo As String = Guid.NewGuid.ToString("N")
         Dim strBillingNo As String = CStr(New Random().Next(100000, 999999))
@@ -519,6 +531,8 @@ Public Class ServerTests
                 Assert.Equal(RoleType.Administrators Or RoleType.Nurse, CType(Execute(0, Nothing, 2000, Operation.Query).RoleNos, RoleType))
                 Proxy.NetworkCredential = New Net.NetworkCredential("carl", "")
                 Assert.Equal(0, Execute(0, Nothing, 2000, Operation.Query).RoleNos)
+                ' a user name with no domain part, as a forms or local sign-in gives, has no HERO role
+                Assert.False(HeroProcess.Process.IsInRole(New Security.Principal.GenericPrincipal(New Security.Principal.GenericIdentity("ann"), Nothing), RoleType.Administrators))
             Finally
                 Proxy.NetworkCredential = Nothing
                 mobjHost = objFirst

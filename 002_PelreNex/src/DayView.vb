@@ -1091,6 +1091,7 @@ Partial Public Class DayView
                 ' last grid column. That appointment and any later ones in the slot are not shown.
                 If (12 + intOffMinute) < ctlGrid.ColCount Then
                     ctlGrid.Color("", objColorNone)
+                    strPriority = ""
                     For Each objPriority In objAppointment.GetChildRows(objChildRelationPriority)
                         strPriority = objPriority.Code
                     Next
@@ -1401,13 +1402,16 @@ Partial Public Class DayView
                 Next
             Next
             objChildRelationPatient = mobjAppointmentsDataSet.Appointments.ChildRelations(3)
-            For Each objAppointmentsDataSetName In objAppointmentsDataSetAppointment.GetChildRows(objChildRelationPatient)
-                objRetPatientsDataSetName = objRetPatientDataSet.Names.NewName
-                objRetPatientsDataSetName.SetParentRow(objRetPatientsDataSetPatient)
-                objRetPatientDataSet.Names.AddName(objRetPatientsDataSetName)
-                objRetPatientsDataSetName.FirstName = objAppointmentsDataSetName.FirstName
-                objRetPatientsDataSetName.LastName = objAppointmentsDataSetName.LastName
-            Next
+            ' With no patient id there is no patient to name, and the bill opens with none.
+            If Not objRetPatientDataSet Is Nothing Then
+                For Each objAppointmentsDataSetName In objAppointmentsDataSetAppointment.GetChildRows(objChildRelationPatient)
+                    objRetPatientsDataSetName = objRetPatientDataSet.Names.NewName
+                    objRetPatientsDataSetName.SetParentRow(objRetPatientsDataSetPatient)
+                    objRetPatientDataSet.Names.AddName(objRetPatientsDataSetName)
+                    objRetPatientsDataSetName.FirstName = objAppointmentsDataSetName.FirstName
+                    objRetPatientsDataSetName.LastName = objAppointmentsDataSetName.LastName
+                Next
+            End If
             objBill = New Bill
             LoadForm(objBill, Nothing)
             CType(objBill, IData).DataSet = objRetPatientDataSet

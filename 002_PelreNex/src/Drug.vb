@@ -279,7 +279,8 @@ Public Class Drug
         Return True
     End Function
     Private Function IRecord_OkDelete() As Boolean Implements _Interface.IRecord.OkDelete
-        ' Only a preloaded record can be deleted; a new record with a placeholder Din cannot.
+        ' A preloaded drug (a real Din) can't be deleted; one added here (a placeholder Din) can, once
+        ' saved.
         Return Not Preloaded And OkDeleteExecute(mobjDataSet)
     End Function
     Private Function IRecord_Print(ByVal intPrintType As Integer) As Boolean Implements _Interface.IRecord.Print

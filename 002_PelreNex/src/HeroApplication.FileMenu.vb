@@ -636,9 +636,15 @@ Partial Public Class HeroApplication
                     ' The audit name is the form name plus Edit or Access plus the module, e.g.
                     ' "PatientEdit" followed by the module text.
                     objWrapper.Initialize(ActiveMdiChild.Name & IIf(blnEdit, "Edit", "Access") & strModule, strIdentifier, strTag, frmF.FileName, Me.Text)
-                    Dim objThread As New Thread(AddressOf objWrapper.Execute)
+                    Dim objThread As New Thread(Sub()
+                                                    Try
+                                                        objWrapper.Execute()
+                                                    Catch objException As Exception
+                                                        MsgBox(objException.Message, MsgBoxStyle.Critical)
+                                                    End Try
+                                                End Sub)
                     ' The thread is started and not waited on, so the menu returns before the
-                    ' export finishes.
+                    ' export finishes. Its error is shown in a message box.
                     objThread.Start()
                 End If
                 frmF.Dispose()

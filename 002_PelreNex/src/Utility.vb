@@ -1193,9 +1193,15 @@ Friend Module Utility
                             End Try
                         Case Else
                             ' Only Preview runs here, under the wait cursor and this Try.
-                            ' Every other type runs on a new thread, where only the mail and
-                            ' fax branches inside Execute catch their own errors.
-                            Dim objThread As New Thread(AddressOf objReportWrapper.Execute)
+                            ' Every other type runs on a new thread, whose errors are shown as
+                            ' the mail branch inside Execute shows its own.
+                            Dim objThread As New Thread(Sub()
+                                                            Try
+                                                                objReportWrapper.Execute()
+                                                            Catch objException As Exception
+                                                                MsgBox(objException.Message, MsgBoxStyle.Critical)
+                                                            End Try
+                                                        End Sub)
                             objThread.Start()
                     End Select
                     ' Printed is set as soon as the job starts, before the worker thread

@@ -346,7 +346,7 @@ Public Class Process
                 objRetMessage.ReplicateCnt += objInProcessDS.Tables(0).Rows.Count
                 objOutProcessMessage.Data = objInProcessMessage.Data
               End While
-              If objInProcessMessage.Data IsNot Nothing Then
+              If objInProcessMessage IsNot Nothing AndAlso objInProcessMessage.Data IsNot Nothing Then
                 objOutProcessMessage.RetDataSet = HeroClass.DataSet.Null
                 FmsExecute(objOutProcessMessage)
               End If
@@ -463,7 +463,7 @@ Public Class Process
     Return objRetMessage
   End Function
   Public Shared Function IsInRole(ByVal objUser As System.Security.Principal.IPrincipal, ByVal intRoleType As Integer) As Boolean
-    Dim strDomainName As String = Mid(objUser.Identity.Name, 1, InStr(objUser.Identity.Name, "\") - 1)
+    Dim strDomainName As String = Mid(objUser.Identity.Name, 1, Math.Max(InStr(objUser.Identity.Name, "\") - 1, 0))
     Dim blnReturn As Boolean
     If blnReturn = False And intRoleType And HeroClass.RoleType.Administrators Then
       blnReturn = objUser.IsInRole(strDomainName & "\HERO Administrators")
