@@ -229,10 +229,7 @@ Public Class OutputTests
         ' a file that can't be written: the job's error is shown, and the client goes on
         mobjAnswer = Function(frmForm) DialogAnswers.SaveAs(frmForm, "/proc/" & mstrLastName & ".xml")
         Output(PatientRecord().Item1, "mnuFileExportXml")
-        Dim dtmEnd As Date = Now.AddSeconds(30)
-        Do Until mobjAnswers.Messages.Count > 0 Or Now > dtmEnd
-            Application.DoEvents()
-        Loop
+        WaitFor(Function() mobjAnswers.Messages.Count > 0)
         Assert.Single(mobjAnswers.Messages)
     End Sub
 

@@ -109,10 +109,7 @@ Public Class RecallsAdminTests
         ' a file that can't be written: the export's error is shown, and the client goes on
         mobjAnswer = Function(frmForm) DialogAnswers.SaveAs(frmForm, "/proc/" & strLastName & ".xml")
         Menu("mnuFileAuditEdit")
-        dtmEnd = Now.AddSeconds(60)
-        Do Until mobjAnswers.Messages.Count > 0 Or Now > dtmEnd
-            Application.DoEvents()
-        Loop
+        WaitFor(Function() mobjAnswers.Messages.Count > 0)
         Assert.Single(mobjAnswers.Messages)
     End Sub
 
